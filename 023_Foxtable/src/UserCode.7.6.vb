@@ -1,0 +1,3 @@
+Imports Foxtable
+Partial Public Module UserCode
+End Module
