@@ -47,8 +47,8 @@ Public Module UserCode
     ''' <remarks></remarks>
     Sub DataRowDeleted(ByVal e As Foxtable.DataRowEventArgs)
         e.Form.Controls("今年计划总数").value = e.DataTable.Compute("Sum(salesTotal)", "salesTotal is not null")
-        e.Form.Controls("去年预估总数").value = e.DataTable.Compute("Sum(office_formerActualSales)", "office_formerActualSales is not null")
-        e.Form.Controls("去年计划总数").value = e.DataTable.Compute("Sum(office_formerPlanSales)", "office_formerPlanSales is not null")
+        e.Form.Controls("去年预估总数").value = e.DataTable.Compute("Sum(hospital_formerActualSales)", "hospital_formerActualSales is not null")
+        e.Form.Controls("去年计划总数").value = e.DataTable.Compute("Sum(hospital_formerPlanSales)", "hospital_formerPlanSales is not null")
 
     End Sub
 
