@@ -20,4 +20,17 @@ Public Module 窗口函数
         If CInt(Args(1)) = 1 AndAlso current IsNot Nothing AndAlso current IsNot Forms(CStr(Args(0))) Then current.Close()
         Return Nothing
     End Function
+
+    ''' <summary>Before a form opens, closes the form that holds the named table, so a form left open is loaded afresh.</summary>
+    Public Function 进入前关闭表格(ByVal ParamArray Args() As Object) As Object
+        For Each t As Foxtable.Table In Tables
+            If t.Name = CStr(Args(0)) AndAlso t.Form IsNot Nothing AndAlso t.Form.Opened Then t.Form.Close()
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Asks the user to confirm Args(0): True when confirmed.</summary>
+    Public Function 按钮确定(ByVal ParamArray Args() As Object) As Object
+        Return MessageBox.Show(CStr(Args(0)), "提示", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = DialogResult.OK
+    End Function
 End Module
