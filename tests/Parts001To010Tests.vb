@@ -146,7 +146,7 @@ Public Class Part004To010Tests
     <Fact>
     Public Sub ClickOnAManagerFiltersTheDetailGrid()
         Start("005_part")
-        Exec("create table 经理 (managerStaffName text, status text)", "insert into 经理 values ('甲', '在职'), ('甲', '离职'), ('乙', '在职')")
+        Exec("create table 经理 (managerStaffName text, status text)", "insert into 经理 values ('甲', '在职'), ('O''Neil', '离职'), ('乙', '在职')")
         Forms.Add("经理")
         Dim managers As Table = Grid("经理列表", "Select * From 经理", "005_part")
         managers.Form = Forms("经理")
@@ -154,7 +154,7 @@ Public Class Part004To010Tests
         managers.Position = 1
         Host.Raise(managers, "Click", Cell(managers, 1, "status"))
         Assert.Equal(1, detail.Count)
-        Assert.Equal("离职", detail.Current("status"))
+        Assert.Equal("O'Neil", detail.Current("managerStaffName"))
     End Sub
 
     <Fact>
