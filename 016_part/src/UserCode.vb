@@ -20,9 +20,9 @@ e.DataTable.BuildHeader()
 End Sub
 Public Sub DoubleClick(ByVal e As Foxtable.RowColEventArgs)
    ' Set before the form opens: mode and warehouse id joined by a pipe.
-   OO00oOO.Vars.Var("窗口传递参数文本") = "编辑|" & e.Row("wId")
-   OO00oOO.Functions.Execute("进入前关闭表格","仓库管理_新增编辑仓库_Table1")
-   OO00oOO.Forms("仓库管理_新增编辑仓库").Show(2147483647,2147483647)
+   OO_00oOO.Vars.Var("窗口传递参数文本") = "编辑|" & e.Row("wId")
+   OO_00oOO.Functions.Execute("进入前关闭表格","仓库管理_新增编辑仓库_Table1")
+   OO_00oOO.Forms("仓库管理_新增编辑仓库").Show(2147483647,2147483647)
 End Sub
 Public Sub Click(ByVal e As Foxtable.RowColEventArgs)
  e.Form.Controls("button12").performClick()
