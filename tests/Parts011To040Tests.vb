@@ -401,3 +401,317 @@ Public Class Part022Tests
         Assert.Equal("当前表格共有2人", Forms("工资").Controls("label3").Text)
     End Sub
 End Class
+
+Public Class Part026To030Tests
+
+    <Fact>
+    Public Sub LeaveRemainingAnniversaryStylesAndViewer()
+        Start("026_My")
+        Dim lastMonth As String = Today.AddMonths(-1).ToString("yyyy-MM-dd")
+        Exec("create table 假期 (员工编号 text, 年度 integer, 雇佣状态 text, 年假天数 integer, 年假合计天数 integer, 年假剩余天数 integer, 开始工作日期 datetime, 工作满一年日 datetime)",
+             "insert into 假期 values ('E1', 2024, '离职', 10, 3, null, '2020-03-01', null)",
+             "insert into 假期 values ('E2', 2024, '在职', -1, 3, null, '2020-03-01', null)",
+             "insert into 假期 values ('E3', 2024, '在职', 5, 0, null, '" & lastMonth & "', null)",
+             "insert into 假期 values ('E4', 2024, '在职', 5, 0, null, '1899-12-31', '2001-01-01')")
+        Forms.Add("假期管理")
+        Forms.Add("假期管理_假期查看")
+        Dim t As Table = Grid("假期管理_Table1", "Select * From 假期", "026_My")
+        Assert.Equal(7L, t.Rows(0)("年假剩余天数"))
+        Assert.Equal(0L, t.Rows(1)("年假剩余天数"))
+        Assert.Equal("年假剩余列", StyleOf(t, 0, "年假剩余天数"))
+        Assert.Equal("红色", StyleOf(t, 0, "雇佣状态"))
+        Assert.Null(StyleOf(t, 1, "雇佣状态"))
+        Assert.Null(StyleOf(t, 0, "工作满一年日"))
+        Assert.Equal(#3/1/2021#, t.Rows(0)("工作满一年日"))
+        Assert.Equal("红色", StyleOf(t, 1, "工作满一年日"))
+        Assert.Equal("红色", StyleOf(t, 2, "工作满一年日"))
+        Assert.Null(StyleOf(t, 3, "工作满一年日"))
+        Assert.Equal(#1/1/2001#, t.Rows(3)("工作满一年日"))
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "员工编号"))
+        Assert.Equal("E1|annualYear = 2024", Vars("窗口传递参数文本"))
+        Assert.True(Forms("假期管理_假期查看").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub ClickCopiesTheColumnConfigIntoTheEditor()
+        Start("027_part")
+        Exec("create table 配置 (标题 text, 数据列 text, 是否默认 integer)", "insert into 配置 values ('甲', 'a', 1), ('乙', 'b', 0)")
+        Dim f As WinForm.Form = Forms.Add("配置")
+        f.Controls.Add(Of WinForm.TextBox)("标题")
+        f.Controls.Add(Of WinForm.TextBox)("显示列名")
+        f.Controls.Add(Of WinForm.RadioButton)("RadioButton1")
+        f.Controls.Add(Of WinForm.RadioButton)("RadioButton2")
+        Dim t As Table = Grid("配置_Table1", "Select * From 配置", "027_part")
+        Host.Raise(t, "Click", Cell(t, 0, "标题"))
+        Assert.Equal("甲", f.Controls("标题").Text)
+        Assert.Equal("a", f.Controls("显示列名").Text)
+        Assert.True(f.Controls("RadioButton1").Checked)
+        Host.Raise(t, "Click", Cell(t, 1, "标题"))
+        Assert.Equal("b", f.Controls("显示列名").Text)
+        Assert.True(f.Controls("RadioButton2").Checked)
+        Assert.False(f.Controls("RadioButton1").Checked)
+    End Sub
+
+    <Fact>
+    Public Sub DormRentComparisonStyles()
+        Start("028_part")
+        Exec("create table 宿舍 (员工姓名 text, 雇佣状态 text, 本月_租押金 real, 上月_租押金 real, 本月_租金 real, 上月_租金 real, 本月_押金 real, 上月_押金 real)",
+             "insert into 宿舍 values ('甲', '离职', 0, 500, 0, 300, 0, 200)",
+             "insert into 宿舍 values ('乙', '在职', 500, 0, 300, 0, 200, 0)",
+             "insert into 宿舍 values ('丙', '在职', 600, 500, 300, 300, 300, 200)")
+        Dim t As Table = Grid("宿舍", "Select * From 宿舍", "028_part")
+        Assert.Equal("离职", StyleOf(t, 0, "雇佣状态"))
+        Assert.Equal("移出", StyleOf(t, 0, "员工姓名"))
+        Assert.Equal("新入", StyleOf(t, 1, "员工姓名"))
+        Assert.Null(StyleOf(t, 2, "员工姓名"))
+        Assert.Null(StyleOf(t, 1, "本月_租金"))
+        Assert.Null(StyleOf(t, 2, "本月_租金"))
+        Assert.Equal("不同", StyleOf(t, 2, "本月_押金"))
+        Assert.Equal("不同", StyleOf(t, 2, "上月_租押金"))
+    End Sub
+
+    <Fact>
+    Public Sub CourierListHighlightWaybillFormsAndNoteTooltip()
+        Start("029_My")
+        Exec("create table 快递 (快递公司 text, 寄件备注 text)", "insert into 快递 values ('顺丰快递', '加急'), ('平邮', ''), ('申通快递', ''), ('韵达', '')")
+        For Each f As String In {"快递", "基础工具顺丰快递单", "基础工具平邮快递单", "基础工具申通快递单"}
+            Forms.Add(f)
+        Next
+        Dim t As Table = Grid("快递_Table1", "Select * From 快递", "029_My")
+        t.Position = 1
+        Assert.Equal(Color.SkyBlue, t.DataTable.SysStyles("CurrentRow").BackColor)
+        Assert.True(t.ListMode)
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "快递公司"))
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "快递公司"))
+        Host.Raise(t, "DoubleClick", Cell(t, 2, "快递公司"))
+        Assert.True({"基础工具顺丰快递单", "基础工具平邮快递单", "基础工具申通快递单"}.All(Function(f) Forms(f).Opened))
+        Assert.Equal({"不可识别的快递公司类型!"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 3, "快递公司"))))
+        Host.Raise(t, "Click", Cell(t, 0, "快递公司"))
+        Assert.Equal(New KeyValuePair(Of String, Integer)("加急", 20000), t.ToolTip)
+    End Sub
+
+    <Fact>
+    Public Sub FollowUpMilestoneStatusColours()
+        Start("030_My")
+        Exec("create table 回访 (第一周 datetime, 第一周状态 text, 六个月 datetime, 六个月状态 text, 备注 text)",
+             "insert into 回访 values ('2001-01-01', '完成', '" & Today.AddDays(2).ToString("yyyy-MM-dd") & "', '完成', '')")
+        Dim t As Table = Grid("回访", "Select * From 回访", "030_My")
+        Assert.Equal("状态完成", StyleOf(t, 0, "第一周"))
+        Assert.Equal("状态", StyleOf(t, 0, "六个月"))
+        Assert.Null(StyleOf(t, 0, "备注"))
+    End Sub
+End Class
+
+Public Class Part031To036Tests
+
+    <Fact>
+    Public Sub DoubleClickFillsTheHospitalAndItsDepartmentsFromHrnew()
+        Dim dir As String = Start("031_part")
+        Connections.Add("hrnew", IO.Path.Combine(dir, "hrnew.db"))
+        Call New SQLCommand With {.ConnectionName = "hrnew", .CommandText = "create table 基础档案_终端科室 (_Identify integer primary key, 科室名称 text, 终端医院编号 integer)"}.ExecuteNonQuery()
+        Call New SQLCommand With {.ConnectionName = "hrnew", .CommandText = "insert into 基础档案_终端科室 values (1, '内科', 12), (2, '儿科', 13), (3, '外科', 12)"}.ExecuteNonQuery()
+        Exec("create table 医院 (ID text, 医院名称 text)", "insert into 医院 values ('12', '甲院'), ('x', '乙院')")
+        Dim f As WinForm.Form = Forms.Add("AssignMarketing")
+        f.Controls.Add(Of WinForm.TextBox)("txtHospital")
+        Dim combo As WinForm.ComboBox = f.Controls.Add(Of WinForm.ComboBox)("comboK")
+        Dim t As Table = Grid("AssignMarketing_tbH", "Select * From 医院", "031_part")
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "医院名称"))
+        Assert.Equal("12.甲院", f.Controls("txtHospital").Value)
+        Assert.Equal({"1.内科", "3.外科"}, combo.Items)
+        t.Position = 1
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "医院名称"))
+        Assert.Equal("x.乙院", f.Controls("txtHospital").Value)
+        Assert.Equal(2, combo.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CheckingRowsAppendsAndRemovesValuesInTheCallersControls()
+        Start("033_part")
+        Exec("create table 人员 (姓名 text, 编号 text)", "insert into 人员 values ('a', '1'), ('b', '2'), ('c', '3')")
+        Dim f As WinForm.Form = Forms.Add("调用")
+        f.Controls.Add(Of WinForm.TextBox)("names")
+        f.Controls.Add(Of WinForm.TextBox)("ids")
+        Vars("通用模块_传递数据来源字段") = "姓名|编号"
+        Vars("通用模块_传递控件接收字段") = "names|ids"
+        Vars("通用模块_传递多选分割符") = ","
+        Vars("通用模块_传递窗口名称") = "调用"
+        Dim t As Table = Grid("选择", "Select * From 人员", "033_part")
+        Dim check = Sub(row As Integer, value As Boolean)
+                        t.Rows(row).Checked = value
+                        Host.Raise(t, "AfterCheckRow", Cell(t, row, "姓名"))
+                    End Sub
+        check(0, True)
+        check(1, True)
+        check(2, True)
+        check(0, True)
+        Assert.Equal("a,b,c", f.Controls("names").Value)
+        Assert.Equal("1,2,3", f.Controls("ids").Value)
+        check(1, False)
+        Assert.Equal("a,c", f.Controls("names").Value)
+        check(0, False)
+        Assert.Equal("c", f.Controls("names").Value)
+        check(2, False)
+        Assert.Equal("", f.Controls("names").Value)
+        Assert.Equal("", f.Controls("ids").Value)
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickLinksTheResumeToTheHiringRequestOnce()
+        Start("034_part")
+        Exec("create table 招聘模块_销售招聘需求_关联候选人 (requestId integer, resumeId integer)",
+             "create table 简历 (_Identify integer primary key, 姓名 text)", "insert into 简历 values (8, '王五')")
+        Dim detail As WinForm.Form = Forms.Add("招聘模块_销售招聘需求_详情")
+        CountingButton(detail, "Button1")
+        detail.Show()
+        Dim f As WinForm.Form = Forms.Add("招聘模块_销售招聘需求_详情_关联候选人")
+        f.Controls.Add(Of WinForm.TextBox)("requestId").Value = 5
+        f.Controls.Add(Of WinForm.TextBox)("job").Text = "医药代表"
+        Dim t As Table = Grid("招聘模块_销售招聘需求_详情_关联候选人_Table1", "Select * From 简历", "034_part")
+        Dim links = Function() New SQLCommand With {.CommandText = "select count(*) from 招聘模块_销售招聘需求_关联候选人 where requestId = 5 and resumeId = 8"}.ExecuteScalar()
+        Assert.Equal({"是否将【医药代表】岗位跟候选人【王五】进行关联?"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "姓名")), DialogResult.Cancel))
+        Assert.Equal(0L, links())
+        Assert.Equal(0, ClickCounter.Clicks)
+        Assert.Equal(2, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "姓名"))).Count)
+        Assert.Equal(1L, links())
+        Assert.Equal(1, ClickCounter.Clicks)
+        Assert.Single(MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "姓名"))))
+        Assert.Equal(1L, links())
+        Assert.Equal(2, ClickCounter.Clicks)
+    End Sub
+
+    <Fact>
+    Public Sub MarketStaffAllocationStylesHighlightAndNotes()
+        Start("035_part")
+        Exec("create table 人员 (分配状态 text)", "insert into 人员 values ('已分配;临时代管'), ('待分配'), ('临时代管'), (null)")
+        Forms.Add("全国市场")
+        Forms.Add("管理模块_全国市场人员管理_市场备注")
+        Dim staff As Table = Grid("全国市场_table4", "Select * From 人员", "035_part")
+        Assert.Equal("已分配", StyleOf(staff, 0, "分配状态"))
+        Assert.Equal("待分配", StyleOf(staff, 1, "分配状态"))
+        Assert.Equal("临时代管", StyleOf(staff, 2, "分配状态"))
+        Assert.Null(StyleOf(staff, 3, "分配状态"))
+        staff.Position = 2
+        Assert.Equal(Color.SkyBlue, staff.DataTable.SysStyles("CurrentRow").BackColor)
+        Assert.True(staff.ListMode)
+        Host.Raise(staff, "DoubleClick", Cell(staff, 0, "分配状态"))
+        Assert.True(Forms("管理模块_全国市场人员管理_市场备注").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub PatentPickerPassesTheIdOnlyToAnOpenDetailForm()
+        Start("036_part")
+        Exec("create table 专利 (id integer)", "insert into 专利 values (42)")
+        Dim detail As WinForm.Form = Forms.Add("证券模块_专利数据_详情")
+        detail.Controls.Add(Of WinForm.TextBox)("priorId")
+        Dim picker As WinForm.Form = Forms.Add("专利选择")
+        picker.Show()
+        Dim t As Table = Grid("专利选择_Table1", "Select * From 专利", "036_part")
+        Assert.Equal({"系统错误"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "id"))))
+        Assert.True(picker.Opened)
+        Assert.Null(detail.Controls("priorId").Value)
+        detail.Show()
+        picker.Show()
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "id"))
+        Assert.Equal(42L, detail.Controls("priorId").Value)
+        Assert.False(picker.Opened)
+    End Sub
+End Class
+
+Public Class Part037To040Tests
+
+    <Fact>
+    Public Sub SignInDashboardCountsOnTimeAndListsTheStaffNotSignedIn()
+        Start("037_My")
+        Dim day As String = Today.ToString("yyyy-MM-dd")
+        Exec("create table 签到 (staffId text, createTime datetime)",
+             "insert into 签到 values ('03125', '" & day & " 07:59:00'), ('E''2', '" & day & " 08:00:59'), ('E3', '" & day & " 08:30:00')",
+             "create table 员工 (员工编号 text, 职员身份 text, salesSign integer)",
+             "insert into 员工 values ('03125', '销售', 1), ('E''2', '销售', 1), ('E3', '销售', 1), ('E4', '销售', 1), ('E5', '非销售', 1), ('E6', '销售', 0)")
+        Dim f As WinForm.Form = Forms.Add("签到")
+        f.Controls.Add(Of WinForm.TextBox)("今日签到人数")
+        f.Controls.Add(Of WinForm.TextBox)("正常签到人数")
+        Dim staff As Table = Grid("签到_Table3", "Select * From 员工")
+        Dim signIns As Table = Grid("签到_Table2", "Select * From 签到", "037_My")
+        Assert.Equal("3", f.Controls("今日签到人数").Text)
+        Assert.Equal("2", f.Controls("正常签到人数").Text)
+        Assert.Equal({"E4"}, staff.Rows.Select(Function(r) CStr(r("员工编号"))))
+        Assert.Equal({"员工编号", "签到时间"}, signIns.Header)
+    End Sub
+
+    <Fact>
+    Public Sub WithNoSignInsTheStaffListAndHeadingsStay()
+        Start("037_My")
+        Exec("create table 签到 (staffId text, createTime datetime)", "create table 员工 (员工编号 text, 职员身份 text, salesSign integer)",
+             "insert into 员工 values ('E4', '销售', 1)")
+        Dim f As WinForm.Form = Forms.Add("签到")
+        f.Controls.Add(Of WinForm.TextBox)("今日签到人数")
+        Dim staff As Table = Grid("签到_Table3", "Select * From 员工")
+        Dim signIns As Table = Grid("签到_Table2", "Select * From 签到", "037_My")
+        Assert.Equal("0", f.Controls("今日签到人数").Text)
+        Assert.Equal(1, staff.Count)
+        Assert.Equal("staffId", signIns.Cols("staffId").Caption)
+    End Sub
+
+    <Fact>
+    Public Sub PersonalityTestPickerTakesOnlyAValidRecentRecord()
+        Start("038_part")
+        Dim recent As String = Today.AddMonths(-1).ToString("yyyy-MM-dd")
+        Exec("create table 测试 (_Identify integer primary key, 结果 text, ai_answer text, 开始时间 datetime, 结果统计 text)",
+             "insert into 测试 values (1, '" & New String("A"c, 40) & "', '" & New String("b"c, 16) & "', '" & recent & "', 'ABCD')",
+             "insert into 测试 values (2, '" & New String("A"c, 39) & "', '" & New String("b"c, 16) & "', '" & recent & "', 'x')",
+             "insert into 测试 values (3, '" & New String("A"c, 40) & "', '" & New String("b"c, 15) & "', '" & recent & "', 'x')",
+             "insert into 测试 values (4, '" & New String("A"c, 40) & "', '" & New String("b"c, 16) & "', '" & Today.AddMonths(-7).ToString("yyyy-MM-dd") & "', 'x')")
+        Dim f As WinForm.Form = Forms.Add("测试")
+        f.Controls.Add(Of WinForm.TextBox)("新四型结果")
+        f.Controls.Add(Of WinForm.TextBox)("testId")
+        Dim t As Table = Grid("测试_Table1", "Select * From 测试", "038_part")
+        Dim pick = Function(row As Integer) MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, row, "结果")))
+        Assert.Equal({"四型测试数据异常,需要40个字符,无法选择该数据"}, pick(1))
+        Assert.Equal({"AI测试数据异常,需要16个英文字符,无法选择该数据"}, pick(2))
+        Assert.Equal({"无法选择半年前的数据"}, pick(3))
+        Assert.Equal("", f.Controls("testId").Text)
+        Assert.Empty(pick(0))
+        Assert.Equal("ABCD", f.Controls("新四型结果").Text)
+        Assert.Equal("1", f.Controls("testId").Text)
+    End Sub
+
+    <Fact>
+    Public Sub PlcDevicesAlreadyAddedAreMarkedAndOpenTheMonitor()
+        Start("039_part")
+        Exec("create table 设备 (device_id text)", "insert into 设备 values ('P''1'), ('P2')", "create table 已添加 (device_id text)", "insert into 已添加 values ('P''1')")
+        Forms.Add("PLC").Show()
+        Forms.Add("生产_PLC监控_明细")
+        Grid("PLC_Table2", "Select * From 已添加")
+        Dim t As Table = Grid("PLC_Table1", "Select * From 设备", "039_part")
+        Assert.Equal("已添加", StyleOf(t, 0, "device_id"))
+        Assert.Null(StyleOf(t, 1, "device_id"))
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "device_id"))
+        Assert.Equal("P2", Vars("窗口传递参数文本"))
+        Assert.True(Forms("生产_PLC监控_明细").Opened)
+        Assert.False(Forms("PLC").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub PermissionKeyListsItsRolesAndGeneratesTheGuard()
+        Start("040_part")
+        Exec("create table 权限 (分组 text, 模块 text, 窗口 text, 权限 text)",
+             "insert into 权限 values ('销售', '工作台', '', ''), ('销售', '工作台', '周计划', '审核'), ('', '工作台', '', '')",
+             "create table 角色 (角色 text, 权限集 text)",
+             "insert into 角色 values ('r1', '【销售_工作台】【人事】'), ('r2', '【销售_工作台_周计划_审核】'), ('r3', '【人事】')")
+        Dim f As WinForm.Form = Forms.Add("权限")
+        f.Controls.Add(Of WinForm.TextBox)("TextBox1")
+        Dim roles As Table = Grid("权限_Table2", "Select * From 角色")
+        Dim t As Table = Grid("权限_Table1", "Select * From 权限", "040_part")
+        Host.Raise(t, "Click", Cell(t, 0, "分组"))
+        Assert.Equal({"r1"}, roles.Rows.Select(Function(r) CStr(r("角色"))))
+        Assert.StartsWith("If Functions.Execute(""ZMQX"",""销售_工作台"") then" & vbCrLf & "Forms("""").open", f.Controls("TextBox1").Text)
+        t.Position = 1
+        Host.Raise(t, "Click", Cell(t, 1, "分组"))
+        Assert.Equal({"r2"}, roles.Rows.Select(Function(r) CStr(r("角色"))))
+        Assert.Equal("If Functions.Execute(""ZMQX"",""销售_工作台_周计划_审核"") then" & vbCrLf & "Forms(""周计划"").open" & vbCrLf & "Forms(""周计划"").show" & vbCrLf &
+                     "else" & vbCrLf & "messagebox.show(""您没有执行该项操作的权限!"")" & vbCrLf & "end if", f.Controls("TextBox1").Text)
+        t.Position = 2
+        Assert.Throws(Of NullReferenceException)(Sub() Host.Raise(t, "Click", Cell(t, 2, "分组")))
+        Assert.Equal(3, roles.Count)
+    End Sub
+End Class

@@ -26,8 +26,8 @@ Public Module UserCode
         '让今日未到表只显示未到人员
         Dim 员工表 As Table = OO_00oOO.Tables(e.Form.Name & "_Table3")
         
-        ' The staffId values come joined by "|"; commas turn them into the not in list.
-        Dim currentStaffIds As String = 打卡表.DataTable.GetComboListString("staffId", "").Replace("|", ",")
+        ' The staffId values come joined by "|"; each goes into the not in list quoted, as 员工编号 is text.
+        Dim currentStaffIds As String = "'" & 打卡表.DataTable.GetComboListString("staffId", "").Replace("'", "''").Replace("|", "','") & "'"
         员工表.DataTable.LoadFilter = "职员身份 ='销售' and salesSign = 1 and 员工编号 not in(" & currentStaffIds & ")"
         员工表.DataTable.Load()
 
