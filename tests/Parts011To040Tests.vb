@@ -206,6 +206,11 @@ Public Class Part014And015Tests
         info.Position = 0
         info.Position = 1
         Assert.Equal(0, hospitals.Position)
+        info.Filter = "_Identify is null"
+        info.Position = 0
+        Assert.Equal(0, hospitals.Position)
+        info.Filter = ""
+        info.Position = 1
         Host.Raise(info, "Click", Cell(info, 1, "终端医院名称"))
         Assert.Equal({"外科"}, rows.Rows.Select(Function(r) CStr(r("科室名称"))))
         Assert.Equal(0, cleared.Count)
@@ -224,6 +229,9 @@ Public Class Part014And015Tests
         Assert.Equal(2, plans.Position)
         plans.Filter = "名称 <> 'b'"
         bench.Position = 1
+        Assert.Equal("a", plans.Current("名称"))
+        bench.Filter = "_Identify is null"
+        bench.Position = 0
         Assert.Equal("a", plans.Current("名称"))
     End Sub
 
