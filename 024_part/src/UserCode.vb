@@ -501,6 +501,7 @@ Public Module UserCode
                     If curVal = 1 Then
                         PriStr = ConvertThousand(ps)
                     Else
+                        Gval = ""
                         If lngVal > 0 Then
                             Gval = ConvertThousand(ps) + d.Chars(curVal - 2)
                         End If
@@ -540,7 +541,7 @@ Public Module UserCode
             If zval > 0 Then
                 PriStr += "零".PadLeft(zval, "零"c)
             End If
-            PriStr += CUNUM(CType(strTemp, Integer))
+            If zval < strTemp.Length Then PriStr += CUNUM(CType(strTemp, Integer))
         End If
         Return PriStr
     End Function
@@ -631,6 +632,7 @@ Public Module UserCode
         Place(3) = " Million "
         Place(4) = " Billion "
         Place(5) = " Trillion "
+        Place(6) = " Quadrillion "
 
         Dim bignumber As String
         EUNumber = ""
@@ -1002,7 +1004,7 @@ Public Module UserCode
     End Function
     Public Function sendMms(title As String, reciver As String, content As String)
 
-        Dim s1 As New System.Net.Mail.SmtpClient("mail.corp.example")
+        Dim s1 As New System.Net.Mail.SmtpClient(mailHost)
 
         Dim mail As New Net.Mail.MailMessage("mms@corp.example", reciver)
 
@@ -1081,6 +1083,8 @@ Public Module UserCode
     Public Function FilterText(t0)
         t0 = Replace(t0, " ", " ") '半角的空格符
         t0 = Replace(t0, vbCr, "") '回车符
+        t0 = Replace(t0, "<", "") '先去掉尖括号，换行符再换成<br>
+        t0 = Replace(t0, ">", "")
         t0 = Replace(t0, vbLf & vbLf, "<br>") '2个连续的换行符
         t0 = Replace(t0, vbLf, "<br>") '换行符
         t0 = Replace(t0, Chr(8), "") '退格符
@@ -1108,9 +1112,7 @@ Public Module UserCode
         t0 = Replace(t0, "/", "")
         t0 = Replace(t0, ":", "")
         t0 = Replace(t0, ";", "")
-        t0 = Replace(t0, "<", "")
         t0 = Replace(t0, "=", "")
-        t0 = Replace(t0, ">", "")
         t0 = Replace(t0, "?", "")
         t0 = Replace(t0, "@", "")
         t0 = Replace(t0, "[", "")
@@ -1205,7 +1207,7 @@ Public Module UserCode
         sqlcmd.ConnectionName = DtSourceOne
         sqlcmd.CommandText = "select * from 管理模块_市场安排一览表 where _Identify =" & CStr(行号) & ""
         dt = sqlcmd.ExecuteReader(True)
-        If Not dt Is Nothing Then      '判断是否有行号记录在该表中
+        If dt.DataRows.Count > 0 Then      '判断是否有行号记录在该表中
             dr = dt.DataRows(0)
             dr("促销市场") = 促销市场
             dr("兼管市场") = 兼管市场
@@ -1628,7 +1630,8 @@ Public Module UserCode
             End If
             i = i + 1
         Loop
-        Return dt.AddDays(7 * (WeekNum - 1)).Month
+        '第一个星期日所在的周为第2周（同getWeekFromDay）
+        Return dt.AddDays(7 * (WeekNum - 2)).Month
     End Function
 
     Public Function getWeekFromDay(d As DateTime)
@@ -1663,11 +1666,12 @@ Public Module UserCode
             Return False
         End If
         Dim list As List(Of String) = New List(Of String)()
-        If MonthNum > 13 Or MonthNum < 1 Then
+        If MonthNum > 12 Or MonthNum < 1 Then
             Return False
         End If
         Dim count As Integer = 0
-        For i As Integer = (MonthNum - 1) * 4 To 4 * MonthNum + 2
+        '2019年的星期日在第2周到第53周
+        For i As Integer = 2 To 53
             If getMonthFromWeek(YearNum, i) = MonthNum Then
                 list.Add(i)
                 count = count + 1
@@ -1677,6 +1681,7 @@ Public Module UserCode
                 End If
             End If
         Next
+        Return String.Join(",", list.ToArray)
     End Function
 
     Public Function qyweixinReportAdmin(content As String)
@@ -1772,10 +1777,11 @@ Public Module UserCode
         For i As Integer = 0 To name.Length - 1
             If i = 0 Then
                 str = name(i)
+                '姓氏读音只用于第一个字
                 If Not dt.Find("chs ='" & str & "' and appliedScope = 'surname'", "", 0) Is Nothing Then
-                    newname = newname.Replace(str, dt.Find("chs ='" & str & "' and appliedScope = 'surname'", "", 0)("eng"))
+                    newname = dt.Find("chs ='" & str & "' and appliedScope = 'surname'", "", 0)("eng") & newname.Substring(1)
                 ElseIf Not dt.Find("chs ='" & str & "' and appliedScope = 'all'", "", 0) Is Nothing Then
-                    newname = newname.Replace(str, dt.Find("chs ='" & str & "' and appliedScope = 'all'", "", 0)("eng"))
+                    newname = dt.Find("chs ='" & str & "' and appliedScope = 'all'", "", 0)("eng") & newname.Substring(1)
                 End If
             Else
                 str = name(i)
