@@ -5,12 +5,20 @@ Imports Xunit
 
 ''' <summary>024_part's helpers: a session whose data source 瓜道士数据源 is the session's SQLite file.</summary>
 Public Class Part024Tests
+    Implements IDisposable
+    Private ReadOnly culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+
+    ''' <summary>The application runs in Chinese (e.g. two-digit years of old ID numbers parse as yy-MM-dd).</summary>
     Public Sub New()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("zh-CN")
         Dim dir As String = Start()
         Connections.Add(DtSourceOne, IO.Path.Combine(dir, "data.db"))
         _UserID = "E'1"
         _UserName = "张三"
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
 
     <Fact>

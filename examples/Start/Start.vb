@@ -1,8 +1,9 @@
 Imports System.IO
 Imports Foxtable
 
-''' <summary>Does the host's part: loads the parts, opens a SQLite data source, opens a form bound to a
-''' table and raises one of part 001's events, then prints what the application's code did.</summary>
+''' <summary>Does the host's part: points the data sources at a SQLite file, opens the application (024's start
+''' sets the signed-in user), opens a form bound to a table and raises one of part 001's events, then prints
+''' what the application's code did.</summary>
 Module Start
     Sub Main()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "foxtable-start")
@@ -10,16 +11,20 @@ Module Start
         File.Delete(Path.Combine(dir, "data.db"))
         ProjectPath = dir & Path.DirectorySeparatorChar
         Connections.Add("", Path.Combine(dir, "data.db"), ConnectionTypeEnum.Foxtable)
-        Host.LoadPart("024_part")
+        Connections.Add(DtSourceOne, Path.Combine(dir, "data.db"))
 
         Dim sql As New SQLCommand
-        For Each s As String In {"create table 员工 (_Identify integer primary key, 部门代码 text, 职位 text, 员工姓名 text, 员工编号 text)",
+        For Each s As String In {"create table 基础档案_员工 (员工编号 text, 员工姓名 text, 角色 text, 授权 text)",
+                                 "insert into 基础档案_员工 values ('E001', '张三', '经理', '【销售_架构】')",
+                                 "create table 员工 (_Identify integer primary key, 部门代码 text, 职位 text, 员工姓名 text, 员工编号 text)",
                                  "insert into 员工 values (1, 'D01', '专员', '张三', 'E001'), (2, 'D02', '经理', '李四', 'E002')",
                                  "create table 记录 (员工编号 text, 内容 text)",
                                  "insert into 记录 values ('E001', '入职'), ('E002', '调岗'), ('E001', '转正')"}
             sql.CommandText = s
             sql.ExecuteNonQuery()
         Next
+        Host.OpenApplication("E001")
+        Console.WriteLine("Signed in: " & _UserName & " (" & _UserID & ", " & _UserRole & ")")
         For Each f As String In {"销售协调销售架构管理", "销售协调销售架构管理编辑人员信息"}
             Forms.Add(f)
         Next
