@@ -169,12 +169,19 @@ Public Class Part024Tests
         Assert.Equal("E'1:改了,E9:审了", getScalar(DtSourceOne, "select group_concat(staffId || ':' || content) from lyg_resourceRecord where resourceId = 2"))
     End Sub
 
+    ''' <summary>The next message the SMTP server received (mail sent asynchronously may take a moment).</summary>
+    Private Shared Function Received(ByVal smtp As Smtp.SmtpServer) As Smtp.ReceivedMail
+        Dim mail As Smtp.ReceivedMail = Nothing
+        Assert.True(smtp.Messages.TryTake(mail, 10000))
+        Return mail
+    End Function
+
     <Fact>
     Public Sub MailReachesTheSmtpServerAndTheWeComNoticeItsService()
         Using smtp As New Smtp.SmtpServer, wecom As New WeCom.WeComServer
             mailHost = "127.0.0.1"
             sendMms("Report", "boss@corp.example", "Body text")
-            Dim mail As Smtp.ReceivedMail = smtp.Messages.Take()
+            Dim mail As Smtp.ReceivedMail = Received(smtp)
             Assert.Equal({"mms@corp.example", mailAccount}, {mail.From, mail.Account})
             Assert.Equal({"boss@corp.example", "admin@corp.example"}, mail.Recipients)
             Assert.Contains("Subject: Report", mail.Data)
@@ -182,7 +189,7 @@ Public Class Part024Tests
             Assert.DoesNotContain("admin@", mail.Data)
             sendsysmail("Sys", "a@corp.example", "x")
             sendLzhrBox("Lz", "b@corp.example", "y")
-            Dim both = {smtp.Messages.Take(), smtp.Messages.Take()}.OrderBy(Function(m) m.From).ToArray()
+            Dim both = {Received(smtp), Received(smtp)}.OrderBy(Function(m) m.From).ToArray()
             Assert.Equal({"admin@corp.example", "lzhr@corp.example"}, both.Select(Function(m) m.From))
             Assert.Contains("x" & vbCrLf & CStr(Date.Today), both(0).Data)
             wecom.AddApp(WXCorpID, WXSecret_lyg, WXAgentID_lyg)

@@ -1781,7 +1781,7 @@ Public Module UserCode
                 If Not dt.Find("chs ='" & str & "' and appliedScope = 'surname'", "", 0) Is Nothing Then
                     newname = dt.Find("chs ='" & str & "' and appliedScope = 'surname'", "", 0)("eng") & newname.Substring(1)
                 ElseIf Not dt.Find("chs ='" & str & "' and appliedScope = 'all'", "", 0) Is Nothing Then
-                    newname = dt.Find("chs ='" & str & "' and appliedScope = 'all'", "", 0)("eng") & newname.Substring(1)
+                    newname = newname.Replace(str, dt.Find("chs ='" & str & "' and appliedScope = 'all'", "", 0)("eng"))
                 End If
             Else
                 str = name(i)
