@@ -17,11 +17,11 @@ Public Module UserCode
                 For i = 0 To strArra.Length - 1
                     Forms("销售模块_特殊单据费用管理_新增编辑").Controls(strArra(i)).Value = e.Row(strArra(i))
                 Next
+
+                MessageBox.Show("应用成功！")
+
+                e.Form.Close()
             End If
-
-            MessageBox.Show("应用成功！")
-
-            e.Form.Close()
         End If
     End Sub
 End Module

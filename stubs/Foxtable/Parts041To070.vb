@@ -1,0 +1,150 @@
+' Stand-in for the host program's members that parts 041-070 call: grid styles, list mode, tooltips,
+' row sizing and merging, checked rows, tables loaded on demand or bound to another table's data,
+' control states, and the process starter (a plain stand-in: no browser here, it records the address).
+Imports System.Drawing
+
+Namespace Foxtable
+
+    Partial Public Class Host
+        ''' <summary>Adds a form table bound to a table already there, as the designer does: both show the same rows.</summary>
+        Public Shared Function AddTable(ByVal name As String, ByVal dataTable As DataTable, Optional ByVal part As String = Nothing) As Table
+            Dim t As New Table(name, dataTable)
+            Tables.Add(t)
+            For Each f As WinForm.Form In Forms
+                If name.StartsWith(f.Name & "_") Then t.Form = f
+            Next
+            If part IsNot Nothing Then t.Part = LoadPart(part)
+            t.MoveFirst()
+            Return t
+        End Function
+    End Class
+
+    Partial Public Class DataTableCollection
+        ''' <summary>Opens a table of the application's data source that is not loaded yet.</summary>
+        Public Sub Load(ByVal name As String)
+            Host.AddTable(name, "", "Select * From [" & name & "]").DataTable.Load()
+        End Sub
+    End Class
+
+    Partial Public Class DataTable
+        Public ReadOnly Property SysStyles As New SysStyleCollection
+    End Class
+
+    ''' <summary>The look of a part of the grid (the current row ...).</summary>
+    Public Class SysStyle
+        Public Property BackColor As Color
+    End Class
+
+    Public Class SysStyleCollection
+        Private ReadOnly items As New Dictionary(Of String, SysStyle)(StringComparer.OrdinalIgnoreCase)
+
+        Default Public ReadOnly Property Item(ByVal name As String) As SysStyle
+            Get
+                If Not items.ContainsKey(name) Then items(name) = New SysStyle
+                Return items(name)
+            End Get
+        End Property
+    End Class
+
+    Public Enum MergeModeEnum
+        [None]
+        Cols
+    End Enum
+
+    Partial Public Class Table
+        Public Property ListMode As Boolean
+        Public Property MergeMode As MergeModeEnum
+        Public ReadOnly Property MergeCols As New List(Of String)
+        Public Property MergeSort As String = ""
+        Public Property AllowMerge As Boolean
+        ''' <summary>The tooltip the grid shows; Nothing when none.</summary>
+        Public ReadOnly Property ToolTip As String
+        ''' <summary>The row-sizing commands the grid ran (it is not drawn here).</summary>
+        Public ReadOnly Property Layout As New List(Of String)
+        Private ReadOnly checkedRows As New HashSet(Of System.Data.DataRow)
+
+        Public Sub ShowToolTip(ByVal text As String, ByVal row As Row, ByVal col As Col, ByVal duration As Integer)
+            _ToolTip = text
+        End Sub
+
+        Public Sub HideToolTip()
+            _ToolTip = Nothing
+        End Sub
+
+        Public Sub AutoSizeRows(ByVal mode As Integer)
+            Layout.Add("AutoSizeRows(" & mode & ")")
+        End Sub
+
+        Public Sub AutoSizeRow(ByVal index As Integer)
+            Layout.Add("AutoSizeRow(" & index & ")")
+        End Sub
+
+        ''' <summary>The user ticks or clears a row's check box; the host then raises AfterCheckRow.</summary>
+        Public Sub CheckRow(ByVal index As Integer, ByVal checked As Boolean)
+            Dim r As System.Data.DataRow = Rows(index).BaseRow
+            If checked Then checkedRows.Add(r) Else checkedRows.Remove(r)
+            Host.Raise(Me, "AfterCheckRow", New RowColEventArgs(Me, index, DataTable.BaseTable.Columns(0).ColumnName))
+        End Sub
+
+        Public Function GetCheckedRows() As List(Of Row)
+            Return Rows.Where(Function(r) checkedRows.Contains(r.BaseRow)).ToList()
+        End Function
+    End Class
+
+    Partial Public Class Row
+        ''' <summary>The row's index in the grid that shows its table.</summary>
+        Public ReadOnly Property Index As Integer
+            Get
+                For Each t As Table In Tables
+                    If t.DataTable.BaseTable Is BaseRow.Table Then Return t.FindRow(Me)
+                Next
+                Return -1
+            End Get
+        End Property
+    End Class
+
+    Public Class FilterEventArgs
+        Inherits TableEventArgs
+
+        Public Sub New(ByVal table As Table)
+            MyBase.New(table)
+        End Sub
+    End Class
+
+    Partial Public Class ValidateEditEventArgs
+        ''' <summary>The text of the value being entered.</summary>
+        Public ReadOnly Property Text As String
+            Get
+                Return CStr(NewValue & "")
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>Plain stand-in for the host's process starter: there is no browser or shell here, so Start
+    ''' records the file or address it would hand to the system's opener.</summary>
+    Public Class Process
+        Public Shared ReadOnly Started As New List(Of String)
+        Public Property File As String
+
+        Public Sub Start()
+            Started.Add(File)
+        End Sub
+    End Class
+
+End Namespace
+
+Namespace Foxtable.WinForm
+
+    Partial Public Class Control
+        Public Property Enabled As Boolean = True
+        Public Property Visible As Boolean = True
+        Public Property Checked As Boolean
+        ''' <summary>The choices of a drop-down, "|"-separated.</summary>
+        Public Property ComboList As String = ""
+    End Class
+
+    Public Class ComboBox
+        Inherits Control
+    End Class
+
+End Namespace
