@@ -119,3 +119,146 @@ Public Class Part044Tests
         Assert.False(Forms("电力监控").Opened)
     End Sub
 End Class
+
+Public Class Part046To048Tests
+
+    <Fact>
+    Public Sub AccountPickerCopiesIntoTheOpenEditorAndClosesOnlyThen()
+        Start("046_My")
+        Exec("create table 账户 (bankNum text, companyName text, bankType text, bank text, familyPerson text, 操作 text)",
+             "insert into 账户 values ('6222', 'O''Hara Co', '对公', '工行', '张三', '应用')")
+        Dim editor As WinForm.Form = Forms.Add("销售模块_特殊单据费用管理_新增编辑")
+        For Each c As String In {"bankNum", "companyName", "bankType", "bank", "familyPerson"}
+            editor.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        Forms.Add("选择账户").Show()
+        Dim t As Table = Grid("选择账户_Table1", "Select * From 账户", "046_My")
+        Assert.Empty(MessageBoxes.Answer(Sub() Host.Raise(t, "Click", Cell(t, 0, "操作"))))
+        Assert.True(Forms("选择账户").Opened)
+        editor.Show()
+        Assert.Empty(MessageBoxes.Answer(Sub() Host.Raise(t, "Click", Cell(t, 0, "bank"))))
+        Assert.Null(editor.Controls("bank").Value)
+        Assert.Equal({"应用成功！"}, MessageBoxes.Answer(Sub() Host.Raise(t, "Click", Cell(t, 0, "操作"))))
+        Assert.Equal({"6222", "O'Hara Co", "对公", "工行", "张三"}, {"bankNum", "companyName", "bankType", "bank", "familyPerson"}.Select(Function(c) editor.Controls(c).Value))
+        Assert.False(Forms("选择账户").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub HospitalCodesAreCheckedAndDoubleClickOpensTheEditorAfresh()
+        Start("047_part")
+        Exec("create table 医院 (id integer, code text)",
+             "insert into 医院 values (5, 'A.B.C'), (6, 'xWWx'), (7, 'xwwx'), (8, 'A.B'), (9, null)")
+        Forms.Add("市场管理")
+        Forms.Add("市场管理_新增编辑医院").Show()
+        Grid("市场管理_新增编辑医院_Table1", "Select * From 医院")
+        Dim t As Table = Grid("市场管理_Table1", "Select * From 医院", "047_part")
+        Assert.Equal({Nothing, Nothing, "医院编号有误", "医院编号有误", "医院编号有误"}, Enumerable.Range(0, 5).Select(Function(i) StyleOf(t, i, "code")))
+        Forms("市场管理").Show()
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "code"))
+        Assert.Equal("编辑|6", Vars("窗口传递参数"))
+        Assert.Same(Forms("市场管理_新增编辑医院"), Forms.ActiveForm)
+        Dim menu As New BeforeShowContextMenuEventArgs(t)
+        Host.Raise(t, "BeforeShowContextMenu", menu)
+        Assert.True(menu.Cancel)
+    End Sub
+
+    <Fact>
+    Public Sub SavedFilterIsLoadedThenAppliedOrRefused()
+        Start("048_part")
+        Exec("create table 筛选 (id integer, connectCondition text, condition text, 筛选标题 text)",
+             "insert into 筛选 values (1, '', '金额 > 10', '大单'), (2, '', '金额 > 1 and 客户 = ''O''''K''', '两条'), (3, 'AND', '', '空')",
+             "create table 条件 (mainId integer, 条件 text)", "insert into 条件 values (1, 'a'), (2, 'b'), (2, 'c'), (3, 'd')",
+             "create table 订单 (客户 text, 金额 real)", "insert into 订单 values ('O''K', 20), ('B', 5)")
+        Dim f As WinForm.Form = Forms.Add("筛选器")
+        For Each c As String In {"connectCondition", "conditionTotal", "title", "tableName"}
+            f.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        f.Controls("tableName").Text = "订单"
+        Dim orders As Table = Grid("订单", "Select * From 订单")
+        Dim t As Table = Grid("筛选器_Table1", "Select * From 筛选", "048_part")
+        Grid("筛选器_Table2", "Select * From 条件")
+        Host.Raise(t, "Click", Cell(t, 1, "id"))
+        Assert.Equal(2, Tables("筛选器_Table2").Count)
+        Assert.Equal({"", "金额 > 1 and 客户 = 'O''K'", "两条"}, {"connectCondition", "conditionTotal", "title"}.Select(Function(c) f.Controls(c).Text))
+        Assert.Equal({"需要选择条件关系,是OR还是AND"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 1, "id"))))
+        Assert.Equal("", orders.Filter)
+        Host.Raise(t, "Click", Cell(t, 2, "id"))
+        Assert.Equal({"未添加条件"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 2, "id"))))
+        Assert.Equal("", orders.Filter)
+        Host.Raise(t, "Click", Cell(t, 0, "id"))
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "id"))
+        Assert.Equal("金额 > 10", orders.Filter)
+        Assert.Equal(1, orders.Count)
+        f.Controls("connectCondition").Text = "AND"
+        f.Controls("conditionTotal").Text = "金额 > 1 and 客户 = 'O''K'"
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "id"))
+        Assert.Equal("O'K", orders.Current("客户"))
+    End Sub
+End Class
+
+Public Class Part049Tests
+    Private ReadOnly readings As Table
+
+    Public Sub New()
+        Start("049_My")
+        Exec("create table 读数 (device_id text, data1 real, data2 real, data3 real, data4 real, collect_time datetime, alarmEnabled text)",
+             "insert into 读数 values ('D''1', 5, 9, 1, 1, '" & Now.AddMinutes(-21).ToString("yyyy-MM-dd HH:mm:ss") & "', '1')",
+             "insert into 读数 values ('D''1', 0.5, 0, 0, 0, '" & Now.AddMinutes(-19).ToString("yyyy-MM-dd HH:mm:ss") & "', null)",
+             "insert into 读数 values ('D2', 1, 1, 1, 1, null, '是'), ('D3', 1, 1, 1, 1, null, '0')",
+             "create table 设置 (device_id text, data_col text, data_min real, data_max real, be_valid integer, enable integer)",
+             "insert into 设置 values ('D''1', 'data1', 1, 5, 1, 1), ('D''1', 'data2', 1, 5, 1, 0), ('D''1', 'data3', 1, 5, 0, 1)")
+        Forms.Add("设备数据")
+        readings = Grid("设备数据_Table1", "Select * From 读数", "049_My")
+        Grid("设备数据_Table2", "Select * From 设置")
+    End Sub
+
+    <Fact>
+    Public Sub DataCellsAreStyledByTheirSettingsRow()
+        Assert.Equal("正常", StyleOf(readings, 0, "data1"))
+        Assert.Equal("异常", StyleOf(readings, 1, "data1"))
+        Assert.Null(StyleOf(readings, 0, "data2"))
+        Assert.Equal("无效", StyleOf(readings, 0, "data3"))
+        Assert.Null(StyleOf(readings, 0, "data4"))
+        Assert.Equal("异常", StyleOf(readings, 0, "collect_time"))
+        Assert.Null(StyleOf(readings, 1, "collect_time"))
+    End Sub
+
+    <Fact>
+    Public Sub AlarmFlagsReadYesOrNo()
+        Dim shown = Function(row As Integer)
+                        Dim e As New DrawCellEventArgs(readings, row, "alarmEnabled")
+                        Host.Raise(readings, "DrawCell", e)
+                        Return e.Text & "/" & e.Style
+                    End Function
+        Assert.Equal({"是/正常", "否/", "是/正常", "否/"}, Enumerable.Range(0, 4).Select(shown))
+    End Sub
+
+    <Fact>
+    Public Sub HoveringShowsTheRangeOfAnEnabledSettingOnly()
+        Host.Raise(readings, "MouseEnterCell", Cell(readings, 0, "data1"))
+        Assert.Equal("1--5", readings.ToolTip)
+        readings.HideToolTip()
+        Host.Raise(readings, "MouseEnterCell", Cell(readings, 0, "data2"))
+        Assert.Null(readings.ToolTip)
+    End Sub
+End Class
+
+Public Class Part050Tests
+
+    <Fact>
+    Public Sub CompanyPayeeIsCopiedIntoThePaymentFormAndThePickerCloses()
+        Start("050_part")
+        Exec("create table 收款 (收款单位 text, 收款帐号 text, 收款银行 text, 收款地区 text)", "insert into 收款 values ('O''Hara', '6222', '工行', '上海')")
+        Dim pay As WinForm.Form = Forms.Add("MK201_财务打款")
+        For Each c As String In {"收款人名称", "收款人帐号", "收款银行", "收款帐号开户行", "收款地区", "打款类型", "付款用途", "staffId"}
+            pay.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        pay.Controls("staffId").Text = "E1"
+        Forms.Add("选择单位").Show()
+        Dim t As Table = Grid("选择单位_Table1", "Select * From 收款", "050_part")
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "收款单位"))
+        Assert.Equal({"O'Hara", "6222", "工行", "工行", "上海", "对公", ""}, {"收款人名称", "收款人帐号", "收款银行", "收款帐号开户行", "收款地区", "打款类型", "staffId"}.Select(Function(c) pay.Controls(c).Text))
+        Assert.Equal("差旅|报销|借款|货款|运费|工资|房租|服务费|劳务费", pay.Controls("付款用途").ComboList)
+        Assert.False(Forms("选择单位").Opened)
+    End Sub
+End Class
