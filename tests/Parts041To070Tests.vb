@@ -262,3 +262,150 @@ Public Class Part050Tests
         Assert.False(Forms("选择单位").Opened)
     End Sub
 End Class
+
+Public Class Part051Tests
+
+    <Fact>
+    Public Sub MatchIsCopiedIntoTheOpenerNamedInTheTextOrThePickerStaysOnError()
+        Start("051_part")
+        Exec("create table 匹配 (id integer, 匹配名称 text, 省份 text, 城市 text)", "insert into 匹配 values (7, 'O''K药房', '浙江', '杭州')")
+        Dim opener As WinForm.Form = Forms.Add("医院匹配")
+        For Each c As String In {"matchId", "matchName", "province", "city"}
+            opener.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        Dim picker As WinForm.Form = Forms.Add("选择匹配")
+        picker.Controls.Add(Of WinForm.TextBox)("窗口传递参数文本").Text = "x|医院匹配"
+        picker.Show()
+        Dim t As Table = Grid("选择匹配_Table1", "Select * From 匹配", "051_part")
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "城市"))
+        Assert.Equal(7, opener.Controls("matchId").Value)
+        Assert.Equal({"O'K药房", "浙江", "杭州"}, {"matchName", "province", "city"}.Select(Function(c) opener.Controls(c).Text))
+        Assert.False(picker.Opened)
+        picker.Show()
+        picker.Controls("窗口传递参数文本").Text = "医院匹配"
+        Assert.Throws(Of IndexOutOfRangeException)(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "城市")))
+        Assert.True(picker.Opened)
+    End Sub
+End Class
+
+Public Class Part052Tests
+    Private ReadOnly staff, markets As Table
+
+    Public Sub New()
+        Start("052_My")
+        Exec("create table 员工 (员工编号 text, 员工姓名 text)", "insert into 员工 values ('E1', '甲'), ('E''2', '乙'), (null, '丙')",
+             "create table 市场 (市场负责员工编号 text, 名称 text)", "insert into 市场 values ('E1', 'm1'), ('E''2', 'm2'), ('', 'm3')")
+        Forms.Add("销售模块_市场管理")
+        Forms.Add("销售模块_市场管理_代表信息")
+        Dim archive As Table = Grid("基础档案_员工", "Select * From 员工")
+        staff = Host.AddTable("销售模块_市场管理_Table1", archive.DataTable, "052_My")
+        markets = Grid("销售模块_市场管理_Table3", "Select * From 市场")
+    End Sub
+
+    <Fact>
+    Public Sub CurrentEmployeeIsFollowedInTheArchiveUnlessTheArchiveHidesIt()
+        staff.Sort = "员工姓名"
+        staff.Position = 0
+        Assert.Equal(2, Tables("基础档案_员工").Position)
+        staff.Position = 1
+        Assert.Equal(1, Tables("基础档案_员工").Position)
+        Tables("基础档案_员工").Filter = "员工姓名 <> '甲'"
+        staff.Position = 2
+        Assert.Equal(1, Tables("基础档案_员工").Position)
+    End Sub
+
+    <Fact>
+    Public Sub ClickLoadsTheEmployeesMarketsAndDoubleClickOpensTheRepresentative()
+        staff.Position = 1
+        Host.Raise(staff, "Click", Cell(staff, 1, "员工姓名"))
+        Assert.Equal({"m2"}, markets.Rows.Select(Function(r) CStr(r("名称"))))
+        staff.Position = 2
+        Host.Raise(staff, "Click", Cell(staff, 2, "员工姓名"))
+        Assert.Equal({"m3"}, markets.Rows.Select(Function(r) CStr(r("名称"))))
+        Host.Raise(staff, "DoubleClick", Cell(staff, 2, "员工姓名"))
+        Assert.True(Forms("销售模块_市场管理_代表信息").Opened)
+    End Sub
+End Class
+
+Public Class Part053Tests
+    Private ReadOnly t As Table
+
+    Public Sub New()
+        Start("053_part")
+        Exec("create table 考勤 (员工编号 text, 员工姓名 text, beLocked integer, status text, 在职状态 text, beSpecialCompany integer, 出勤天数 real, 计薪天数 real, 事假天数 real, 罚扣合计 real, 协调主管备注 text, belongedYear text, belongedMonth integer)",
+             "insert into 考勤 values ('E1', '甲', 1, '待复核', '离职', 0, 1, 1, 1, 1, '', '2024', 5)",
+             "insert into 考勤 values ('E2', '乙', 1, '协调主管已复核', '在职', 1, 1, 1, 1, 1, '注意', '2024', 6)")
+        Forms.Add("考勤汇总")
+        Forms.Add("假期管理_假期查看")
+        Forms.Add("考勤管理_查看考勤通报")
+        t = Grid("考勤汇总_Table1", "Select * From 考勤", "053_part")
+    End Sub
+
+    <Fact>
+    Public Sub AttendanceCellsGetTheirStylesTheLaterRuleWinning()
+        Assert.Equal("已锁定", StyleOf(t, 0, "员工姓名"))
+        Assert.Equal({"离职", "专员可编辑", "计薪天数", "假期", "假期", Nothing}, {"在职状态", "出勤天数", "计薪天数", "事假天数", "罚扣合计", "协调主管备注"}.Select(Function(c) StyleOf(t, 0, c)))
+        Assert.Equal({"特殊离职", "协调主管标记"}, {"在职状态", "协调主管备注"}.Select(Function(c) StyleOf(t, 1, c)))
+        t.Position = 1
+        Assert.Null(StyleOf(t, 0, "员工姓名"))
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickOpensTheLeaveOrPenaltyView()
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "计薪天数"))
+        Assert.Null(Vars("窗口传递参数文本"))
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "事假天数"))
+        Assert.Equal("E1|belongedYear = '2024' and belongedMonth =5", Vars("窗口传递参数文本"))
+        Assert.True(Forms("假期管理_假期查看").Opened)
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "罚扣合计"))
+        Assert.Equal("E2", Vars("窗口传递参数文本"))
+        Assert.True(Forms("考勤管理_查看考勤通报").Opened)
+    End Sub
+End Class
+
+Public Class Part054Tests
+    Private ReadOnly t As Table
+
+    Public Sub New()
+        Start("054_part")
+        Exec("create table 分组 (id integer primary key, name text, is_default integer, yyw_department_name text, last_update_time datetime)",
+             "insert into 分组 values (3, 'a', 1, '内科', null), (4, 'b', 0, '外科', null)")
+        Forms.Add("lantavex_医生分组管理").Controls.Add(Of WinForm.TextBox)("doctor_id").Value = 42
+        Forms.Add("lantavex_医生分组管理_选择医易网科室")
+        Forms.Add("lantavex_医生分组管理_设置负责员工")
+        t = Grid("lantavex_医生分组管理_Table1", "Select * From 分组", "054_part")
+    End Sub
+
+    <Fact>
+    Public Sub OnlyTheNameIsEditableAndAnEditIsStampedAndSaved()
+        Assert.Equal("默认", StyleOf(t, 0, "name"))
+        Assert.Null(StyleOf(t, 1, "name"))
+        Dim edits = {"name", "is_default"}.Select(Function(c)
+                                                      Dim e As RowColEventArgs = Cell(t, 1, c)
+                                                      Host.Raise(t, "PrepareEdit", e)
+                                                      Return e.Cancel
+                                                  End Function)
+        Assert.Equal({False, True}, edits)
+        t.Rows(1)("name") = "O'K"
+        Host.Raise(t, "AfterEdit", Cell(t, 1, "name"))
+        Assert.Equal("O'K", New SQLCommand With {.CommandText = "select name from 分组 where id = 4"}.ExecuteScalar())
+        Dim stamp As Date = CDate(New SQLCommand With {.CommandText = "select last_update_time from 分组 where id = 4"}.ExecuteScalar())
+        Assert.InRange(stamp, Now.AddMinutes(-1), Now)
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickOpensTheDepartmentPickerOrTheStaffSetter()
+        Forms("lantavex_医生分组管理").Show()
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "name"))
+        Assert.Same(Forms("lantavex_医生分组管理"), Forms.ActiveForm)
+        Assert.Null(Vars("窗口传递参数数字"))
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "yyw_department_name"))
+        Assert.Equal("42|4", Vars("窗口传递参数文本"))
+        Assert.True(Forms("lantavex_医生分组管理_选择医易网科室").Opened)
+        Forms("lantavex_医生分组管理_选择医易网科室").Close()
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "is_default"))
+        Assert.Equal(3L, Vars("窗口传递参数数字"))
+        Assert.True(Forms("lantavex_医生分组管理_设置负责员工").Opened)
+        Assert.False(Forms("lantavex_医生分组管理").Opened)
+    End Sub
+End Class
