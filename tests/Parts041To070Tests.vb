@@ -11,6 +11,11 @@ Public Module Parts041To070
         End Using
     End Function
 
+    ''' <summary>Signs a user in with the given permission set, as the host's login loads it.</summary>
+    Public Sub SignIn(ByVal permissions As String)
+        Host.LoadPart("024_part").GetType("UserCode").GetField("_初始加载权限").SetValue(Nothing, permissions)
+    End Sub
+
     ''' <summary>The pixels of a line drawn with the colour from its first to its last pixel.</summary>
     Public Function Drawn(ByVal line() As Integer, ByVal colour As Color) As Integer()
         Return Enumerable.Range(0, line.Length).Where(Function(x) line(x) = colour.ToArgb()).ToArray()
@@ -407,5 +412,111 @@ Public Class Part054Tests
         Assert.Equal(3L, Vars("窗口传递参数数字"))
         Assert.True(Forms("lantavex_医生分组管理_设置负责员工").Opened)
         Assert.False(Forms("lantavex_医生分组管理").Opened)
+    End Sub
+End Class
+
+Public Class Part055Tests
+    Private ReadOnly depts, records As Table
+
+    Public Sub New()
+        Start("055_My")
+        Exec("create table 科室 (终端医院名称 text, 科室名称 text)", "insert into 科室 values ('甲院', '内科'), ('O''Hara', '外科'), ('甲院', '外科')",
+             "create table 记录 (终端医院名称 text, 科室名称 text, 内容 text)", "insert into 记录 values ('O''Hara', '外科', 'r1'), ('甲院', '外科', 'r2'), ('O''Hara', '内科', 'r3')",
+             "create table 基础档案_进院药品 (药品 text)", "insert into 基础档案_进院药品 values ('a')")
+        Forms.Add("销售模块_客户信息")
+        Forms.Add("销售模块_客户信息_科室信息")
+        Dim archive As Table = Grid("基础档案_终端科室", "Select * From 科室")
+        depts = Host.AddTable("销售模块_客户信息_Table2", archive.DataTable, "055_My")
+        records = Grid("销售模块_客户信息_Table3", "Select * From 记录")
+    End Sub
+
+    <Fact>
+    Public Sub CurrentDepartmentIsFollowedInTheArchive()
+        depts.Sort = "科室名称 desc"
+        depts.Position = 1
+        Assert.Equal(2, Tables("基础档案_终端科室").Position)
+        Tables("基础档案_终端科室").Filter = "科室名称 = '外科'"
+        depts.Position = 2
+        Assert.Equal(1, Tables("基础档案_终端科室").Position)
+    End Sub
+
+    <Fact>
+    Public Sub ClickLoadsTheDepartmentsRecordsMergedByHospitalAndDepartment()
+        depts.Position = 1
+        Host.Raise(depts, "Click", Cell(depts, 1, "科室名称"))
+        Host.Raise(depts, "Click", Cell(depts, 1, "科室名称"))
+        Assert.Equal({"r1"}, records.Rows.Select(Function(r) CStr(r("内容"))))
+        Assert.Equal({"终端医院名称", "科室名称"}, records.MergeCols)
+        Assert.Equal(MergeModeEnum.Cols, records.MergeMode)
+        Assert.Equal("终端医院名称,科室名称", records.MergeSort)
+        Assert.True(records.AllowMerge)
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickLoadsTheDrugListOnceAndOpensTheDepartment()
+        Host.Raise(depts, "DoubleClick", Cell(depts, 0, "科室名称"))
+        Assert.Equal(1, DataTables("基础档案_进院药品").DataRows.Count)
+        Assert.True(Forms("销售模块_客户信息_科室信息").Opened)
+        Exec("insert into 基础档案_进院药品 values ('b')")
+        Host.Raise(depts, "DoubleClick", Cell(depts, 0, "科室名称"))
+        Assert.Equal(1, DataTables("基础档案_进院药品").DataRows.Count)
+    End Sub
+End Class
+
+Public Class Part056Tests
+    Private ReadOnly t As Table
+
+    Public Sub New()
+        Start("056_part")
+        Exec("create table 公司 (_Identify integer primary key, 名称 text, 流向网址 text)",
+             "insert into 公司 values (11, 'a', 'flow.example/q?a=1'), (12, 'b', 'ftp://flow.example'), (13, 'c', ''), (14, 'd', 'https://flow.example/x')")
+        Forms.Add("商务模块_医药公司").Controls.Add(Of WinForm.Button)("按钮:删除选中行")
+        Forms.Add("商务模块_医药公司_编辑公司")
+        t = Grid("商务模块_医药公司_Table1", "Select * From 公司", "056_part")
+        Process.Started.Clear()
+    End Sub
+
+    <Fact>
+    Public Sub ReadOnlyListWithItsCurrentRowHighlighted()
+        Dim edit As RowColEventArgs = Cell(t, 0, "名称")
+        Host.Raise(t, "PrepareEdit", edit)
+        Assert.True(edit.Cancel)
+        t.Position = 1
+        Assert.Equal(Color.SkyBlue, t.DataTable.SysStyles("CurrentRow").BackColor)
+        Assert.True(t.ListMode)
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickOpensTheEditorForTheCurrentRow()
+        t.Position = 1
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "名称"))
+        Assert.Equal(12L, Vars("通用模块_传递主数据编号"))
+        Assert.True(Forms("商务模块_医药公司_编辑公司").Opened)
+        Assert.Empty(Process.Started)
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickOnTheFlowAddressOpensOnlyWebLinks()
+        For i As Integer = 0 To 3
+            t.Position = i
+            Host.Raise(t, "DoubleClick", Cell(t, i, "流向网址"))
+        Next
+        Assert.Equal({"http://flow.example/q?a=1", "https://flow.example/x"}, Process.Started)
+        Assert.Equal(14L, Vars("通用模块_传递主数据编号"))
+        Assert.False(Forms("商务模块_医药公司_编辑公司").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub ClickEnablesDeletingOnlyWithThePermission()
+        Dim delete As WinForm.Control = Forms("商务模块_医药公司").Controls("按钮:删除选中行")
+        SignIn("【商务_基础资料_医药公司_联系方式查看】")
+        Host.Raise(t, "Click", Cell(t, 0, "名称"))
+        Assert.False(delete.Enabled)
+        SignIn("【x】【商务_基础资料_医药公司_联系方式删除】")
+        Host.Raise(t, "Click", Cell(t, 0, "名称"))
+        Assert.True(delete.Enabled)
+        SignIn(Nothing)
+        Host.Raise(t, "Click", Cell(t, 0, "名称"))
+        Assert.False(delete.Enabled)
     End Sub
 End Class
