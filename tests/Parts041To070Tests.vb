@@ -520,3 +520,135 @@ Public Class Part056Tests
         Assert.False(delete.Enabled)
     End Sub
 End Class
+
+Public Class Part057Tests
+    Private ReadOnly t As Table
+
+    Public Sub New()
+        Start("057_part")
+        Dim day = Function(n As Integer) "'" & Today.AddDays(n).ToString("yyyy-MM-dd") & "'"
+        Exec("create table 票据 (id integer primary key, endDate datetime, status text, financeStatus text, beLocked integer, 票据BillName text, amount real)",
+             "insert into 票据 values (1, " & day(0) & ", '已贴现', '已贴现或已转让', 0, 'a', 1)",
+             "insert into 票据 values (2, " & day(1) & ", '未贴现', '', 0, 'b', 2)",
+             "insert into 票据 values (3, " & day(-1) & ", '', '', 0, 'c', 3)",
+             "insert into 票据 values (4, " & day(5) & ", '', '', 1, 'd', 4)")
+        t = Grid("票据", "Select * From 票据", "057_part")
+    End Sub
+
+    Private Function Editable(ByVal row As Integer, ByVal col As String) As Boolean
+        Dim e As RowColEventArgs = Cell(t, row, col)
+        Host.Raise(t, "PrepareEdit", e)
+        Return Not e.Cancel
+    End Function
+
+    <Fact>
+    Public Sub DueDiscountedAndTransferredBillsAreMarked()
+        Assert.Equal({"已到期", "已到期", "已到期"}, {"endDate", "status", "financeStatus"}.Select(Function(c) StyleOf(t, 0, c)))
+        Assert.Equal({Nothing, Nothing, Nothing}, {"endDate", "status", "financeStatus"}.Select(Function(c) StyleOf(t, 1, c)))
+    End Sub
+
+    <Fact>
+    Public Sub OnlyStatusAndNameColumnsOfOpenUnlockedBillsAreEditable()
+        Assert.Equal({True, True, True, False}, {"status", "financeStatus", "票据BillName", "amount"}.Select(Function(c) Editable(1, c)))
+        Assert.True(Editable(0, "status"))
+        Assert.False(Editable(2, "status"))
+        Assert.False(Editable(3, "status"))
+    End Sub
+
+    <Fact>
+    Public Sub ConfirmedTransferLocksTheBillAndIsSaved()
+        Dim e As New ValidateEditEventArgs(t, 1, "financeStatus", "已贴现或已转让")
+        Assert.Equal({"是否确认修改状态为【已贴现或已转让】"}, MessageBoxes.Answer(Sub() Host.Raise(t, "ValidateEdit", e)))
+        Assert.False(e.Cancel)
+        t.Rows(1)("financeStatus") = e.NewValue
+        Host.Raise(t, "AfterEdit", Cell(t, 1, "financeStatus"))
+        Assert.Equal(1L, New SQLCommand With {.CommandText = "select beLocked from 票据 where id = 2 and financeStatus = '已贴现或已转让'"}.ExecuteScalar())
+        Assert.False(Editable(1, "status"))
+    End Sub
+
+    <Fact>
+    Public Sub RefusedTransferIsCancelledAndOtherValuesAskNothing()
+        Dim e As New ValidateEditEventArgs(t, 1, "financeStatus", "已贴现或已转让")
+        MessageBoxes.Answer(Sub() Host.Raise(t, "ValidateEdit", e), DialogResult.Cancel)
+        Assert.True(e.Cancel)
+        Assert.Equal(0L, t.Rows(1)("beLocked"))
+        Dim other As New ValidateEditEventArgs(t, 1, "financeStatus", "已转让")
+        Assert.Empty(MessageBoxes.Answer(Sub() Host.Raise(t, "ValidateEdit", other)))
+        Assert.False(other.Cancel)
+    End Sub
+End Class
+
+Public Class Part058To059Tests
+
+    <Fact>
+    Public Sub NationalStaffStylesFollowTheirPrecedenceAndTheGridIsReadOnly()
+        Start("058_part")
+        Exec("create table 人员 (人员 text, 人员编号 text, 人员类别 text, 岗位类别 text, 省份 text, 电话 text)",
+             "insert into 人员 values ('甲', '123456', '', '', '', ''), ('乙', '123456', '异常', '协调代表', '', ''), ('丙', '1', '异常蓝色', '经理组长协调代表', '', ''), ('丁', '1', '', '', '', '')")
+        Dim t As Table = Grid("人员", "Select * From 人员", "058_part")
+        Assert.Equal({"岗前人员", "异常", "蓝色", Nothing}, Enumerable.Range(0, 4).Select(Function(i) StyleOf(t, i, "人员")))
+        Assert.Equal({Nothing, "整行深黄", "整行橙", Nothing}, Enumerable.Range(0, 4).Select(Function(i) StyleOf(t, i, "电话")))
+        Assert.Null(StyleOf(t, 2, "省份"))
+        Dim edit As RowColEventArgs = Cell(t, 0, "电话")
+        Host.Raise(t, "PrepareEdit", edit)
+        Dim menu As New BeforeShowContextMenuEventArgs(t)
+        Host.Raise(t, "BeforeShowContextMenu", menu)
+        Assert.True(edit.Cancel AndAlso menu.Cancel)
+    End Sub
+
+    <Fact>
+    Public Sub ClickFillsTheKeeperAndLoadsHisAssetsOfInServiceStaff()
+        Start("059_part")
+        Exec("create table 保管 (固定资产保管人 text, sKeeperStaffId text)", "insert into 保管 values ('O''Hara', 'E''1'), ('乙', 'E2')",
+             "create table 资产 (名称 text, sKeeperId text)", "insert into 资产 values ('a', 'E''1'), ('b', 'E2'), ('c', 'E''1')",
+             "create table 员工 (员工编号 text, 雇佣状态 text)", "insert into 员工 values ('E''1', '在职'), ('E2', '离职')")
+        Dim f As WinForm.Form = Forms.Add("资产保管")
+        f.Controls.Add(Of WinForm.TextBox)("sKeeperName")
+        f.Controls.Add(Of WinForm.TextBox)("sKeeperId")
+        Dim t As Table = Grid("资产保管_Table1", "Select * From 保管", "059_part")
+        Dim assets As Table = Grid("资产保管_Table2", "Select a.*, b.雇佣状态 From 资产 a Join 员工 b On a.sKeeperId = b.员工编号")
+        Host.Raise(t, "Click", Cell(t, 0, "固定资产保管人"))
+        Assert.Equal({"O'Hara", "E'1"}, {f.Controls("sKeeperName").Text, f.Controls("sKeeperId").Text})
+        Assert.Equal({"a", "c"}, assets.Rows.Select(Function(r) CStr(r("名称"))))
+        Host.Raise(t, "Click", Cell(t, 1, "固定资产保管人"))
+        Assert.Equal(0, assets.Count)
+    End Sub
+End Class
+
+Public Class Part060Tests
+    Private ReadOnly stock As Table
+
+    Public Sub New()
+        Start("060_My")
+        Exec("create table 库存 (cInvId integer, cInvName text, cInvNum real, cInvUnit text, cInvNum2 real, cInvUnit2 text, cInvUnit2Num integer, 数量解析 text, alarmValue real, enabledDate datetime, beBatch text, inspectionStatus text, 闲置校验 text)",
+             "insert into 库存 values (1, 'b', 3, '箱', 25, '瓶', 12, '', 1, '" & Today.ToString("yyyy-MM-dd") & "', '是', '待验', '闲置')",
+             "insert into 库存 values (2, 'a', 4, '袋', 0, '', 0, '', 1, '" & Today.AddDays(-1).ToString("yyyy-MM-dd") & "', '否', '合格', '')",
+             "insert into 库存 values (3, 'c', 0, '个', 0, '', null, '', 1, '2000-01-01', '', '不合格', '')")
+        Forms.Add("库存管理")
+        stock = Grid("库存管理_Table2", "Select * From 库存", "060_My")
+    End Sub
+
+    <Fact>
+    Public Sub InventoryCellsAreStyledAndAnIdleNameOverrides()
+        stock.Filter = ""
+        Assert.Equal({"闲置", "数量", "警戒值", Nothing, "批次相关", "待验未放行"},
+                     {"cInvName", "cInvNum", "alarmValue", "enabledDate", "beBatch", "inspectionStatus"}.Select(Function(c) StyleOf(stock, 1, c)))
+        Assert.Equal({"名称", "过期", Nothing, "合格已放行"}, {"cInvName", "enabledDate", "beBatch", "inspectionStatus"}.Select(Function(c) StyleOf(stock, 0, c)))
+        Assert.Equal({Nothing, "不合格不放行"}, {"enabledDate", "inspectionStatus"}.Select(Function(c) StyleOf(stock, 2, c)))
+    End Sub
+
+    <Fact>
+    Public Sub LoadingShowsStockInHandByNameWithItsQuantityInBothUnits()
+        Assert.Equal("cInvNum > 0", stock.Filter)
+        Assert.Equal({"a", "b"}, stock.Rows.Select(Function(r) CStr(r("cInvName"))))
+        Assert.Equal({"4袋", "2箱1瓶"}, stock.Rows.Select(Function(r) CStr(r("数量解析"))))
+        Assert.Equal("0个", stock.DataTable.Find("cInvId = 3")("数量解析"))
+    End Sub
+
+    <Fact>
+    Public Sub LeavingACellHidesItsTooltip()
+        stock.ShowToolTip("x", stock.Current, stock.Cols("cInvName"), 1500)
+        Host.Raise(stock, "MouseLeaveCell", Cell(stock, 0, "cInvName"))
+        Assert.Null(stock.ToolTip)
+    End Sub
+End Class

@@ -79,7 +79,7 @@ Namespace Foxtable
         End Sub
 
         Friend Sub Save(ByVal rows() As System.Data.DataRow)
-            Using conn = Open(dataSource), da As New SqliteDataAdapter("Select * From [" & SourceTable & "]", conn), cb As New SqliteCommandBuilder(da)
+            Using conn = Open(dataSource), da As New SqliteDataAdapter("Select * From [" & SourceTable & "]", conn), cb As New SqliteCommandBuilder(da) With {.ConflictOption = System.Data.ConflictOption.OverwriteChanges}
                 da.Update(rows)
             End Using
         End Sub
