@@ -652,3 +652,129 @@ Public Class Part060Tests
         Assert.Null(stock.ToolTip)
     End Sub
 End Class
+
+Public Class Part061To063Tests
+
+    <Fact>
+    Public Sub EmployeeRecipientIsCopiedFromTheCurrentRowIntoTheCourierForm()
+        Start("061_My")
+        Exec("create table 员工 (员工姓名 text, 公司电话 text, 通讯电话 text, 部门分组 text, 员工编号 text, 通讯地址 text, 快递地址 text)",
+             "insert into 员工 values ('甲', '1', '2', 'A', 'E1', 'x', 'y'), ('O''Hara', null, '139', '华东', 'E''2', '路1号', '路2号')")
+        Dim courier As WinForm.Form = Forms.Add("基础工具快递新增")
+        For Each c As String In {"收件人", "收件人联系电话", "区域", "收件人工号"}
+            courier.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        courier.Controls.Add(Of WinForm.ComboBox)("收件地址")
+        Forms.Add("选择员工").Show()
+        Dim t As Table = Grid("选择员工_Table1", "Select * From 员工", "061_My")
+        t.Position = 1
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "员工姓名"))
+        Assert.Equal({"O'Hara", "/139", "华东", "E'2"}, {"收件人", "收件人联系电话", "区域", "收件人工号"}.Select(Function(c) courier.Controls(c).Text))
+        Assert.Equal("路1号|路2号", courier.Controls("收件地址").ComboList)
+        Assert.False(Forms("选择员工").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub CoordinatorClickLoadsTheSalesStaffAndEmptiesTheOtherLists()
+        Start("062_part")
+        Exec("create table 省份 (省份 text)", "insert into 省份 values ('O''K省')",
+             "create table 协调 (员工姓名 text)", "insert into 协调 values ('O''Hara')",
+             "create table 销售 (员工姓名 text, 省份 text, 职员身份 text, 协调人员 text, 雇佣状态 text)",
+             "insert into 销售 values ('a', 'O''K省', '销售', 'O''Hara', '在职'), ('b', 'O''K省', '销售', 'O''Hara', '离职'), ('c', 'O''K省', '内勤', 'O''Hara', '在职'), ('d', '浙江', '销售', 'O''Hara', '在职')",
+             "create table 明细 (id integer)", "insert into 明细 values (1), (2)")
+        Dim f As WinForm.Form = Forms.Add("协调视图")
+        f.Controls.Add(Of WinForm.Control)("屏蔽离职销售员")
+        Grid("协调视图_Table22", "Select * From 省份")
+        Dim t As Table = Grid("协调视图_Table11", "Select * From 协调", "062_part")
+        Dim sales As Table = Grid("协调视图_Table33", "Select * From 销售")
+        Dim t44 As Table = Grid("协调视图_Table44", "Select * From 明细"), t66 As Table = Grid("协调视图_Table66", "Select * From 明细")
+        Host.Raise(t, "Click", Cell(t, 0, "员工姓名"))
+        Assert.True(f.Controls("屏蔽离职销售员").Checked)
+        Assert.Equal({"a"}, sales.Rows.Select(Function(r) CStr(r("员工姓名"))))
+        Assert.Equal(2, sales.DataTable.DataRows.Count)
+        Assert.Equal({0, 0}, {t44.Count, t66.Count})
+    End Sub
+
+    <Fact>
+    Public Sub TerminalClickLoadsTheHospitalsStockPointsAndNamesTheNewOne()
+        Start("063_part")
+        Exec("create table 终端 (source text, endId integer, thirdSalor text)",
+             "insert into 终端 values ('医院表', 7, '甲'), ('非医院终端表', 7, 'O''K')",
+             "create table 库存点 (id integer, hid integer, 名称 text)", "insert into 库存点 values (1, 7, 'p1'), (2, 8, 'p2'), (3, 7, 'p3')")
+        Dim f As WinForm.Form = Forms.Add("终端管理")
+        f.Controls.Add(Of WinForm.Button)("button3")
+        Dim t As Table = Grid("终端管理_Table1", "Select * From 终端", "063_part")
+        Dim points As Table = Grid("终端管理_Table2", "Select r.* From 库存点 r")
+        Assert.Equal({Nothing, "非医院终端"}, {0, 1}.Select(Function(i) StyleOf(t, i, "thirdSalor")))
+        Host.Raise(t, "Click", Cell(t, 0, "thirdSalor"))
+        Assert.Equal({"p1", "p3"}, points.Rows.Select(Function(r) CStr(r("名称"))))
+        Assert.Equal("点此创建【甲】的新库存点", f.Controls("button3").Text)
+        Host.Raise(t, "Click", Cell(t, 1, "thirdSalor"))
+        Assert.Equal(0, points.Count)
+        Assert.Equal("点此创建【O'K】的新库存点", f.Controls("button3").Text)
+        Assert.Equal({"AutoSizeRow(0)", "AutoSizeRow(1)"}, t.Layout)
+    End Sub
+End Class
+
+Public Class Part064Tests
+    Private ReadOnly bench, depts, hospitals As Table
+
+    Public Sub New()
+        Start("064_part")
+        Exec("create table 科室 (终端医院名称 text, 科室名称 text)", "insert into 科室 values ('甲院', '内科'), ('O''Hara', '外科'), ('甲院', '外科')",
+             "create table 医院 (终端医院名称 text)", "insert into 医院 values ('乙院'), ('甲院'), ('O''Hara')",
+             "create table 任务 (终端医院名称 text, 科室名称 text, 任务 text)", "insert into 任务 values ('O''Hara', '外科', 't1'), ('甲院', '外科', 't2'), ('丙院', '内科', 't3')")
+        For Each f As String In {"销售模块_销售工作台", "销售模块_销售工作台_科室信息", "销售模块_销售工作台_医院信息"}
+            Forms.Add(f)
+        Next
+        depts = Grid("基础档案_终端科室", "Select * From 科室")
+        hospitals = Grid("基础档案_终端医院", "Select * From 医院")
+        bench = Grid("销售模块_销售工作台_Table1", "Select * From 任务", "064_part")
+    End Sub
+
+    <Fact>
+    Public Sub CurrentTaskPositionsTheArchiveDepartmentAndLoadsItsHospital()
+        bench.Position = 0
+        Assert.Equal(1, depts.Position)
+        Assert.Equal({"O'Hara"}, hospitals.Rows.Select(Function(r) CStr(r("终端医院名称"))))
+        Assert.Equal(0, hospitals.Position)
+        bench.Position = 1
+        Assert.Equal(2, depts.Position)
+        Assert.Equal("甲院", hospitals.Current("终端医院名称"))
+        bench.Position = 2
+        Assert.Equal(2, depts.Position)
+        Assert.Equal(0, hospitals.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ClickLoadsTheTasksAndDoubleClickOpensDepartmentOrHospital()
+        Grid("销售模块_销售工作台_Table2", "Select * From 任务")
+        Host.Raise(bench, "Click", Cell(bench, 0, "任务"))
+        Assert.Equal({"t1"}, Tables("销售模块_销售工作台_Table2").Rows.Select(Function(r) CStr(r("任务"))))
+        Host.Raise(bench, "DoubleClick", Cell(bench, 0, "任务"))
+        Assert.Null(Forms.ActiveForm)
+        Host.Raise(bench, "DoubleClick", Cell(bench, 0, "科室名称"))
+        Assert.Same(Forms("销售模块_销售工作台_科室信息"), Forms.ActiveForm)
+        Host.Raise(bench, "DoubleClick", Cell(bench, 0, "终端医院名称"))
+        Assert.Same(Forms("销售模块_销售工作台_医院信息"), Forms.ActiveForm)
+    End Sub
+End Class
+
+Public Class Part065Tests
+
+    <Fact>
+    Public Sub ClickReplacesTheLastRecipientAndHidesThePicker()
+        Start("065_My")
+        Exec("create table 员工 (员工姓名 text, 公司邮箱 text)", "insert into 员工 values ('张三', 'z@x.example')")
+        Dim f As WinForm.Form = Forms.Add("写邮件")
+        f.Controls.Add(Of WinForm.TextBox)("收件人").Text = """李四""<l@x.example>,张"
+        f.Controls.Add(Of WinForm.Control)("Panel1")
+        Dim t As Table = Grid("写邮件_Table1", "Select * From 员工", "065_My")
+        Host.Raise(t, "Click", Cell(t, 0, "员工姓名"))
+        Assert.Equal("""李四""<l@x.example>,""张三""<z@x.example>", f.Controls("收件人").Text)
+        Assert.False(f.Controls("Panel1").Visible)
+        f.Controls("收件人").Text = ""
+        Host.Raise(t, "Click", Cell(t, 0, "员工姓名"))
+        Assert.Equal("""张三""<z@x.example>", f.Controls("收件人").Text)
+    End Sub
+End Class
