@@ -42,6 +42,24 @@ Public Class Part041To045Tests
     End Sub
 
     <Fact>
+    Public Sub ClickOnAMasterRowLoadsItsDetailsAndShowsItsTexts()
+        Start("042_My")
+        Exec("create table 主表 (id integer, content text, remark text)", "insert into 主表 values (1, 'c1', null), (2, 'O''K', 'r2')",
+             "create table 明细 (mainId integer, 行 text)", "insert into 明细 values (1, 'a'), (2, 'b'), (2, 'c')")
+        Dim f As WinForm.Form = Forms.Add("单据")
+        f.Controls.Add(Of WinForm.TextBox)("textBox3")
+        f.Controls.Add(Of WinForm.TextBox)("textBox4")
+        Dim t As Table = Grid("单据_Table1", "Select * From 主表", "042_My")
+        Dim details As Table = Grid("单据_Table4", "Select * From 明细")
+        Host.Raise(t, "Click", Cell(t, 1, "content"))
+        Assert.Equal({"b", "c"}, details.Rows.Select(Function(r) CStr(r("行"))))
+        Assert.Equal({"O'K", "r2"}, {f.Controls("textBox3").Text, f.Controls("textBox4").Text})
+        Host.Raise(t, "Click", Cell(t, 0, "content"))
+        Assert.Equal({"a"}, details.Rows.Select(Function(r) CStr(r("行"))))
+        Assert.Equal("", f.Controls("textBox4").Text)
+    End Sub
+
+    <Fact>
     Public Sub ApprovalBarsAndAReadOnlyListWithItsCurrentRowHighlighted()
         Start("043_part")
         Exec("create table 审批 (状态 text)", "insert into 审批 values ('暂存'), ('提交'), ('初审'), ('终审'), ('退回')")
@@ -776,5 +794,130 @@ Public Class Part065Tests
         f.Controls("收件人").Text = ""
         Host.Raise(t, "Click", Cell(t, 0, "员工姓名"))
         Assert.Equal("""张三""<z@x.example>", f.Controls("收件人").Text)
+    End Sub
+End Class
+
+Public Class Part066To068Tests
+
+    <Fact>
+    Public Sub NotebookCellsAreStyledAndDoubleClickOpensTheEditor()
+        Start("066_My")
+        Dim at = Function(d As Date) "'" & d.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+        Exec("create table 记录本 (id integer, status text, responsibleStaffName text, 雇佣状态 text, 提出离职时间 datetime, lastConfirmDate datetime, 编号 text)",
+             "insert into 记录本 values (1, '在用', '甲', '离职', null, " & at(Now.AddMonths(-1)) & ", 'a')",
+             "insert into 记录本 values (2, '借阅', '乙', '在职', " & at(Now.AddDays(-3)) & ", " & at(Now.AddMonths(-1).AddMinutes(1)) & ", 'b')",
+             "insert into 记录本 values (3, '', '丙', '在职', null, " & at(Now.AddMonths(-2)) & ", 'c')")
+        Forms.Add("实验记录本_新增")
+        Dim t As Table = Grid("记录本", "Select * From 记录本", "066_My")
+        Assert.Equal({"在用", "离职", "超期", "其他"}, {"status", "responsibleStaffName", "lastConfirmDate", "编号"}.Select(Function(c) StyleOf(t, 0, c)))
+        Assert.Equal({"借阅", "离职中", Nothing}, {"status", "responsibleStaffName", "lastConfirmDate"}.Select(Function(c) StyleOf(t, 1, c)))
+        Assert.Equal({Nothing, Nothing, Nothing}, {"status", "responsibleStaffName", "lastConfirmDate"}.Select(Function(c) StyleOf(t, 2, c)))
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "编号"))
+        Assert.Equal({2L, "编辑"}, {Vars("窗口传递参数数字"), Vars("窗口传递参数文本")})
+        Assert.True(Forms("实验记录本_新增").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub ContactRecipientIsCopiedFromTheCurrentRowIntoTheCourierForm()
+        Start("067_part")
+        Exec("create table 联系人 (联系人 text, 联系电话 text, 手机 text, 地址 text, 单位名称 text, 区域 text, 备注 text)",
+             "insert into 联系人 values ('x', '', '', '', '', '', ''), ('O''Hara', '123', '456', '路1号', '甲公司', '华东', '急')")
+        Dim courier As WinForm.Form = Forms.Add("基础工具快递新增")
+        Dim names() As String = {"收件人", "收件人联系电话", "收件地址", "收件单位", "区域", "寄件备注"}
+        For Each c As String In names
+            courier.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        Forms.Add("选择联系人").Show()
+        Dim t As Table = Grid("选择联系人_Table1", "Select * From 联系人", "067_part")
+        t.Position = 1
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "联系人"))
+        Assert.Equal({"O'Hara", "123/456", "路1号", "甲公司", "华东", "急"}, names.Select(Function(c) courier.Controls(c).Text))
+        Assert.False(Forms("选择联系人").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub ChangeListStylesAndPendingStatusesOpenTheirProcessing()
+        Start("068_part")
+        Exec("create table 变更 (id integer, statusSS text, statusAF text, 入职日期 text, 离职日期 text, changeType text, SS_basic real, SS_basic_medical real, AF_basic real, belongedCompanyArea text)",
+             "insert into 变更 values (1, '无需操作', '已操作', 'x', 'x', '新入职增员', 1, 1, 1, '上海')",
+             "insert into 变更 values (2, '待处理', '待处理', 'x', 'x', '离职减员', 1, 1, 1, '杭州')",
+             "insert into 变更 values (3, '已操作', '无需操作', 'x', 'x', '基数调整', 1, 1, 1, '杭州')")
+        Forms.Add("薪资模块_社保处理")
+        Forms.Add("薪资模块_公积金处理")
+        Dim t As Table = Grid("变更", "Select * From 变更", "068_part")
+        Dim cols() As String = {"statusSS", "statusAF", "入职日期", "离职日期", "changeType", "SS_basic", "SS_basic_medical", "AF_basic"}
+        Assert.Equal({"不明显", "已操作", "明显", Nothing, "增员", Nothing, "不明显", Nothing}, cols.Select(Function(c) StyleOf(t, 0, c)))
+        Assert.Equal({Nothing, Nothing, Nothing, "明显", "减员", "不明显", "不明显", "不明显"}, cols.Select(Function(c) StyleOf(t, 1, c)))
+        Assert.Equal({"已操作", "不明显", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing}, cols.Select(Function(c) StyleOf(t, 2, c)))
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "statusSS"))
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "changeType"))
+        Assert.Null(Forms.ActiveForm)
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "statusSS"))
+        Assert.Equal(2L, Vars("窗口传递参数数字"))
+        Assert.Same(Forms("薪资模块_社保处理"), Forms.ActiveForm)
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "statusAF"))
+        Assert.Same(Forms("薪资模块_公积金处理"), Forms.ActiveForm)
+    End Sub
+End Class
+
+Public Class Part069Tests
+    Private ReadOnly markets, depts, hospitals, staff As Table
+
+    Public Sub New()
+        Start("069_part")
+        Exec("create table 科室 (终端医院名称 text, 科室名称 text)", "insert into 科室 values ('甲院', '内科'), ('O''Hara', '外科')",
+             "create table 医院 (终端医院名称 text)", "insert into 医院 values ('甲院'), ('O''Hara')",
+             "create table 员工 (员工编号 text, 员工姓名 text)", "insert into 员工 values ('E1', '甲'), ('E''2', '乙')",
+             "create table 市场 (终端医院名称 text, 科室名称 text, 市场负责员工编号 text, 市场负责员工 text)",
+             "insert into 市场 values ('O''Hara', '外科', 'E''2', '乙'), ('丙院', '内科', null, '')")
+        For Each f As String In {"销售模块_市场管理", "销售模块_市场管理_科室信息", "销售模块_市场管理_代表信息", "销售模块_市场管理_医院信息"}
+            Forms.Add(f)
+        Next
+        depts = Grid("基础档案_终端科室", "Select * From 科室")
+        hospitals = Grid("基础档案_终端医院", "Select * From 医院")
+        staff = Grid("基础档案_员工", "Select * From 员工")
+        markets = Grid("销售模块_市场管理_Table1", "Select * From 市场", "069_part")
+    End Sub
+
+    <Fact>
+    Public Sub CurrentMarketPositionsItsDepartmentHospitalAndEmployee()
+        markets.Position = 0
+        Assert.Equal(1, depts.Position)
+        Assert.Equal("O'Hara", hospitals.Current("终端医院名称"))
+        Assert.Equal({"乙"}, staff.Rows.Select(Function(r) CStr(r("员工姓名"))))
+        markets.Position = 1
+        Assert.Equal(1, depts.Position)
+        Assert.Equal({0, 0}, {hospitals.Count, staff.Count})
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickOpensTheDepartmentRepresentativeOrHospital()
+        Dim opened = Function(col As String)
+                         Host.Raise(markets, "DoubleClick", Cell(markets, 0, col))
+                         Return If(Forms.ActiveForm Is Nothing, Nothing, Forms.ActiveForm.Name)
+                     End Function
+        Assert.Null(opened("市场负责员工编号"))
+        Assert.Equal({"销售模块_市场管理_科室信息", "销售模块_市场管理_代表信息", "销售模块_市场管理_医院信息"}, {"科室名称", "市场负责员工", "终端医院名称"}.Select(opened))
+    End Sub
+End Class
+
+Public Class Part070Tests
+
+    <Fact>
+    Public Sub CheckingRowsCountsThemAndJoinsTheirIds()
+        Start("070_part")
+        Exec("create table 员工 (员工编号 text, 员工姓名 text)", "insert into 员工 values ('E1', '甲'), ('E2', '乙'), ('E3', '丙')")
+        Dim f As WinForm.Form = Forms.Add("选择员工")
+        f.Controls.Add(Of WinForm.TextBox)("人数")
+        f.Controls.Add(Of WinForm.TextBox)("staffsId")
+        Dim t As Table = Grid("选择员工_Table1", "Select * From 员工", "070_part")
+        t.CheckRow(2, True)
+        t.CheckRow(0, True)
+        Assert.Equal(2, f.Controls("人数").Value)
+        Assert.Equal("E1,E3", f.Controls("staffsId").Text)
+        t.CheckRow(0, False)
+        t.CheckRow(2, False)
+        Assert.Equal(0, f.Controls("人数").Value)
+        Assert.Equal("", f.Controls("staffsId").Text)
     End Sub
 End Class
