@@ -335,6 +335,9 @@ Public Class Part052Tests
         Tables("基础档案_员工").Filter = "员工姓名 <> '甲'"
         staff.Position = 2
         Assert.Equal(1, Tables("基础档案_员工").Position)
+        staff.Filter = "员工姓名 = ''"
+        staff.Position = 0
+        Assert.Equal(1, Tables("基础档案_员工").Position)
     End Sub
 
     <Fact>
@@ -455,6 +458,9 @@ Public Class Part055Tests
         Assert.Equal(2, Tables("基础档案_终端科室").Position)
         Tables("基础档案_终端科室").Filter = "科室名称 = '外科'"
         depts.Position = 2
+        Assert.Equal(1, Tables("基础档案_终端科室").Position)
+        depts.Filter = "科室名称 = ''"
+        depts.Position = 0
         Assert.Equal(1, Tables("基础档案_终端科室").Position)
     End Sub
 
@@ -762,6 +768,10 @@ Public Class Part064Tests
         bench.Position = 2
         Assert.Equal(2, depts.Position)
         Assert.Equal(0, hospitals.Count)
+        bench.Position = 0
+        bench.Filter = "任务 = ''"
+        bench.Position = 0
+        Assert.Equal({1, 1}, {depts.Position, hospitals.Count})
     End Sub
 
     <Fact>
@@ -888,6 +898,9 @@ Public Class Part069Tests
         markets.Position = 1
         Assert.Equal(1, depts.Position)
         Assert.Equal({0, 0}, {hospitals.Count, staff.Count})
+        markets.Filter = "科室名称 = ''"
+        markets.Position = 0
+        Assert.Equal({1, 0, 0}, {depts.Position, hospitals.Count, staff.Count})
     End Sub
 
     <Fact>
