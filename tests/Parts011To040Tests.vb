@@ -495,7 +495,8 @@ Public Class Part026To030Tests
         Assert.True({"基础工具顺丰快递单", "基础工具平邮快递单", "基础工具申通快递单"}.All(Function(f) Forms(f).Opened))
         Assert.Equal({"不可识别的快递公司类型!"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 3, "快递公司"))))
         Host.Raise(t, "Click", Cell(t, 0, "快递公司"))
-        Assert.Equal(New KeyValuePair(Of String, Integer)("加急", 20000), t.ToolTip)
+        Assert.Equal("加急", t.ToolTip)
+        Assert.Equal(20000, t.ToolTipDuration)
     End Sub
 
     <Fact>

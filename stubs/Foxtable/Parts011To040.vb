@@ -3,19 +3,6 @@
 ' event args, and the check, radio and combo controls. The host itself is not here.
 Namespace Foxtable
 
-    Partial Public Class Host
-        ''' <summary>Adds a grid over a table already there, as the designer binds a form's table to it.</summary>
-        Public Shared Function AddTable(ByVal name As String, ByVal dataTable As DataTable, Optional ByVal part As String = Nothing) As Table
-            Dim t As New Table(name, dataTable)
-            Tables.Add(t)
-            For Each f As WinForm.Form In Forms
-                If name.StartsWith(f.Name & "_") Then t.Form = f
-            Next
-            If part IsNot Nothing Then t.Part = LoadPart(part)
-            Return t
-        End Function
-    End Class
-
     Partial Public Module OO_00oOO
         ''' <summary>The shorthand for Vars(name): the same value under the same name.</summary>
         Public Property Var(ByVal name As String) As Object
@@ -28,26 +15,6 @@ Namespace Foxtable
         End Property
     End Module
 
-    Partial Public Class DataTableCollection
-        ''' <summary>Loads a table of the application's data source by its name, as the host opens a table not loaded yet.</summary>
-        Public Sub Load(ByVal name As String)
-            Dim dt As New DataTable(name, "", "Select * From [" & name & "]")
-            Add(dt)
-            dt.Load()
-        End Sub
-    End Class
-
-    Partial Public Class DataTable
-        Private ReadOnly _sysStyles As New StyleCollection
-
-        ''' <summary>The grid's own styles (CurrentRow, ...), by name.</summary>
-        Public ReadOnly Property SysStyles As StyleCollection
-            Get
-                Return _sysStyles
-            End Get
-        End Property
-    End Class
-
     Partial Public Class DataColCollection
         ''' <summary>Adds a column of the given type to the loaded table (not to its data source).</summary>
         Public Sub Add(ByVal name As String, ByVal type As Type)
@@ -58,9 +25,6 @@ Namespace Foxtable
     Partial Public Class Table
         ''' <summary>The columns the grid shows, in order, with their widths (SetColVisibleWidth).</summary>
         Public ReadOnly Property ColWidths As New Dictionary(Of String, Integer)
-        Public Property ListMode As Boolean
-        ''' <summary>The tooltip shown last: text and how many milliseconds it stays.</summary>
-        Public Property ToolTip As KeyValuePair(Of String, Integer)
 
         ''' <summary>Shows just the columns named in "name|width|name|width...", in that order; a negative width hides one.</summary>
         Public Sub SetColVisibleWidth(ByVal list As String)
@@ -74,10 +38,6 @@ Namespace Foxtable
         ''' <summary>Selects a cell: its row becomes the current row.</summary>
         Public Sub [Select](ByVal row As Integer, ByVal col As Integer)
             Position = row
-        End Sub
-
-        Public Sub ShowToolTip(ByVal text As String, ByVal row As Row, ByVal col As Col, ByVal duration As Integer)
-            ToolTip = New KeyValuePair(Of String, Integer)(text, duration)
         End Sub
 
         ''' <summary>Computes an aggregate over the rows the grid shows that the filter keeps.</summary>
@@ -101,38 +61,6 @@ Namespace Foxtable
                 checks.Remove(BaseRow)
                 If value Then checks.Add(BaseRow, True)
             End Set
-        End Property
-    End Class
-
-    Public Class Style
-        Public Property BackColor As Drawing.Color
-    End Class
-
-    Public Class StyleCollection
-        Private ReadOnly items As New Dictionary(Of String, Style)(StringComparer.OrdinalIgnoreCase)
-
-        Default Public ReadOnly Property Item(ByVal name As String) As Style
-            Get
-                If Not items.ContainsKey(name) Then items(name) = New Style
-                Return items(name)
-            End Get
-        End Property
-    End Class
-
-    Public Class FilterEventArgs
-        Inherits TableEventArgs
-
-        Public Sub New(ByVal table As Table)
-            MyBase.New(table)
-        End Sub
-    End Class
-
-    Partial Public Class ValidateEditEventArgs
-        ''' <summary>The text typed into the cell.</summary>
-        Public ReadOnly Property Text As String
-            Get
-                Return CStr(NewValue & "")
-            End Get
         End Property
     End Class
 
