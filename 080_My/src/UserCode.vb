@@ -7,7 +7,6 @@ Imports Foxtable.Extension
 Imports System.Drawing.Imaging
 Imports System.Drawing.Drawing2D
 Imports System.Web
-Imports Interop
 
 
 Public Module UserCode

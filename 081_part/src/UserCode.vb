@@ -32,7 +32,7 @@ Public Module UserCode
         ElseIf e.Col.Name = "acctualPayment" Then
             ' Orange when the payment differs from the sum of line prices over all rows with this
             ' orderId.
-            If e.Row("acctualPayment") <> e.Table.Compute("sum(acctualPaymentPrice)", "orderId = '" & e.Row("orderId") & "'") Then
+            If e.Row("acctualPayment") <> e.Table.Compute("sum(acctualPaymentPrice)", "orderId = '" & CStr(e.Row("orderId")).Replace("'", "''") & "'") Then
                 e.Style = "橙色"
             End If
         End If

@@ -191,6 +191,7 @@ Namespace Foxtable
             End Get
             Set(ByVal value As String)
                 view.RowFilter = value
+                Host.Raise(Part, "AfterFilter", New FilterEventArgs(Me))
             End Set
         End Property
 
@@ -200,6 +201,7 @@ Namespace Foxtable
             End Get
             Set(ByVal value As String)
                 view.Sort = value
+                Host.Raise(Part, "AfterSort", New SortEventArgs(Me))
             End Set
         End Property
 

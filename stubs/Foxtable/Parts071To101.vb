@@ -1,0 +1,246 @@
+' Stand-in for the host program's members that parts 071-101 call: table styles and list mode,
+' checked rows, row reload and unload, form controls (check lists, tabs, picture boxes), the
+' process starter, file checks and downloads. The host itself is not here.
+Imports System.IO
+
+Namespace Foxtable
+
+    Public Enum BooleanEnum
+        [False] = 0
+        [True] = 1
+    End Enum
+
+    Public Enum ImageSizeMode
+        Normal
+        Stretch
+    End Enum
+
+    Partial Public Module OO_00oOO
+        Public Network As New NetworkClient
+
+        ''' <summary>The grid that has the focus: the host's part sets it as the user moves into a grid.</summary>
+        Public CurrentTable As Table
+
+        ''' <summary>The application's shared variables read and written without Vars.</summary>
+        Public Property Var(ByVal name As String) As Object
+            Get
+                Return Vars(name)
+            End Get
+            Set(ByVal value As Object)
+                Vars(name) = value
+            End Set
+        End Property
+    End Module
+
+    Partial Public NotInheritable Class Host
+        ''' <summary>Adds a grid over a table already there, as the designer binds a form's table to a main table.</summary>
+        Public Shared Function AddTable(ByVal name As String, ByVal dataTable As DataTable, Optional ByVal part As String = Nothing) As Table
+            Dim t As New Table(name, dataTable)
+            Tables.Add(t)
+            For Each f As WinForm.Form In Forms
+                If name.StartsWith(f.Name & "_") Then t.Form = f
+            Next
+            If part IsNot Nothing Then t.Part = LoadPart(part)
+            Return t
+        End Function
+    End Class
+
+    ''' <summary>A drawing style of a table (the host's grid renderer is not here: the values are kept).</summary>
+    Public Class Style
+        Public Property BackColor As Color
+    End Class
+
+    Partial Public Class DataTable
+        Private ReadOnly styles As New Dictionary(Of String, Style)
+
+        ''' <summary>The table's system styles (CurrentRow ...), made on first use.</summary>
+        Public ReadOnly Property SysStyles(ByVal name As String) As Style
+            Get
+                If Not styles.ContainsKey(name) Then styles(name) = New Style
+                Return styles(name)
+            End Get
+        End Property
+    End Class
+
+    Partial Public Class DataTableCollection
+        ''' <summary>Unloads a table: it and its grids leave the project until loaded again.</summary>
+        Public Sub Unload(ByVal name As String)
+            Dim t As DataTable = Item(name)
+            items.Remove(t)
+            Tables.RemoveFor(t)
+        End Sub
+    End Class
+
+    Partial Public Class TableCollection
+        Friend Sub RemoveFor(ByVal dt As DataTable)
+            items.RemoveAll(Function(x) x.DataTable Is dt)
+        End Sub
+    End Class
+
+    Partial Public Class Table
+        ''' <summary>True when the whole current row is highlighted (list mode) rather than the current cell.</summary>
+        Public Property ListMode As Boolean
+
+        ''' <summary>The extra height rows got when last auto-sized to their text; -1 before that.</summary>
+        Public Property AutoSizedRows As Integer = -1
+
+        Public Sub AutoSizeRows(Optional ByVal extra As Integer = 0)
+            AutoSizedRows = extra
+        End Sub
+
+        ''' <summary>Computes an aggregate over the rows the grid shows that match the filter.</summary>
+        Public Function Compute(ByVal expression As String, Optional ByVal filter As String = "") As Object
+            Dim shown As String = If(Me.Filter > "" AndAlso filter > "", "(" & Me.Filter & ") And (" & filter & ")", Me.Filter & filter)
+            Return DataTable.Compute(expression, shown)
+        End Function
+    End Class
+
+    Partial Public Class Row
+        Private Shared ReadOnly checkedRows As New HashSet(Of System.Data.DataRow)
+
+        ''' <summary>The row's check mark in the grid (setting it raises no event).</summary>
+        Public Property Checked As Boolean
+            Get
+                Return checkedRows.Contains(BaseRow)
+            End Get
+            Set(ByVal value As Boolean)
+                If value Then checkedRows.Add(BaseRow) Else checkedRows.Remove(BaseRow)
+            End Set
+        End Property
+
+        ''' <summary>Reads the row again from its data source (by _Identify), dropping changes not saved.</summary>
+        Public Sub Load(Optional ByVal async As Boolean = False)
+            Dim found As DataRow = CType(BaseRow.Table.ExtendedProperties("owner"), DataTable).Reread().Find("_Identify = " & CLng(BaseRow("_Identify")))
+            If found Is Nothing Then Exit Sub
+            BaseRow.ItemArray = found.BaseRow.ItemArray
+            BaseRow.AcceptChanges()
+        End Sub
+    End Class
+
+    Partial Public Class DataTable
+        ''' <summary>The table's rows as its data source holds them now, in a table of their own.</summary>
+        Friend Function Reread() As DataTable
+            Dim fresh As New DataTable("", dataSource, selectSql) With {.LoadFilter = LoadFilter}
+            fresh.Load()
+            Return fresh
+        End Function
+    End Class
+
+    Public Class FilterEventArgs
+        Inherits TableEventArgs
+
+        Public Sub New(ByVal table As Table)
+            MyBase.New(table)
+        End Sub
+    End Class
+
+    Public Class SortEventArgs
+        Inherits TableEventArgs
+
+        Public Sub New(ByVal table As Table)
+            MyBase.New(table)
+        End Sub
+    End Class
+
+    ''' <summary>Plain stand-in for the host's process starter: no browser or program is run here, the
+    ''' file or address to open is recorded in Started.</summary>
+    Public Class Process
+        Public Shared ReadOnly Property Started As New List(Of String)
+        Public Property File As String
+
+        Public Sub Start()
+            Started.Add(File)
+        End Sub
+    End Class
+
+    Partial Public Class FileSystem
+        Public Function FileExists(ByVal path As String) As Boolean
+            Return IO.File.Exists(path)
+        End Function
+    End Class
+
+    ''' <summary>The host's network helper. Servers points a server address the code names at the
+    ''' replacement that runs on this machine (a setting: the address itself is never called).</summary>
+    Public Class NetworkClient
+        Public ReadOnly Property Servers As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+
+        Public Sub DownloadFile(ByVal address As String, ByVal destinationFileName As String, ByVal userName As String, ByVal password As String, ByVal showUI As Boolean, ByVal connectionTimeout As Integer, ByVal overwrite As Boolean)
+            For Each s As KeyValuePair(Of String, String) In Servers
+                If address.StartsWith(s.Key, StringComparison.OrdinalIgnoreCase) Then address = s.Value & address.Substring(s.Key.Length)
+            Next
+            If IO.File.Exists(destinationFileName) AndAlso Not overwrite Then Throw New IOException("文件已存在: " & destinationFileName)
+            Directory.CreateDirectory(Path.GetDirectoryName(destinationFileName))
+            Using client As New Net.WebClient
+                If userName > "" Then client.Credentials = New Net.NetworkCredential(userName, password)
+                client.DownloadFile(address, destinationFileName)
+            End Using
+        End Sub
+    End Class
+
+End Namespace
+
+Namespace Foxtable.WinForm
+
+    Partial Public Class Form
+        ''' <summary>The form's own tables, by their full names.</summary>
+        Public ReadOnly Property Tables(ByVal name As String) As Table
+            Get
+                Dim t As Table = OO_00oOO.Tables(name)
+                If t.Form IsNot Me Then Throw New ArgumentException("表不存在: " & name)
+                Return t
+            End Get
+        End Property
+    End Class
+
+    Partial Public Class Control
+        Public Property Enabled As Boolean = True
+        Public Property [ReadOnly] As BooleanEnum
+        Public Property Checked As Boolean
+        ''' <summary>The values offered in the control's drop-down list, separated by "|".</summary>
+        Public Property ComboList As String = ""
+    End Class
+
+    Public Class CheckedListBox
+        Inherits Control
+        Private ReadOnly box As New System.Windows.Forms.CheckedListBox
+
+        Public ReadOnly Property Items As System.Windows.Forms.CheckedListBox.ObjectCollection
+            Get
+                Return box.Items
+            End Get
+        End Property
+
+        Public Sub SetItemChecked(ByVal index As Integer, ByVal value As Boolean)
+            box.SetItemChecked(index, value)
+        End Sub
+
+        Public Function GetItemChecked(ByVal index As Integer) As Boolean
+            Return box.GetItemChecked(index)
+        End Function
+    End Class
+
+    Public Class TabControl
+        Inherits Control
+        Public Property SelectedIndex As Integer
+    End Class
+
+    Public Class PictureBox
+        Inherits Control
+        Private _imageFile As String = ""
+
+        Public Property SizeMode As ImageSizeMode
+        Public ReadOnly Property Image As Image
+
+        ''' <summary>The file the box shows: setting it loads the picture, "" clears the box.</summary>
+        Public Property ImageFile As String
+            Get
+                Return _imageFile
+            End Get
+            Set(ByVal value As String)
+                _imageFile = value
+                _Image = If(value > "", Image.FromStream(New MemoryStream(File.ReadAllBytes(value))), Nothing)
+            End Set
+        End Property
+    End Class
+
+End Namespace

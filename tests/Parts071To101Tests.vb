@@ -1,0 +1,367 @@
+Imports System.IO
+Imports Foxtable
+Imports Xunit
+
+Public Class Part071To076Tests
+
+    <Fact>
+    Public Sub MarketDepartmentFollowsTheCurrentRowAndOpensItsDetail()
+        Start("071_part")
+        Exec("create table 科室 (_Identify integer primary key, 终端医院名称 text, 科室名称 text)",
+             "insert into 科室 (终端医院名称, 科室名称) values ('甲院', '内科'), ('O''Hara', '外科')")
+        Forms.Add("销售模块_市场管理")
+        Forms.Add("销售模块_市场管理_科室信息")
+        Dim depts As Table = Grid("基础档案_终端科室", "Select * From 科室")
+        Dim market As Table = Host.AddTable("销售模块_市场管理_Table3", depts.DataTable, "071_part")
+        market.Position = 1
+        Assert.Equal(1, depts.Position)
+        depts.Filter = "科室名称 = '内科'"
+        depts.Position = 0
+        market.Position = 1
+        Assert.Equal(0, depts.Position)
+        Host.Raise(market, "DoubleClick", Cell(market, 1, "科室名称"))
+        Assert.True(Forms("销售模块_市场管理_科室信息").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub MarketClickLoadsTheDepartmentsRecordsWithQuotes()
+        Start("071_part")
+        Exec("create table 科室 (终端医院名称 text, 科室名称 text, 记录 text)",
+             "insert into 科室 values ('O''Hara', '外''科', 'a'), ('O''Hara', '内科', 'b'), ('甲院', '外''科', 'c')")
+        Forms.Add("销售模块_市场管理")
+        Dim market As Table = Grid("销售模块_市场管理_Table3", "Select * From 科室", "071_part")
+        Dim records As Table = Grid("销售模块_市场管理_Table4", "Select * From 科室")
+        Host.Raise(market, "Click", Cell(market, 0, "科室名称"))
+        Assert.Equal({"a"}, records.Rows.Select(Function(r) CStr(r("记录"))))
+    End Sub
+
+    <Fact>
+    Public Sub RepPlanHighlightsTheCurrentRowAndLoadsTheEmployeesPlans()
+        Start("072_part")
+        Exec("create table 员工 (员工编号 text)", "insert into 员工 values ('E''1'), ('E2')",
+             "create table 计划 (代表工号 text, 员工编号 text, 负责员工编号 text, 名称 text)",
+             "insert into 计划 values ('E''1', '', '', 'p3'), ('', 'E''1', '', 'p6'), ('', '', 'E''1', 'p7'), ('E2', 'E2', 'E2', 'x')")
+        Forms.Add("内勤模块_代表计划管理")
+        Dim staff As Table = Grid("内勤模块_代表计划管理_Table1", "Select * From 员工", "072_part")
+        Dim plans As Table = Grid("内勤模块_代表计划管理_Table2", "Select * From 员工")
+        staff.Position = 1
+        Assert.Equal(Color.SkyBlue, plans.DataTable.SysStyles("CurrentRow").BackColor)
+        Assert.True(plans.ListMode)
+        For Each n As Integer In {3, 5, 6, 7}
+            Grid("内勤模块_代表计划管理_Table" & n, "Select * From 计划")
+        Next
+        Host.Raise(staff, "Click", Cell(staff, 0, "员工编号"))
+        Dim names = Function(n As Integer) Tables("内勤模块_代表计划管理_Table" & n).Rows.Select(Function(r) CStr(r("名称")))
+        Assert.Equal({"p3"}, names(3))
+        Assert.Equal({"p3"}, names(5))
+        Assert.Equal({"p6"}, names(6))
+        Assert.Equal({"p7"}, names(7))
+    End Sub
+
+    <Fact>
+    Public Sub EmployeePickerFillsNameAndNumberAndHasNoMenu()
+        Start("073_My")
+        Exec("create table 员工 (_Identify integer primary key, 姓名 text)", "insert into 员工 values (42, '张三')")
+        Dim f As WinForm.Form = Forms.Add("选人")
+        f.Controls.Add(Of WinForm.TextBox)("员工姓名")
+        f.Controls.Add(Of WinForm.TextBox)("员工编号")
+        Dim t As Table = Grid("选人_Table2", "Select * From 员工", "073_My")
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "姓名"))
+        Assert.Equal("张三", f.Controls("员工姓名").Text)
+        Assert.Equal("jlk42", f.Controls("员工编号").Text)
+        Dim menu As New BeforeShowContextMenuEventArgs(t)
+        Host.Raise(t, "BeforeShowContextMenu", menu)
+        Assert.True(menu.Cancel)
+    End Sub
+
+    <Fact>
+    Public Sub DepartmentStaffTitleBeatsPrimaryInTheNameColumnOnly()
+        Start("074_part")
+        Exec("create table 人员 (员工姓名 text, 职位 text, bePrimary integer)",
+             "insert into 人员 values ('a', '销售经理', 1), ('b', '专员', 1), ('c', '协调代表', 0), ('d', '专员', 0)")
+        Forms.Add("科室人员")
+        Dim t As Table = Grid("科室人员_Table1", "Select * From 人员", "074_part")
+        Assert.Equal("销售经理", StyleOf(t, 0, "员工姓名"))
+        Assert.Equal("主科室", StyleOf(t, 0, "职位"))
+        Assert.Equal("主科室", StyleOf(t, 1, "员工姓名"))
+        Assert.Equal("协调代表", StyleOf(t, 2, "员工姓名"))
+        Assert.Null(StyleOf(t, 3, "员工姓名"))
+    End Sub
+
+    <Fact>
+    Public Sub DepartmentStaffListIsReadOnlyHighlightedAndAutoSized()
+        Start("074_part")
+        Exec("create table 人员 (员工姓名 text)", "insert into 人员 values ('a'), ('b')")
+        Forms.Add("科室人员")
+        Dim t As Table = Grid("科室人员_Table1", "Select * From 人员", "074_part")
+        Dim edit As RowColEventArgs = Cell(t, 0, "员工姓名")
+        Host.Raise(t, "PrepareEdit", edit)
+        Assert.True(edit.Cancel)
+        t.Position = 1
+        Assert.Equal(Color.SkyBlue, t.DataTable.SysStyles("CurrentRow").BackColor)
+        Assert.True(t.ListMode)
+        t.Filter = "员工姓名 = 'a'"
+        Assert.Equal(2, t.AutoSizedRows)
+    End Sub
+
+    <Fact>
+    Public Sub NationalStaffStylesOpenersAndEightLoads()
+        Start("075_part")
+        Exec("create table 人员 (员工编号 text, 职位 text)",
+             "insert into 人员 values ('E''1', '经理组长'), ('E2', '销售组长'), ('E3', '代表'), ('E4', '专员')",
+             "create table 记录 (代表工号 text, 市场负责员工编号 text, 负责员工编号 text, 员工编号 text)",
+             "insert into 记录 values ('E''1', 'E''1', 'E''1', 'E''1'), ('E2', 'E2', 'E2', 'E2')")
+        Forms.Add("全国人员")
+        Forms.Add("管理模块_全国市场人员管理_人员备注")
+        Forms.Add("管理模块_全国市场人员管理_变更部门")
+        Dim t As Table = Grid("全国人员_Table1", "Select * From 人员", "075_part")
+        Assert.Equal({"经理", "组长", "代表", Nothing}, Enumerable.Range(0, 4).Select(Function(i) StyleOf(t, i, "职位")))
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "职位"))
+        Assert.True(Forms("管理模块_全国市场人员管理_变更部门").Opened)
+        Assert.False(Forms("管理模块_全国市场人员管理_人员备注").Opened)
+        For n As Integer = 2 To 9
+            Grid("全国人员_Table" & n, "Select * From 记录")
+        Next
+        Host.Raise(t, "Click", Cell(t, 0, "员工编号"))
+        For n As Integer = 2 To 9
+            Assert.Equal({"E'1"}, Tables("全国人员_Table" & n).Rows.Select(Function(r) CStr(r("员工编号"))))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub NationalStaffRemarkColumnOpensTheRemarks()
+        Start("075_part")
+        Exec("create table 人员 (人员备注 text)", "insert into 人员 values ('x')")
+        Forms.Add("管理模块_全国市场人员管理_人员备注")
+        Forms.Add("管理模块_全国市场人员管理_变更部门")
+        Dim t As Table = Grid("全国人员_Table1", "Select * From 人员", "075_part")
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "人员备注"))
+        Assert.True(Forms("管理模块_全国市场人员管理_人员备注").Opened)
+        Assert.False(Forms("管理模块_全国市场人员管理_变更部门").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub PlaceholderDoubleClickNamesTheWindowToOpen()
+        Start("076_part")
+        Exec("create table 科室 (科室名称 text, 市场负责员工 text, 终端医院名称 text, 其他 text)", "insert into 科室 values ('内科', '张三', '甲院', 'x')")
+        Dim t As Table = Grid("科室", "Select * From 科室", "076_part")
+        Assert.Equal({"打开科室内科相关数据窗口"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "科室名称"))))
+        Assert.Equal({"打开员工张三相关数据窗口"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "市场负责员工"))))
+        Assert.Equal({"打开终端医院甲院相关数据窗口"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "终端医院名称"))))
+        Assert.Empty(MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "其他"))))
+    End Sub
+End Class
+
+Public Class Part077Tests
+    Private ReadOnly accounts As Table
+
+    Public Sub New()
+        Start("077_part")
+        Exec("create table 账号 (id integer primary key, accountLink text, checkTime datetime, remindTime datetime)",
+             "insert into 账号 (id, accountLink) values (42, 'https://example.org/login'), (43, 'example.org'), (44, '')")
+        Forms.Add("系统_账号密码管理").Show()
+        Forms.Add("系统_账号密码管理_编辑")
+        accounts = Grid("系统_账号密码管理_Table1", "Select * From 账号", "077_part")
+    End Sub
+
+    Private Sub DoubleClick(ByVal row As Integer, ByVal col As String)
+        Threading.Thread.Sleep(600)
+        Host.Raise(accounts, "DoubleClick", Cell(accounts, row, col))
+    End Sub
+
+    <Fact>
+    Public Sub RemindAndCheckTimesAreColouredAtTheirBoundaries()
+        Dim r As Row = accounts.Rows(0)
+        r("remindTime") = Now.AddMinutes(-1)
+        r("checkTime") = Now.AddMonths(-1).AddMinutes(-1)
+        Assert.Equal("红色", StyleOf(accounts, 0, "remindTime"))
+        Assert.Equal("红色", StyleOf(accounts, 0, "checkTime"))
+        r("remindTime") = Now.AddMonths(1).AddMinutes(-1)
+        r("checkTime") = Now.AddDays(-23).AddMinutes(-1)
+        Assert.Equal("橙色", StyleOf(accounts, 0, "remindTime"))
+        Assert.Equal("橙色", StyleOf(accounts, 0, "checkTime"))
+        r("remindTime") = Now.AddMonths(1).AddMinutes(1)
+        r("checkTime") = Now.AddDays(-23).AddMinutes(1)
+        Assert.Null(StyleOf(accounts, 0, "remindTime"))
+        Assert.Null(StyleOf(accounts, 0, "checkTime"))
+        Assert.Null(StyleOf(accounts, 1, "remindTime"))
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickOnTheLinkOpensOnlyAWebAddress()
+        Foxtable.Process.Started.Clear()
+        DoubleClick(0, "accountLink")
+        Assert.Equal({"https://example.org/login"}, Foxtable.Process.Started)
+        Dim texts As List(Of String) = Nothing
+        Threading.Thread.Sleep(600)
+        texts = MessageBoxes.Answer(Sub() Host.Raise(accounts, "DoubleClick", Cell(accounts, 1, "accountLink")))
+        Assert.Equal({"链接异常,请先在链接头部添加http://或者https://"}, texts)
+        DoubleClick(2, "accountLink")
+        Assert.Single(Foxtable.Process.Started)
+        Assert.False(Forms("系统_账号密码管理_编辑").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickOnCheckTimeConfirmsTheAccountOnlyWhenOk()
+        Threading.Thread.Sleep(600)
+        MessageBoxes.Answer(Sub() Host.Raise(accounts, "DoubleClick", Cell(accounts, 1, "checkTime")), DialogResult.Cancel)
+        Assert.True(IsDBNull(accounts.Rows(1).BaseRow("checkTime")))
+        Threading.Thread.Sleep(600)
+        Dim texts As List(Of String) = MessageBoxes.Answer(Sub() Host.Raise(accounts, "DoubleClick", Cell(accounts, 1, "checkTime")))
+        Assert.Equal({"是否对该账号进行确认操作?"}, texts)
+        Assert.True(Now.Subtract(CDate(accounts.Rows(1)("checkTime"))).TotalMinutes < 1)
+        Dim saved As Object = New SQLCommand With {.CommandText = "Select checkTime From 账号 Where id = 43"}.ExecuteScalar()
+        Assert.False(IsDBNull(saved))
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickElsewhereOpensTheEditorButNotTwiceIn500Ms()
+        DoubleClick(0, "remindTime")
+        Assert.Equal("编辑|42", Vars("窗口传递参数文本"))
+        Assert.True(Forms("系统_账号密码管理_编辑").Opened)
+        Assert.False(Forms("系统_账号密码管理").Opened)
+        Host.Raise(accounts, "DoubleClick", Cell(accounts, 1, "remindTime"))
+        Assert.Equal("编辑|42", Vars("窗口传递参数文本"))
+    End Sub
+End Class
+
+Public Class Part078To083Tests
+
+    <Fact>
+    Public Sub SalesPlanCellsTakeTheStyleOfTheirState()
+        Start("078_My")
+        Exec("create table 计划 (state text, n integer)", "insert into 计划 values ('计划数修改中', 1), ('计划数已最终确认', 2), ('草稿', 3)")
+        Dim t As Table = Grid("计划", "Select * From 计划", "078_My")
+        Assert.Equal("计划数修改中", StyleOf(t, 0, "n"))
+        Assert.Equal("计划数已最终确认", StyleOf(t, 1, "state"))
+        Assert.Null(StyleOf(t, 2, "n"))
+    End Sub
+
+    <Fact>
+    Public Sub PatentsWithdrawnGreyGrantedRed()
+        Start("079_My")
+        Exec("create table 专利 (patentStatus text, n integer)", "insert into 专利 values ('已驳回', 1), ('授权', 2), ('申请中', 3)")
+        Dim t As Table = Grid("专利", "Select * From 专利", "079_My")
+        Assert.Equal("灰底黑字", StyleOf(t, 0, "n"))
+        Assert.Equal("红底白字", StyleOf(t, 1, "patentStatus"))
+        Assert.Null(StyleOf(t, 1, "n"))
+        Assert.Null(StyleOf(t, 2, "patentStatus"))
+    End Sub
+
+    <Fact>
+    Public Sub CommissionStylesLetChangedCellsWinAndOpenTheDetail()
+        Start("080_My")
+        Exec("create table 提成 (id integer, staffId text, product text, remarks text, status text, changeCols text)",
+             "insert into 提成 values (7, 'E1', 'p', 'r', '待终审', 'product'), (8, 'E2', 'p', 'r', '已完成', '')")
+        Forms.Add("销售模块_销售提成_详情")
+        Dim t As Table = Grid("提成", "Select * From 提成", "080_My")
+        Assert.Equal("锁定", StyleOf(t, 0, "staffId"))
+        Assert.Equal("修改", StyleOf(t, 0, "product"))
+        Assert.Null(StyleOf(t, 0, "remarks"))
+        Assert.Equal("已完成", StyleOf(t, 1, "staffId"))
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "product"))
+        Assert.Equal(8L, Vars("窗口传递参数数字"))
+        Assert.True(Forms("销售模块_销售提成_详情").Opened)
+    End Sub
+
+    Private Function Orders() As Table
+        Start("081_part")
+        Exec("create table 订单 (orderId text, orderType text, goodsName text, beCoworkerGift integer, beFree integer, status text, acctualPayment real, acctualPaymentPrice real, rowView integer)",
+             "insert into 订单 (orderId, orderType, goodsName, beCoworkerGift, beFree, status, acctualPayment, acctualPaymentPrice) values ('A', '有赞', 'g', 0, 1, '买家已付款,等待卖家发货', 10, 4), ('C', '', 'g', 0, 0, '', 5, 5), ('O''B', '', 'g', 1, 1, '', 6, 6), ('A', '', 'g', 0, 0, '', 10, 5)")
+        Forms.Add("订单")
+        Return Grid("订单_Table1", "Select * From 订单", "081_part")
+    End Function
+
+    <Fact>
+    Public Sub OrdersAreShadedInTurnAfterASort()
+        Dim t As Table = Orders()
+        t.Sort = "orderId"
+        Assert.Equal({1, 1, 0, 1}, t.Rows.Select(Function(r) CInt(r("rowView"))))
+        Assert.Equal("cyan", StyleOf(t, 2, "status"))
+        Assert.Null(StyleOf(t, 1, "status"))
+    End Sub
+
+    <Fact>
+    Public Sub OrderCellStylesAndPaymentMismatchEvenWithAQuoteInTheId()
+        Dim t As Table = Orders()
+        t.Sort = "orderId"
+        Assert.Equal("有赞", StyleOf(t, 0, "orderType"))
+        Assert.Equal("赠品", StyleOf(t, 0, "goodsName"))
+        Assert.Equal("员工赠品", StyleOf(t, 3, "goodsName"))
+        Assert.Equal("待发货", StyleOf(t, 0, "status"))
+        Assert.Equal("橙色", StyleOf(t, 0, "acctualPayment"))
+        Assert.Equal("cyan", StyleOf(t, 2, "acctualPayment"))
+        Assert.Null(StyleOf(t, 3, "acctualPayment"))
+    End Sub
+
+    <Fact>
+    Public Sub CheckingARowChecksItsWholeOrder()
+        Dim t As Table = Orders()
+        t.Rows(0).Checked = True
+        Host.Raise(t, "AfterCheckRow", Cell(t, 0, "orderId"))
+        Assert.Equal({True, False, False, True}, t.Rows.Select(Function(r) r.Checked))
+        t.Rows(3).Checked = False
+        Host.Raise(t, "AfterCheckRow", Cell(t, 3, "orderId"))
+        Assert.Equal({False, False, False, False}, t.Rows.Select(Function(r) r.Checked))
+    End Sub
+
+    <Fact>
+    Public Sub OfficePickerFillsTheRuleFormOrAppendsPeriodTags()
+        Start("082_part")
+        Exec("create table 科室 (id integer, hospitalId integer, 医院 text, 科室 text)", "insert into 科室 values (5, 9, '甲院', '内科')")
+        Dim rule As WinForm.Form = Forms.Add("销售模块_提成特殊计算规则配置")
+        For Each c As String In {"hid", "officeId", "hName", "officeName", "rule"}
+            rule.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        Dim picker As WinForm.Form = Forms.Add("选科室")
+        Dim c1 = picker.Controls.Add(Of WinForm.Control)("c1"), c2 = picker.Controls.Add(Of WinForm.Control)("c2")
+        Dim t As Table = Grid("选科室_Table1", "Select * From 科室", "082_part")
+        Dim pick = Function() MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "科室")))
+        picker.Show()
+        Assert.Equal({"请先打开提成特殊计算规则配置窗口"}, pick())
+        rule.Show()
+        picker.Show()
+        Vars("窗口传递参数数字") = 0
+        Assert.Empty(pick())
+        Assert.Equal({9L, 5L, "甲院", "内科"}, {"hid", "officeId", "hName", "officeName"}.Select(Function(c) rule.Controls(c).Value))
+        Assert.False(picker.Opened)
+        picker.Show()
+        rule.Controls("rule").Value = "x"
+        Vars("窗口传递参数数字") = 1
+        Assert.Equal({"请先选择标签是本期/同期！"}, pick())
+        c1.Checked = True
+        c2.Checked = True
+        pick()
+        Assert.Equal("x[#本期#5][#同期#5]", rule.Controls("rule").Value)
+        Assert.False(picker.Opened)
+        picker.Show()
+        c1.Checked = False
+        pick()
+        Assert.Equal("x[#本期#5][#同期#5][#同期#5]", rule.Controls("rule").Value)
+        picker.Show()
+        Vars("窗口传递参数数字") = 2
+        Assert.Empty(pick())
+        Assert.True(picker.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub PermissionListTicksTheClickedEmployeesPermissions()
+        Start("083_part")
+        Exec("create table 权限 (分组 text, 模块 text, 窗口 text, 权限 text)",
+             "insert into 权限 values ('销售', '计划', '审核', '查看'), ('销售', '计划', '审核', '修改'), ('人事', '档案', '编辑', '查看')",
+             "create table 人员 (员工姓名 text, 授权 text)",
+             "insert into 人员 values ('张三', '【销售_计划_审核_查看】【人事_档案_编辑_查看】'), ('李四', '')")
+        Dim f As WinForm.Form = Forms.Add("授权")
+        f.Controls.Add(Of WinForm.TextBox)("待授权人员")
+        Dim list = f.Controls.Add(Of WinForm.CheckedListBox)("CheckedListBox1")
+        list.Items.AddRange({"a", "b", "c"})
+        Grid("授权_Table1", "Select * From 权限")
+        Dim staff As Table = Grid("授权_Table3", "Select * From 人员", "083_part")
+        Host.Raise(staff, "Click", Cell(staff, 0, "员工姓名"))
+        Assert.Equal("张三", f.Controls("待授权人员").Text)
+        Assert.Equal({True, False, True}, Enumerable.Range(0, 3).Select(Function(i) list.GetItemChecked(i)))
+        staff.Position = 1
+        Host.Raise(staff, "Click", Cell(staff, 1, "员工姓名"))
+        Assert.Equal({False, False, False}, Enumerable.Range(0, 3).Select(Function(i) list.GetItemChecked(i)))
+    End Sub
+End Class
