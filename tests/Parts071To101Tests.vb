@@ -365,3 +365,278 @@ Public Class Part078To083Tests
         Assert.Equal({False, False, False}, Enumerable.Range(0, 3).Select(Function(i) list.GetItemChecked(i)))
     End Sub
 End Class
+
+Public Class Part085To089Tests
+
+    <Fact>
+    Public Sub DoctorPickerCopiesNameAndId()
+        Start("085_part")
+        Exec("create table 医生 (realname text, doctor_id text)", "insert into 医生 values ('王医生', 'D9')")
+        Dim f As WinForm.Form = Forms.Add("选医生")
+        For Each c As String In {"doctorName", "doctorId1", "doctorId", "textBox1"}
+            f.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        Dim t As Table = Grid("选医生_Table1", "Select * From 医生", "085_part")
+        Host.Raise(t, "Click", Cell(t, 0, "realname"))
+        Assert.Equal({"王医生", "D9", "D9", "王医生"}, {"doctorName", "doctorId1", "doctorId", "textBox1"}.Select(Function(c) f.Controls(c).Text))
+    End Sub
+
+    Private Shared ReadOnly contactCols() As String = {"cName", "cVenPhone", "cVenHand", "cVenqq", "wechat", "cVenFax", "cVenEmail", "remarks"}
+
+    Private Function Contacts() As Table
+        Start("086_part")
+        Exec("create table 联系人 (id integer, " & String.Join(", ", contactCols) & ", beDefault integer)",
+             "insert into 联系人 values (1, '张三', 'p', 'h', 'q', 'w', 'f', 'e', 'r', 1), (2, '李四', '', '', '', '', '', '', '', 0)")
+        Dim f As WinForm.Form = Forms.Add("供应商")
+        For Each c As String In contactCols.Concat({"state", "contactId", "button5", "button6", "CheckBox1"})
+            f.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        Return Grid("供应商_Table1", "Select * From 联系人", "086_part")
+    End Function
+
+    <Fact>
+    Public Sub SupplierContactsGetCaptionsAndMarkTheDefault()
+        Dim t As Table = Contacts()
+        Assert.Equal({"id", "姓名", "联系电话", "手机号码", "QQ号码", "微信号", "传真", "邮箱", "备注", "beDefault"}, t.Header)
+        Assert.Equal("默认", StyleOf(t, 0, "cName"))
+        Assert.Null(StyleOf(t, 1, "cName"))
+    End Sub
+
+    <Fact>
+    Public Sub ClickShowsTheContactReadOnly()
+        Dim t As Table = Contacts()
+        Dim f As WinForm.Form = t.Form
+        f.Controls("button5").Enabled = False
+        Assert.Empty(MessageBoxes.Answer(Sub() Host.Raise(t, "Click", Cell(t, 0, "cName"))))
+        Assert.Equal({"张三", "p", "h", "q", "w", "f", "e", "r"}, contactCols.Select(Function(c) f.Controls(c).Text))
+        Assert.True(contactCols.All(Function(c) f.Controls(c).ReadOnly = BooleanEnum.True))
+        Assert.True(f.Controls("CheckBox1").Checked)
+        Assert.Equal(BooleanEnum.True, f.Controls("CheckBox1").ReadOnly)
+        Assert.Equal(1L, f.Controls("contactId").Value)
+        Assert.True(f.Controls("button5").Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub ClickWhileEditingAnotherContactAsksToDiscard()
+        Dim t As Table = Contacts()
+        Dim f As WinForm.Form = t.Form
+        Host.Raise(t, "Click", Cell(t, 0, "cName"))
+        f.Controls("state").Text = "编辑"
+        Assert.Empty(MessageBoxes.Answer(Sub() Host.Raise(t, "Click", Cell(t, 0, "cName"))))
+        Dim texts As List(Of String) = MessageBoxes.Answer(Sub() Host.Raise(t, "Click", Cell(t, 1, "cName")), DialogResult.Cancel)
+        Assert.Equal({"检测到还在编辑过程中,是否放弃编辑修改?"}, texts)
+        Assert.Equal("张三", f.Controls("cName").Text)
+        Assert.Equal(1L, f.Controls("contactId").Value)
+        MessageBoxes.Answer(Sub() Host.Raise(t, "Click", Cell(t, 1, "cName")))
+        Assert.Equal("李四", f.Controls("cName").Text)
+        Assert.False(f.Controls("CheckBox1").Checked)
+        Assert.True(f.Controls("button5").Enabled)
+        Assert.False(f.Controls("button6").Enabled)
+    End Sub
+
+    Private Function Stock() As Table
+        Start("087_My")
+        Exec("create table 库存 (cInvId integer, batchNum text, cInvNum real, cInvNum2 real, CAS text, factoryName text, place text, remark3 text, enabledDate datetime, inspectionStatus text, 是否已调用 text)",
+             "insert into 库存 values (3, 'B''1', 10, 2, 'cas', '厂', '架A', '层2', '2030-05-01', '合格', '否'), (4, '', 5, 1, '', '', '', '', '1999-01-01', '待验', '是')",
+             "create table 出库 (物料编号 integer, 批号 text)")
+        Dim f As WinForm.Form = Forms.Add("出库")
+        For Each c As String In {"cInvId", "主单位最大值", "第二单位最大值", "物料编号", "批号", "CAS", "生产厂家", "存放位置", "有效日期", "质检状态"}
+            f.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        f.Controls.Add(Of WinForm.TabControl)("tabControl1")
+        Grid("物料管理子表", "Select * From 出库")
+        Return Grid("出库_Table1", "Select * From 库存", "087_My")
+    End Function
+
+    <Fact>
+    Public Sub MaterialStockStyles()
+        Dim t As Table = Stock()
+        Assert.Equal("合格已放行", StyleOf(t, 0, "inspectionStatus"))
+        Assert.Null(StyleOf(t, 0, "CAS"))
+        Assert.Equal("已调用", StyleOf(t, 1, "inspectionStatus"))
+    End Sub
+
+    <Fact>
+    Public Sub PickingMaterialFillsTheSlipOnce()
+        Dim t As Table = Stock()
+        Dim f As WinForm.Form = t.Form
+        Assert.Empty(MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "cInvId"))))
+        Assert.Equal({"10", "2", "B'1", "cas", "厂", "架A; 层2", "合格"}, {"主单位最大值", "第二单位最大值", "批号", "CAS", "生产厂家", "存放位置", "质检状态"}.Select(Function(c) f.Controls(c).Text))
+        Assert.Equal(3, f.Controls("物料编号").Value)
+        Assert.Equal(#5/1/2030#, f.Controls("有效日期").Value)
+        Assert.Equal(1, CType(f.Controls("tabControl1"), WinForm.TabControl).SelectedIndex)
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "cInvId"))
+        Assert.Null(f.Controls("有效日期").Value)
+        Exec("insert into 出库 values (3, 'B''1'), (4, 'x')")
+        DataTables("物料管理子表").Load()
+        Dim duplicate As String = "该条目已在本出库单上了,无法重复添加"
+        Assert.Equal({duplicate}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "cInvId"))))
+        Assert.Equal({duplicate}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 1, "cInvId"))))
+    End Sub
+
+    <Fact>
+    Public Sub IdPickerWritesTheNamedWindowsControlAndCloses()
+        Start("088_My")
+        Exec("create table 项 (id integer)", "insert into 项 values (12)")
+        Forms.Add("目标").Controls.Add(Of WinForm.TextBox)("itemId")
+        Dim picker As WinForm.Form = Forms.Add("选择")
+        picker.Controls.Add(Of WinForm.TextBox)("窗口传递参数文本").Text = "选择|x|目标|itemId"
+        picker.Show()
+        Dim t As Table = Grid("选择_Table1", "Select * From 项", "088_My")
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "id"))
+        Assert.Equal(12, Forms("目标").Controls("itemId").Value)
+        Assert.False(picker.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub CustomerPickerCopiesOnlyToAnOpenWindow()
+        Start("089_part")
+        Exec("create table 客户 (cCusCode text, cCusName text)", "insert into 客户 values ('C1', '甲公司')")
+        Dim target As WinForm.Form = Forms.Add("订单")
+        target.Controls.Add(Of WinForm.TextBox)("cCusCode")
+        target.Controls.Add(Of WinForm.TextBox)("cCusName")
+        Dim picker As WinForm.Form = Forms.Add("选客户")
+        picker.Controls.Add(Of WinForm.TextBox)("来源窗口").Text = "订单"
+        picker.Show()
+        Dim t As Table = Grid("选客户_Table1", "Select * From 客户", "089_part")
+        Assert.Equal({"系统错误"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "cCusName"))))
+        Assert.True(picker.Opened)
+        Assert.Equal("", target.Controls("cCusCode").Text)
+        target.Show()
+        picker.Show()
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "cCusName"))
+        Assert.Equal({"C1", "甲公司"}, {target.Controls("cCusCode").Text, target.Controls("cCusName").Text})
+        Assert.False(picker.Opened)
+    End Sub
+End Class
+
+Public Class Part090To093Tests
+
+    <Fact>
+    Public Sub WorkLogDatesGetTheirWeekdayInColour()
+        Start("090_My")
+        Exec("create table 日志 (_Identify integer primary key, 日期 datetime)", "insert into 日志 values (1, '2026-12-19'), (2, '2026-12-14')")
+        Forms.Add("个人模块_工作日志")
+        Dim t As Table = Grid("个人模块_工作日志_table2", "Select * From 日志", "090_My")
+        Dim label = Function(row As Integer) As Color()
+                        Using bmp As New Bitmap(120, 20), g As Graphics = Graphics.FromImage(bmp)
+                            g.Clear(Color.White)
+                            Host.Raise(t, "DrawCell", New DrawCellEventArgs(t, row, "日期") With {.Graphics = g, .X = 0, .Y = 0, .Width = 120, .Height = 20})
+                            Return (From x In Enumerable.Range(0, 120) From y In Enumerable.Range(0, 20) Select bmp.GetPixel(x, y)).Where(Function(c) c.ToArgb() <> Color.White.ToArgb()).ToArray()
+                        End Using
+                    End Function
+        Dim saturday() As Color = label(0), monday() As Color = label(1)
+        Assert.NotEmpty(saturday)
+        Assert.All(saturday, Sub(c) Assert.True(c.R > c.G AndAlso c.R > c.B))
+        Assert.All(monday, Sub(c) Assert.True(c.G > c.R AndAlso c.G > c.B))
+    End Sub
+
+    <Fact>
+    Public Sub WorkLogSortsNewestFirstHighlightsAndOpensTheEditor()
+        Start("090_My")
+        Exec("create table 日志 (_Identify integer primary key, 日期 datetime)", "insert into 日志 values (1, '2026-12-01'), (2, '2026-12-14')")
+        Forms.Add("个人模块_工作日志")
+        Forms.Add("个人模块_工作日志_编辑日志")
+        Dim t As Table = Grid("个人模块_工作日志_table2", "Select * From 日志", "090_My")
+        Assert.Equal("日期 desc", t.Sort)
+        Assert.Equal(2L, t.Rows(0)("_Identify"))
+        t.Position = 1
+        Assert.Equal(Color.SkyBlue, t.DataTable.SysStyles("CurrentRow").BackColor)
+        Assert.True(t.ListMode)
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "日期"))
+        Assert.Equal(1L, Vars("窗口传递参数数字"))
+        Assert.True(Forms("个人模块_工作日志_编辑日志").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub FieldPickerCopiesTheListedFieldsAndClearsTheVars()
+        Start("091_My")
+        Exec("create table 医院 (医院 text, 科室 text)", "insert into 医院 values ('甲院', '内科')")
+        Dim target As WinForm.Form = Forms.Add("目标")
+        target.Controls.Add(Of WinForm.TextBox)("h")
+        target.Controls.Add(Of WinForm.TextBox)("d")
+        Dim picker As WinForm.Form = Forms.Add("选医院")
+        picker.Show()
+        Dim t As Table = Grid("选医院_Table1", "Select * From 医院", "091_My")
+        Vars("G通用模块_窗口名称") = "目标"
+        Vars("G通用模块_来源字段") = "医院|科室"
+        Vars("G通用模块_接收字段") = "h|d"
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "医院"))
+        Assert.Equal({"甲院", "内科"}, {target.Controls("h").Text, target.Controls("d").Text})
+        Assert.Equal({"", "", ""}, {"G通用模块_窗口名称", "G通用模块_来源字段", "G通用模块_接收字段"}.Select(Function(v) Vars(v)))
+        Assert.False(picker.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub HospitalClickLoadsItsRecordsAndDepartmentWhenSet()
+        Start("091_My")
+        Exec("create table 医院 (医院 text, 科室 text)", "insert into 医院 values ('O''Hara', ''), ('O''Hara', '外''科')",
+             "create table 记录 (终端医院名称 text, 科室 text, n integer)",
+             "insert into 记录 values ('O''Hara', '外''科', 1), ('O''Hara', '内科', 2), ('甲院', '外''科', 3)")
+        Forms.Add("选医院")
+        Dim t As Table = Grid("选医院_Table1", "Select * From 医院", "091_My")
+        Dim records As Table = Grid("选医院_Table2", "Select * From 记录")
+        Host.Raise(t, "Click", Cell(t, 0, "医院"))
+        Assert.Equal({1L, 2L}, records.Rows.Select(Function(r) r("n")))
+        Host.Raise(t, "Click", Cell(t, 1, "医院"))
+        Assert.Equal({1L}, records.Rows.Select(Function(r) r("n")))
+    End Sub
+
+    <Fact>
+    Public Sub CertificatesStyledByStatusExpiryAndHolderAndSortedNewestFirst()
+        Start("092_part")
+        Exec("create table 证书 (status text, beForever integer, enabledDate datetime, 员工姓名 text, staffName text, createTime datetime)",
+             "insert into 证书 values ('停用', 0, '2099-01-01', 'a', 'a', '2026-01-01'), ('正常', 0, '2020-01-01', 'b', '', '2026-03-01'), ('正常', 1, '2020-01-01', 'c', '', '2026-02-01')")
+        Forms.Add("证书")
+        Dim t As Table = Grid("证书_Table1", "Select * From 证书", "092_part")
+        Assert.Equal("createTime desc", t.Sort)
+        Assert.Equal({"b", "c", "a"}, t.Rows.Select(Function(r) CStr(r("员工姓名"))))
+        Assert.Equal("红底白字", StyleOf(t, 0, "enabledDate"))
+        Assert.Null(StyleOf(t, 1, "enabledDate"))
+        Assert.Equal("红底白字", StyleOf(t, 2, "status"))
+        Assert.Equal("灰底", StyleOf(t, 2, "员工姓名"))
+        Assert.Null(StyleOf(t, 0, "员工姓名"))
+    End Sub
+End Class
+
+Public Class Part093Tests
+    Private ReadOnly schools As Table
+
+    Public Sub New()
+        Start("093_part")
+        Exec("create table 学校 (id integer, 省份 text, 名称 text, 是否已安排好 text, 是否已联系 text)",
+             "insert into 学校 values (5, '浙江', 'a', '是', '是'), (6, '江苏', 'b', '否', '是'), (7, '上海', 'c', '否', '否')",
+             "create table 联系 (学校id integer, n integer)", "insert into 联系 values (5, 1), (6, 2), (5, 3)")
+        Forms.Add("学校档案")
+        Dim edit As WinForm.Form = Forms.Add("学校档案_信息编辑")
+        schools = Grid("学校档案_Table1", "Select * From 学校", "093_part")
+        Grid("学校档案_Table2", "Select * From 联系")
+        Grid("学校档案_Table3", "Select b.* From 联系 b")
+        Grid("学校档案_信息编辑_Table1", "Select * From 联系")
+    End Sub
+
+    <Fact>
+    Public Sub SchoolsStyledArrangedOverContactedExceptPlaceColumns()
+        Assert.Equal({"已安排好", "已联系", "普通"}, Enumerable.Range(0, 3).Select(Function(i) StyleOf(schools, i, "名称")))
+        Assert.Null(StyleOf(schools, 0, "省份"))
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickReopensTheEditorButNotInABurst()
+        Dim edit As WinForm.Form = Forms("学校档案_信息编辑")
+        Threading.Thread.Sleep(1100)
+        edit.Show()
+        Host.Raise(schools, "DoubleClick", Cell(schools, 1, "名称"))
+        Assert.Equal(6L, Vars("学校id"))
+        Assert.True(edit.Opened)
+        Host.Raise(schools, "DoubleClick", Cell(schools, 0, "名称"))
+        Assert.Equal(6L, Vars("学校id"))
+    End Sub
+
+    <Fact>
+    Public Sub ClickLoadsTheSchoolsContacts()
+        Host.Raise(schools, "Click", Cell(schools, 0, "名称"))
+        Assert.Equal({1L, 3L}, Tables("学校档案_Table2").Rows.Select(Function(r) r("n")))
+        Assert.Equal({1L, 3L}, Tables("学校档案_Table3").Rows.Select(Function(r) r("n")))
+    End Sub
+End Class
