@@ -640,3 +640,218 @@ Public Class Part093Tests
         Assert.Equal({1L, 3L}, Tables("学校档案_Table3").Rows.Select(Function(r) r("n")))
     End Sub
 End Class
+
+Public Class Part094To098Tests
+
+    <Fact>
+    Public Sub ContactLookupLoadsOnlyForAValidMobileNumber()
+        Start("094_My")
+        Exec("create table 人才 (联系电话 text)", "insert into 人才 values ('13800138000@qq.com'), ('1380013800'), (''), ('138001380001')",
+             "create table 电话 (联系电话 text, n integer)", "insert into 电话 values ('13800138000', 1), ('1380013800', 2), ('', 3), ('138001380001', 4)")
+        Forms.Add("查找")
+        Dim t As Table = Grid("查找_Table1", "Select * From 人才", "094_My")
+        Dim found As Table = Grid("查找_Table2", "Select * From 电话")
+        Host.Raise(t, "Click", Cell(t, 0, "联系电话"))
+        Assert.Equal({1L}, found.Rows.Select(Function(r) r("n")))
+        For i As Integer = 1 To 3
+            Host.Raise(t, "Click", Cell(t, i, "联系电话"))
+            Assert.Equal({1L}, found.Rows.Select(Function(r) r("n")))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MailAccountListIsReadOnlyShowsTheRecordAndEnablesByFields()
+        Start("095_part")
+        Exec("create table 邮箱 (公司邮箱 text, 员工密码 text, 记录 text)", "insert into 邮箱 values ('a@corp', '', 'r1'), (null, 'x', 'r2')")
+        Dim f As WinForm.Form = Forms.Add("邮箱")
+        f.Controls.Add(Of WinForm.Button)("启用")
+        f.Controls.Add(Of WinForm.Button)("密码")
+        Dim t As Table = Grid("邮箱_table1", "Select * From 邮箱", "095_part")
+        Dim edit As RowColEventArgs = Cell(t, 0, "记录")
+        Host.Raise(t, "PrepareEdit", edit)
+        Assert.True(edit.Cancel)
+        Host.Raise(t, "Click", Cell(t, 0, "记录"))
+        Assert.Equal({True, True}, {f.Controls("启用").Enabled, f.Controls("密码").Enabled})
+        t.Position = 1
+        Assert.Equal(Color.SkyBlue, t.DataTable.SysStyles("CurrentRow").BackColor)
+        Assert.True(t.ListMode)
+        Host.Raise(t, "Click", Cell(t, 1, "记录"))
+        Assert.Equal({False, False}, {f.Controls("启用").Enabled, f.Controls("密码").Enabled})
+        CurrentTable = t
+        Assert.Equal({"r2"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 1, "记录"))))
+    End Sub
+
+    <Fact>
+    Public Sub ManagerClickLoadsTheSubordinatesPlansAndMarkets()
+        Start("096_part")
+        Exec("create table 员工 (员工编号 text)", "insert into 员工 values ('E''1')",
+             "create table 计划 (代表工号 text, 提交日期 datetime, n integer)",
+             "insert into 计划 values ('E''1', '2026-01-01', 1), ('E''1', '2026-02-01', 2), ('E2', '2026-03-01', 3)",
+             "create table 市场 (市场负责员工编号 text, n integer)", "insert into 市场 values ('E''1', 4), ('E2', 5)")
+        Forms.Add("下属")
+        Dim t As Table = Grid("下属_Table1", "Select * From 员工", "096_part")
+        For Each n As String In {"下属待审计划", "下属管理计划"}
+            Grid("下属_" & n, "Select * From 计划")
+        Next
+        Grid("下属_下属的市场", "Select * From 市场")
+        Host.Raise(t, "Click", Cell(t, 0, "员工编号"))
+        For Each n As String In {"下属待审计划", "下属管理计划"}
+            Assert.Equal({2L, 1L}, Tables("下属_" & n).Rows.Select(Function(r) r("n")))
+        Next
+        Assert.Equal({4L}, Tables("下属_下属的市场").Rows.Select(Function(r) r("n")))
+    End Sub
+
+    <Fact>
+    Public Sub PayeePickerFillsThePaymentAndOffersPurposesByPayer()
+        Start("097_My")
+        Exec("create table 员工 (员工姓名 text, 卡号 text, 银行类型 text, 开户行 text, 员工编号 text, 雇佣状态 text)",
+             "insert into 员工 values ('张三', '6222', '交行', '杭州支行', 'E1', '离职'), ('李四', '', '', '', 'E2', '在职')")
+        Dim pay As WinForm.Form = Forms.Add("MK201_财务打款")
+        For Each c As String In {"收款人名称", "收款人帐号", "收款银行", "收款帐号开户行", "打款类型", "staffId", "付款人名称", "付款用途"}
+            pay.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        Dim picker As WinForm.Form = Forms.Add("选员工")
+        picker.Show()
+        Dim t As Table = Grid("选员工_Table1", "Select * From 员工", "097_My")
+        Assert.Equal("已离职", StyleOf(t, 0, "卡号"))
+        Assert.Null(StyleOf(t, 1, "卡号"))
+        pay.Controls("付款人名称").Text = "示范集团交行"
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "员工姓名"))
+        Assert.Equal({"张三", "6222", "交行", "杭州支行", "对私", "E1"}, {"收款人名称", "收款人帐号", "收款银行", "收款帐号开户行", "打款类型", "staffId"}.Select(Function(c) pay.Controls(c).Text))
+        Assert.Equal("报销|差旅|借款", pay.Controls("付款用途").ComboList)
+        Assert.False(picker.Opened)
+        pay.Controls("付款人名称").Text = "其他账户"
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "员工姓名"))
+        Assert.Equal("差旅|报销|借款|货款|运费|工资|房租|服务费|劳务费", pay.Controls("付款用途").ComboList)
+    End Sub
+
+    <Fact>
+    Public Sub ExpenseShareAboveTenPercentIsRedAndDoubleClickReloadsAndOpens()
+        Start("098_part")
+        Exec("create table 费用 (_Identify integer primary key, 百分比 double, 金额 double)", "insert into 费用 values (1, 0.1, 5), (2, 0.2, 6)")
+        Forms.Add("G销售协调_W费用管理")
+        Forms.Add("G销售协调_W费用管理_编辑")
+        Dim t As Table = Grid("G销售协调_W费用管理_Table1", "Select * From 费用", "098_part")
+        Grid("G销售协调_W费用管理_编辑_Table1", "Select * From 费用")
+        Assert.Null(StyleOf(t, 0, "百分比"))
+        Assert.Equal("红", StyleOf(t, 1, "百分比"))
+        t.Position = 1
+        t.Current("金额") = 99
+        Exec("update 费用 set 金额 = 7 where _Identify = 2")
+        Threading.Thread.Sleep(1600)
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "金额"))
+        Assert.Equal(7.0, t.Current("金额"))
+        Assert.Equal(5.0, t.Rows(0)("金额"))
+        Assert.False(DataTables.Contains("G销售协调_W费用管理_编辑_Table1"))
+        Assert.True(Forms("G销售协调_W费用管理_编辑").Opened)
+        Forms("G销售协调_W费用管理_编辑").Close()
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "金额"))
+        Assert.False(Forms("G销售协调_W费用管理_编辑").Opened)
+    End Sub
+End Class
+
+Public Class Part099To101Tests
+
+    <Fact>
+    Public Sub StaffArchiveStylesContractsLeaversAndSpecialCompanies()
+        Start("099_My")
+        Exec("create table 员工 (_Identify integer primary key, endDate datetime, 雇佣状态 text, 职员身份 text, 劳动合同类型 text)")
+        Dim d = Function(x As Date) x.ToString("yyyy-MM-dd")
+        Exec("insert into 员工 values (1, '" & d(Today) & "', '离职', '销售', '其他公司'), (2, '" & d(Today.AddMonths(1)) & "', '在职', '销售', 'valmefen合同'), (3, '" & d(Today.AddMonths(1).AddDays(1)) & "', '在职', '非销售', '其他公司'), (4, '1980-01-01', '在职', '销售', '')")
+        Forms.Add("劳资模块_人员档案_员工管理")
+        Dim t As Table = Grid("劳资模块_人员档案_员工管理_table1", "Select * From 员工", "099_My")
+        Assert.Equal({"合同已到期", "合同将到期", Nothing, Nothing}, Enumerable.Range(0, 4).Select(Function(i) StyleOf(t, i, "endDate")))
+        Assert.Equal({"离职", Nothing}, Enumerable.Range(0, 2).Select(Function(i) StyleOf(t, i, "雇佣状态")))
+        Assert.Equal({"特殊公司", Nothing, Nothing, "特殊公司"}, Enumerable.Range(0, 4).Select(Function(i) StyleOf(t, i, "劳动合同类型")))
+    End Sub
+
+    <Fact>
+    Public Sub StaffArchiveIsReadOnlyHighlightedAndOpensTheEditorOncePerBurst()
+        Start("099_My")
+        Exec("create table 员工 (_Identify integer primary key, 员工姓名 text)", "insert into 员工 values (8, 'a'), (9, 'b')")
+        Forms.Add("劳资模块_人员档案_员工管理").Show()
+        Forms.Add("劳资模块_人员档案_编辑员工")
+        Dim t As Table = Grid("劳资模块_人员档案_员工管理_table1", "Select * From 员工", "099_My")
+        Dim edit As RowColEventArgs = Cell(t, 0, "员工姓名")
+        Host.Raise(t, "PrepareEdit", edit)
+        Assert.True(edit.Cancel)
+        t.Position = 1
+        Assert.Equal(Color.SkyBlue, t.DataTable.SysStyles("CurrentRow").BackColor)
+        Assert.True(t.ListMode)
+        Threading.Thread.Sleep(1100)
+        Host.Raise(t, "DoubleClick", Cell(t, 1, "员工姓名"))
+        Assert.Equal(9L, Vars("劳资模块_人员档案_传递员工编号"))
+        Assert.True(Forms("劳资模块_人员档案_编辑员工").Opened)
+        Assert.True(Forms("劳资模块_人员档案_员工管理").Opened)
+        t.Position = 0
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "员工姓名"))
+        Assert.Equal(9L, Vars("劳资模块_人员档案_传递员工编号"))
+    End Sub
+
+    <Fact>
+    Public Sub AttendanceStylesLateEarlyUnsignedAndFarAway()
+        Start("100_part")
+        Exec("create table 考勤 (inCreateTime datetime, outCreateTime datetime, inAddress text, inDistance real, inHospitalId integer, inImgPath text, outAddress text, outDistance real, outHospitalId integer, outImgPath text, 雇佣状态 text)",
+             "insert into 考勤 values ('2026-12-14 08:05:00', '2026-12-14 15:59:00', 'a', 501, 1, 'p', 'b', 0, 0, 'p', '离职')",
+             "insert into 考勤 values ('2026-12-14 08:00:00', '2026-12-14 16:00:00', 'a', 500, 1, 'p', 'b', 0, 0, '', '在职')",
+             "insert into 考勤 values ('2026-12-14 00:00:00', '2026-12-14 00:00:00', 'a', 0, 0, '', 'b', 0, 2, 'p', '在职')")
+        Dim t As Table = Grid("考勤", "Select * From 考勤", "100_part")
+        Assert.Equal({"迟到", "正常", "未签"}, Enumerable.Range(0, 3).Select(Function(i) StyleOf(t, i, "inCreateTime")))
+        Assert.Equal({"早退", "正常", "未签"}, Enumerable.Range(0, 3).Select(Function(i) StyleOf(t, i, "outCreateTime")))
+        Assert.Equal({"距离过远", Nothing, Nothing}, Enumerable.Range(0, 3).Select(Function(i) StyleOf(t, i, "inAddress")))
+        Assert.Equal({"距离过远", Nothing, Nothing}, Enumerable.Range(0, 3).Select(Function(i) StyleOf(t, i, "outAddress")))
+        Assert.Equal({"离职", Nothing}, Enumerable.Range(0, 2).Select(Function(i) StyleOf(t, i, "雇佣状态")))
+    End Sub
+
+    <Fact>
+    Public Sub ClickShowsCheckInPhotosDownloadedOnceFromTheFileServer()
+        Dim dir As String = Start("100_part")
+        Dim served As String = Path.Combine(dir, "served")
+        Directory.CreateDirectory(Path.Combine(served, "2026"))
+        Using bmp As New Bitmap(3, 2)
+            bmp.Save(Path.Combine(served, "2026", "in.png"), Imaging.ImageFormat.Png)
+        End Using
+        Exec("create table 考勤 (inImgPath text, outImgPath text)",
+             "insert into 考勤 values ('https://files.example/2026/in.png', ''), ('https://files.example/2026/in.png', 'https://files.example/2026/gone.png')")
+        Dim f As WinForm.Form = Forms.Add("考勤")
+        Dim box1 = f.Controls.Add(Of WinForm.PictureBox)("PictureBox1"), box2 = f.Controls.Add(Of WinForm.PictureBox)("PictureBox2")
+        Dim t As Table = Grid("考勤_Table1", "Select * From 考勤", "100_part")
+        Using server As New FileServer(served)
+            Network.Servers("https://files.example") = server.Address
+            Host.Raise(t, "Click", Cell(t, 0, "inImgPath"))
+            Assert.Equal(3, box1.Image.Width)
+            Assert.Equal(ImageSizeMode.Stretch, box1.SizeMode)
+            Assert.Null(box2.Image)
+            Assert.Equal(1, server.Requests)
+            box2.ImageFile = box1.ImageFile
+            Host.Raise(t, "Click", Cell(t, 1, "inImgPath"))
+            Assert.Equal(3, box1.Image.Width)
+            Assert.Null(box2.Image)
+            Assert.Equal("", box2.ImageFile)
+            Assert.Equal(2, server.Requests)
+        End Using
+        Network.Servers.Clear()
+    End Sub
+
+    <Fact>
+    Public Sub LeaseStylesRedOverGreenAndNameLockState()
+        Start("101_part")
+        Dim d = Function(x As Date) x.ToString("yyyy-MM-dd")
+        Exec("create table 租赁 (_Identify integer primary key, 办事处名称 text, 租赁状态 text, 下次支付日期 datetime, 合同结束时间 datetime, 合同处理状态 text, isLocked integer, lzCanSee text)",
+             "insert into 租赁 values (1, 'a', '正常', '" & d(Today) & "', '" & d(Today.AddMonths(1)) & "', '', 0, '是')",
+             "insert into 租赁 values (2, 'b', '正常', '" & d(Today) & "', '" & d(Today.AddMonths(1)) & "', '已处理合同未到', 1, '否')",
+             "insert into 租赁 values (3, 'c', '正常', '2009-01-01', '2099-01-01', '', 1, '是')",
+             "insert into 租赁 values (4, 'd', '退租', '" & d(Today) & "', '" & d(Today) & "', '', 1, '是')")
+        Forms.Add("办事处").Show()
+        Forms.Add("办事处_信息编辑")
+        Dim t As Table = Grid("办事处_Table1", "Select * From 租赁", "101_part")
+        Assert.Equal({"红", "绿", Nothing, Nothing}, Enumerable.Range(0, 4).Select(Function(i) StyleOf(t, i, "租赁状态")))
+        Assert.Equal({"未锁定", "劳资不可见", Nothing, Nothing}, Enumerable.Range(0, 4).Select(Function(i) StyleOf(t, i, "办事处名称")))
+        Threading.Thread.Sleep(600)
+        Host.Raise(t, "DoubleClick", Cell(t, 2, "办事处名称"))
+        Assert.Equal(3L, Vars("窗口传递参数数字"))
+        Assert.True(Forms("办事处_信息编辑").Opened)
+        Host.Raise(t, "DoubleClick", Cell(t, 0, "办事处名称"))
+        Assert.Equal(3L, Vars("窗口传递参数数字"))
+    End Sub
+End Class
