@@ -212,6 +212,7 @@ Public Class Part077Tests
         Assert.True(Now.Subtract(CDate(accounts.Rows(1)("checkTime"))).TotalMinutes < 1)
         Dim saved As Object = New SQLCommand With {.CommandText = "Select checkTime From 账号 Where id = 43"}.ExecuteScalar()
         Assert.False(IsDBNull(saved))
+        Assert.False(CBool(Functions.Execute("确认用户名密码", 999)))
     End Sub
 
     <Fact>
