@@ -405,7 +405,6 @@ Public Class Part022Tests
     <Fact>
     Public Sub AfterFilterShowsTheHeadCount()
         pay.Filter = "beLocked = 0"
-        Host.Raise(pay, "AfterFilter", New FilterEventArgs(pay))
         Assert.Equal("当前表格共有2人", Forms("工资").Controls("label3").Text)
     End Sub
 End Class

@@ -37,7 +37,6 @@ Public Class Part041To045Tests
         t.Cols("备注").Caption = "设备拓展信息_备注"
         Assert.Equal("设备拓展信息", StyleOf(t, 0, "备注"))
         t.Filter = "m1 = 'a'"
-        Host.Raise(t, "AfterFilter", New FilterEventArgs(t))
         Assert.Equal({"AutoSizeRows(2)"}, t.Layout)
     End Sub
 

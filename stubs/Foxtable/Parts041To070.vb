@@ -31,16 +31,16 @@ Namespace Foxtable
     End Class
 
     ''' <summary>The look of a part of the grid (the current row ...).</summary>
-    Public Class SysStyle
+    Public Class Style
         Public Property BackColor As Color
     End Class
 
     Public Class SysStyleCollection
-        Private ReadOnly items As New Dictionary(Of String, SysStyle)(StringComparer.OrdinalIgnoreCase)
+        Private ReadOnly items As New Dictionary(Of String, Style)(StringComparer.OrdinalIgnoreCase)
 
-        Default Public ReadOnly Property Item(ByVal name As String) As SysStyle
+        Default Public ReadOnly Property Item(ByVal name As String) As Style
             Get
-                If Not items.ContainsKey(name) Then items(name) = New SysStyle
+                If Not items.ContainsKey(name) Then items(name) = New Style
                 Return items(name)
             End Get
         End Property
