@@ -270,7 +270,7 @@ Namespace Foxtable
                 Return Nothing
             End Get
             Set(ByVal value As Object)
-                BaseRow(column) = If(value, DBNull.Value)
+                BaseRow(column) = ToColumnType(value, BaseRow.Table.Columns(column))
             End Set
         End Property
 
