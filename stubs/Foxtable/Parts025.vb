@@ -244,13 +244,24 @@ Namespace Foxtable
             Return items.ContainsKey(name)
         End Function
 
+        ''' <summary>The server a connection string names ("" for a plain file name).</summary>
+        Private Shared Function ServerOf(ByVal connectionString As String) As String
+            If Not connectionString.Contains("=") Then Return ""
+            Dim builder As New Common.DbConnectionStringBuilder With {.ConnectionString = connectionString}
+            Return If(builder.ContainsKey("Data Source"), CStr(builder("Data Source")), "")
+        End Function
+
+        ''' <summary>The SQLite file of a data source given by its file, or by a connection string whose server Servers names.</summary>
+        Friend Shared Function FileOf(ByVal fileOrConnectionString As String) As String
+            Dim file As String = Nothing
+            Return If(Servers.TryGetValue(ServerOf(fileOrConnectionString), file), file, fileOrConnectionString)
+        End Function
+
         ''' <summary>Tries to open a connection string's data source: True when it opens, else False and the error.</summary>
         Public Function TryConnect(ByVal connectionString As String, ByRef errorMessage As String) As Boolean
-            Dim builder As New Common.DbConnectionStringBuilder With {.ConnectionString = connectionString}
-            Dim server As String = If(builder.ContainsKey("Data Source"), CStr(builder("Data Source")), "")
             Dim file As String = Nothing
             Try
-                If Not Servers.TryGetValue(server, file) Then Throw New IOException("无法连接到服务器: " & server)
+                If Not Servers.TryGetValue(ServerOf(connectionString), file) Then Throw New IOException("无法连接到服务器: " & ServerOf(connectionString))
                 Using conn As New SqliteConnection("Data Source=" & file & ";FailIfMissing=True")
                     conn.Open()
                 End Using

@@ -36,7 +36,7 @@ Namespace Foxtable
 
         ''' <summary>Points a data source name at the SQLite file that stands in for it (the host's part).</summary>
         Public Sub Add(ByVal name As String, ByVal file As String, Optional ByVal type As ConnectionTypeEnum = ConnectionTypeEnum.SQLServer)
-            items(name) = New Connection(name, file, type)
+            items(name) = New Connection(name, FileOf(file), type)
         End Sub
     End Class
 
