@@ -85,13 +85,13 @@ Namespace Foxtable
             End Get
         End Property
 
-        ''' <summary>A statistic of the numbers in the cells from row r1, column c1 to row r2, column c2 (nulls left out).</summary>
+        ''' <summary>A statistic of the numbers in the cells from row r1, column c1 to row r2, column c2 (nulls and other types left out).</summary>
         Public Function Aggregate(ByVal type As AggregateEnum, ByVal r1 As Integer, ByVal c1 As Integer, ByVal r2 As Integer, ByVal c2 As Integer) As Double
             Dim values As New List(Of Double)
             Dim all As List(Of Row) = Rows
             For r As Integer = r1 To r2
                 For c As Integer = c1 To c2
-                    If Not IsDBNull(all(r).BaseRow(c)) Then values.Add(CDbl(all(r).BaseRow(c)))
+                    If Cols(c).IsNumeric() AndAlso Not IsDBNull(all(r).BaseRow(c)) Then values.Add(CDbl(all(r).BaseRow(c)))
                 Next
             Next
             If type = AggregateEnum.Count Then Return values.Count
