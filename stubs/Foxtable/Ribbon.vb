@@ -25,7 +25,13 @@ Namespace Foxtable
     ''' <summary>The screen the host runs on: the real one, unless the host's part states another.</summary>
     Public NotInheritable Class SysInfo
         Private Shared _width As Integer = Screen.PrimaryScreen.WorkingArea.Width
-        Private Shared _dpi As Integer = CInt(Drawing.Graphics.FromHwnd(IntPtr.Zero).DpiX)
+        Private Shared _dpi As Integer = ScreenDpi()
+
+        Private Shared Function ScreenDpi() As Integer
+            Using g As Drawing.Graphics = Drawing.Graphics.FromHwnd(IntPtr.Zero)
+                Return CInt(g.DpiX)
+            End Using
+        End Function
 
         Public Shared Property WorkingAreaWidth As Integer
             Get
