@@ -637,6 +637,12 @@ Public Class Part025Tests
         Assert.True(RibbonTabs("Common")("Data")("Other").ArrowVisible)
         Assert.True(RibbonTabs("Common")("QuickStatistic").Visible AndAlso RibbonTabs("Project")("Timers").Visible)
         Assert.False(RibbonTabs("Common")("QuickStatistic")("ToggleMergeMode").Visible)
+        BuildRibbon()
+        SysInfo.WorkingAreaWidth = 1366
+        SysInfo.ScreenDpiX = 120
+        Run("AfemUMx750o4huKkE")
+        Assert.True(RibbonTabs("Common")("QuickStatistic").Visible AndAlso RibbonTabs("Project")("Watcher").Visible)
+        Assert.False(RibbonTabs("Common")("QuickStatistic")("ToggleMergeMode").Visible)
     End Sub
 
     <Fact>
