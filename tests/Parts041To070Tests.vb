@@ -496,7 +496,7 @@ Public Class Part056Tests
         Forms.Add("商务模块_医药公司").Controls.Add(Of WinForm.Button)("按钮:删除选中行")
         Forms.Add("商务模块_医药公司_编辑公司")
         t = Grid("商务模块_医药公司_Table1", "Select * From 公司", "056_part")
-        Process.Started.Clear()
+        Host.Ran.Clear()
     End Sub
 
     <Fact>
@@ -515,7 +515,7 @@ Public Class Part056Tests
         Host.Raise(t, "DoubleClick", Cell(t, 1, "名称"))
         Assert.Equal(12L, Vars("通用模块_传递主数据编号"))
         Assert.True(Forms("商务模块_医药公司_编辑公司").Opened)
-        Assert.Empty(Process.Started)
+        Assert.Empty(Host.Ran)
     End Sub
 
     <Fact>
@@ -524,7 +524,7 @@ Public Class Part056Tests
             t.Position = i
             Host.Raise(t, "DoubleClick", Cell(t, i, "流向网址"))
         Next
-        Assert.Equal({"http://flow.example/q?a=1", "https://flow.example/x"}, Process.Started)
+        Assert.Equal({"Process.Start(http://flow.example/q?a=1)", "Process.Start(https://flow.example/x)"}, Host.Ran)
         Assert.Equal(14L, Vars("通用模块_传递主数据编号"))
         Assert.False(Forms("商务模块_医药公司_编辑公司").Opened)
     End Sub

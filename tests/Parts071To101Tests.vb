@@ -189,15 +189,15 @@ Public Class Part077Tests
 
     <Fact>
     Public Sub DoubleClickOnTheLinkOpensOnlyAWebAddress()
-        Foxtable.Process.Started.Clear()
+        Host.Ran.Clear()
         DoubleClick(0, "accountLink")
-        Assert.Equal({"https://example.org/login"}, Foxtable.Process.Started)
+        Assert.Equal({"Process.Start(https://example.org/login)"}, Host.Ran)
         Dim texts As List(Of String) = Nothing
         Threading.Thread.Sleep(600)
         texts = MessageBoxes.Answer(Sub() Host.Raise(accounts, "DoubleClick", Cell(accounts, 1, "accountLink")))
         Assert.Equal({"链接异常,请先在链接头部添加http://或者https://"}, texts)
         DoubleClick(2, "accountLink")
-        Assert.Single(Foxtable.Process.Started)
+        Assert.Single(Host.Ran)
         Assert.False(Forms("系统_账号密码管理_编辑").Opened)
     End Sub
 

@@ -1,6 +1,6 @@
 ' Stand-in for the host program's members that parts 041-070 call: grid styles, list mode, tooltips,
 ' row sizing and merging, checked rows, tables loaded on demand or bound to another table's data,
-' control states, and the process starter (a plain stand-in: no browser here, it records the address).
+' control states.
 Imports System.Drawing
 
 Namespace Foxtable
@@ -52,7 +52,6 @@ Namespace Foxtable
     End Enum
 
     Partial Public Class Table
-        Public Property ListMode As Boolean
         Public Property MergeMode As MergeModeEnum
         Public ReadOnly Property MergeCols As New List(Of String)
         Public Property MergeSort As String = ""
@@ -119,17 +118,6 @@ Namespace Foxtable
                 Return CStr(NewValue & "")
             End Get
         End Property
-    End Class
-
-    ''' <summary>Plain stand-in for the host's process starter: there is no browser or shell here, so Start
-    ''' records the file or address it would hand to the system's opener.</summary>
-    Public Class Process
-        Public Shared ReadOnly Started As New List(Of String)
-        Public Property File As String
-
-        Public Sub Start()
-            Started.Add(File)
-        End Sub
     End Class
 
 End Namespace

@@ -18,8 +18,6 @@ Namespace Foxtable
     Partial Public Module OO_00oOO
         Public Network As New NetworkClient
 
-        ''' <summary>The grid that has the focus: the host's part sets it as the user moves into a grid.</summary>
-        Public CurrentTable As Table
     End Module
 
     Partial Public Class DataTableCollection
