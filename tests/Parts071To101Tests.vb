@@ -719,7 +719,7 @@ Public Class Part094To098Tests
         pay.Controls("付款人名称").Text = "示范集团交行"
         Host.Raise(t, "DoubleClick", Cell(t, 0, "员工姓名"))
         Assert.Equal({"张三", "6222", "交行", "杭州支行", "对私", "E1"}, {"收款人名称", "收款人帐号", "收款银行", "收款帐号开户行", "打款类型", "staffId"}.Select(Function(c) pay.Controls(c).Text))
-        Assert.Equal("报销|差旅|借款", pay.Controls("付款用途").ComboList)
+        Assert.Equal("报销|差旅费|借款", pay.Controls("付款用途").ComboList)
         Assert.False(picker.Opened)
         pay.Controls("付款人名称").Text = "其他账户"
         Host.Raise(t, "DoubleClick", Cell(t, 1, "员工姓名"))

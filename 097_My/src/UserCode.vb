@@ -20,7 +20,7 @@ Public Module UserCode
         ' Purposes depend on the paying account, so the payer must be set before picking an
         ' employee; any other payer gets the full list.
         If Forms("MK201_财务打款").Controls("付款人名称").text = "示范集团交行" Then
-            Forms("MK201_财务打款").Controls("付款用途").ComboList = "报销|差旅|借款"
+            Forms("MK201_财务打款").Controls("付款用途").ComboList = "报销|差旅费|借款"
         Else
             Forms("MK201_财务打款").Controls("付款用途").ComboList = "差旅|报销|借款|货款|运费|工资|房租|服务费|劳务费"
         End If
