@@ -97,24 +97,29 @@ Namespace Foxtable
         End Sub
     End Class
 
-    Public Class DataTableCollection
-        Implements IEnumerable(Of DataTable)
-        Private ReadOnly items As New List(Of DataTable)
+    ''' <summary>The host's collections of tables, by name (case aside); adding a name again replaces it.</summary>
+    Public MustInherit Class NamedCollection(Of T)
+        Implements IEnumerable(Of T)
+        Protected Friend ReadOnly items As New List(Of T)
+        Private ReadOnly nameOfItem As Func(Of T, String)
 
-        Default Public ReadOnly Property Item(ByVal name As String) As DataTable
+        Protected Sub New(ByVal nameOfItem As Func(Of T, String))
+            Me.nameOfItem = nameOfItem
+        End Sub
+
+        Default Public ReadOnly Property Item(ByVal name As String) As T
             Get
-                Dim t As DataTable = items.Find(Function(x) String.Equals(x.Name, name, StringComparison.OrdinalIgnoreCase))
-                If t Is Nothing Then Throw New ArgumentException("表不存在: " & name)
-                Return t
+                If Not Contains(name) Then Throw New ArgumentException("表不存在: " & name)
+                Return items.Find(Function(x) String.Equals(nameOfItem(x), name, StringComparison.OrdinalIgnoreCase))
             End Get
         End Property
 
         Public Function Contains(ByVal name As String) As Boolean
-            Return items.Exists(Function(x) String.Equals(x.Name, name, StringComparison.OrdinalIgnoreCase))
+            Return items.Exists(Function(x) String.Equals(nameOfItem(x), name, StringComparison.OrdinalIgnoreCase))
         End Function
 
-        Friend Sub Add(ByVal t As DataTable)
-            items.RemoveAll(Function(x) x.Name = t.Name)
+        Friend Sub Add(ByVal t As T)
+            items.RemoveAll(Function(x) nameOfItem(x) = nameOfItem(t))
             items.Add(t)
         End Sub
 
@@ -122,13 +127,21 @@ Namespace Foxtable
             items.Clear()
         End Sub
 
-        Public Function GetEnumerator() As IEnumerator(Of DataTable) Implements IEnumerable(Of DataTable).GetEnumerator
+        Public Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
             Return items.GetEnumerator()
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
             Return items.GetEnumerator()
         End Function
+    End Class
+
+    Public Class DataTableCollection
+        Inherits NamedCollection(Of DataTable)
+
+        Friend Sub New()
+            MyBase.New(Function(t) t.Name)
+        End Sub
     End Class
 
     ''' <summary>A grid over a DataTable: its own filter, sort and current position.</summary>
@@ -224,33 +237,11 @@ Namespace Foxtable
     End Class
 
     Public Class TableCollection
-        Implements IEnumerable(Of Table)
-        Private ReadOnly items As New List(Of Table)
+        Inherits NamedCollection(Of Table)
 
-        Default Public ReadOnly Property Item(ByVal name As String) As Table
-            Get
-                Dim t As Table = items.Find(Function(x) String.Equals(x.Name, name, StringComparison.OrdinalIgnoreCase))
-                If t Is Nothing Then Throw New ArgumentException("表不存在: " & name)
-                Return t
-            End Get
-        End Property
-
-        Friend Sub Add(ByVal t As Table)
-            items.RemoveAll(Function(x) x.Name = t.Name)
-            items.Add(t)
+        Friend Sub New()
+            MyBase.New(Function(t) t.Name)
         End Sub
-
-        Friend Sub Clear()
-            items.Clear()
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator(Of Table) Implements IEnumerable(Of Table).GetEnumerator
-            Return items.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return items.GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>A data row. A null reads as its column type's empty value: "" for text, 0 for numbers.</summary>

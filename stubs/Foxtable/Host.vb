@@ -32,15 +32,20 @@ Namespace Foxtable
         Public Shared Function AddTable(ByVal name As String, ByVal dataSource As String, ByVal selectSql As String, Optional ByVal part As String = Nothing) As Table
             Dim dt As New DataTable(name, dataSource, selectSql)
             DataTables.Add(dt)
-            Dim t As New Table(name, dt)
+            Dim t As Table = AddTable(name, dt, part)
+            dt.Part = t.Part
+            Return t
+        End Function
+
+        ''' <summary>Adds a form table bound to a table already there, as the designer does: both show the same rows.</summary>
+        Public Shared Function AddTable(ByVal name As String, ByVal dataTable As DataTable, Optional ByVal part As String = Nothing) As Table
+            Dim t As New Table(name, dataTable)
             Tables.Add(t)
             For Each f As WinForm.Form In Forms
                 If name.StartsWith(f.Name & "_") Then t.Form = f
             Next
-            If part IsNot Nothing Then
-                t.Part = LoadPart(part)
-                dt.Part = t.Part
-            End If
+            If part IsNot Nothing Then t.Part = LoadPart(part)
+            t.MoveFirst()
             Return t
         End Function
 

@@ -1,23 +1,8 @@
 ' Stand-in for the host program's members that parts 041-070 call: grid styles, list mode, tooltips,
-' row sizing and merging, checked rows, tables loaded on demand or bound to another table's data,
-' control states.
+' row sizing and merging, checked rows, tables loaded on demand, control states.
 Imports System.Drawing
 
 Namespace Foxtable
-
-    Partial Public Class Host
-        ''' <summary>Adds a form table bound to a table already there, as the designer does: both show the same rows.</summary>
-        Public Shared Function AddTable(ByVal name As String, ByVal dataTable As DataTable, Optional ByVal part As String = Nothing) As Table
-            Dim t As New Table(name, dataTable)
-            Tables.Add(t)
-            For Each f As WinForm.Form In Forms
-                If name.StartsWith(f.Name & "_") Then t.Form = f
-            Next
-            If part IsNot Nothing Then t.Part = LoadPart(part)
-            t.MoveFirst()
-            Return t
-        End Function
-    End Class
 
     Partial Public Class DataTableCollection
         ''' <summary>Opens a table of the application's data source that is not loaded yet.</summary>
