@@ -70,7 +70,7 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub 新增_Click(ByVal e As Foxtable.ControlEventArgs)
+    Public Sub 建议反馈新增_Click(ByVal e As Foxtable.ControlEventArgs)
         ' The parameter is set before Show so the opened form can read it while opening.
         Vars("窗口传递参数文本") = "新增"
         Forms("建议反馈_数据录入").Show

@@ -47,7 +47,7 @@ Partial Public Module UserCode
         OO_00oOO.Functions.Execute("打开窗口通用方法", "薪资模块_查看其他代扣明细数据", 1)
     End Sub
 
-    Public Sub 关闭当前窗口(ByVal e As Foxtable.ControlEventArgs)
+    Public Sub 关闭本窗口(ByVal e As Foxtable.ControlEventArgs)
         e.Form.Close()
     End Sub
 

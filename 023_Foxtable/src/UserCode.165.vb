@@ -284,7 +284,7 @@ Partial Public Module UserCode
 #End Region
 
 #Region "LoadResignedStaff"
-	Public Sub LoadResignedStaff(ByVal e As Foxtable.ControlEventArgs)
+	Public Sub LoadSpecialResignedStaff(ByVal e As Foxtable.ControlEventArgs)
 		Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " 员工编号 in (select staffId from lyg_hr_sales_special_resign) "
 		Tables(e.Form.Name & "_table1").DataTable.LoadOrder = " 入职日期 asc "
 		Tables(e.Form.Name & "_table1").DataTable.Load(True)

@@ -170,7 +170,7 @@ Partial Public Module UserCode
 
     End Sub
 
-    Sub 编辑_Click(e As ControlEventArgs)
+    Sub 市场编辑_Click(e As ControlEventArgs)
         '有市场编辑权限时 开放各字段和保存按钮
         Dim id As Integer = e.Form.Controls("窗口传递参数数字").value
         ' Without permission the handler exits before any field or save button is enabled.

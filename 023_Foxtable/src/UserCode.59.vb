@@ -21,7 +21,7 @@ Imports Foxtable.Util
 Partial Public Module UserCode
     '注意：不要修改和删除下面这行代码
 #Region "FoxTable Designer Code Generate Region - Please do not modify this block"
-    Public Sub AQdR7U1wLuwsjJ953(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub AQdR7U1wLuwsjJ953(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         ' Any other value, including empty, gets the second set of details.
         If e.Form.Controls("甲方类别").text = "上海分公司" Then
             e.Form.Controls("单位名称").text = "某某医药有限公司上海分公司"
@@ -36,7 +36,7 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub Arc7uL3n2DF0zH5oc(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub Arc7uL3n2DF0zH5oc(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         Dim Counts As Integer = 0
         ' Any archived row among the shown rows blocks the whole clear.
         For Each r As Row In Tables.Item(e.Form.Name & "_Table1").Rows
@@ -60,7 +60,7 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub AVPbvBwZwdtNLROBb(ByVal e As ControlEventArgs) '执行时刻:Loaded '所属对象:Form
+    Public Sub AVPbvBwZwdtNLROBb(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Loaded '所属对象:Form
         e.Sender.ComboList = Functions.Execute("查询公共列表数据值", "factory", "factory")
     End Sub
 
@@ -70,17 +70,17 @@ Partial Public Module UserCode
         Functions.Execute("表头中文化函数", e.Form.Name & "_Table1")
     End Sub
 
-    Public Sub A0bIKlJp7qDz1t9Yg(ByVal e As ControlEventArgs) '执行时刻:TextChanged '所属对象:TextBox
+    Public Sub A0bIKlJp7qDz1t9Yg(ByVal e As Foxtable.ControlEventArgs) '执行时刻:TextChanged '所属对象:TextBox
         ' Quotes are doubled so a name with ' stays inside the literal. An empty box gives '%%',
         ' which matches every name that is not null.
         Tables.Item(e.Form.Name & "_table2").Filter = " 姓名  like '%" & Replace(e.Form.Controls("textbox2").text, "'", "''") & "%' "
     End Sub
 
-    Public Sub AMKzSFn2SKRw7Ap6Y(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:菜单项
+    Public Sub AMKzSFn2SKRw7Ap6Y(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:菜单项
         Forms.Item("商务模块_医药公司_新增公司").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub
 
-    Public Sub Ad2dj5ExkG4Egbod0(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub Ad2dj5ExkG4Egbod0(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         Dim ConnWay As String = e.Sender.text
         Functions.Execute("连接用友数据源全部",ConnWay)
         ' Example: sName "Sales", sNum "0101", sNum1 "01", sNum2 "0101", the rest null gives dName
@@ -95,15 +95,15 @@ Partial Public Module UserCode
         Tv.ExpandAll()
     End Sub
 
-    Public Sub AC4kGiXv50IGxNuEH(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub AC4kGiXv50IGxNuEH(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         Dim t As Table = Tables.Item(e.Form.Name & "_Table1")
         t.DataTable.Load(True)
     End Sub
 
-    Public Sub ATIrYSPvNOw26mC5x(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub ATIrYSPvNOw26mC5x(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
     End Sub
 
-    Public Sub AH9JiEub0pdGa1mXx(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub AH9JiEub0pdGa1mXx(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
     	dim t as Table = Tables.Item("销售纯销表")
     	Forms.Item("进度条").Open 
     	Dim P As WinForm.ProgressBar = CType(Forms.Item("进度条").Controls.Item("ProgressBar1"),WinForm.ProgressBar)
@@ -121,7 +121,7 @@ Partial Public Module UserCode
     	Forms.Item("进度条").Close
     End Sub
 
-    Public Sub AsskKVWpgaNfp9WmF(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub AsskKVWpgaNfp9WmF(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         If Tables.Item(e.Form.Name & "_Table1").Current IsNot Nothing Then
             ' beDel is saved while the row still exists, before Delete. After the delete, the
             ' count and sum are taken from the remaining rows.
@@ -134,10 +134,10 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub Az40RRAAQTpV6u99W(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub Az40RRAAQTpV6u99W(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
     End Sub
 
-    Public Sub Apn8yyhqRY6vRdhEd(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub Apn8yyhqRY6vRdhEd(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         Dim Vbcode() as string = {"备注", "第一次发货时间", "发货方式", "供给医院", "回款时间", "开票类型", "客户类型", "客户名称", "启用状态", "省区", "新价格执行时间", "最新价格_畅迪1号", "最新价格_畅迪2号", "最新价格_畅迪3号", "最新价格_畅迪4号", "最新价格_畅迪5号"}
         For Each cd as string In Vbcode
             ' Each name must match a control name on this form.
@@ -147,19 +147,19 @@ Partial Public Module UserCode
         e.Form.Controls("Button3").Enabled = False
     End Sub
 
-    Public Sub A39xCjVjZZ1uuAZ62(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub A39xCjVjZZ1uuAZ62(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         Forms.Item("快递地址管理").Show
     End Sub
 
-    Public Sub AvT11NarlD64YPdME(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub AvT11NarlD64YPdME(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         e.Form.Close
     End Sub
 
-    Public Sub AaQXVQbSG8p0V2uCn(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub AaQXVQbSG8p0V2uCn(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         Forms.Item("内勤模块_费用管理_计算设定_增加规则").Open
     End Sub
 
-    Public Sub A0arADkd8QQ0zRSmd(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub A0arADkd8QQ0zRSmd(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         Dim savDia As New SaveFileDialog
         savDia.Filter = "Excel文件|*.xls"
         If savDia.ShowDialog = DialogResult.OK Then
@@ -175,11 +175,11 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub AkhcT3a40AxsgKrUt(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub AkhcT3a40AxsgKrUt(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
     	e.Form.Close 
     End Sub
 
-    Public Sub AsioWoXUDyG3oSIhp(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:按钮
+    Public Sub AsioWoXUDyG3oSIhp(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:按钮
         Dim Tb As Foxtable.Table = Tables.Item(e.Form.Name & "_Table1")
         Dim Com As String = e.Form.Controls("belongedCompany").text  '单位名称
         Dim [Type] As String = e.Form.Controls("socialSecurityType").text
@@ -219,7 +219,7 @@ Partial Public Module UserCode
         Tb.GrandTotal = True
     End Sub
 
-    Public Sub Ay7IPX7azF0bEtMmC(ByVal e As ControlEventArgs) '执行时刻:Clicked '所属对象:Button
+    Public Sub Ay7IPX7azF0bEtMmC(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Clicked '所属对象:Button
         Dim vin As String =e.Sender.text '获取textbox中的内容，可修改为combobox的获取方式（text改为combolist）
         Dim f as string 
         Dim Col() as string = {"cInvName","cInvStd","alias","place"}
@@ -249,7 +249,7 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub AZKa6ah7x6pyxKA09(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub AZKa6ah7x6pyxKA09(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         Dim savDia As New SaveFileDialog
         savDia.Filter = "Excel文件|*.xls"
         savDia.FileName = "进出存上传模板"
@@ -262,7 +262,7 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub ABL0GmFGGtZDstt25(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub ABL0GmFGGtZDstt25(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         Dim t As table = Tables.Item(e.Form.Name & "_Table2")
         If t.Current Is Nothing Then
        		MsgBox("请先选中行")
@@ -272,7 +272,7 @@ Partial Public Module UserCode
 
     End Sub
 
-    Public Sub AOYm6KneqFMkHdFIn(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub AOYm6KneqFMkHdFIn(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         ' The chosen year and month are copied into y and m before the load.
         e.Form.Controls("y").value = e.Form.Controls("年").value
         e.Form.Controls("m").value = e.Form.Controls("月份").value
@@ -285,14 +285,14 @@ Partial Public Module UserCode
         t.Sort ="departmentId,staffId"
     End Sub
 
-    Public Sub Ab0LdXGjMubJHGGxE(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub Ab0LdXGjMubJHGGxE(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         ' 是否启用 is compared as the text 'false'. Null counts as not enabled too.
         Tables.Item(e.Form.Name & "_table2").DataTable.LoadFilter= "雇佣状态='在职' and 职员身份='非销售' and ( 是否启用= 'false' or 是否启用 is null)"
         Tables.Item(e.Form.Name & "_table2").DataTable.LoadOrder = " 员工编号 desc "
         Tables.Item(e.Form.Name & "_table2").DataTable.Load(True)
     End Sub
 
-    Public Sub ATvPgx5ag3Io2IbWK(ByVal e As ControlEventArgs) '执行时刻:Click '所属对象:Button
+    Public Sub ATvPgx5ag3Io2IbWK(ByVal e As Foxtable.ControlEventArgs) '执行时刻:Click '所属对象:Button
         e.Form.Close
     End Sub
 

@@ -11,7 +11,7 @@ Imports prt = C1.C1Preview
 
 Partial Public Module UserCode
 
-    Public Sub EmployeeSearchBox_TextChanged(e As ControlEventArgs)
+    Public Sub EmployeeSearchBox_TextChanged(e As Foxtable.ControlEventArgs)
         ' Single quotes are doubled so typed text cannot end the filter literal early. For
         ' example, O'Brien becomes O''Brien.
         Dim searchText As String = Replace(e.Sender.text, "'", "''")
@@ -23,11 +23,11 @@ Partial Public Module UserCode
     Public Sub HospitalMapForm_Refresh(e As FormEventArgs)
     End Sub
 
-    Public Sub DeleteCurrentRowButton_Click(e As ControlEventArgs)
+    Public Sub DeleteCurrentRowButton_Click(e As Foxtable.ControlEventArgs)
         Tables(e.Form.Name & "_Table1").Current.Delete()
     End Sub
 
-    Public Sub DeletePermissionButton_Click(e As ControlEventArgs)
+    Public Sub DeletePermissionButton_Click(e As Foxtable.ControlEventArgs)
         If Tables("基础档案_权限目录").Current IsNot Nothing Then
             Tables("基础档案_权限目录").Current.Delete()
             ' The save follows the delete at once, so the removed permission is stored without a
@@ -36,7 +36,7 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub PositionTree_NodeSelected(e As TreeViewEventArgs)
+    Public Sub PositionTree_NodeSelected(e As Foxtable.TreeViewEventArgs)
         If e.Node.Level = 0 Then
         Else
             Dim fullPath As String = e.Node.FullPath
@@ -54,7 +54,7 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub EditResignationMailTemplateButton_Click(e As ControlEventArgs)
+    Public Sub EditResignationMailTemplateButton_Click(e As Foxtable.ControlEventArgs)
         If Functions.Execute("ZMQX", "劳资_日常工作_人员档案_非销入职通知模板编辑") Then
         Else
             MessageBox.Show("你没有权限")
@@ -65,7 +65,7 @@ Partial Public Module UserCode
         Forms("通用邮件模板新").Show()
     End Sub
 
-    Public Sub PrintMidYearReviewButton_Click(e As ControlEventArgs)
+    Public Sub PrintMidYearReviewButton_Click(e As Foxtable.ControlEventArgs)
         Dim doc As New PrintDoc
         ' Each row adds a title and a table. BreakAfter makes every employee start on a new page.
         For Each r As Row In CurrentTable.Rows
@@ -167,12 +167,12 @@ Partial Public Module UserCode
         doc.Preview()
     End Sub
 
-    Public Sub AddTrainingCourseButton_Click(e As ControlEventArgs)
+    Public Sub AddTrainingCourseButton_Click(e As Foxtable.ControlEventArgs)
         Vars("窗口传递参数文本") = "新增"
         Forms("人事模块_员工业务卡_新增培训课程").Show()
     End Sub
 
-    Public Sub RefreshButton_Click(e As ControlEventArgs)
+    Public Sub RefreshButton_Click(e As Foxtable.ControlEventArgs)
         ' Refresh reuses the 获取数据 button's click handler rather than repeating its logic.
         e.Form.Controls("获取数据").PerformClick()
     End Sub
@@ -192,25 +192,25 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub UnfinishedFeatureButton_Click(e As ControlEventArgs)
+    Public Sub UnfinishedFeatureButton_Click(e As Foxtable.ControlEventArgs)
         MsgBox("该功能还没有做好")
     End Sub
 
-    Public Sub AddAuthorizationCardButton_Click(e As ControlEventArgs)
+    Public Sub AddAuthorizationCardButton_Click(e As Foxtable.ControlEventArgs)
         Vars("窗口传递参数文本") = ""
         Forms("销售模块_授权卡管理_新增授权卡").Show()
     End Sub
 
-    Public Sub GenerateRandomStringButton_Click(e As ControlEventArgs)
+    Public Sub GenerateRandomStringButton_Click(e As Foxtable.ControlEventArgs)
         e.Form.Controls("textbox1").text = Rand.NextString(32)
     End Sub
 
-    Public Sub MarketManagerFilter_TextChanged(e As ControlEventArgs)
+    Public Sub MarketManagerFilter_TextChanged(e As Foxtable.ControlEventArgs)
         ' Quotes are doubled here for the same reason as in the staff search.
         Tables("销售模块_客户信息_Table2").Filter = " 市场负责员工 like '%" & Replace(e.Sender.text, "'", "''") & "%' "
     End Sub
 
-    Public Sub PersonDropDown_Changed(e As ControlEventArgs)
+    Public Sub PersonDropDown_Changed(e As Foxtable.ControlEventArgs)
         Dim box As WinForm.DropDownBox = e.Sender
         If box.DroppedDown Then
         End If
@@ -230,7 +230,7 @@ Partial Public Module UserCode
         End If
     End Sub
 
-    Public Sub ViewAttendanceButton_Click(e As ControlEventArgs)
+    Public Sub ViewAttendanceButton_Click(e As Foxtable.ControlEventArgs)
         Forms("薪资模块_查看非销售考勤数据").Show()
     End Sub
 

@@ -179,7 +179,7 @@ Partial Public Module UserCode
 
     End Sub
 
-    Sub 取消_Click(e As ControlEventArgs)
+    Sub 维护费取消_Click(e As ControlEventArgs)
         Dim otbl = Tables("内勤模块_费用计算_维护费管理_Table1")
 
         ' Discards unsaved edits on the current row before the form closes.

@@ -35,7 +35,7 @@ Partial Module UserCode
         e.Form.Close()
     End Sub
 
-    Sub Button3_Click(ByVal e As Foxtable.ControlEventArgs)
+    Sub 下载流向数据_Click(ByVal e As Foxtable.ControlEventArgs)
 
         Dim result As DialogResult = MessageBox.Show("选择下载类型,是否下载无公式版(有公式版本耗时较久)?选择""是""下载无公式版,选择""否""下载有公式版,选择""取消""不下载", "选择下载", MessageBoxButtons.YesNoCancel)
         Dim l As Integer
