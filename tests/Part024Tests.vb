@@ -106,6 +106,8 @@ Public Class Part024Tests
         Assert.Equal("900150983cd24fb0d6963f7d28e17f72", MD5("abc", 32))
         Assert.Equal("3cd24fb0d6963f7d", MD5("abc", 16))
         Assert.Equal({"abc", "a<br>b"}, {FilterText("a!b#c"), FilterText("a" & vbCrLf & vbLf & "<b>")})
+        ' Only the full-width space goes: Option Compare Text must not make the ordinary space match it.
+        Assert.Equal("abc d", FilterText("a!b#c　 d"))
         Assert.Equal("密文 key", DecryptTest(EncryptTest("密文 key", "k3"), "k3"))
         Assert.Equal({10, #1/1/1970 8:00:10 AM#}, {timeStamp(#1/1/1970 8:00:10 AM#), timeStampToDate(10)})
         Assert.Equal("it's%20a%2Fb%26%E4%B8%AD%0A", encodeURI("it's a/b&中" & vbLf))

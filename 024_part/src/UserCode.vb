@@ -1081,7 +1081,7 @@ Public Module UserCode
 
     '过滤文本
     Public Function FilterText(t0)
-        t0 = Replace(t0, " ", " ") '半角的空格符
+        t0 = Replace(t0, " ", " ", 1, -1, CompareMethod.Binary) '半角的空格符
         t0 = Replace(t0, vbCr, "") '回车符
         t0 = Replace(t0, "<", "") '先去掉尖括号，换行符再换成<br>
         t0 = Replace(t0, ">", "")
@@ -1094,7 +1094,7 @@ Public Module UserCode
         t0 = Replace(t0, Chr(12), "") '换页符
         t0 = Replace(t0, Chr(13), "") '回车符
         t0 = Replace(t0, Chr(22), "") '同步空闲
-        t0 = Replace(t0, "　", "") '全角的空格符
+        t0 = Replace(t0, "　", "", 1, -1, CompareMethod.Binary) '全角的空格符
         t0 = Replace(t0, "!", "") '[JS.replace(/!/g,"")]
         t0 = Replace(t0, """", "") ' [JS.replace(//g,"")]
         t0 = Replace(t0, "#", "")
