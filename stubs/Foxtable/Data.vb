@@ -40,6 +40,7 @@ Namespace Foxtable
             Dim sql As String = selectSql
             If LoadFilter > "" Then sql &= If(sql.IndexOf(" where ", StringComparison.OrdinalIgnoreCase) >= 0, " And (", " Where (") & LoadFilter & ")"
             Using conn = Open(dataSource), da As New SqliteDataAdapter(SQLCommand.Translate(sql), conn)
+                If Parameters IsNot Nothing Then Parameters.BindTo(da.SelectCommand)
                 BaseTable.Clear()
                 da.Fill(BaseTable)
             End Using

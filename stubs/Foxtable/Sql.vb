@@ -47,19 +47,21 @@ Namespace Foxtable
 
         ''' <summary>Runs the SELECT and returns its rows as a temporary table (which AddNew and Save can change).</summary>
         Public Function ExecuteReader(Optional ByVal editable As Boolean = False) As DataTable
-            Dim dt As New DataTable("", ConnectionName, CommandText)
+            Dim dt As New DataTable("", ConnectionName, CommandText) With {.Parameters = Parameters}
             dt.Load()
             Return dt
         End Function
 
         Public Function ExecuteScalar() As Object
             Using conn = DataTable.Open(ConnectionName), cmd As New SqliteCommand(Translate(CommandText), conn)
+                Parameters.BindTo(cmd)
                 Return cmd.ExecuteScalar()
             End Using
         End Function
 
         Public Function ExecuteNonQuery() As Integer
             Using conn = DataTable.Open(ConnectionName), cmd As New SqliteCommand(Translate(CommandText), conn)
+                Parameters.BindTo(cmd)
                 Return cmd.ExecuteNonQuery()
             End Using
         End Function
