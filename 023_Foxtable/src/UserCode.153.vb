@@ -22,9 +22,9 @@ Partial Public Module UserCode
         年 = e.Form.Controls("年").value
         月 = e.Form.Controls("月").value
         ' Only employees who left in the chosen year and have no leave category are loaded.
-        Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " year(离职日期)  = " & 年 & " and  离职类别 is null"
-        Tables(e.Form.Name & "_table1").DataTable.LoadOrder = " 员工编号 asc "
-        Tables(e.Form.Name & "_table1").DataTable.Load()
+        OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " year(离职日期)  = " & 年 & " and  离职类别 is null"
+        OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadOrder = " 员工编号 asc "
+        OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.Load()
     End Sub
 
     Public Sub ACHB84sWGWjyvQLg0(ByVal e As Foxtable.ControlEventArgs)
@@ -44,7 +44,7 @@ Partial Public Module UserCode
         If e.Form.Controls("ComboBox1").Value = "特殊配置" Then
             fillter += "and beLocked=1"
         End If
-        Tables(e.Form.Name & "_Table1").Filter = fillter
+        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = fillter
     End Sub
     Public Sub Ax0G6MIfCSyar5NhA(ByVal e As Foxtable.ControlEventArgs)
         e.Form.Close()
@@ -63,7 +63,7 @@ Partial Public Module UserCode
         ' The loop leaves a leading " or ". Trim drops the spaces, then the 'o' and 'r'
         ' characters, so " or cInvStd like '%x%' or ..." becomes "cInvStd like '%x%' or ...".
         fillter = fillter.Trim().Trim("o"c).Trim("r"c)
-        Tables(e.Form.Name & "_Table1").Filter = fillter
+        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = fillter
 
     End Sub
 

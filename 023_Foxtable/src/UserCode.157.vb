@@ -285,7 +285,7 @@ Partial Public Module UserCode
         For x = 1 To j - 1
             ' Sheet row x goes into grid row x-1 because sheet row 0 holds the headers.
             r1 = t.Rows(x - 1)
-            For Each y In colTitle.Keys
+            For Each y As Integer In colTitle.Keys
                 r1(colTitle(y)) = sh(x, y).Text.Trim
             Next
         Next

@@ -98,7 +98,7 @@ Partial Public Module UserCode
         Dim sheet As Sheet = book.Sheets(0)
         '表头
         '日期单元格格式
-        Dim stl2 As Style = book.NewStyle()
+        Dim stl2 As XLS.Style = book.NewStyle()
         stl2.Format = "yyyy-MM-dd"
 
         ' The three arrays are parallel: source column, title and width share index i.
@@ -370,7 +370,7 @@ Partial Public Module UserCode
 
         ' Adds one String column per CSV header and maps its position to its name. Trim also drops
         ' the carriage return left on the last header by splitting on LF only.
-        For Each m In content(0).Split(",")
+        For Each m As String In content(0).Split(",")
             fieldName = m
             t.DataTable.DataCols.Add(fieldName.Trim(), GetType(String), 200)
             dic.Add(i, fieldName.Trim())

@@ -1,8 +1,14 @@
-' Replacement of the ComponentOne docking-tab members the parts call (ComponentOne is not served).
+' Replacement of the ComponentOne docking-tab and navigation-bar members the parts call (ComponentOne is not served).
 Namespace C1.Win.C1Command
 
     Public Class C1DockingTabPage
         Inherits System.Windows.Forms.TabPage
+    End Class
+
+    ''' <summary>The navigation bar (a panel of pages); AllowCollapse lets the user fold it.</summary>
+    Public Class C1NavBar
+        Inherits System.Windows.Forms.Panel
+        Public Property AllowCollapse As Boolean
     End Class
 
     Public Class TabPageCancelEventArgs

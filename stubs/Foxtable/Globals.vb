@@ -55,6 +55,10 @@ Namespace Foxtable
             End Set
         End Property
 
+        Public Sub [Set](ByVal name As String, ByVal value As Object)
+            Item(name) = value
+        End Sub
+
         Friend Sub Clear()
             values.Clear()
         End Sub
@@ -62,6 +66,13 @@ Namespace Foxtable
 
     ''' <summary>Calls the application's own functions: public methods of that name in the loaded parts.</summary>
     Public Class FunctionCollection
+        ''' <summary>One function by its name: Functions("x").Execute(args) is Functions.Execute("x", args).</summary>
+        Default Public ReadOnly Property Item(ByVal name As String) As UserFunction
+            Get
+                Return New UserFunction(Me, name)
+            End Get
+        End Property
+
         Public Function Execute(ByVal name As String, ByVal ParamArray args() As Object) As Object
             Dim m As MethodInfo = Host.FindMethod(name)
             If m Is Nothing Then Throw New MissingMethodException("Functions", name)
@@ -69,10 +80,36 @@ Namespace Foxtable
         End Function
     End Class
 
-    Public Class FileSystem
-        Public Function ReadAllText(ByVal path As String) As String
-            Return File.ReadAllText(path)
+    Public Class UserFunction
+        Private ReadOnly owner As FunctionCollection
+        Private ReadOnly name As String
+
+        Friend Sub New(ByVal owner As FunctionCollection, ByVal name As String)
+            Me.owner = owner
+            Me.name = name
+        End Sub
+
+        Public Function Execute(ByVal ParamArray args() As Object) As Object
+            Return owner.Execute(name, args)
         End Function
+    End Class
+
+    Partial Public Class FileSystem
+        Public Function ReadAllText(ByVal path As String, Optional ByVal encoding As Text.Encoding = Nothing) As String
+            Return File.ReadAllText(path, If(encoding, Text.Encoding.UTF8))
+        End Function
+
+        Public Sub CopyFile(ByVal source As String, ByVal destination As String, Optional ByVal overwrite As Boolean = False)
+            File.Copy(source, destination, overwrite)
+        End Sub
+
+        Public Function DirectoryExists(ByVal path As String) As Boolean
+            Return Directory.Exists(path)
+        End Function
+
+        Public Sub CreateDirectory(ByVal path As String)
+            Directory.CreateDirectory(path)
+        End Sub
 
         Public Sub WriteAllText(ByVal path As String, ByVal text As String, ByVal append As Boolean)
             If append Then File.AppendAllText(path, text) Else File.WriteAllText(path, text)

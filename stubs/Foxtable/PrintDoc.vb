@@ -10,6 +10,10 @@ Namespace Foxtable
         Public Shared ReadOnly Property Output As New List(Of KeyValuePair(Of String, PrintDoc))
 
         Public ReadOnly Property Body As New RenderArea
+        ''' <summary>What every page shows at its top.</summary>
+        Public Property PageHeader As RenderObject
+        Public ReadOnly Property PageSetting As New PageSettings
+        Public ReadOnly Property DataSchema As New DataBinding.DataSchema
 
         Public Sub Preview()
             Output.Add(New KeyValuePair(Of String, PrintDoc)("Preview", Me))
@@ -18,6 +22,15 @@ Namespace Foxtable
         Public Sub Print()
             Output.Add(New KeyValuePair(Of String, PrintDoc)("Print", Me))
         End Sub
+    End Class
+
+    ''' <summary>The page: paper size and margins (millimetres).</summary>
+    Public Class PageSettings
+        Public Property PaperKind As System.Drawing.Printing.PaperKind = System.Drawing.Printing.PaperKind.A4
+        Public Property TopMargin As Double = 20
+        Public Property BottomMargin As Double = 20
+        Public Property LeftMargin As Double = 20
+        Public Property RightMargin As Double = 20
     End Class
 
 End Namespace

@@ -285,6 +285,9 @@ Namespace Foxtable
             Public Sub ExecuteSQL()
                 Host.Keep("Syscmd.Project.ExecuteSQL")
             End Sub
+            Public Sub [Exit]()
+                Host.Keep("Syscmd.Project.Exit")
+            End Sub
             Public Sub ExportToExcel()
                 Host.Keep("Syscmd.Project.ExportToExcel")
             End Sub
@@ -375,6 +378,11 @@ Namespace Foxtable
             Public Sub Update(ByVal value1 As Boolean, ByVal value2 As Boolean)
                 Host.Keep("Syscmd.Project.Update", value1, value2)
             End Sub
+            ''' <summary>Looks for a newer version; the update server is not here, so there is none (False).</summary>
+            Public Function Update() As Boolean
+                Host.Keep("Syscmd.Project.Update")
+                Return False
+            End Function
             Public Sub Users()
                 Host.Keep("Syscmd.Project.Users")
             End Sub
