@@ -1,7 +1,7 @@
 ' Stand-in for the host program's file and transfer helpers that part 023 calls: file facts (FileInfo), zip
 ' archives (ZipFile, through System.IO.Compression), an HTTP client and an FTP client. Both clients do the
 ' real transfer; Network.Servers (a setting) points a server the code names at the replacement on this
-' machine, so no run calls the address the code names. The FTP client's file manager window is a plain
+' machine (for FTP, stubs/FtpServer), so no run calls the address the code names. The FTP client's file manager window is a plain
 ' stand-in that records that it was opened.
 Imports System.IO
 Imports System.IO.Compression
