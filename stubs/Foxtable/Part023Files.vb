@@ -140,9 +140,9 @@ Namespace Foxtable
             Return _Connected
         End Function
 
-        ''' <summary>Plain stand-in of the host's FTP file manager window: records that it was opened and where.</summary>
+        ''' <summary>Plain stand-in of the host's FTP file manager window: records that it was opened and on which folder.</summary>
         Public Sub OpenManager()
-            Foxtable.Host.Keep("FTPClient.OpenManager", Address(RootDir))
+            Foxtable.Host.Keep("FTPClient.OpenManager", Host, Port, RootDir)
         End Sub
 
         Public Function DirExists(ByVal dir As String) As Boolean
