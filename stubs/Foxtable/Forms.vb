@@ -53,29 +53,51 @@ Namespace Foxtable.WinForm
         Public Property Text As String
         Public ReadOnly Property Opened As Boolean
         Public ReadOnly Property Controls As New ControlCollection(Me)
+        Private ReadOnly handlers As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
 
         Friend Sub New(ByVal name As String)
             Me.Name = name
         End Sub
+
+        ''' <summary>Binds one of the form's events (Loaded, BeforeClose, AfterClose, TimerTick ...) to a handler name of the application.</summary>
+        Public Sub Bind(ByVal eventName As String, ByVal handler As String)
+            handlers(eventName) = handler
+        End Sub
+
+        ''' <summary>Raises one of the form's events; data are the values it carries (a close mode ...).
+        ''' Returns the args the handler got, or Nothing when no handler is bound.</summary>
+        Public Function Raise(ByVal eventName As String, ByVal ParamArray data() As Object) As Object
+            Return Host.RaiseBound(handlers, eventName, Me, Me, data)
+        End Function
 
         ''' <summary>Opens the form as a modal window; the position arguments are the host's.</summary>
         Public Sub Open(Optional ByVal left As Integer = 0, Optional ByVal top As Integer = 0)
             Show(left, top)
         End Sub
 
+        ''' <summary>Shows the form; showing a closed form raises Loaded.</summary>
         Public Sub Show(Optional ByVal left As Integer = 0, Optional ByVal top As Integer = 0)
+            Dim wasOpen As Boolean = _Opened
             _Opened = True
             Forms.opened.Remove(Me)
             Forms.opened.Add(Me)
+            If Not wasOpen Then Raise("Loaded")
         End Sub
 
-        Public Sub Close()
+        ''' <summary>Closes the form: BeforeClose may keep it open (e.Cancel), then AfterClose. The code closes
+        ''' it with CloseMode.None; the host's part passes how the user closed it.</summary>
+        Public Sub Close(Optional ByVal mode As Integer = CloseMode.None)
+            If Not _Opened Then Exit Sub
+            Dim e As Object = Raise("BeforeClose", mode)
+            If e IsNot Nothing AndAlso CBool(e.Cancel) Then Exit Sub
             _Opened = False
             Forms.opened.Remove(Me)
+            Raise("AfterClose", mode)
         End Sub
     End Class
 
     Public Class ControlCollection
+        Implements IEnumerable(Of Control)
         Private ReadOnly owner As Form
         Private ReadOnly items As New List(Of Control)
 
@@ -83,7 +105,8 @@ Namespace Foxtable.WinForm
             Me.owner = owner
         End Sub
 
-        Default Public ReadOnly Property Item(ByVal name As String) As Control
+        ''' <summary>The control of that name: the code reaches each control type's own members through it.</summary>
+        Default Public ReadOnly Property Item(ByVal name As String) As Object
             Get
                 Dim c As Control = items.Find(Function(x) String.Equals(x.Name, name, StringComparison.OrdinalIgnoreCase))
                 If c Is Nothing Then Throw New ArgumentException("控件不存在: " & name)
@@ -91,38 +114,56 @@ Namespace Foxtable.WinForm
             End Get
         End Property
 
+        Public Function Contains(ByVal name As String) As Boolean
+            Return items.Exists(Function(x) String.Equals(x.Name, name, StringComparison.OrdinalIgnoreCase))
+        End Function
+
         ''' <summary>Adds a control as the designer defines it (the host's part).</summary>
         Public Function Add(Of T As {Control, New})(ByVal name As String) As T
             Dim c As New T With {.Name = name, .Form = owner}
             items.Add(c)
             Return c
         End Function
+
+        Public Function GetEnumerator() As IEnumerator(Of Control) Implements IEnumerable(Of Control).GetEnumerator
+            Return items.GetEnumerator()
+        End Function
+
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return items.GetEnumerator()
+        End Function
     End Class
 
     Public Class Control
         Public Property Name As String
         Public Property Form As Form
-        Public Property Text As String = ""
+        Public Overridable Property Text As String = ""
         Public Property Value As Object
-        Private ReadOnly handlers As New Dictionary(Of String, String)
+        Private ReadOnly handlers As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
 
         ''' <summary>Binds one of the control's events to a handler name of the application (the designer's work).</summary>
         Public Sub Bind(ByVal eventName As String, ByVal handler As String)
             handlers(eventName) = handler
         End Sub
 
-        Public Sub PerformClick()
+        ''' <summary>Clicks the control; the flag a call may pass changes nothing here.</summary>
+        Public Sub PerformClick(Optional ByVal flag As Boolean = False)
             Raise("Click")
         End Sub
 
-        Protected Sub Raise(ByVal eventName As String)
-            Dim handler As String = Nothing
-            If handlers.TryGetValue(eventName, handler) Then Host.Invoke(Host.FindMethod(handler), New Object() {New ControlEventArgs(Me)})
-        End Sub
+        ''' <summary>Raises one of the control's events; data are the values it carries (a node, a key, an index ...).
+        ''' Returns the args the handler got, or Nothing when no handler is bound.</summary>
+        Public Function Raise(ByVal eventName As String, ByVal ParamArray data() As Object) As Object
+            Return Host.RaiseBound(handlers, eventName, Me, Form, data)
+        End Function
     End Class
 
     Public Class TextBox
         Inherits Control
+
+        Protected Overrides Function CreateBaseControl() As System.Windows.Forms.Control
+            Return New System.Windows.Forms.TextBox
+        End Function
     End Class
 
     Public Class Button
@@ -133,18 +174,16 @@ End Namespace
 
 Namespace Foxtable
 
+    ''' <summary>The args of a control's event; Sender is the control (the form for a form's event).</summary>
     Public Class ControlEventArgs
-        Public ReadOnly Property Sender As WinForm.Control
-
-        Public Sub New(ByVal sender As WinForm.Control)
-            Me.Sender = sender
-        End Sub
-
+        Public ReadOnly Property Sender As Object
         Public ReadOnly Property Form As WinForm.Form
-            Get
-                Return Sender.Form
-            End Get
-        End Property
+        Public Property Cancel As Boolean
+
+        Public Sub New(ByVal sender As Object)
+            Me.Sender = sender
+            Form = If(TypeOf sender Is WinForm.Form, CType(sender, WinForm.Form), CType(sender, WinForm.Control).Form)
+        End Sub
     End Class
 
 End Namespace

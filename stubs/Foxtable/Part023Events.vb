@@ -1,13 +1,65 @@
-' Stand-in for the host program's event arguments that 023's form and control handlers take, built as the host builds them.
+' Stand-in for the host program's event arguments that 023's form and control handlers take, built as the host builds
+' them: raising a bound event hands the handler args of the type its parameter asks for.
+Imports System.Reflection
+
 Namespace Foxtable
+
+    ''' <summary>How a form was closed: by the application's code (None) or by the user.</summary>
+    Public Enum CloseMode
+        None = 0
+        User = 1
+    End Enum
+
+    ''' <summary>How a form shown as a dialog was closed: by its save or its cancel command.</summary>
+    Public Enum DialogCloseMode
+        None = 0
+        Save = 2
+        Cancel = 3
+    End Enum
 
     Public Class FormEventArgs
         Public ReadOnly Property Form As WinForm.Form
         Public Property Cancel As Boolean
+        ''' <summary>How the form is being closed: a CloseMode or DialogCloseMode value.</summary>
+        Public ReadOnly Property CloseMode As Integer
 
-        Public Sub New(ByVal form As WinForm.Form)
+        Public Sub New(ByVal form As WinForm.Form, Optional ByVal closeMode As Integer = 0)
             Me.Form = form
+            Me.CloseMode = closeMode
         End Sub
+    End Class
+
+    Partial Public NotInheritable Class Host
+        ''' <summary>Calls the handler bound to an event with args of the type its parameter asks for: the first
+        ''' argument is the sender (or its form, for FormEventArgs), each next one the first datum of its type,
+        ''' else its default. Returns the args, or Nothing when no handler is bound.</summary>
+        Friend Shared Function RaiseBound(ByVal handlers As Dictionary(Of String, String), ByVal eventName As String, ByVal sender As Object, ByVal form As WinForm.Form, ByVal data() As Object) As Object
+            Dim name As String = Nothing
+            If Not handlers.TryGetValue(eventName, name) Then Return Nothing
+            Dim m As MethodInfo = FindMethod(name)
+            If m Is Nothing Then Throw New MissingMethodException("UserCode", name)
+            Dim ctor As ConstructorInfo = m.GetParameters()(0).ParameterType.GetConstructors()(0)
+            Dim unused As New List(Of Object)(data)
+            Dim args As New List(Of Object)
+            For Each p As ParameterInfo In ctor.GetParameters()
+                If args.Count = 0 Then
+                    args.Add(If(p.ParameterType.IsInstanceOfType(sender), sender, form))
+                    Continue For
+                End If
+                Dim v As Object = unused.Find(Function(d) p.ParameterType.IsInstanceOfType(d))
+                If v IsNot Nothing Then
+                    unused.Remove(v)
+                ElseIf p.HasDefaultValue Then
+                    v = p.DefaultValue
+                ElseIf p.ParameterType.IsValueType Then
+                    v = Activator.CreateInstance(p.ParameterType)
+                End If
+                args.Add(v)
+            Next
+            Dim e As Object = ctor.Invoke(args.ToArray())
+            Invoke(m, New Object() {e})
+            Return e
+        End Function
     End Class
 
     Public Class TreeViewEventArgs
@@ -22,7 +74,6 @@ Namespace Foxtable
 
     Public Class TreeNodeEditEventArgs
         Inherits TreeViewEventArgs
-        Public Property Cancel As Boolean
 
         Public Sub New(ByVal sender As WinForm.Control, ByVal node As WinForm.TreeNode)
             MyBase.New(sender, node)
@@ -46,7 +97,6 @@ Namespace Foxtable
     Public Class ControlKeyEventArgs
         Inherits ControlEventArgs
         Public ReadOnly Property KeyCode As Keys
-        Public Property Cancel As Boolean
 
         Public Sub New(ByVal sender As WinForm.Control, ByVal keyCode As Keys)
             MyBase.New(sender)
@@ -75,7 +125,6 @@ Namespace Foxtable
     Public Class TabPageChangingEventArgs
         Inherits ControlEventArgs
         Public ReadOnly Property NewIndex As Integer
-        Public Property Cancel As Boolean
 
         Public Sub New(ByVal sender As WinForm.Control, ByVal newIndex As Integer)
             MyBase.New(sender)
@@ -88,9 +137,8 @@ Namespace Foxtable
         ''' <summary>The list view the row was dragged from.</summary>
         Public ReadOnly Property Source As WinForm.ListView
         Public ReadOnly Property OldIndex As Integer
-        Public Property Add As Boolean
-        Public Property Delete As Boolean
-        Public Property Cancel As Boolean
+        Public Property Add As Boolean = True
+        Public Property Delete As Boolean = True
 
         Public Sub New(ByVal sender As WinForm.Control, ByVal source As WinForm.ListView, ByVal oldIndex As Integer)
             MyBase.New(sender)

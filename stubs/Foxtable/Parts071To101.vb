@@ -8,6 +8,8 @@ Namespace Foxtable
     Public Enum BooleanEnum
         [False] = 0
         [True] = 1
+        No = 0
+        Yes = 1
     End Enum
 
     Public Enum ImageSizeMode
@@ -108,6 +110,7 @@ Namespace Foxtable.WinForm
     Public Class CheckedListBox
         Inherits Control
         Private ReadOnly box As New System.Windows.Forms.CheckedListBox
+        Public Property SelectedIndex As Integer = -1
 
         Public ReadOnly Property Items As System.Windows.Forms.CheckedListBox.ObjectCollection
             Get
@@ -134,7 +137,7 @@ Namespace Foxtable.WinForm
         Private _imageFile As String = ""
 
         Public Property SizeMode As ImageSizeMode
-        Public ReadOnly Property Image As Image
+        Public Property Image As Image
 
         ''' <summary>The file the box shows: setting it loads the picture, "" clears the box.</summary>
         Public Property ImageFile As String
