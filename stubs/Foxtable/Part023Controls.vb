@@ -419,15 +419,18 @@ Namespace Foxtable.WinForm
         ''' <summary>The selected row (the host's part selects it as the user does).</summary>
         Public Property Current As ListViewRow
 
-        ''' <summary>The user drops row oldIndex of a list view (this one or another) on this one: DropRow's
+        ''' <summary>The user drops row oldIndex of a list view (this one or another) at newIndex (the end: -1) of this one: DropListViewRow's
         ''' handler may cancel it or leave out adding it here (e.Add) or deleting it there (e.Delete).</summary>
-        Public Sub DropRow(ByVal source As ListView, ByVal oldIndex As Integer)
-            Dim e As DropListViewRowEventArgs = TryCast(Raise("DropRow", source, oldIndex), DropListViewRowEventArgs)
+        Public Sub DropRow(ByVal source As ListView, ByVal oldIndex As Integer, Optional ByVal newIndex As Integer = -1)
+            Dim e As DropListViewRowEventArgs = TryCast(Raise("DropListViewRow", source, oldIndex), DropListViewRowEventArgs)
             If e Is Nothing Then e = New DropListViewRowEventArgs(Me, source, oldIndex)
             If e.Cancel Then Exit Sub
             Dim row As ListViewRow = source.Rows(oldIndex)
             If e.Delete Then source.Rows.RemoveAt(oldIndex)
-            If e.Add Then Rows.Add(If(e.Delete, row, New ListViewRow With {.Name = row.Name, .Text = row.Text, .Tag = row.Tag}))
+            If Not e.Add Then Exit Sub
+            If Not e.Delete Then row = New ListViewRow With {.Name = row.Name, .Text = row.Text, .Tag = row.Tag}
+            Rows.Insert(If(newIndex >= 0 AndAlso newIndex <= Rows.Count, newIndex, Rows.Count), row)
+            row.Owner = Rows
         End Sub
     End Class
 

@@ -129,7 +129,22 @@ Namespace Foxtable.WinForm
 
     Public Class TabControl
         Inherits Control
+        Private _selectedIndex As Integer
+
+        ''' <summary>The selected page's index. Selecting another page raises TabPageChanging, which may keep
+        ''' the page (e.Cancel), then SelectedIndexChanged.</summary>
         Public Property SelectedIndex As Integer
+            Get
+                Return _selectedIndex
+            End Get
+            Set(ByVal value As Integer)
+                If value = _selectedIndex Then Exit Property
+                Dim e As Object = Raise("TabPageChanging", value)
+                If e IsNot Nothing AndAlso CBool(e.Cancel) Then Exit Property
+                _selectedIndex = value
+                Raise("SelectedIndexChanged")
+            End Set
+        End Property
     End Class
 
     Public Class PictureBox
