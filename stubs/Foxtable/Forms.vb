@@ -59,7 +59,7 @@ Namespace Foxtable.WinForm
             Me.Name = name
         End Sub
 
-        ''' <summary>Binds one of the form's events (Loaded, BeforeClose, AfterClose, TimerTick ...) to a handler name of the application.</summary>
+        ''' <summary>Binds one of the form's events (AfterLoad, Opened, BeforeClose, AfterClose, TimerTick ...) to a handler name of the application.</summary>
         Public Sub Bind(ByVal eventName As String, ByVal handler As String)
             handlers(eventName) = handler
         End Sub
@@ -75,13 +75,15 @@ Namespace Foxtable.WinForm
             Show(left, top)
         End Sub
 
-        ''' <summary>Shows the form; showing a closed form raises Loaded.</summary>
+        ''' <summary>Shows the form; showing a closed form raises AfterLoad, then Opened.</summary>
         Public Sub Show(Optional ByVal left As Integer = 0, Optional ByVal top As Integer = 0)
             Dim wasOpen As Boolean = _Opened
             _Opened = True
             Forms.opened.Remove(Me)
             Forms.opened.Add(Me)
-            If Not wasOpen Then Raise("Loaded")
+            If wasOpen Then Exit Sub
+            Raise("AfterLoad")
+            Raise("Opened")
         End Sub
 
         ''' <summary>Closes the form: BeforeClose may keep it open (e.Cancel), then AfterClose. The code closes
