@@ -1,7 +1,7 @@
 ' Stand-in for the host program's form controls that 023 uses: the form designer is not here, so the host's
 ' part adds them by name (and their pages, rows and items); each keeps its state as the real control would.
 ' Tree views hold real nodes; tooltips, focus and the other display state are kept as state; charts are not
-' drawn (they keep their series), and redraw and timers are only recorded.
+' drawn (they keep their series, and a chart image is a blank), and redraw is a flag.
 Imports System.Drawing
 
 Namespace Foxtable
