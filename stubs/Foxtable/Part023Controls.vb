@@ -545,6 +545,25 @@ Namespace Foxtable.WinForm
             s.Y(1) = finish.ToOADate()
             Return s
         End Function
+
+        ''' <summary>A Gantt task of several bars: Y(2i) and Y(2i+1) hold the i-th bar's dates.</summary>
+        Public Function AddGanttSeries(ByVal text As String, ByVal starts() As Date, ByVal finishes() As Date) As ChartSeries
+            Dim s As ChartSeries = Add()
+            s.Text = text
+            s.Length = starts.Length * 2
+            For i As Integer = 0 To starts.Length - 1
+                s.Y(2 * i) = starts(i).ToOADate()
+                s.Y(2 * i + 1) = finishes(i).ToOADate()
+            Next
+            Return s
+        End Function
+
+        ''' <summary>The date format of the Gantt chart's time labels.</summary>
+        Public Property GanttLabels As String
+
+        Public Sub AddGanttLabels(ByVal format As String)
+            GanttLabels = format
+        End Sub
     End Class
 
     ''' <summary>A series of points: Length sets how many, X(i) and Y(i) their values.</summary>
