@@ -18,4 +18,54 @@ Public Module 招聘函数
         link.Save()
         Return True
     End Function
+
+    Private ReadOnly 销售职位 As String() = {"高级医药代表", "医药代表", "销售总监", "销售经理", "销售主管", "区域经理", "销售组长", "协调代表", "销售代表", "校园大使", "营销管培生"}
+
+    ''' <summary>Classifies the position Args(0) of the resume library: "销售" for the sales positions the
+    ''' library and the staff file use (医药代表, 销售经理, 营销管培生 ...), "非销售" for any other.</summary>
+    Public Function 简历库判断销售非销售(ByVal ParamArray Args() As Object) As Object
+        Return If(Array.IndexOf(销售职位, CStr(Args(0) & "").Trim()) >= 0, "销售", "非销售")
+    End Function
+
+    ''' <summary>The standard wage component Args(2) ("wage1" or "wage2") of an offer for the person type Args(0),
+    ''' education Args(1) and contract type Args(3), from the standard wages (lyg_hr_standard_wage: personType,
+    ''' education, contractType, job, wage1, wage2): the row of the job Args(4) when given and there, else the
+    ''' row that names no job. 0 when none fits.</summary>
+    Public Function 简历库返回标准薪资(ByVal ParamArray Args() As Object) As Object
+        Dim wages As Foxtable.DataTable = 全表("lyg_hr_standard_wage")
+        Dim filter As String = "personType = " & 文本值(Args(0)) & " And education = " & 文本值(Args(1)) & " And contractType = " & 文本值(Args(3))
+        Dim r As Foxtable.DataRow = Nothing
+        If Args.Length > 4 AndAlso CStr(Args(4) & "") > "" Then r = wages.Find(filter & " And job = " & 文本值(Args(4)))
+        If r Is Nothing Then r = wages.Find(filter & " And (job Is Null Or job = '')")
+        Return If(r Is Nothing, 0, r(CStr(Args(2))))
+    End Function
+
+    ''' <summary>The statutory retirement date of a person of the sex Args(0) ("男"/"女") born on Args(1): 60 for men
+    ''' and 55 for women, each later by the months that the 2025 reform adds (one month for every four months
+    ''' of birth from January 1965 for men, January 1970 for women, up to 36). A birthday that the month lacks
+    ''' falls on that month's last day.</summary>
+    Public Function 计算退休日期(ByVal ParamArray Args() As Object) As Object
+        Dim birthday As Date = CDate(Args(1))
+        Dim male As Boolean = CStr(Args(0)) = "男"
+        Dim since As Integer = (birthday.Year - If(male, 1965, 1970)) * 12 + birthday.Month - 1
+        Dim delay As Integer = If(since < 0, 0, Math.Min(36, since \ 4 + 1))
+        Return birthday.AddYears(If(male, 60, 55)).AddMonths(delay)
+    End Function
+
+    ''' <summary>Creates the performance-evaluation relation of the evaluator Args(0) to the evaluated Args(1)
+    ''' (lyg_hr_evaluate_relation: evaluateStaffId, evaluatedStaffId, selfEvaluateTempleteId, detailId, 架构) for
+    ''' the evaluation round Args(3), with the self-evaluation template Args(2) and the structure Args(4). False
+    ''' when the round holds that relation already.</summary>
+    Public Function 创建绩效评估关系(ByVal ParamArray Args() As Object) As Object
+        Dim relations As Foxtable.DataTable = 全表("lyg_hr_evaluate_relation")
+        If relations.Find("evaluateStaffId = " & 文本值(Args(0)) & " And evaluatedStaffId = " & 文本值(Args(1)) & " And detailId = " & CLng(Args(3))) IsNot Nothing Then Return False
+        Dim r As Foxtable.DataRow = relations.AddNew()
+        r("evaluateStaffId") = CStr(Args(0))
+        r("evaluatedStaffId") = CStr(Args(1))
+        r("selfEvaluateTempleteId") = CLng(Args(2))
+        r("detailId") = CLng(Args(3))
+        r("架构") = CStr(Args(4) & "")
+        r.Save()
+        Return True
+    End Function
 End Module

@@ -1,0 +1,143 @@
+Imports Foxtable
+Imports Newtonsoft.Json.Linq
+Imports Xunit
+
+''' <summary>The project functions of issue 14 (recruitment, staff, attendance, payroll, social insurance),
+''' called as the parts call them, on a session whose data source 瓜道士数据源 is the session's SQLite file.</summary>
+Public Class Functions14Tests
+
+    Public Sub New()
+        Dim dir As String = Start()
+        Connections.Add(DtSourceOne, IO.Path.Combine(dir, "data.db"))
+    End Sub
+
+    Private Shared Function Value(ByVal sql As String) As Object
+        Return getScalar(DtSourceOne, sql)
+    End Function
+
+    Private Shared Function Code(ByVal json As Object) As Integer
+        Return CInt(JObject.Parse(CStr(json))("code"))
+    End Function
+
+    Private Shared Sub InsuranceTables()
+        Exec("create table lyg_hr_social_security_change (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, staffName text, belongedCompany text, changeType text, statusSS text, statusAF text, socialSecurityType text, SS_basic real, accumulateFundType text, AF_basic real, beDel integer)",
+             "create table lyg_hr_payment_basic (id integer primary key, staffId text, belongedCompany text, socialSecurityType text, SS_basic real, accumulateFundType text, AF_basic real)",
+             "create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 入职日期 datetime, 离职日期 datetime, enabledContractId integer)")
+    End Sub
+
+    <Fact>
+    Public Sub PositionsAreSalesOrNot()
+        Assert.Equal({"销售", "销售", "非销售", "非销售"}, {"医药代表", "营销管培生 ", "会计", Nothing}.Select(Function(p) CStr(Functions.Execute("简历库判断销售非销售", p))))
+    End Sub
+
+    <Fact>
+    Public Sub StandardWageTakesTheJobsRowElseTheRowWithoutJob()
+        Exec("create table lyg_hr_standard_wage (id integer primary key, personType text, education text, contractType text, job text, wage1 real, wage2 real)",
+             "insert into lyg_hr_standard_wage (personType, education, contractType, job, wage1, wage2) values ('销售', '本科', '实习协议', '医药代表', 4000, 500), ('销售', '本科', '实习协议', null, 3000, 300), ('销售', '本科', '劳动合同', '', 6000, 800)")
+        Assert.Equal(4000.0, Functions.Execute("简历库返回标准薪资", "销售", "本科", "wage1", "实习协议", "医药代表"))
+        Assert.Equal(300.0, Functions.Execute("简历库返回标准薪资", "销售", "本科", "wage2", "实习协议", "销售经理"))
+        Assert.Equal(800.0, Functions.Execute("简历库返回标准薪资", "销售", "本科", "wage2", "劳动合同"))
+        Assert.Equal(0, Functions.Execute("简历库返回标准薪资", "销售", "硕士", "wage1", "劳动合同"))
+    End Sub
+
+    <Fact>
+    Public Sub RetirementComesLaterByTheReformAndKeepsToTheMonthsEnd()
+        Dim retire = Function(sex As String, birthday As Date) CDate(Functions.Execute("计算退休日期", sex, birthday))
+        Assert.Equal(#3/15/2020#, retire("男", #3/15/1960#))
+        Assert.Equal(#2/28/2025#, retire("男", #1/31/1965#))
+        Assert.Equal(#2/28/2023#, retire("女", #2/29/1968#))
+        Assert.Equal(#2/1/2038#, retire("女", #6/1/1980#))
+        Assert.Equal(#1/1/2053#, retire("男", #1/1/1990#))
+    End Sub
+
+    <Fact>
+    Public Sub EvaluationRelationIsMadeOncePerRound()
+        Exec("create table lyg_hr_evaluate_relation (id integer primary key, evaluateStaffId text, evaluatedStaffId text, selfEvaluateTempleteId integer, detailId integer, 架构 text)")
+        Assert.True(Functions.Execute("创建绩效评估关系", "E1", "E2", 3, 7, "华东"))
+        Assert.False(Functions.Execute("创建绩效评估关系", "E1", "E2", 3, 7, "华东"))
+        Assert.True(Functions.Execute("创建绩效评估关系", "E1", "E2", 3, 8, "华东"))
+        Assert.Equal("E1>E2:3:7:华东", Value("select evaluateStaffId || '>' || evaluatedStaffId || ':' || selfEvaluateTempleteId || ':' || detailId || ':' || 架构 from lyg_hr_evaluate_relation order by id limit 1"))
+    End Sub
+
+    <Fact>
+    Public Sub ChangeRecordsMoveIntoThePayrollBasicsOnce()
+        InsuranceTables()
+        Exec("insert into lyg_hr_social_security_change (id, staffId, staffName, belongedCompany, changeType, statusSS, statusAF, socialSecurityType, SS_basic, accumulateFundType, AF_basic) values " &
+             "(1, 'A', '甲', '上海公司', '新入职增员', '待处理', '待处理', '上海', 5000, '上海', 6000), (2, 'A', '甲', '', '基数调整', '待处理', '无需操作', '', 7000, '', 0), (3, 'A', '甲', '', '离职减员', '待处理', '待处理', '', 0, '', 0)")
+        Assert.Equal(1, Code(Functions.Execute("社保增员", 1)))
+        Assert.Equal(1, Code(Functions.Execute("公积金增员", 1)))
+        Assert.Equal("上海公司|上海|5000.0|6000.0", Value("select belongedCompany || '|' || socialSecurityType || '|' || SS_basic || '|' || AF_basic from lyg_hr_payment_basic where staffId = 'A'"))
+        Assert.Equal(1, Code(Functions.Execute("社保基数调整", 2)))
+        Assert.Equal(0, Code(Functions.Execute("公积金基数调整", 2)))
+        Assert.Equal(0, Code(Functions.Execute("社保增员", 1)))
+        Assert.Equal(0, Code(Functions.Execute("社保增员", 3)))
+        Assert.Equal(0, Code(Functions.Execute("社保减员", 99)))
+        Assert.Equal(1, Code(Functions.Execute("社保减员", 3, "封存")))
+        Assert.Equal(1, Code(Functions.Execute("公积金减员", 3)))
+        Assert.Equal("|0.0||0.0", Value("select ifnull(socialSecurityType, '') || '|' || SS_basic || '|' || ifnull(accumulateFundType, '') || '|' || AF_basic from lyg_hr_payment_basic"))
+        Assert.Equal("已操作,已操作|已操作,无需操作|封存,已操作", Value("select group_concat(statusSS || ',' || statusAF, '|') from lyg_hr_social_security_change"))
+    End Sub
+
+    <Fact>
+    Public Sub RemovalOfAStaffWithoutBasicsFails()
+        InsuranceTables()
+        Exec("insert into lyg_hr_social_security_change (id, staffId, staffName, changeType, statusSS) values (1, 'B', '乙', '减员', '待处理')")
+        Dim json As JObject = JObject.Parse(CStr(Functions.Execute("社保减员", 1, "已发送第三方")))
+        Assert.Equal({"0", "乙没有参保信息"}, {CStr(json("code")), CStr(json("error"))})
+        Assert.Equal("待处理", Value("select statusSS from lyg_hr_social_security_change"))
+    End Sub
+
+    <Fact>
+    Public Sub LeaverIsRemovedFromWhatHeIsInsuredInOnceAMonth()
+        InsuranceTables()
+        Exec("insert into 基础档案_员工 (员工编号, 员工姓名, 离职日期) values ('A', '甲', '2024-05-31 00:00:00'), ('B', '乙', null)",
+             "insert into lyg_hr_payment_basic (staffId, belongedCompany, socialSecurityType, SS_basic, AF_basic) values ('A', '上海公司', '上海', 5000, 0)")
+        Assert.True(Functions.Execute("离职社保公积金减员", "A"))
+        Assert.False(Functions.Execute("离职社保公积金减员", "A", 2024, 5))
+        Assert.True(Functions.Execute("离职社保公积金减员", "B", 2024, 6))
+        Assert.False(Functions.Execute("离职社保公积金减员", "C", 2024, 6))
+        Assert.Equal("A,2024-5,上海公司,待处理,无需操作,5000.0|B,2024-6,,无需操作,无需操作,0.0", Value("select group_concat(staffId || ',' || belongedYear || '-' || belongedMonth || ',' || ifnull(belongedCompany, '') || ',' || statusSS || ',' || statusAF || ',' || SS_basic, '|') from lyg_hr_social_security_change"))
+    End Sub
+
+    <Fact>
+    Public Sub MonthsInsuranceDataCountsWhoWorkedOnAnyDayOfIt()
+        InsuranceTables()
+        Exec("create table lyg_hr_social_security_data (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, staffName text, belongedCompany text, socialSecurityType text, SS_basic real, accumulateFundType text, AF_basic real)",
+             "insert into 基础档案_员工 (员工编号, 员工姓名, 入职日期, 离职日期) values ('A', '甲', '2024-02-29 00:00:00', null), ('B', '乙', '2020-01-01 00:00:00', '2024-02-01 00:00:00'), ('C', '丙', '2024-03-01 00:00:00', null), ('D', '丁', '2020-01-01 00:00:00', '2024-01-31 00:00:00'), ('E', '戊', '2020-01-01 00:00:00', null)",
+             "insert into lyg_hr_payment_basic (staffId, socialSecurityType, SS_basic, AF_basic) values ('A', '上海', 5000, 0), ('B', '上海', 0, 3000), ('C', '上海', 5000, 0), ('D', '上海', 5000, 0), ('E', '', 0, 0)",
+             "insert into lyg_hr_social_security_data (belongedYear, belongedMonth, staffId) values (2024, 2, 'X'), (2024, 1, 'Y')")
+        Assert.Equal(2, Functions.Execute("生成社保数据", 2024, 2))
+        Assert.Equal("1:Y|2:A|2:B", Value("select group_concat(belongedMonth || ':' || staffId, '|') from (select * from lyg_hr_social_security_data order by belongedMonth, staffId)"))
+        Assert.Equal(0, Functions.Execute("生成社保数据", 2019, 12))
+    End Sub
+
+    <Fact>
+    Public Sub AuditedContractTakesEffectAndBringsOneSalaryChange()
+        InsuranceTables()
+        Exec("create table lyg_hr_contract_new (id integer primary key, staffId text, staffName text, contractType text, personType text, belongedCompany text, startDate datetime, status text, isEnabled text)",
+             "create table lyg_hr_salary_change (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, staffName text, personType text, changeType text, formerCompany text, company text, relateId integer, status text, beDel integer)",
+             "insert into 基础档案_员工 (员工编号, 员工姓名) values ('A', '甲')",
+             "insert into lyg_hr_payment_basic (staffId, belongedCompany) values ('A', '旧公司')",
+             "insert into lyg_hr_contract_new (id, staffId, staffName, contractType, personType, belongedCompany, startDate, status, isEnabled) values " &
+             "(1, 'A', '甲', '实习协议', '销售', '旧公司', '2023-01-01 00:00:00', '已审核', '是'), (2, 'A', '甲', '劳动合同', '销售', '新公司', '2024-03-31 00:00:00', '已审核', null), (3, 'A', '甲', '劳动合同', '销售', '新公司', null, '提交', null)")
+        Assert.False(Functions.Execute("合同生效", 3))
+        Assert.False(Functions.Execute("通过合同生成薪资变更", 2))
+        Assert.True(Functions.Execute("合同生效", 2))
+        Assert.Equal("否|是|否", Value("select group_concat(ifnull(isEnabled, ''), '|') from lyg_hr_contract_new"))
+        Assert.Equal(2L, Value("select enabledContractId from 基础档案_员工"))
+        Assert.True(Functions.Execute("通过合同生成薪资变更", 2))
+        Assert.False(Functions.Execute("通过合同生成薪资变更", 2))
+        Assert.Equal("2024-3,A,劳动合同,旧公司>新公司,2,提交", Value("select belongedYear || '-' || belongedMonth || ',' || staffId || ',' || changeType || ',' || formerCompany || '>' || company || ',' || relateId || ',' || status from lyg_hr_salary_change"))
+    End Sub
+
+    <Fact>
+    Public Sub DuplicateSalaryChangesOfTheMonthAreNamed()
+        Exec("create table lyg_hr_salary_change (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, status text, beDel integer)",
+             "insert into lyg_hr_salary_change (belongedYear, belongedMonth, staffId, status, beDel) values (2024, 3, 'A', '提交', 0), (2024, 3, 'A', '已审核', 0), (2024, 3, 'B', '提交', 0), (2024, 3, 'B', '已作废', 0), (2024, 3, 'C', '提交', 0), (2024, 3, 'C', '提交', 1), (2024, 4, 'B', '提交', 0)")
+        Dim result As Object = Nothing
+        Assert.Equal({"以下员工本月有重复薪资变更:A"}, MessageBoxes.Answer(Sub() result = Functions.Execute("验证是否有重复薪资变更", 2024, 3)))
+        Assert.Equal("A", result)
+        Assert.Empty(MessageBoxes.Answer(Sub() result = Functions.Execute("验证是否有重复薪资变更", 2024, 4)))
+        Assert.Equal("", result)
+    End Sub
+End Class
