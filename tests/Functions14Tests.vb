@@ -20,8 +20,8 @@ Public Class Functions14Tests
     End Function
 
     Private Shared Sub InsuranceTables()
-        Exec("create table lyg_hr_social_security_change (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, staffName text, belongedCompany text, changeType text, statusSS text, statusAF text, socialSecurityType text, SS_basic real, accumulateFundType text, AF_basic real, beDel integer)",
-             "create table lyg_hr_payment_basic (id integer primary key, staffId text, belongedCompany text, socialSecurityType text, SS_basic real, accumulateFundType text, AF_basic real)",
+        Exec("create table lyg_hr_social_security_change (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, staffName text, belongedCompany text, changeType text, statusSS text, statusAF text, socialSecurityType text, SS_basic double, accumulateFundType text, AF_basic double, beDel integer)",
+             "create table lyg_hr_payment_basic (id integer primary key, staffId text, belongedCompany text, socialSecurityType text, SS_basic double, accumulateFundType text, AF_basic double)",
              "create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 入职日期 datetime, 离职日期 datetime, enabledContractId integer)")
     End Sub
 
@@ -32,7 +32,7 @@ Public Class Functions14Tests
 
     <Fact>
     Public Sub StandardWageTakesTheJobsRowElseTheRowWithoutJob()
-        Exec("create table lyg_hr_standard_wage (id integer primary key, personType text, education text, contractType text, job text, wage1 real, wage2 real)",
+        Exec("create table lyg_hr_standard_wage (id integer primary key, personType text, education text, contractType text, job text, wage1 double, wage2 double)",
              "insert into lyg_hr_standard_wage (personType, education, contractType, job, wage1, wage2) values ('销售', '本科', '实习协议', '医药代表', 4000, 500), ('销售', '本科', '实习协议', null, 3000, 300), ('销售', '本科', '劳动合同', '', 6000, 800)")
         Assert.Equal(4000.0, Functions.Execute("简历库返回标准薪资", "销售", "本科", "wage1", "实习协议", "医药代表"))
         Assert.Equal(300.0, Functions.Execute("简历库返回标准薪资", "销售", "本科", "wage2", "实习协议", "销售经理"))
@@ -102,12 +102,13 @@ Public Class Functions14Tests
     <Fact>
     Public Sub MonthsInsuranceDataCountsWhoWorkedOnAnyDayOfIt()
         InsuranceTables()
-        Exec("create table lyg_hr_social_security_data (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, staffName text, belongedCompany text, socialSecurityType text, SS_basic real, accumulateFundType text, AF_basic real)",
+        Exec("create table lyg_hr_social_security_data (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, staffName text, belongedCompany text, socialSecurityType text, SS_basic double, accumulateFundType text, AF_basic double)",
              "insert into 基础档案_员工 (员工编号, 员工姓名, 入职日期, 离职日期) values ('A', '甲', '2024-02-29 00:00:00', null), ('B', '乙', '2020-01-01 00:00:00', '2024-02-01 00:00:00'), ('C', '丙', '2024-03-01 00:00:00', null), ('D', '丁', '2020-01-01 00:00:00', '2024-01-31 00:00:00'), ('E', '戊', '2020-01-01 00:00:00', null)",
              "insert into lyg_hr_payment_basic (staffId, socialSecurityType, SS_basic, AF_basic) values ('A', '上海', 5000, 0), ('B', '上海', 0, 3000), ('C', '上海', 5000, 0), ('D', '上海', 5000, 0), ('E', '', 0, 0)",
              "insert into lyg_hr_social_security_data (belongedYear, belongedMonth, staffId) values (2024, 2, 'X'), (2024, 1, 'Y')")
         Assert.Equal(2, Functions.Execute("生成社保数据", 2024, 2))
         Assert.Equal("1:Y|2:A|2:B", Value("select group_concat(belongedMonth || ':' || staffId, '|') from (select * from lyg_hr_social_security_data order by belongedMonth, staffId)"))
+        Assert.Equal("甲|上海|5000.0", Value("select staffName || '|' || socialSecurityType || '|' || SS_basic from lyg_hr_social_security_data where staffId = 'A'"))
         Assert.Equal(0, Functions.Execute("生成社保数据", 2019, 12))
     End Sub
 
@@ -139,5 +140,32 @@ Public Class Functions14Tests
         Assert.Equal("A", result)
         Assert.Empty(MessageBoxes.Answer(Sub() result = Functions.Execute("验证是否有重复薪资变更", 2024, 4)))
         Assert.Equal("", result)
+    End Sub
+
+    <Fact>
+    Public Sub InsuranceAmountsComeFromTheTypesRates()
+        Exec("create table lyg_hr_payment_basic (id integer primary key, staffId text, socialSecurityType text, SS_basic double, SS_basic_medical double, SS_old_company double, SS_old_person double, SS_job_company double, SS_job_person double, SS_med_company double, SS_med_person double, SS_born_company double, SS_damage_company double, SS_total_company double, SS_total_person double, SS_total double, accumulateFundType text, AF_basic double, AF_company double, AF_person double, AF_total double)",
+             "create table lyg_hr_social_security_type (id integer primary key, socialSecurityType text, old_company double, old_person double, job_company double, job_person double, med_company double, med_person double, born_company double, damage_company double)",
+             "create table lyg_hr_accumulate_fund_type (id integer primary key, accumulateFundType text, company double, person double)",
+             "insert into lyg_hr_social_security_type (socialSecurityType, old_company, old_person, job_company, job_person, med_company, med_person, born_company, damage_company) values ('上海', 0.16, 0.08, 0.005, 0.005, 0.1, 0.02, 0, 0.002)",
+             "insert into lyg_hr_accumulate_fund_type (accumulateFundType, company, person) values ('上海', 0.07, 0.07)",
+             "insert into lyg_hr_payment_basic (staffId, socialSecurityType, SS_basic, SS_basic_medical, accumulateFundType, AF_basic) values ('A', '上海', 3333.33, 6000, '上海', 3333), ('B', '外地', 5000, 0, '', 5000)")
+        Assert.Equal(2, Functions.Execute("计算社保基础数据"))
+        Assert.Equal(2, Functions.Execute("计算公积金基础数据"))
+        Assert.Equal("533.33|16.67|600.0|6.67|1156.67|403.34|1560.01|233.0|233.0|466.0", Value("select SS_old_company || '|' || SS_job_person || '|' || SS_med_company || '|' || SS_damage_company || '|' || SS_total_company || '|' || SS_total_person || '|' || SS_total || '|' || AF_company || '|' || AF_person || '|' || AF_total from lyg_hr_payment_basic where staffId = 'A'"))
+        Assert.Equal("0.0|0.0|0.0", Value("select SS_total || '|' || SS_old_company || '|' || AF_total from lyg_hr_payment_basic where staffId = 'B'"))
+    End Sub
+
+    <Fact>
+    Public Sub AnnualLeaveRowsAreMadeForStaffInServiceAndRefreshed()
+        Dim y As Integer = Date.Today.Year
+        Exec("create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 雇佣状态 text, 开始工作日期 datetime, 入职日期 datetime)",
+             "create table lyg_hr_annual_leave (id integer primary key, 员工编号 text, 员工姓名 text, 年度 text, 开始工作日期 datetime, 入职日期 datetime, 年假天数 integer)",
+             "insert into 基础档案_员工 (员工编号, 员工姓名, 雇佣状态, 开始工作日期, 入职日期) values ('A', '甲', '在职', '" & (y - 15) & "-03-01 00:00:00', '" & (y - 15) & "-03-01 00:00:00'), ('B', '乙', '在职', null, '2020-01-01 00:00:00'), ('C', '丙', '离职', '2000-01-01 00:00:00', '2000-01-01 00:00:00')",
+             "insert into lyg_hr_annual_leave (员工编号, 年度, 年假天数) values ('A', '" & y & "', 0)")
+        Dim years As Integer = If(Date.Today.Month > 2, 1, 2)
+        Assert.Equal(2 * years - 1, Functions.Execute("初始化年假数据"))
+        Assert.Equal("A:10|B:-1", Value("select group_concat(员工编号 || ':' || 年假天数, '|') from (select * from lyg_hr_annual_leave where 年度 = '" & y & "' order by 员工编号)"))
+        Assert.Equal(0, Functions.Execute("初始化年假数据"))
     End Sub
 End Class

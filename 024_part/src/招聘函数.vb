@@ -68,4 +68,32 @@ Public Module 招聘函数
         r.Save()
         Return True
     End Function
+
+    ''' <summary>Initialises the annual leave (lyg_hr_annual_leave: 员工编号, 员工姓名, 年度, 开始工作日期, 入职日期,
+    ''' 年假天数) of this year and of the year two months back (the leave window's default year): a row for each
+    ''' staff in service (雇佣状态 在职) who has none, and each of those rows' 年假天数 computed afresh by
+    ''' GetAnnualHoliday from the staff's 开始工作日期 and 入职日期 (-1, as for a date it refuses, when one is
+    ''' missing). Returns the number of rows made.</summary>
+    Public Function 初始化年假数据(ByVal ParamArray Args() As Object) As Object
+        Dim leaves As Foxtable.DataTable = 全表("lyg_hr_annual_leave")
+        Dim staffs As List(Of Foxtable.DataRow) = 全表("基础档案_员工").DataRows.FindAll(Function(s) s("雇佣状态") = "在职")
+        Dim made As Integer = 0
+        For Each year As Integer In {Date.Today.Year, Date.Today.AddMonths(-2).Year}.Distinct()
+            For Each staff As Foxtable.DataRow In staffs
+                Dim r As Foxtable.DataRow = leaves.Find("员工编号 = " & 文本值(staff("员工编号")) & " And 年度 = " & 文本值(year))
+                If r Is Nothing Then
+                    r = leaves.AddNew()
+                    r("员工编号") = staff("员工编号")
+                    r("年度") = year
+                    made += 1
+                End If
+                For Each col As String In {"员工姓名", "开始工作日期", "入职日期"}
+                    r(col) = staff(col)
+                Next
+                r("年假天数") = If(staff.IsNull("开始工作日期") OrElse staff.IsNull("入职日期"), -1, GetAnnualHoliday(staff("开始工作日期"), staff("入职日期"), year))
+            Next
+        Next
+        leaves.Save()
+        Return made
+    End Function
 End Module

@@ -121,7 +121,7 @@ Public Module 社保函数
 
     ''' <summary>Generates the social-insurance and housing-fund data of the month Args(0)/Args(1)
     ''' (lyg_hr_social_security_data): the month's rows are made afresh, one for each staff insured in either
-    ''' (lyg_hr_payment_basic) and employed in that month (入职日期 not after its last day, 离职日期 not before
+    ''' (lyg_hr_payment_basic, whose columns of the same names it copies: type, base, amounts) and employed in that month (入职日期 not after its last day, 离职日期 not before
     ''' its first). Returns the number of rows made.</summary>
     Public Function 生成社保数据(ByVal ParamArray Args() As Object) As Object
         Dim year As Integer = CInt(Args(0)), month As Integer = CInt(Args(1))
@@ -132,8 +132,9 @@ Public Module 社保函数
             If r("belongedYear") = year AndAlso r("belongedMonth") = month Then r.BaseRow.Delete()
         Next
         Dim staffs As Foxtable.DataTable = 全表("基础档案_员工")
+        Dim basics As Foxtable.DataTable = 全表(基础表)
         Dim count As Integer = 0
-        For Each basic As Foxtable.DataRow In 全表(基础表).DataRows
+        For Each basic As Foxtable.DataRow In basics.DataRows
             If basic("SS_basic") <= 0 AndAlso basic("AF_basic") <= 0 Then Continue For
             Dim staff As Foxtable.DataRow = staffs.Find("员工编号 = " & 文本值(basic("staffId")))
             If staff Is Nothing OrElse staff.IsNull("入职日期") OrElse CDate(staff("入职日期")).Date > last Then Continue For
@@ -143,12 +144,57 @@ Public Module 社保函数
             r("belongedMonth") = month
             r("staffId") = basic("staffId")
             r("staffName") = staff("员工姓名")
-            For Each col As String In {"belongedCompany", "socialSecurityType", "SS_basic", "accumulateFundType", "AF_basic"}
-                r(col) = basic(col)
+            For Each col As System.Data.DataColumn In data.BaseTable.Columns
+                If col.ColumnName <> "id" AndAlso r.IsNull(col.ColumnName) AndAlso basics.DataCols.Contains(col.ColumnName) Then r(col.ColumnName) = basic(col.ColumnName)
             Next
             count += 1
         Next
         data.Save()
         Return count
+    End Function
+
+    ''' <summary>Rate columns of a social-insurance type (lyg_hr_social_security_type: socialSecurityType and these
+    ''' shares) and the amount columns SS_*_company/SS_*_person of the payroll basics that they give.</summary>
+    Private ReadOnly 社保项目 As String() = {"old_company", "old_person", "job_company", "job_person", "med_company", "med_person", "born_company", "damage_company"}
+
+    ''' <summary>Recomputes each staff's social-insurance amounts in the payroll basics from the rates of the
+    ''' staff's type: each item is its base times its rate, to the cent (the medical items on SS_basic_medical
+    ''' when it is set, the others on SS_basic), with company, personal and whole totals. A staff without a
+    ''' known type pays nothing. Returns the number of rows computed.</summary>
+    Public Function 计算社保基础数据(ByVal ParamArray Args() As Object) As Object
+        Dim types As Foxtable.DataTable = 全表("lyg_hr_social_security_type")
+        Dim basics As Foxtable.DataTable = 全表(基础表)
+        For Each basic As Foxtable.DataRow In basics.DataRows
+            Dim rate As Foxtable.DataRow = types.Find("socialSecurityType = " & 文本值(basic("socialSecurityType")))
+            Dim company As Double = 0, person As Double = 0
+            For Each item As String In 社保项目
+                Dim base As Double = If(item.StartsWith("med") AndAlso basic("SS_basic_medical") > 0, basic("SS_basic_medical"), basic("SS_basic"))
+                Dim amount As Double = If(rate Is Nothing, 0, Math.Round(base * rate(item), 2, MidpointRounding.AwayFromZero))
+                basic("SS_" & item) = amount
+                If item.EndsWith("company") Then company += amount Else person += amount
+            Next
+            basic("SS_total_company") = company
+            basic("SS_total_person") = person
+            basic("SS_total") = company + person
+        Next
+        basics.Save()
+        Return basics.DataRows.Count
+    End Function
+
+    ''' <summary>Recomputes each staff's housing-fund amounts in the payroll basics from the company and personal
+    ''' rates of the staff's type (lyg_hr_accumulate_fund_type: accumulateFundType, company, person): AF_basic
+    ''' times each rate, to the yuan as housing funds are paid, and their total. A staff without a known type
+    ''' pays nothing. Returns the number of rows computed.</summary>
+    Public Function 计算公积金基础数据(ByVal ParamArray Args() As Object) As Object
+        Dim types As Foxtable.DataTable = 全表("lyg_hr_accumulate_fund_type")
+        Dim basics As Foxtable.DataTable = 全表(基础表)
+        For Each basic As Foxtable.DataRow In basics.DataRows
+            Dim rate As Foxtable.DataRow = types.Find("accumulateFundType = " & 文本值(basic("accumulateFundType")))
+            basic("AF_company") = If(rate Is Nothing, 0, Math.Round(basic("AF_basic") * rate("company"), MidpointRounding.AwayFromZero))
+            basic("AF_person") = If(rate Is Nothing, 0, Math.Round(basic("AF_basic") * rate("person"), MidpointRounding.AwayFromZero))
+            basic("AF_total") = basic("AF_company") + basic("AF_person")
+        Next
+        basics.Save()
+        Return basics.DataRows.Count
     End Function
 End Module
