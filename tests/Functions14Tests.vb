@@ -168,4 +168,52 @@ Public Class Functions14Tests
         Assert.Equal("A:10|B:-1", Value("select group_concat(员工编号 || ':' || 年假天数, '|') from (select * from lyg_hr_annual_leave where 年度 = '" & y & "' order by 员工编号)"))
         Assert.Equal(0, Functions.Execute("初始化年假数据"))
     End Sub
+
+    ''' <summary>A WeCom service with the clock-in app and clock-ins (user, time) of its own.</summary>
+    Private Shared Function ClockIns(ByVal ParamArray checkins() As Tuple(Of String, Date)) As WeCom.WeComServer
+        Dim wecom As New WeCom.WeComServer
+        wecom.AddApp(WXCorpID, WXSecret, 3010011)
+        WXApiHost = wecom.Url
+        For Each c In checkins
+            wecom.Checkins.Add(New JObject From {{"userid", c.Item1}, {"checkin_type", "上班打卡"}, {"exception_type", ""}, {"checkin_time", CLng(timeStamp(c.Item2))}})
+        Next
+        Exec("create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 离职日期 datetime)",
+             "create table lyg_hr_wechat_checkin (id integer primary key, staffId text, checkinTime datetime, checkinType text, exceptionType text)")
+        Return wecom
+    End Function
+
+    <Fact>
+    Public Sub MonthsClockInsReachTheMonthsLastSecondForStaffNotGoneBefore()
+        Using wecom = ClockIns(Tuple.Create("A", #1/1/2024#), Tuple.Create("A", #1/31/2024 11:59:59 PM#), Tuple.Create("A", #2/1/2024#), Tuple.Create("B", #1/2/2024#), Tuple.Create("C", #1/3/2024#))
+            Exec("insert into 基础档案_员工 (员工编号, 离职日期) values ('A', null), ('B', '2023-12-31 00:00:00'), ('C', '2024-01-01 00:00:00')")
+            Assert.Equal(3, Functions.Execute("同步微信打卡时间", 2024, 1))
+            Assert.Equal(0, Functions.Execute("同步微信打卡时间", 2024, 1))
+            Assert.Equal("A 2024-01-01 00:00:00|A 2024-01-31 23:59:59|C 2024-01-03 00:00:00", Value("select group_concat(staffId || ' ' || strftime('%Y-%m-%d %H:%M:%S', checkinTime), '|') from (select * from lyg_hr_wechat_checkin order by staffId, checkinTime)"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BatchesAreADayAndAHundredUsersEach()
+        Using wecom = ClockIns(Tuple.Create("S101", #2/29/2024 8:00:00 AM#))
+            Exec("with recursive n(i) as (select 1 union all select i + 1 from n where i < 101) insert into 基础档案_员工 (员工编号) select 'S' || i from n")
+            Assert.Equal(1, Functions.Execute("同步微信打卡时间分批次", 2024, 2))
+            Assert.Equal(58, wecom.CheckinRequests.Count)
+            Assert.True(wecom.CheckinRequests.All(Function(r) CLng(r("endtime")) - CLng(r("starttime")) = 86399 AndAlso r("useridlist").Count() <= 100))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutomaticSyncGoesOnFromTheLastClockInKept()
+        Dim last As Date = Date.Now.AddMinutes(-2)
+        last = last.AddTicks(-(last.Ticks Mod TimeSpan.TicksPerSecond))
+        Using wecom = ClockIns(Tuple.Create("A", last.AddMinutes(-1)), Tuple.Create("A", last.AddMinutes(1)))
+            Exec("insert into 基础档案_员工 (员工编号) values ('A')", "insert into lyg_hr_wechat_checkin (staffId, checkinTime) values ('A', '" & last.ToString("yyyy-MM-dd HH:mm:ss") & "')")
+            Assert.Equal(1, Functions.Execute("自动同步打卡数据"))
+            Assert.Equal(2L, Value("select count(*) from lyg_hr_wechat_checkin"))
+            Dim secret As String = WXSecret
+            WXSecret = "wrong"
+            Assert.Throws(Of InvalidOperationException)(Sub() Functions.Execute("自动同步打卡数据"))
+            WXSecret = secret
+        End Using
+    End Sub
 End Class
