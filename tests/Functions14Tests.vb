@@ -216,4 +216,22 @@ Public Class Functions14Tests
             WXSecret = secret
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PreJobExamListAndAccountsGoThroughTheExamSystem()
+        Using exam As New Exam.ExamServer
+            ExamApiHost = exam.Url
+            exam.Papers.Add(New JObject From {{"subjectId", 39}, {"id", 7}, {"name", "上岗考试A"}})
+            exam.Papers.Add(New JObject From {{"subjectId", 40}, {"id", 8}, {"name", "其他"}})
+            Dim papers As JArray = JObject.Parse(CStr(Functions.Execute("获取指定科目的试卷列表", 39)))("data")
+            Assert.Equal({"上岗考试A:7"}, papers.Select(Function(p) p("name").ToString() & ":" & p("id").ToString()))
+            Exec("create table lyg_hr_pre_job_exam (id integer primary key, resumeId integer, username text, name text, phone text, email text, exam_status text)")
+            Assert.True(Functions.Execute("添加到预上岗考试列表中", 5, "张三", "13800000000 ", "z@x.cn"))
+            Assert.False(Functions.Execute("添加到预上岗考试列表中", 5, "张三", "13800000000", "z@x.cn"))
+            Assert.Equal("13800000000|未开启", Value("select username || '|' || exam_status from lyg_hr_pre_job_exam"))
+            Assert.Equal("200", CStr(JObject.Parse(CStr(Functions.Execute("开通预上岗考试账号", "13800000000")))("code")))
+            Assert.Equal("张三|z@x.cn", exam.Accounts("13800000000")("name").ToString() & "|" & exam.Accounts("13800000000")("email").ToString())
+            Assert.NotEqual("200", CStr(JObject.Parse(CStr(Functions.Execute("开通预上岗考试账号", "13800000000")))("code")))
+        End Using
+    End Sub
 End Class

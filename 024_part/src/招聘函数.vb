@@ -1,5 +1,6 @@
 Option Compare Text
 Imports Foxtable
+Imports Newtonsoft.Json.Linq
 
 ''' <summary>The application's recruitment functions, called through Functions.Execute.</summary>
 Public Module 招聘函数
@@ -95,5 +96,50 @@ Public Module 招聘函数
         Next
         leaves.Save()
         Return made
+    End Function
+
+    '考试系统接口地址(新琅琊阁平台)
+    Public ExamApiHost As String = "http://" & newLygIp
+
+    ''' <summary>The exam papers of the subject Args(0) in the exam system: its JSON answer, whose data lists each
+    ''' paper's name and id.</summary>
+    Public Function 获取指定科目的试卷列表(ByVal ParamArray Args() As Object) As Object
+        Using web As New System.Net.WebClient With {.Encoding = System.Text.Encoding.UTF8}
+            Return web.DownloadString(ExamApiHost & "/api/paper/list?subjectId=" & Uri.EscapeDataString(CStr(Args(0))))
+        End Using
+    End Function
+
+    ''' <summary>Adds the candidate of the resume Args(0), named Args(1), with the phone Args(2) and the mail
+    ''' Args(3), to the pre-job exam list (lyg_hr_pre_job_exam: resumeId, username, name, phone, email,
+    ''' exam_status): the user name is the phone number, the account not opened yet (未开启). False when the
+    ''' resume is in the list already.</summary>
+    Public Function 添加到预上岗考试列表中(ByVal ParamArray Args() As Object) As Object
+        Dim list As Foxtable.DataTable = 全表("lyg_hr_pre_job_exam")
+        If list.Find("resumeId = " & CLng(Args(0))) IsNot Nothing Then Return False
+        Dim r As Foxtable.DataRow = list.AddNew()
+        r("resumeId") = CLng(Args(0))
+        r("username") = CStr(Args(2)).Trim()
+        r("name") = CStr(Args(1)).Trim()
+        r("phone") = CStr(Args(2)).Trim()
+        r("email") = CStr(Args(3)).Trim()
+        r("exam_status") = "未开启"
+        r.Save()
+        Return True
+    End Function
+
+    ''' <summary>Opens the exam account of the user Args(0) of the pre-job exam list in the exam system, with the
+    ''' candidate's name, phone and mail. Returns the system's JSON answer (code "200" when opened).</summary>
+    Public Function 开通预上岗考试账号(ByVal ParamArray Args() As Object) As Object
+        Dim account As New JObject From {{"username", CStr(Args(0) & "")}}
+        Dim r As Foxtable.DataRow = 全表("lyg_hr_pre_job_exam").Find("username = " & 文本值(Args(0)))
+        If r IsNot Nothing Then
+            For Each col As String In {"name", "phone", "email"}
+                account(col) = CStr(r(col))
+            Next
+        End If
+        Using web As New System.Net.WebClient With {.Encoding = System.Text.Encoding.UTF8}
+            web.Headers(System.Net.HttpRequestHeader.ContentType) = "application/json"
+            Return web.UploadString(ExamApiHost & "/api/account/open", account.ToString())
+        End Using
     End Function
 End Module
