@@ -234,4 +234,32 @@ Public Class Functions14Tests
             Assert.NotEqual("200", CStr(JObject.Parse(CStr(Functions.Execute("开通预上岗考试账号", "13800000000")))("code")))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub OnboardingTextGoesToTheStaffsMobileSignedWithTheCompany()
+        Using sms As New Sms.SmsServer
+            SmsApiHost = sms.Url
+            Exec("create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 通讯电话 text, 公司邮箱 text, 劳动合同类型 text)",
+                 "create table lyg_basic_company (id integer primary key, companyName text, companyShortName text)",
+                 "insert into lyg_basic_company (companyName, companyShortName) values ('示例医药有限公司', '示例医药'), ('无简称公司', '')",
+                 "insert into 基础档案_员工 (员工编号, 员工姓名, 通讯电话, 公司邮箱, 劳动合同类型) values ('A1', '张三', '13800000000', 'zs@corp.example', '示例医药有限公司'), ('A2', '李四', '1380000', '', '示例医药有限公司'), ('A3', '王五', '13900000000', '', '无简称公司')")
+            Assert.True(Functions.Execute("发送入职短信", "A1"))
+            Assert.Equal({False, False, False}, {Functions.Execute("发送入职短信", "A2"), Functions.Execute("发送入职短信", "A3"), Functions.Execute("发送入职短信", "A9")})
+            Dim sent As JObject = Nothing
+            Assert.True(sms.Messages.TryDequeue(sent))
+            Assert.Equal("13800000000", CStr(sent("mobile")))
+            Assert.StartsWith("【示例医药】张三您好", CStr(sent("content")))
+            Assert.Contains("zs@corp.example", CStr(sent("content")))
+            Assert.Empty(sms.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ResumeLibrarySignOnIsSignedForTheUser()
+        _UserID = "E'1"
+        Dim url As New Uri(CStr(Functions.Execute("生成简历库单点登录")))
+        Dim q = Web.HttpUtility.ParseQueryString(url.Query)
+        Assert.Equal({"E'1", MD5("E'1" & q("timestamp") & keyEncrypt1, 32)}, {q("staffId"), q("sign")})
+        Assert.InRange(CLng(q("timestamp")), CLng(timeStamp(Now)) - 5, CLng(timeStamp(Now)))
+    End Sub
 End Class

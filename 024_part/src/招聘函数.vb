@@ -142,4 +142,34 @@ Public Module 招聘函数
             Return web.UploadString(ExamApiHost & "/api/account/open", account.ToString())
         End Using
     End Function
+
+    '短信网关接口地址
+    Public SmsApiHost As String = "http://sms.corp.example"
+    '简历库网页系统地址
+    Public ResumeWebHost As String = "http://hr.corp.example/resume"
+
+    ''' <summary>Sends the onboarding text to the new staff Args(0) (员工编号) through the SMS gateway: signed with
+    ''' the short name of the staff's company (lyg_basic_company: companyName, companyShortName; the staff's
+    ''' company is 劳动合同类型), it gives the staff number and company mailbox. True when the gateway takes
+    ''' it; False when the staff, the company's short name or an 11-digit mobile (通讯电话) is missing, or the
+    ''' gateway refuses.</summary>
+    Public Function 发送入职短信(ByVal ParamArray Args() As Object) As Object
+        Dim staff As Foxtable.DataRow = 全表("基础档案_员工").Find("员工编号 = " & 文本值(Args(0)))
+        If staff Is Nothing OrElse Not Text.RegularExpressions.Regex.IsMatch(CStr(staff("通讯电话")), "^[0-9]{11}$") Then Return False
+        Dim company As Foxtable.DataRow = 全表("lyg_basic_company").Find("companyName = " & 文本值(staff("劳动合同类型")))
+        If company Is Nothing OrElse company("companyShortName") = "" Then Return False
+        Dim content As String = "【" & company("companyShortName") & "】" & staff("员工姓名") & "您好,欢迎加入" & company("companyName") & "!您的工号为" & staff("员工编号") & ",公司邮箱为" & staff("公司邮箱") & ",请于入职当日登录。"
+        Using web As New System.Net.WebClient With {.Encoding = System.Text.Encoding.UTF8}
+            web.Headers(System.Net.HttpRequestHeader.ContentType) = "application/json"
+            Dim answer As JObject = JObject.Parse(web.UploadString(SmsApiHost & "/sms/send", New JObject From {{"mobile", CStr(staff("通讯电话"))}, {"content", content}}.ToString()))
+            Return CInt(answer("code")) = 0
+        End Using
+    End Function
+
+    ''' <summary>The single-sign-on address of the resume-library web system for the signed-in user: the staff
+    ''' number, the time (Unix seconds) and their MD5 signature with the key keyEncrypt1.</summary>
+    Public Function 生成简历库单点登录(ByVal ParamArray Args() As Object) As Object
+        Dim stamp As String = CStr(timeStamp(Now))
+        Return ResumeWebHost & "/sso?staffId=" & encodeURI(_UserID) & "&timestamp=" & stamp & "&sign=" & MD5(_UserID & stamp & keyEncrypt1, 32)
+    End Function
 End Module
