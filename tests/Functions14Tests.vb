@@ -262,4 +262,40 @@ Public Class Functions14Tests
         Assert.Equal({"E'1", MD5("E'1" & q("timestamp") & keyEncrypt1, 32)}, {q("staffId"), q("sign")})
         Assert.InRange(CLng(q("timestamp")), CLng(timeStamp(Now)) - 5, CLng(timeStamp(Now)))
     End Sub
+
+    <Fact>
+    Public Sub ThisMonthsServiceFeesFollowTheCompany()
+        Exec("create table lyg_hr_social_security_data (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, belongedCompany text, payment_service double)",
+             "create table lyg_hr_third_party_service_fee (id integer primary key, belongedCompany text, fee double)",
+             "insert into lyg_hr_third_party_service_fee (belongedCompany, fee) values ('上海公司', 60)",
+             "insert into lyg_hr_social_security_data (belongedYear, belongedMonth, staffId, belongedCompany, payment_service) values (" & Date.Today.Year & ", " & Date.Today.Month & ", 'A', '上海公司', null), (" & Date.Today.Year & ", " & Date.Today.Month & ", 'B', '北京公司', 9), (2000, 1, 'C', '上海公司', null)")
+        Assert.Equal(1, Functions.Execute("导入当月社保公积金第三方服务费"))
+        Assert.Equal("A:60.0|B:0.0|C:-", Value("select group_concat(staffId || ':' || ifnull(payment_service, '-'), '|') from lyg_hr_social_security_data"))
+    End Sub
+
+    <Fact>
+    Public Sub AuditedSalaryChangesAreImportedOnce()
+        Exec("create table lyg_hr_payment_basic (id integer primary key, staffId text, belongedCompany text, paymentBasic double)",
+             "create table lyg_hr_salary_change (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, company text, paymentBasicChange double, status text, beDel integer)",
+             "insert into lyg_hr_payment_basic (staffId, belongedCompany, paymentBasic) values ('A', '旧公司', 5000)",
+             "insert into lyg_hr_salary_change (belongedYear, belongedMonth, staffId, company, paymentBasicChange, status, beDel) values (2024, 3, 'A', '新公司', 500, '已审核', 0), (2024, 3, 'B', '', 4000, '已审核', 0), (2024, 3, 'A', '', 100, '提交', 0), (2024, 3, 'A', '', 100, '已审核', 1), (2024, 4, 'A', '', 100, '已审核', 0)")
+        Assert.Equal(2, Functions.Execute("导入工资调整", 2024, 3))
+        Assert.Equal(0, Functions.Execute("导入工资调整", 2024, 3))
+        Assert.Equal("A:新公司:5500.0|B::4000.0", Value("select group_concat(staffId || ':' || ifnull(belongedCompany, '') || ':' || paymentBasic, '|') from lyg_hr_payment_basic"))
+    End Sub
+
+    <Fact>
+    Public Sub PayrollMonthHoldsWhoWorkedInItAndTheirAllowances()
+        Exec("create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 劳动合同类型 text, 部门名称 text, 职员身份 text, 入职日期 datetime, 离职日期 datetime)",
+             "create table lyg_hr_payment_month (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, staffName text, belongedCompany text, 部门名称 text, 职员身份 text, 入职日期 datetime, 离职日期 datetime, allowance double)",
+             "create table lyg_hr_allowance (id integer primary key, belongedYear integer, belongedMonth integer, staffId text, amount double, 状态 text)",
+             "insert into 基础档案_员工 (员工编号, 员工姓名, 劳动合同类型, 入职日期, 离职日期) values ('A', '甲', '上海公司', '2024-02-29 00:00:00', null), ('B', '乙', '上海公司', '2020-01-01 00:00:00', '2024-02-01 00:00:00'), ('C', '丙', '', '2020-01-01 00:00:00', '2024-01-31 00:00:00'), ('D', '丁', '', '2024-03-01 00:00:00', null)",
+             "insert into lyg_hr_allowance (belongedYear, belongedMonth, staffId, amount, 状态) values (2024, 2, 'A', 100, '已审核'), (2024, 2, 'A', 50.5, '已审核'), (2024, 2, 'A', 70, '待审核'), (2024, 3, 'B', 80, '已审核')")
+        Assert.Equal(2, Functions.Execute("同步个人信息", 2024, 2))
+        Exec("update 基础档案_员工 set 员工姓名 = '甲二' where 员工编号 = 'A'")
+        Assert.Equal(0, Functions.Execute("同步个人信息", 2024, 2))
+        Assert.Equal(150.5, Functions.Execute("导入补贴数据", New Object() {2024, 2}))
+        Assert.Equal("A:甲二:上海公司:150.5|B:乙:上海公司:0.0", Value("select group_concat(staffId || ':' || staffName || ':' || belongedCompany || ':' || allowance, '|') from lyg_hr_payment_month"))
+        Assert.Equal(0.0, Functions.Execute("导入补贴数据", 2024, 5))
+    End Sub
 End Class

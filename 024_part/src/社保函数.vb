@@ -197,4 +197,22 @@ Public Module 社保函数
         basics.Save()
         Return basics.DataRows.Count
     End Function
+
+    ''' <summary>Imports this month's third-party service fees (lyg_hr_third_party_service_fee: belongedCompany,
+    ''' fee, what the agency of that company charges a head a month) into this month's insurance data: each
+    ''' row's payment_service is its company's fee, 0 when the company has none. Returns the number of rows
+    ''' that got a fee.</summary>
+    Public Function 导入当月社保公积金第三方服务费(ByVal ParamArray Args() As Object) As Object
+        Dim fees As Foxtable.DataTable = 全表("lyg_hr_third_party_service_fee")
+        Dim data As Foxtable.DataTable = 全表("lyg_hr_social_security_data")
+        Dim count As Integer = 0
+        For Each r As Foxtable.DataRow In data.DataRows
+            If r("belongedYear") <> Date.Today.Year OrElse r("belongedMonth") <> Date.Today.Month Then Continue For
+            Dim fee As Foxtable.DataRow = fees.Find("belongedCompany = " & 文本值(r("belongedCompany")))
+            r("payment_service") = If(fee Is Nothing, 0, fee("fee"))
+            If fee IsNot Nothing Then count += 1
+        Next
+        data.Save()
+        Return count
+    End Function
 End Module

@@ -4,7 +4,7 @@ Imports Foxtable
 ''' <summary>The application's payroll and contract functions, called through Functions.Execute. Contracts are
 ''' lyg_hr_contract_new (id, staffId, staffName, contractType, personType, belongedCompany, startDate, status,
 ''' isEnabled "是"/"否"); salary changes lyg_hr_salary_change (id, belongedYear, belongedMonth, staffId,
-''' staffName, personType, changeType, formerCompany, company, relateId, status, beDel).</summary>
+''' staffName, personType, changeType, formerCompany, company, paymentBasicChange, relateId, status, beDel).</summary>
 Public Module 薪资函数
     Private Const 合同表 As String = "lyg_hr_contract_new"
     Private Const 薪资变更表 As String = "lyg_hr_salary_change"
@@ -68,5 +68,82 @@ Public Module 薪资函数
         Dim repeated As String = String.Join("|", counts.Where(Function(p) p.Value > 1).Select(Function(p) p.Key))
         If repeated > "" Then MessageBox.Show("以下员工本月有重复薪资变更:" & repeated, "提示")
         Return repeated
+    End Function
+
+    ''' <summary>Imports the audited (已审核) salary changes of the month Args(0)/Args(1) into the staff's payroll
+    ''' basics (made when missing): the company becomes the change's company and the basic pay (paymentBasic)
+    ''' grows by the change's paymentBasicChange. Each change imported is marked 已导入, so none is imported
+    ''' twice. Returns the number imported.</summary>
+    Public Function 导入工资调整(ByVal ParamArray Args() As Object) As Object
+        Dim changes As Foxtable.DataTable = 全表(薪资变更表)
+        Dim basics As Foxtable.DataTable = 全表(基础表)
+        Dim count As Integer = 0
+        For Each change As Foxtable.DataRow In changes.DataRows
+            If change("belongedYear") <> CInt(Args(0)) OrElse change("belongedMonth") <> CInt(Args(1)) OrElse change("status") <> "已审核" OrElse change("beDel") <> 0 Then Continue For
+            Dim basic As Foxtable.DataRow = basics.Find("staffId = " & 文本值(change("staffId")))
+            If basic Is Nothing Then
+                basic = basics.AddNew()
+                basic("staffId") = change("staffId")
+            End If
+            If change("company") > "" Then basic("belongedCompany") = change("company")
+            basic("paymentBasic") = basic("paymentBasic") + change("paymentBasicChange")
+            change("status") = "已导入"
+            count += 1
+        Next
+        basics.Save()
+        changes.Save()
+        Return count
+    End Function
+
+    ''' <summary>Syncs the staff's personal information into the payroll of the month Args(0)/Args(1)
+    ''' (lyg_hr_payment_month: belongedYear, belongedMonth, staffId, staffName, belongedCompany, 部门名称, 职员身份,
+    ''' 入职日期, 离职日期): a row for each staff employed in the month (入职日期 not after its last day, 离职日期 not
+    ''' before its first), made when missing, and its information taken afresh from the staff file (the company
+    ''' is 劳动合同类型). Returns the number of rows made.</summary>
+    Public Function 同步个人信息(ByVal ParamArray Args() As Object) As Object
+        Dim year As Integer = CInt(Args(0)), month As Integer = CInt(Args(1))
+        Dim first As New Date(year, month, 1)
+        Dim payroll As Foxtable.DataTable = 全表("lyg_hr_payment_month")
+        Dim made As Integer = 0
+        For Each staff As Foxtable.DataRow In 全表("基础档案_员工").DataRows
+            If staff.IsNull("入职日期") OrElse CDate(staff("入职日期")).Date >= first.AddMonths(1) Then Continue For
+            If Not staff.IsNull("离职日期") AndAlso CDate(staff("离职日期")).Date < first Then Continue For
+            Dim r As Foxtable.DataRow = payroll.Find("staffId = " & 文本值(staff("员工编号")) & " And belongedYear = " & year & " And belongedMonth = " & month)
+            If r Is Nothing Then
+                r = payroll.AddNew()
+                r("belongedYear") = year
+                r("belongedMonth") = month
+                r("staffId") = staff("员工编号")
+                made += 1
+            End If
+            r("staffName") = staff("员工姓名")
+            r("belongedCompany") = staff("劳动合同类型")
+            For Each col As String In {"部门名称", "职员身份", "入职日期", "离职日期"}
+                r(col) = staff(col)
+            Next
+        Next
+        payroll.Save()
+        Return made
+    End Function
+
+    ''' <summary>Imports the audited (状态 已审核) allowances of the month Args(0)/Args(1) (lyg_hr_allowance:
+    ''' belongedYear, belongedMonth, staffId, amount, 状态) into that month's payroll (lyg_hr_payment_month): each
+    ''' row's allowance is the sum of its staff's, 0 when none. Returns the month's allowance total.</summary>
+    Public Function 导入补贴数据(ByVal ParamArray Args() As Object) As Object
+        Dim year As Integer = CInt(Args(0)), month As Integer = CInt(Args(1))
+        Dim sums As New Dictionary(Of String, Double)
+        For Each a As Foxtable.DataRow In 全表("lyg_hr_allowance").DataRows
+            If a("belongedYear") <> year OrElse a("belongedMonth") <> month OrElse a("状态") <> "已审核" Then Continue For
+            sums(CStr(a("staffId"))) = If(sums.ContainsKey(CStr(a("staffId"))), sums(CStr(a("staffId"))), 0) + CDbl(a("amount"))
+        Next
+        Dim payroll As Foxtable.DataTable = 全表("lyg_hr_payment_month")
+        Dim total As Double = 0
+        For Each r As Foxtable.DataRow In payroll.DataRows
+            If r("belongedYear") <> year OrElse r("belongedMonth") <> month Then Continue For
+            r("allowance") = If(sums.ContainsKey(CStr(r("staffId"))), sums(CStr(r("staffId"))), 0)
+            total += r("allowance")
+        Next
+        payroll.Save()
+        Return total
     End Function
 End Module
