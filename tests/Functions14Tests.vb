@@ -298,4 +298,21 @@ Public Class Functions14Tests
         Assert.Equal("A:甲二:上海公司:150.5|B:乙:上海公司:0.0", Value("select group_concat(staffId || ':' || staffName || ':' || belongedCompany || ':' || allowance, '|') from lyg_hr_payment_month"))
         Assert.Equal(0.0, Functions.Execute("导入补贴数据", 2024, 5))
     End Sub
+
+    <Fact>
+    Public Sub AttendanceSheetTakesEachDaysFirstAndLastClockInAndNonSalesStatusFollowsIt()
+        Dim days As String = String.Join(", ", Enumerable.Range(1, 31).Select(Function(d) "day" & d & "A datetime, day" & d & "B datetime"))
+        Exec("create table lyg_hr_attendance_month (id integer primary key, staffId text, staffName text, belongedYear integer, belongedMonth integer, checkDays integer, checkDaysStandard integer, lateTimes integer, earlyTimes integer, absentDays integer, " & days & ")",
+             "create table lyg_hr_wechat_checkin (id integer primary key, staffId text, checkinTime datetime)",
+             "create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 职员身份 text, 入职日期 datetime, 离职日期 datetime)",
+             "insert into 基础档案_员工 (员工编号, 员工姓名, 职员身份, 入职日期) values ('A', '甲', '非销售', '2024-02-01 00:00:00'), ('C', '丙', '销售', '2020-01-01 00:00:00'), ('D', '丁', '非销售', '2024-02-29 00:00:00')",
+             "insert into lyg_hr_wechat_checkin (staffId, checkinTime) values ('A', '2024-02-01 18:05:00'), ('A', '2024-02-01 08:55:00'), ('A', '2024-02-01 12:00:00'), ('A', '2024-02-29 09:10:00'), ('A', '2024-03-01 08:00:00'), ('C', '2024-01-31 08:00:00'), ('C', '2024-02-02 08:00:00'), ('D', '2024-02-29 08:00:00'), ('D', '2024-02-29 18:00:00')",
+             "insert into lyg_hr_attendance_month (staffId, belongedYear, belongedMonth, day5A) values ('A', 2024, 2, '2024-02-05 08:00:00')")
+        Assert.Equal(3, Functions.Execute("同步考勤数据", 2024, 2))
+        Assert.Equal("甲|08:55|18:05|09:10|-|-|2|21", Value("select staffName || '|' || strftime('%H:%M', day1A) || '|' || strftime('%H:%M', day1B) || '|' || strftime('%H:%M', day29A) || '|' || ifnull(day29B, '-') || '|' || ifnull(day5A, '-') || '|' || checkDays || '|' || checkDaysStandard from lyg_hr_attendance_month where staffId = 'A'"))
+        Assert.Equal(3L, Value("select count(*) from lyg_hr_attendance_month"))
+        Assert.Equal(2, Functions.Execute("按照年月计算非销考勤状态", 2024, 2))
+        Assert.Equal("A:1,1,19|C:-|D:0,0,0", Value("select group_concat(staffId || ':' || ifnull(lateTimes || ',' || earlyTimes || ',' || absentDays, '-'), '|') from (select * from lyg_hr_attendance_month order by staffId)"))
+        Assert.Equal(0, Functions.Execute("同步考勤数据", 2024, 4))
+    End Sub
 End Class

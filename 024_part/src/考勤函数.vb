@@ -75,4 +75,79 @@ Public Module 考勤函数
         Next
         Return 同步打卡(since, Date.Now, False)
     End Function
+
+    ''' <summary>The working days (Monday to Friday) of the month that starts on first.</summary>
+    Private Function 工作日(ByVal first As Date) As List(Of Date)
+        Return Enumerable.Range(0, Date.DaysInMonth(first.Year, first.Month)).Select(Function(i) first.AddDays(i)).Where(Function(d) d.DayOfWeek <> DayOfWeek.Saturday AndAlso d.DayOfWeek <> DayOfWeek.Sunday).ToList()
+    End Function
+
+    ''' <summary>Syncs the clock-ins kept of the month Args(0)/Args(1) into its attendance sheet
+    ''' (lyg_hr_attendance_month: staffId, staffName, belongedYear, belongedMonth, checkDays, checkDaysStandard,
+    ''' day1A/day1B ... day31A/day31B): for each staff who clocked in that month, a row (made when missing)
+    ''' whose dayNA is the day's first clock-in and dayNB its last (when there are two or more), checkDays the
+    ''' days clocked in and checkDaysStandard the month's working days. Returns the number of rows synced.</summary>
+    Public Function 同步考勤数据(ByVal ParamArray Args() As Object) As Object
+        Dim year As Integer = CInt(Args(0)), month As Integer = CInt(Args(1))
+        Dim first As New Date(year, month, 1)
+        Dim sheet As Foxtable.DataTable = 全表("lyg_hr_attendance_month")
+        Dim staffs As Foxtable.DataTable = 全表("基础档案_员工")
+        Dim checks = 全表(打卡表).DataRows.Where(Function(c) CDate(c("checkinTime")) >= first AndAlso CDate(c("checkinTime")) < first.AddMonths(1)).GroupBy(Function(c) CStr(c("staffId")))
+        For Each staff In checks
+            Dim r As Foxtable.DataRow = sheet.Find("staffId = " & 文本值(staff.Key) & " And belongedYear = " & year & " And belongedMonth = " & month)
+            If r Is Nothing Then
+                r = sheet.AddNew()
+                r("staffId") = staff.Key
+                r("belongedYear") = year
+                r("belongedMonth") = month
+            End If
+            Dim person As Foxtable.DataRow = staffs.Find("员工编号 = " & 文本值(staff.Key))
+            If person IsNot Nothing Then r("staffName") = person("员工姓名")
+            For d As Integer = 1 To 31
+                r("day" & d & "A") = Nothing
+                r("day" & d & "B") = Nothing
+            Next
+            Dim days = staff.Select(Function(c) CDate(c("checkinTime"))).GroupBy(Function(t) t.Day)
+            For Each day In days
+                r("day" & day.Key & "A") = day.Min()
+                If day.Count() > 1 Then r("day" & day.Key & "B") = day.Max()
+            Next
+            r("checkDays") = days.Count()
+            r("checkDaysStandard") = 工作日(first).Count
+        Next
+        sheet.Save()
+        Return checks.Count()
+    End Function
+
+    ''' <summary>Computes the attendance status of the non-sales staff (职员身份 非销售) in the attendance sheet of
+    ''' the month Args(0)/Args(1): on each working day of their employment (from 入职日期 to 离职日期) a day
+    ''' without clock-in is an absence (absentDays), a first clock-in after 9:00 a late arrival (lateTimes) and
+    ''' a last clock-in before 18:00, or none, an early leave (earlyTimes). Returns the number of rows computed.</summary>
+    Public Function 按照年月计算非销考勤状态(ByVal ParamArray Args() As Object) As Object
+        Dim first As New Date(CInt(Args(0)), CInt(Args(1)), 1)
+        Dim sheet As Foxtable.DataTable = 全表("lyg_hr_attendance_month")
+        Dim staffs As Foxtable.DataTable = 全表("基础档案_员工")
+        Dim count As Integer = 0
+        For Each r As Foxtable.DataRow In sheet.DataRows
+            If r("belongedYear") <> first.Year OrElse r("belongedMonth") <> first.Month Then Continue For
+            Dim person As Foxtable.DataRow = staffs.Find("员工编号 = " & 文本值(r("staffId")))
+            If person Is Nothing OrElse person("职员身份") <> "非销售" Then Continue For
+            Dim late As Integer = 0, early As Integer = 0, absent As Integer = 0
+            For Each d As Date In 工作日(first)
+                If Not person.IsNull("入职日期") AndAlso d < CDate(person("入职日期")).Date Then Continue For
+                If Not person.IsNull("离职日期") AndAlso d > CDate(person("离职日期")).Date Then Continue For
+                If r.IsNull("day" & d.Day & "A") Then
+                    absent += 1
+                    Continue For
+                End If
+                If CDate(r("day" & d.Day & "A")).TimeOfDay > New TimeSpan(9, 0, 0) Then late += 1
+                If r.IsNull("day" & d.Day & "B") OrElse CDate(r("day" & d.Day & "B")).TimeOfDay < New TimeSpan(18, 0, 0) Then early += 1
+            Next
+            r("lateTimes") = late
+            r("earlyTimes") = early
+            r("absentDays") = absent
+            count += 1
+        Next
+        sheet.Save()
+        Return count
+    End Function
 End Module
