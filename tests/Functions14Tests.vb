@@ -258,7 +258,7 @@ Public Class Functions14Tests
     Public Sub ResumeLibrarySignOnIsSignedForTheUser()
         _UserID = "E'1"
         Dim url As New Uri(CStr(Functions.Execute("生成简历库单点登录")))
-        Dim q = Web.HttpUtility.ParseQueryString(url.Query)
+        Dim q As Dictionary(Of String, String) = url.Query.TrimStart("?"c).Split("&"c).ToDictionary(Function(p) p.Split("="c)(0), Function(p) Uri.UnescapeDataString(p.Split("="c)(1)))
         Assert.Equal({"E'1", MD5("E'1" & q("timestamp") & keyEncrypt1, 32)}, {q("staffId"), q("sign")})
         Assert.InRange(CLng(q("timestamp")), CLng(timeStamp(Now)) - 5, CLng(timeStamp(Now)))
     End Sub
@@ -314,5 +314,16 @@ Public Class Functions14Tests
         Assert.Equal(2, Functions.Execute("按照年月计算非销考勤状态", 2024, 2))
         Assert.Equal("A:1,1,19|C:-|D:0,0,0", Value("select group_concat(staffId || ':' || ifnull(lateTimes || ',' || earlyTimes || ',' || absentDays, '-'), '|') from (select * from lyg_hr_attendance_month order by staffId)"))
         Assert.Equal(0, Functions.Execute("同步考勤数据", 2024, 4))
+    End Sub
+
+    <Fact>
+    Public Sub CandidateJoinsTheWaitingStaffOnce()
+        Exec("create table V招聘模块_招聘人才库 (_Identify integer primary key, 姓名 text, 职位 text, 联系电话 text, 个人邮箱 text)",
+             "create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 职位 text, 通讯电话 text, 个人邮箱 text, 职员身份 text, 雇佣状态 text)",
+             "insert into V招聘模块_招聘人才库 (_Identify, 姓名, 职位, 联系电话, 个人邮箱) values (42, '张三', '医药代表', '13800000000', 'z@x.cn')")
+        Assert.True(Functions.Execute("添加到待入职", 42))
+        Assert.False(Functions.Execute("添加到待入职", 42))
+        Assert.False(Functions.Execute("添加到待入职", 43))
+        Assert.Equal("100042|张三|销售|在职|13800000000", Value("select 员工编号 || '|' || 员工姓名 || '|' || 职员身份 || '|' || 雇佣状态 || '|' || 通讯电话 from 基础档案_员工"))
     End Sub
 End Class

@@ -172,4 +172,27 @@ Public Module 招聘函数
         Dim stamp As String = CStr(timeStamp(Now))
         Return ResumeWebHost & "/sso?staffId=" & encodeURI(_UserID) & "&timestamp=" & stamp & "&sign=" & MD5(_UserID & stamp & keyEncrypt1, 32)
     End Function
+
+    ''' <summary>Adds the candidate of the resume Args(0) (V招聘模块_招聘人才库: _Identify, 姓名, 职位, 联系电话, 个人邮箱)
+    ''' to the staff waiting to join: a staff record (基础档案_员工) in service whose provisional number is "1" and
+    ''' the resume's id (the waiting list is the staff in service numbered 1...), with the candidate's name,
+    ''' position, phone and mail and the staff kind that the position gives. False when the resume is unknown
+    ''' or waiting already.</summary>
+    Public Function 添加到待入职(ByVal ParamArray Args() As Object) As Object
+        Dim cv As Foxtable.DataRow = 全表("V招聘模块_招聘人才库").Find("_Identify = " & CLng(Args(0)))
+        If cv Is Nothing Then Return False
+        Dim staffs As Foxtable.DataTable = 全表("基础档案_员工")
+        Dim id As String = "1" & CLng(Args(0)).ToString("00000")
+        If staffs.Find("员工编号 = " & 文本值(id)) IsNot Nothing Then Return False
+        Dim staff As Foxtable.DataRow = staffs.AddNew()
+        staff("员工编号") = id
+        staff("员工姓名") = cv("姓名")
+        staff("职位") = cv("职位")
+        staff("通讯电话") = cv("联系电话")
+        staff("个人邮箱") = cv("个人邮箱")
+        staff("职员身份") = 简历库判断销售非销售(cv("职位"))
+        staff("雇佣状态") = "在职"
+        staff.Save()
+        Return True
+    End Function
 End Module
