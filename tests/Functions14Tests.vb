@@ -326,4 +326,19 @@ Public Class Functions14Tests
         Assert.False(Functions.Execute("添加到待入职", 43))
         Assert.Equal("100042|张三|销售|在职|13800000000", Value("select 员工编号 || '|' || 员工姓名 || '|' || 职员身份 || '|' || 雇佣状态 || '|' || 通讯电话 from 基础档案_员工"))
     End Sub
+
+    <Fact>
+    Public Sub CompensatoryHoursComeFromWeekendsAndEveningsOfNonSalesStaff()
+        Dim days As String = String.Join(", ", Enumerable.Range(1, 31).Select(Function(d) "day" & d & "A datetime, day" & d & "B datetime"))
+        Exec("create table lyg_hr_attendance_month (id integer primary key, staffId text, belongedYear integer, belongedMonth integer, " & days & ")",
+             "create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 职员身份 text)",
+             "create table lyg_hr_rest_hours (id integer primary key, 员工编号 text, 员工姓名 text, 加班时长 double, 已调休时长 double, 可调休时长 double)",
+             "insert into 基础档案_员工 (员工编号, 员工姓名, 职员身份) values ('A', '甲', '非销售'), ('C', '丙', '销售')",
+             "insert into lyg_hr_rest_hours (员工编号, 员工姓名, 已调休时长) values ('A', '甲', 2)",
+             "insert into lyg_hr_attendance_month (staffId, belongedYear, belongedMonth, day2A, day2B, day3A, day3B, day5A) values " &
+             "('A', 2024, 3, '2024-03-02 09:00:00', '2024-03-02 13:20:00', '2024-03-03 10:00:00', '2024-03-03 09:00:00', '2024-03-05 09:00:00'), ('C', 2024, 3, '2024-03-02 09:00:00', '2024-03-02 18:00:00', null, null, null)",
+             "insert into lyg_hr_attendance_month (staffId, belongedYear, belongedMonth, day29A, day29B) values ('A', 2024, 2, '2024-02-29 08:30:00', '2024-02-29 20:45:00')")
+        Assert.True(Functions.Execute("计算非销可调休时长"))
+        Assert.Equal("A:6.5:4.5", Value("select group_concat(员工编号 || ':' || 加班时长 || ':' || 可调休时长, '|') from lyg_hr_rest_hours"))
+    End Sub
 End Class

@@ -150,4 +150,40 @@ Public Module 考勤函数
         sheet.Save()
         Return count
     End Function
+
+    ''' <summary>Computes the compensatory leave (调休) the non-sales staff have earned, from all their attendance
+    ''' sheets: the hours between the first and last clock-in of a weekend day, and those after 18:00 of a
+    ''' working day, rounded down to the half hour each day. Each staff's row of lyg_hr_rest_hours (员工编号,
+    ''' 员工姓名, 加班时长, 已调休时长, 可调休时长) is made when missing and takes the hours earned, and what is left
+    ''' after the hours taken (已调休时长). True when done.</summary>
+    Public Function 计算非销可调休时长(ByVal ParamArray Args() As Object) As Object
+        Dim hours As New Dictionary(Of String, Double)
+        Dim staffs As Foxtable.DataTable = 全表("基础档案_员工")
+        For Each r As Foxtable.DataRow In 全表("lyg_hr_attendance_month").DataRows
+            Dim person As Foxtable.DataRow = staffs.Find("员工编号 = " & 文本值(r("staffId")))
+            If person Is Nothing OrElse person("职员身份") <> "非销售" Then Continue For
+            Dim earned As Double = 0
+            For d As Integer = 1 To Date.DaysInMonth(r("belongedYear"), r("belongedMonth"))
+                If r.IsNull("day" & d & "A") OrElse r.IsNull("day" & d & "B") Then Continue For
+                Dim a As Date = r("day" & d & "A"), b As Date = r("day" & d & "B")
+                Dim weekend As Boolean = a.DayOfWeek = DayOfWeek.Saturday OrElse a.DayOfWeek = DayOfWeek.Sunday
+                Dim span As TimeSpan = If(weekend, b - a, b - b.Date.AddHours(18))
+                If span > TimeSpan.Zero Then earned += Math.Floor(span.TotalHours * 2) / 2
+            Next
+            hours(CStr(r("staffId"))) = If(hours.ContainsKey(CStr(r("staffId"))), hours(CStr(r("staffId"))), 0) + earned
+        Next
+        Dim rest As Foxtable.DataTable = 全表("lyg_hr_rest_hours")
+        For Each staff As KeyValuePair(Of String, Double) In hours
+            Dim row As Foxtable.DataRow = rest.Find("员工编号 = " & 文本值(staff.Key))
+            If row Is Nothing Then
+                row = rest.AddNew()
+                row("员工编号") = staff.Key
+                row("员工姓名") = staffs.Find("员工编号 = " & 文本值(staff.Key))("员工姓名")
+            End If
+            row("加班时长") = staff.Value
+            row("可调休时长") = staff.Value - row("已调休时长")
+        Next
+        rest.Save()
+        Return True
+    End Function
 End Module
