@@ -48,18 +48,18 @@ Namespace Foxtable
         ''' <summary>Runs the SELECT and returns its rows as a temporary table (which AddNew and Save can change).</summary>
         Public Function ExecuteReader(Optional ByVal editable As Boolean = False) As DataTable
             Dim dt As New DataTable("", ConnectionName, CommandText)
-            dt.Load()
+            If Parameters.Count = 0 Then dt.Load() Else Fill(dt)
             Return dt
         End Function
 
         Public Function ExecuteScalar() As Object
-            Using conn = DataTable.Open(ConnectionName), cmd As New SqliteCommand(Translate(CommandText), conn)
+            Using conn = DataTable.Open(ConnectionName), cmd As SqliteCommand = Command(conn)
                 Return cmd.ExecuteScalar()
             End Using
         End Function
 
         Public Function ExecuteNonQuery() As Integer
-            Using conn = DataTable.Open(ConnectionName), cmd As New SqliteCommand(Translate(CommandText), conn)
+            Using conn = DataTable.Open(ConnectionName), cmd As SqliteCommand = Command(conn)
                 Return cmd.ExecuteNonQuery()
             End Using
         End Function

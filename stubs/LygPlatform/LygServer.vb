@@ -1,0 +1,129 @@
+' Small local replacement of the 琅琊阁 platform's HTTP API (which can't be had here), on 127.0.0.1:
+' /oauth/token gives a registered client an access token, /file/upload keeps a file sent with a valid
+' token and answers its uuid, /message/send keeps a 站内信 whose attachments were uploaded.
+Imports System.IO
+Imports System.Net
+Imports Newtonsoft.Json.Linq
+
+Namespace LygPlatform
+
+    Public Class LygServer
+        Implements IDisposable
+        Private ReadOnly listener As New HttpListener
+        Private ReadOnly clients As New Dictionary(Of String, String)
+        Private ReadOnly tokens As New Concurrent.ConcurrentDictionary(Of String, Boolean)
+        ''' <summary>The host and port the application's setting points at, e.g. 127.0.0.1:port.</summary>
+        Public ReadOnly Property HostAndPort As String
+        ''' <summary>The uploaded files: uuid, then file name and content.</summary>
+        Public ReadOnly Property Files As New Concurrent.ConcurrentDictionary(Of String, KeyValuePair(Of String, Byte()))
+        ''' <summary>The messages sent, as the JSON bodies received.</summary>
+        Public ReadOnly Property Messages As New Concurrent.ConcurrentQueue(Of JObject)
+
+        Public Sub New()
+            Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
+            probe.Start()
+            HostAndPort = "127.0.0.1:" & CType(probe.LocalEndpoint, IPEndPoint).Port
+            probe.Stop()
+            listener.Prefixes.Add("http://" & HostAndPort & "/")
+            listener.Start()
+            Threading.Tasks.Task.Run(AddressOf Serve)
+        End Sub
+
+        ''' <summary>Registers a client: its id and secret.</summary>
+        Public Sub AddClient(ByVal clientId As String, ByVal secret As String)
+            clients(clientId) = secret
+        End Sub
+
+        Private Sub Serve()
+            Do While listener.IsListening
+                Dim context As HttpListenerContext
+                Try
+                    context = listener.GetContext()
+                Catch ex As HttpListenerException
+                    Exit Do
+                End Try
+                Dim body() As Byte
+                Using buffer As New MemoryStream
+                    context.Request.InputStream.CopyTo(buffer)
+                    body = buffer.ToArray()
+                End Using
+                Dim status As Integer = 200
+                Dim answer As JObject
+                Dim auth As String = If(context.Request.Headers("Authorization"), "")
+                Dim authorized As Boolean = auth.StartsWith("Bearer ", StringComparison.OrdinalIgnoreCase) AndAlso tokens.ContainsKey(auth.Substring(7))
+                Select Case context.Request.Url.AbsolutePath
+                    Case "/oauth/token"
+                        Dim form = Web.HttpUtility.ParseQueryString(Text.Encoding.UTF8.GetString(body))
+                        Dim secret As String = Nothing
+                        If form("grant_type") = "client_credentials" AndAlso clients.TryGetValue(If(form("client_id"), ""), secret) AndAlso secret = form("client_secret") Then
+                            Dim token As String = Guid.NewGuid().ToString("N")
+                            tokens(token) = True
+                            answer = New JObject From {{"access_token", token}, {"token_type", "Bearer"}, {"expires_in", 7200}}
+                        Else
+                            status = 401
+                            answer = New JObject From {{"error", "invalid_client"}}
+                        End If
+                    Case "/file/upload"
+                        If Not authorized Then
+                            status = 401
+                            answer = New JObject From {{"success", False}, {"msg", "invalid token"}}
+                        Else
+                            answer = Upload(context.Request.ContentType, body)
+                        End If
+                    Case "/message/send"
+                        If Not authorized Then
+                            status = 401
+                            answer = New JObject From {{"success", False}, {"msg", "invalid token"}}
+                        Else
+                            answer = Send(JObject.Parse(Text.Encoding.UTF8.GetString(body)))
+                        End If
+                    Case Else
+                        status = 404
+                        answer = New JObject From {{"success", False}, {"msg", "not found"}}
+                End Select
+                Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(answer.ToString())
+                context.Response.StatusCode = status
+                context.Response.ContentType = "application/json; charset=utf-8"
+                context.Response.OutputStream.Write(bytes, 0, bytes.Length)
+                context.Response.Close()
+            Loop
+        End Sub
+
+        ''' <summary>Keeps the part named "file" of a multipart body.</summary>
+        Private Function Upload(ByVal contentType As String, ByVal body() As Byte) As JObject
+            Dim latin As Text.Encoding = Text.Encoding.GetEncoding(28591)
+            Dim raw As String = latin.GetString(body)
+            Dim boundary As String = "--" & contentType.Substring(contentType.IndexOf("boundary=", StringComparison.OrdinalIgnoreCase) + 9).Trim(""""c)
+            For Each part As String In raw.Split({boundary}, StringSplitOptions.None)
+                Dim headEnd As Integer = part.IndexOf(vbCrLf & vbCrLf, StringComparison.Ordinal)
+                If headEnd < 0 Then Continue For
+                Dim head As String = Text.Encoding.UTF8.GetString(latin.GetBytes(part.Substring(0, headEnd)))
+                Dim name = Text.RegularExpressions.Regex.Match(head, "filename=""([^""]*)""")
+                If Not head.Contains("name=""file""") OrElse Not name.Success Then Continue For
+                Dim content As String = part.Substring(headEnd + 4)
+                If content.EndsWith(vbCrLf) Then content = content.Substring(0, content.Length - 2)
+                Dim uuid As String = Guid.NewGuid().ToString()
+                Files(uuid) = New KeyValuePair(Of String, Byte())(name.Groups(1).Value, latin.GetBytes(content))
+                Return New JObject From {{"success", True}, {"data", New JObject From {{"uuid", uuid}}}}
+            Next
+            Return New JObject From {{"success", False}, {"msg", "no file"}}
+        End Function
+
+        ''' <summary>Keeps a message that has a sender, receivers and a title, and whose attachments were uploaded.</summary>
+        Private Function Send(ByVal message As JObject) As JObject
+            If CStr(message("senderId")) = "" OrElse Not message("toIds").HasValues OrElse CStr(message("title")) = "" Then
+                Return New JObject From {{"success", False}, {"msg", "发件人、收件人和标题不能为空"}}
+            End If
+            For Each a As JToken In If(message("attachments"), New JArray)
+                If Not Files.ContainsKey(CStr(a("uuid"))) Then Return New JObject From {{"success", False}, {"msg", "附件不存在: " & CStr(a("uuid"))}}
+            Next
+            Messages.Enqueue(message)
+            Return New JObject From {{"success", True}, {"msg", "发送成功"}}
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            listener.Close()
+        End Sub
+    End Class
+
+End Namespace
