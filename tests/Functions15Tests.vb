@@ -75,3 +75,42 @@ Public Class Functions15Tests
         Assert.False(Functions.Execute("sendMailAuto", "工资条", "x", "hr@mail.example", "a@corp.example", "工资条", ""))
     End Sub
 End Class
+
+Partial Public Class Functions15Tests
+    <Fact>
+    Public Sub AssetMovesOnlyFromItsSiteAndZeroClearsIt()
+        Exec("create table lyg_fa_cards (id integer primary key, sSiteId integer, sSite text, sCompanyName text, newDeviceNum text)",
+             "create table lyg_fa_cards_position (id integer primary key, completeName text)",
+             "insert into lyg_fa_cards_position values (7, '德清/一号楼'), (8, '德清/二号楼')",
+             "insert into lyg_fa_cards (id, sSiteId, sSite) values (1, 7, '德清/一号楼'), (2, 7, '德清/一号楼')")
+        Functions.Execute("变更存放位置", 1, 7, 8)
+        Functions.Execute("变更存放位置", 2, 8, 0)
+        Assert.Equal("8:德清/二号楼", getScalar(DtSourceOne, "select sSiteId || ':' || sSite from lyg_fa_cards where id = 1"))
+        Assert.Equal("7:德清/一号楼", getScalar(DtSourceOne, "select sSiteId || ':' || sSite from lyg_fa_cards where id = 2"))
+        Functions.Execute("变更存放位置", 2, 7, 0)
+        Assert.Equal("0:", getScalar(DtSourceOne, "select sSiteId || ':' || sSite from lyg_fa_cards where id = 2"))
+    End Sub
+
+    <Fact>
+    Public Sub DeviceNumbersCountWithinCompanyTypeAndYear()
+        Dim y As Integer = Date.Today.Year
+        Exec("create table lyg_fa_cards (id integer primary key, sSiteId integer, sSite text, sCompanyName text, newDeviceNum text)",
+             "insert into lyg_fa_cards (id, sCompanyName, newDeviceNum) values (1, '甲', 'AB" & y & "009'), (2, '甲', 'AB" & y & "010'), (3, '乙', 'AB" & y & "020'), (4, '甲', 'AC" & y & "030'), (5, '甲', 'AB" & (y - 1) & "040'), (6, '甲', null)")
+        Assert.Equal({"AB" & y & "011", "AB" & y & "021", "AA" & y & "001"}, {Functions.Execute("自动生成新设备编码", "甲", "AB", 6, 1), Functions.Execute("自动生成新设备编码", "乙", "AB", 6, 1), Functions.Execute("自动生成新设备编码", "甲", "AA", 6, 1)})
+        ' the year's first number: last year's numbers do not count
+        Exec("delete from lyg_fa_cards where newDeviceNum like 'AB" & y & "%'")
+        Assert.Equal("AB" & y & "001", Functions.Execute("自动生成新设备编码", "甲", "AB", 6, 1))
+    End Sub
+
+    <Fact>
+    Public Sub MaintenancePlanKeepsWhatIsDoneAndPlansTheRestOfTheYear()
+        Exec("create table lyg_fa_cards_keep_plan (id integer primary key, deviceId integer, keepPlan text, keepFreq text, keepFreqMonth integer, keepFreqIcon text, keepStaffId text, keepStaffName text, startDate datetime, recentDate datetime)",
+             "create table lyg_fa_cards_keep_result (id integer primary key, planId integer, deviceId integer, keepPlan text, KeepFreq text, keepFreqIcon text, keepStaffId text, keepStaffName text, planDate datetime, status text, finishDate datetime, createTime datetime)",
+             "insert into lyg_fa_cards_keep_plan values (1, 5, '清洁', '3个月', 3, '▲', 'E2', '李四', '2023-11-15 00:00:00', null), (2, 5, '校准', '6个月', 6, '●', 'E3', '王五', '2022-01-01 00:00:00', '2024-05-10 00:00:00'), (3, 6, '检查', '1个月', 1, '◆', 'E4', '赵六', '2024-01-01 00:00:00', null)",
+             "insert into lyg_fa_cards_keep_result (planId, deviceId, planDate, status, finishDate) values (1, 5, '2024-05-15 00:00:00', '已完成', '2024-05-16 00:00:00'), (1, 5, '2024-06-01 00:00:00', '未完成', null)")
+        Functions.Execute("更新设备维护年度计划", 5, 2024)
+        Assert.Equal("1:2024-02-15|1:2024-05-15|1:2024-08-15|1:2024-11-15|2:2024-11-10", getScalar(DtSourceOne, "select group_concat(planId || ':' || substr(planDate, 1, 10), '|') from (select * from lyg_fa_cards_keep_result order by planId, planDate)"))
+        Assert.Equal("李四|▲", getScalar(DtSourceOne, "select keepStaffName || '|' || keepFreqIcon from lyg_fa_cards_keep_result where planDate like '2024-08%'"))
+        Assert.Equal(0L, getScalar(DtSourceOne, "select count(*) from lyg_fa_cards_keep_result where deviceId = 6"))
+    End Sub
+End Class
