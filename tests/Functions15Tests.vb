@@ -114,3 +114,23 @@ Partial Public Class Functions15Tests
         Assert.Equal(0L, getScalar(DtSourceOne, "select count(*) from lyg_fa_cards_keep_result where deviceId = 6"))
     End Sub
 End Class
+
+Partial Public Class Functions15Tests
+    <Fact>
+    Public Sub MeetingAmountSplitsIntoItsPlaces()
+        Assert.Equal({300, 5}, CType(Functions.Execute("会议金额分组", 305), List(Of Integer)))
+        Assert.Equal({1000, 200, 30, 4}, CType(Functions.Execute("会议金额分组", 1234), List(Of Integer)))
+        Assert.Empty(CType(Functions.Execute("会议金额分组", 0), List(Of Integer)))
+    End Sub
+
+    <Fact>
+    Public Sub MeetingNamesTakeACityOfAKnownProvinceOrSayError()
+        Exec("create table 基础档案_行政区域 (_Identify integer primary key, 地区编码 text, 地区名称 text)",
+             "insert into 基础档案_行政区域 (地区编码, 地区名称) values ('33', '浙江'), ('3301', '杭州'), ('330102', '上城'), ('4401', '广州')")
+        Assert.Equal("2024年3月杭州城市会|浙江|杭州", Functions.Execute("生成城市会名称", 2024, 3))
+        Assert.Equal("2024年3月浙江学术论坛|浙江|杭州", Functions.Execute("生成学术论坛名称", 2024, 3))
+        Assert.Equal("2024年12月杭州沙龙会|浙江|杭州", Functions.Execute("生成沙龙会名称", 2024, 12))
+        Exec("delete from 基础档案_行政区域 where 地区编码 = '33'")
+        Assert.Equal("error", Functions.Execute("生成城市会名称", 2024, 3))
+    End Sub
+End Class
