@@ -134,3 +134,19 @@ Partial Public Class Functions15Tests
         Assert.Equal("error", Functions.Execute("生成城市会名称", 2024, 3))
     End Sub
 End Class
+
+Partial Public Class Functions15Tests
+    <Fact>
+    Public Sub OrderPrintoutTakesTheOrdersItemsFromTheLoadedOrderTable()
+        Exec("create table 订单 (_Identify integer primary key, orderId text, orderType text, receiveName text, receivePhone text, address text, goodsTitle text, beFree integer)",
+             "insert into 订单 (orderId, orderType, receiveName, receivePhone, address, goodsTitle, beFree) values ('M1', '商城', '张三', '138', '杭州', '畅迪1号', 0), ('M2', '商城', '李四', '139', '广州', '畅迪2号', 0), ('M1', '商城', '张三', '138', '杭州', '药盒', 1)")
+        Grid("订单", "select * from 订单")
+        Dim head As C1.C1Preview.RenderTable = Functions.Execute("打印销售订单表头", "M1")
+        Assert.Equal({"M1", "张三", "138", "杭州", ""}, {head.Cells(0, 1).Text, head.Cells(1, 1).Text, head.Cells(1, 3).Text, head.Cells(3, 1).Text, head.Cells(2, 3).Text})
+        Assert.Equal(3, head.Cells(3, 1).SpanCols)
+        Dim items As C1.C1Preview.RenderTable = Functions.Execute("打印销售明细表", "M1")
+        Assert.Equal(3, items.Rows.Count)
+        Assert.Equal({"1", "畅迪1号", "", "2", "药盒", "是"}, {items.Cells(1, 0).Text, items.Cells(1, 1).Text, items.Cells(1, 2).Text, items.Cells(2, 0).Text, items.Cells(2, 1).Text, items.Cells(2, 2).Text})
+        Assert.Equal(1, CType(Functions.Execute("打印销售明细表", "M9"), C1.C1Preview.RenderTable).Rows.Count)
+    End Sub
+End Class
