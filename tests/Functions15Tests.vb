@@ -150,3 +150,41 @@ Partial Public Class Functions15Tests
         Assert.Equal(1, CType(Functions.Execute("打印销售明细表", "M9"), C1.C1Preview.RenderTable).Rows.Count)
     End Sub
 End Class
+
+Partial Public Class Functions15Tests
+    ''' <summary>Runs SQL on the U8 data source, a SQLite file of its own.</summary>
+    Private Sub U8(ByVal ParamArray statements() As String)
+        If Not IO.File.Exists(IO.Path.Combine(dir, "u8.db")) Then Connections.Add("用友数据源", IO.Path.Combine(dir, "u8.db"))
+        For Each s As String In statements
+            Call New SQLCommand With {.ConnectionName = "用友数据源", .CommandText = s}.ExecuteNonQuery()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub U8MasterSyncAddsNewRowsUpdatesChangedOnesAndFindsNothingNewTheSecondTime()
+        U8("create table Vendor (cVenCode text primary key, cVenName text, cVenAbbName text)",
+           "insert into Vendor values ('V1', '甲公司', '甲'), ('V2', '乙公司', '乙')")
+        Exec("create table lyg_yy_Vendor (id integer primary key, cVenCode text, cVenName text)",
+             "insert into lyg_yy_Vendor (cVenCode, cVenName) values ('V1', '甲旧名')")
+        Assert.Equal(1, Functions.Execute("自动同步供应商"))
+        Assert.Equal("V1:甲公司|V2:乙公司", getScalar(DtSourceOne, "select group_concat(cVenCode || ':' || cVenName, '|') from (select * from lyg_yy_Vendor order by cVenCode)"))
+        Assert.Equal(0, Functions.Execute("自动同步供应商"))
+        Assert.Equal(2L, getScalar(DtSourceOne, "select count(*) from lyg_yy_Vendor"))
+    End Sub
+
+    <Fact>
+    Public Sub ReceiptSyncsOldUpdatesEveryReceiptNewOnlyAddsTheMissingOnes()
+        U8("create table RdRecord01 (ID integer primary key, cCode text, cBusType text)",
+           "create table rdrecords01 (AutoID integer primary key, ID integer, cInvCode text, iQuantity real)",
+           "insert into RdRecord01 values (1, 'R1', '普通采购'), (2, 'R2', '普通采购')",
+           "insert into rdrecords01 values (10, 1, 'I1', 5), (11, 2, 'I2', 3)")
+        Exec("create table lyg_yy_RdRecord01 (ID integer primary key, cCode text, cBusType text)",
+             "create table lyg_yy_RdRecords01 (AutoID integer primary key, ID integer, cInvCode text, iQuantity real)",
+             "insert into lyg_yy_RdRecord01 values (1, 'R1旧', '普通采购')")
+        Assert.Equal(3, Functions.Execute("自动同步入库单新"))
+        Assert.Equal("R1旧|R2", getScalar(DtSourceOne, "select group_concat(cCode, '|') from (select * from lyg_yy_RdRecord01 order by ID)"))
+        Assert.Equal(0, Functions.Execute("自动同步入库单"))
+        Assert.Equal("R1|R2", getScalar(DtSourceOne, "select group_concat(cCode, '|') from (select * from lyg_yy_RdRecord01 order by ID)"))
+        Assert.Equal(8.0, getScalar(DtSourceOne, "select sum(iQuantity) from lyg_yy_RdRecords01"))
+    End Sub
+End Class
