@@ -69,7 +69,8 @@ Public Class Functions15Tests
             Assert.False(Functions.Execute("sendMailAuto", "工资条", "x", "hr@mail.example", "", "工资条", ""))
             Functions.Execute("sendboxfrommsg", "报销流转", "b@corp.example,hr.notice@company.example", "年:2024")
             Assert.True(smtp.Messages.TryTake(mail, 10000))
-            Assert.Equal({"b@corp.example", "hr.notice@company.example", "admin@corp.example"}, mail.Recipients)
+            Assert.Equal({"msg@company.example", "b@corp.example", "hr.notice@company.example"}, {mail.From, mail.Recipients(0), mail.Recipients(1)})
+            Assert.Equal(2, mail.Recipients.Count)
         End Using
         mailHost = "127.0.0.1"
         Assert.False(Functions.Execute("sendMailAuto", "工资条", "x", "hr@mail.example", "a@corp.example", "工资条", ""))

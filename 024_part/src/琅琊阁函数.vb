@@ -105,10 +105,17 @@ Public Module 琅琊阁函数
         End Try
     End Function
 
-    ''' <summary>Sends the notice Args(2) with the title Args(0) to the receivers Args(1) (comma-separated)
-    ''' as a mail from the message box (sendMms).</summary>
+    ''' <summary>Sends the notice Args(2) with the title Args(0) to the receivers Args(1) (comma-separated) as a
+    ''' plain-text mail from the message box msg@ (shown as 通知).</summary>
     Public Function sendboxfrommsg(ByVal ParamArray Args() As Object) As Object
-        sendMms(CStr(Args(0)), CStr(Args(1)), CStr(Args(2)))
+        Using smtp As New System.Net.Mail.SmtpClient(mailHost), mail As New System.Net.Mail.MailMessage("msg@company.example", CStr(Args(1)))
+            mail.From = New System.Net.Mail.MailAddress("msg@company.example", "通知")
+            mail.Subject = CStr(Args(0))
+            mail.Body = CStr(Args(2))
+            smtp.UseDefaultCredentials = False
+            smtp.Credentials = New System.Net.NetworkCredential(mailAccount, mailPassword)
+            smtp.Send(mail)
+        End Using
         Return Nothing
     End Function
 End Module
