@@ -189,3 +189,26 @@ Partial Public Class Functions15Tests
         Assert.Equal(8.0, getScalar(DtSourceOne, "select sum(iQuantity) from lyg_yy_RdRecords01"))
     End Sub
 End Class
+
+Partial Public Class Functions15Tests
+    <Fact>
+    Public Sub PharmacyReceiptsAndPointsReachItsApiSigned()
+        Using yyw As New YywApi.YywServer
+            yyw.AddClient(YYWClient, YYWSecret)
+            YYWApiHost = yyw.Url
+            yyw.Orders("Y1") = "待收货"
+            yyw.MallOrders("M1") = "待收货"
+            Assert.Equal(200, CInt(Functions.Execute("医易网确认收货", "Y1")("code")))
+            Assert.Equal(400, CInt(Functions.Execute("医易网确认收货", "Y1")("code")))
+            Assert.Equal(404, CInt(Functions.Execute("医易网确认收货", "M1")("code")))
+            Assert.Equal(200, CInt(Functions.Execute("医易网确认商城收货", "M1")("code")))
+            Assert.Equal("已收货", yyw.MallOrders("M1"))
+            Dim points As New JObject From {{"doctorId", "D1"}, {"month", "202403"}, {"moneyBeforeCerti", "12.5"}}
+            Assert.Equal(200, CInt(JObject.Parse(Functions.Execute("医易网同步易积分", points))("code")))
+            Assert.Equal(12.5D, yyw.Points("D1|202403"))
+            YYWSecret = "wrong"
+            Assert.Equal(401, CInt(JObject.Parse(Functions.Execute("医易网同步易积分", points))("code")))
+        End Using
+        YYWSecret = "YOUR_YYW_SECRET"
+    End Sub
+End Class
