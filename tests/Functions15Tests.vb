@@ -212,3 +212,23 @@ Partial Public Class Functions15Tests
         YYWSecret = "YOUR_YYW_SECRET"
     End Sub
 End Class
+
+Partial Public Class Functions15Tests
+    <Fact>
+    Public Sub KettleJobsRunOnTheServerTheSettingNamesAndARefusalIsRaised()
+        Using carte As New KettleCarte.CarteServer(KettleUser, KettlePassword)
+            KettleHost = carte.Url
+            Functions.Execute("从kettle同步医生信息")
+            Functions.Execute("从kettle同步处方订单")
+            Dim run As KeyValuePair(Of String, Dictionary(Of String, String)) = Nothing
+            Assert.True(carte.Runs.TryDequeue(run))
+            Assert.Equal("同步医生信息", run.Key)
+            Assert.True(carte.Runs.TryDequeue(run))
+            Dim last As Date = Now.AddMonths(-1)
+            Assert.Equal({"同步处方订单", CStr(last.Year), CStr(last.Month)}, {run.Key, run.Value("year"), run.Value("month")})
+            KettlePassword = "wrong"
+            Assert.ThrowsAny(Of Exception)(Sub() Functions.Execute("从kettle同步医生信息"))
+            KettlePassword = "YOUR_KETTLE_PASSWORD"
+        End Using
+    End Sub
+End Class
