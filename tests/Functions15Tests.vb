@@ -232,3 +232,41 @@ Partial Public Class Functions15Tests
         End Using
     End Sub
 End Class
+
+Partial Public Class Functions15Tests
+    <Fact>
+    Public Sub StockPointIsMadeOncePerDistributorAndBlankNamesAreSkipped()
+        Using jxc As New JxcApi.JxcServer
+            jxcApiHost = jxc.Url
+            For Each name As Object In {"甲药房", " 甲药房 ", "", Nothing, "乙药房"}
+                Functions.Execute("进销存通过三级分销创建库存点", name)
+            Next
+            Assert.Equal({"甲药房", "乙药房"}, jxc.Storages.Values)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MatchesAndManagersChangeInTheSystemTheFunctionNames()
+        Using jxc As New JxcApi.JxcServer, ch As New JxcApi.JxcServer
+            jxcApiHost = jxc.Url
+            chJxcApiHost = ch.Url
+            For Each s As JxcApi.JxcServer In {jxc, ch}
+                s.Storages(1) = "甲药房"
+                s.Markets(10) = New KeyValuePair(Of Integer, String)(1, "一院")
+                s.Markets(11) = New KeyValuePair(Of Integer, String)(1, "二院")
+                s.Areas(5) = "E1"
+            Next
+            Functions.Execute("进销存删除市场匹配", 10)
+            Assert.Equal("关联医院数:1", Functions.Execute("进销存检测库存关联医院数", 1))
+            Assert.Equal("关联医院数:2", Functions.Execute("畅皓进销存检测库存关联医院数", 1))
+            Functions.Execute("畅皓进销存删除市场匹配", 10)
+            Functions.Execute("畅皓进销存删除市场匹配", 11)
+            Assert.Equal({"未关联医院", "库存点不存在"}, {Functions.Execute("畅皓进销存检测库存关联医院数", 1), Functions.Execute("畅皓进销存检测库存关联医院数", 2)})
+            Assert.Equal(200, CInt(JObject.Parse(Functions.Execute("进销存设置省市管理人员", "{""id"":""5"",""managerStaffId"":""E7""}"))("code")))
+            Dim refused As JObject = JObject.Parse(Functions.Execute("畅皓进销存设置省市管理人员", {"{""id"":""6"",""managerStaffId"":""E7""}"}))
+            Assert.Equal({"E7", "E1"}, {jxc.Areas(5), ch.Areas(5)})
+            Assert.Equal(404, CInt(refused("code")))
+            Assert.False(String.IsNullOrEmpty(CStr(refused("errmsg"))))
+        End Using
+    End Sub
+End Class
