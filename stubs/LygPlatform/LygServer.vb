@@ -51,36 +51,33 @@ Namespace LygPlatform
                 Dim answer As JObject
                 Dim auth As String = If(context.Request.Headers("Authorization"), "")
                 Dim authorized As Boolean = auth.StartsWith("Bearer ", StringComparison.OrdinalIgnoreCase) AndAlso tokens.ContainsKey(auth.Substring(7))
-                Select Case context.Request.Url.AbsolutePath
-                    Case "/oauth/token"
-                        Dim form = Web.HttpUtility.ParseQueryString(Text.Encoding.UTF8.GetString(body))
-                        Dim secret As String = Nothing
-                        If form("grant_type") = "client_credentials" AndAlso clients.TryGetValue(If(form("client_id"), ""), secret) AndAlso secret = form("client_secret") Then
-                            Dim token As String = Guid.NewGuid().ToString("N")
-                            tokens(token) = True
-                            answer = New JObject From {{"access_token", token}, {"token_type", "Bearer"}, {"expires_in", 7200}}
-                        Else
-                            status = 401
-                            answer = New JObject From {{"error", "invalid_client"}}
-                        End If
-                    Case "/file/upload"
-                        If Not authorized Then
-                            status = 401
-                            answer = New JObject From {{"success", False}, {"msg", "invalid token"}}
-                        Else
-                            answer = Upload(context.Request.ContentType, body)
-                        End If
-                    Case "/message/send"
-                        If Not authorized Then
-                            status = 401
-                            answer = New JObject From {{"success", False}, {"msg", "invalid token"}}
-                        Else
-                            answer = Send(JObject.Parse(Text.Encoding.UTF8.GetString(body)))
-                        End If
-                    Case Else
-                        status = 404
-                        answer = New JObject From {{"success", False}, {"msg", "not found"}}
-                End Select
+                Dim path As String = context.Request.Url.AbsolutePath
+                If path = "/oauth/token" Then
+                    Dim form As New Dictionary(Of String, String)
+                    For Each pair As String In Text.Encoding.UTF8.GetString(body).Split("&"c)
+                        Dim kv() As String = pair.Split({"="c}, 2)
+                        If kv.Length = 2 Then form(Uri.UnescapeDataString(kv(0).Replace("+", " "))) = Uri.UnescapeDataString(kv(1).Replace("+", " "))
+                    Next
+                    Dim secret As String = Nothing
+                    If form.ContainsKey("client_id") AndAlso form.ContainsKey("client_secret") AndAlso form.ContainsKey("grant_type") AndAlso form("grant_type") = "client_credentials" AndAlso clients.TryGetValue(form("client_id"), secret) AndAlso secret = form("client_secret") Then
+                        Dim token As String = Guid.NewGuid().ToString("N")
+                        tokens(token) = True
+                        answer = New JObject From {{"access_token", token}, {"token_type", "Bearer"}, {"expires_in", 7200}}
+                    Else
+                        status = 401
+                        answer = New JObject From {{"error", "invalid_client"}}
+                    End If
+                ElseIf path <> "/file/upload" AndAlso path <> "/message/send" Then
+                    status = 404
+                    answer = New JObject From {{"success", False}, {"msg", "not found"}}
+                ElseIf Not authorized Then
+                    status = 401
+                    answer = New JObject From {{"success", False}, {"msg", "invalid token"}}
+                ElseIf path = "/file/upload" Then
+                    answer = Upload(context.Request.ContentType, body)
+                Else
+                    answer = Send(JObject.Parse(Text.Encoding.UTF8.GetString(body)))
+                End If
                 Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(answer.ToString())
                 context.Response.StatusCode = status
                 context.Response.ContentType = "application/json; charset=utf-8"
