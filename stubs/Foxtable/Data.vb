@@ -11,8 +11,8 @@ Namespace Foxtable
         Public ReadOnly Property BaseTable As New System.Data.DataTable
         Public Property LoadFilter As String = ""
         Friend Property Part As Assembly
-        Private ReadOnly dataSource As String
-        Private ReadOnly selectSql As String
+        Private dataSource As String
+        Private selectSql As String
 
         Friend Sub New(ByVal name As String, ByVal dataSource As String, ByVal selectSql As String)
             Me.Name = name
@@ -35,14 +35,11 @@ Namespace Foxtable
             End Get
         End Property
 
-        ''' <summary>Runs the table's SELECT with LoadFilter as its condition; the table then holds exactly those rows.</summary>
+        ''' <summary>Runs the table's SELECT with LoadFilter as its condition, in LoadOrder, one page of LoadTop rows when
+        ''' LoadTop is set; the table then holds exactly those rows.</summary>
         Public Sub Load(Optional ByVal async As Boolean = False, Optional ByVal adapter As Object = Nothing)
-            Dim sql As String = selectSql
-            If LoadFilter > "" Then sql &= If(sql.IndexOf(" where ", StringComparison.OrdinalIgnoreCase) >= 0, " And (", " Where (") & LoadFilter & ")"
-            Using conn = Open(dataSource), da As New SqliteDataAdapter(SQLCommand.Translate(sql), conn)
-                BaseTable.Clear()
-                da.Fill(BaseTable)
-            End Using
+            BaseTable.Clear()
+            Fill(PagedSql(LoadFilter))
             For Each t As Table In Tables
                 If t.DataTable Is Me Then t.MoveFirst()
             Next
@@ -51,9 +48,9 @@ Namespace Foxtable
 
         Public ReadOnly Property DataCols As New DataColCollection(Me)
 
-        Public ReadOnly Property DataRows As List(Of DataRow)
+        Public ReadOnly Property DataRows As DataRowCollection
             Get
-                Return (From r As System.Data.DataRow In BaseTable.Rows Where r.RowState <> System.Data.DataRowState.Deleted Select New DataRow(r)).ToList()
+                Return New DataRowCollection(Me, From r As System.Data.DataRow In BaseTable.Rows Where r.RowState <> System.Data.DataRowState.Deleted Select New DataRow(r))
             End Get
         End Property
 
@@ -151,7 +148,7 @@ Namespace Foxtable
         Public Property Form As WinForm.Form
         Public Property Header As String()
         Friend Property Part As Assembly
-        Private ReadOnly view As System.Data.DataView
+        Private view As System.Data.DataView
         Private _position As Integer = -1
 
         Friend Sub New(ByVal name As String, ByVal dt As DataTable)
@@ -162,9 +159,10 @@ Namespace Foxtable
 
         Public ReadOnly Property Cols As New ColCollection(Me)
 
-        Public ReadOnly Property Rows As List(Of Row)
+        ''' <summary>The rows the grid shows; after Subtotal, Rows(i, True) and Count(True) also reach its group rows.</summary>
+        Public ReadOnly Property Rows As RowCollection
             Get
-                Return (From v As System.Data.DataRowView In view Select New Row(v.Row)).ToList()
+                Return New RowCollection((From v As System.Data.DataRowView In view Select New Row(v.Row)), gridRows, Me)
             End Get
         End Property
 
@@ -187,6 +185,7 @@ Namespace Foxtable
 
         ''' <summary>After a load the first row is current.</summary>
         Friend Sub MoveFirst()
+            gridRows = Nothing
             _position = If(view.Count > 0, 0, -1)
         End Sub
 
@@ -204,6 +203,7 @@ Namespace Foxtable
             End Get
             Set(ByVal value As String)
                 view.RowFilter = value
+                gridRows = Nothing
                 Host.Raise(Part, "AfterFilter", New FilterEventArgs(Me))
             End Set
         End Property
@@ -214,6 +214,7 @@ Namespace Foxtable
             End Get
             Set(ByVal value As String)
                 view.Sort = value
+                gridRows = Nothing
                 Host.Raise(Part, "AfterSort", New SortEventArgs(Me))
             End Set
         End Property
@@ -320,7 +321,7 @@ Namespace Foxtable
         End Sub
     End Class
 
-    Public Class DataColCollection
+    Partial Public Class DataColCollection
         Private ReadOnly owner As DataTable
 
         Friend Sub New(ByVal owner As DataTable)
@@ -338,7 +339,7 @@ Namespace Foxtable
         End Function
     End Class
 
-    Public Class ColCollection
+    Partial Public Class ColCollection
         Private ReadOnly owner As Table
 
         Friend Sub New(ByVal owner As Table)

@@ -9,12 +9,29 @@ Namespace Foxtable
     Public Enum DateTimeFormatEnum
         [Date]
         DateTime
+        DateAndShortTime
+        DateOnly = [Date]
+        DateYmdHms
+        FullDate
+        General
+        LongDateTime
+        LongTime
+        ShortDateTime = DateAndShortTime
+        Time
+        TimeWithSeconds = LongTime
+        WithDate = DateTime
+        YearMonth
+        YearMonthDayHourMinuteSecond = DateYmdHms
+        yyyyMMddHHmmss = DateYmdHms
+        年月日时分 = DateAndShortTime
     End Enum
 
     Public Enum AggregateEnum
         Count
         Sum
         Average
+        Average1 = Average
+        CountValue = Count
         Max
         Min
         Std
@@ -79,8 +96,7 @@ Namespace Foxtable
         Public ReadOnly Property Text As String
             Get
                 Dim v As Object = Current.BaseRow(_colSel)
-                If TypeOf v Is Date AndAlso Cols(_colSel).DataCol.DateTimeFormat = DateTimeFormatEnum.Date Then Return CDate(v).ToString("yyyy-MM-dd")
-                If TypeOf v Is Date Then Return CDate(v).ToString("yyyy-MM-dd HH:mm")
+                If TypeOf v Is Date Then Return CDate(v).ToString(Cols(_colSel).DataCol.DateFormat)
                 Return v.ToString()
             End Get
         End Property
@@ -95,6 +111,11 @@ Namespace Foxtable
                 Next
             Next
             If type = AggregateEnum.Count Then Return values.Count
+            Return Statistic(type, values)
+        End Function
+
+        ''' <summary>A statistic of numbers (Count aside): 0 when there are none.</summary>
+        Friend Shared Function Statistic(ByVal type As AggregateEnum, ByVal values As List(Of Double)) As Double
             If values.Count = 0 Then Return 0
             Dim mean As Double = values.Average()
             Dim squares As Double = values.Sum(Function(v) (v - mean) ^ 2)
@@ -111,8 +132,12 @@ Namespace Foxtable
         End Function
 
         ''' <summary>Adds a row to the table's data and returns it as the grid shows it.</summary>
-        Public Function AddNew() As Row
-            Return New Row(DataTable.AddNew().BaseRow)
+        Public Function AddNew(Optional ByVal count As Integer = 1) As Row
+            Dim r As Row = Nothing
+            For i As Integer = 1 To count
+                r = New Row(DataTable.AddNew().BaseRow)
+            Next
+            Return r
         End Function
 
     End Class
@@ -170,6 +195,22 @@ Namespace Foxtable
             End Set
         End Property
 
+        ''' <summary>The .NET format that the column's DateTimeFormat shows a date in.</summary>
+        Friend ReadOnly Property DateFormat As String
+            Get
+                Select Case DateTimeFormat
+                    Case DateTimeFormatEnum.Date : Return "yyyy-MM-dd"
+                    Case DateTimeFormatEnum.DateYmdHms, DateTimeFormatEnum.LongDateTime : Return "yyyy-MM-dd HH:mm:ss"
+                    Case DateTimeFormatEnum.FullDate : Return "yyyy年M月d日"
+                    Case DateTimeFormatEnum.General : Return "G"
+                    Case DateTimeFormatEnum.LongTime : Return "HH:mm:ss"
+                    Case DateTimeFormatEnum.Time : Return "HH:mm"
+                    Case DateTimeFormatEnum.YearMonth : Return "yyyy-MM"
+                    Case Else : Return "yyyy-MM-dd HH:mm"
+                End Select
+            End Get
+        End Property
+
         ''' <summary>Raises the host's DataColChanged for the column; the stand-in keeps that it was raised.</summary>
         Public Sub RaiseDataColChanged()
             Host.Keep("RaiseDataColChanged", Column.Table.TableName & "." & Name)
@@ -211,11 +252,17 @@ Namespace Foxtable
         End Sub
 
         Public Sub Build(Optional ByVal show As Boolean = True)
-            Dim dt As New DataTable(name, "", "")
-            dt.BaseTable.Columns.AddRange(defs.ToArray())
+            Dim dt As DataTable = BuildDataSource()
             DataTables.Add(dt)
             Tables.Add(New Table(name, dt))
         End Sub
+
+        ''' <summary>The temporary table alone, for a grid's DataSource.</summary>
+        Public Function BuildDataSource() As DataTable
+            Dim dt As New DataTable(name, "", "")
+            dt.BaseTable.Columns.AddRange((From c In defs Select New System.Data.DataColumn(c.ColumnName, c.DataType) With {.MaxLength = c.MaxLength}).ToArray())
+            Return dt
+        End Function
     End Class
 
     Partial Public Class FileSystem

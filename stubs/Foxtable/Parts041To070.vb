@@ -16,7 +16,7 @@ Namespace Foxtable
     End Class
 
     ''' <summary>The look of a part of the grid (the current row ...).</summary>
-    Public Class Style
+    Partial Public Class Style
         Public Property BackColor As Color
     End Class
 
@@ -34,6 +34,21 @@ Namespace Foxtable
     Public Enum MergeModeEnum
         [None]
         Cols
+        All
+        Always
+        Auto
+        Columns = Cols
+        Compact
+        CrossTable
+        Free
+        MergeByCols = Cols
+        MergeCol = Cols
+        MergeOnCols = Cols
+        MergeRow
+        Normal = [None]
+        Overlap
+        Table
+        byColumn = Cols
     End Enum
 
     Partial Public Class Table
@@ -57,7 +72,7 @@ Namespace Foxtable
             _ToolTip = Nothing
         End Sub
 
-        Public Sub AutoSizeRows(ByVal mode As Integer)
+        Public Sub AutoSizeRows(Optional ByVal mode As Integer = 0)
             Layout.Add("AutoSizeRows(" & mode & ")")
         End Sub
 

@@ -44,22 +44,25 @@ Namespace Foxtable
         Public Property ConnectionName As String = ""
         Public Property CommandText As String
         Public Property CommandTimeOut As Integer
+        Public ReadOnly Property Parameters As New SQLParameters
 
         ''' <summary>Runs the SELECT and returns its rows as a temporary table (which AddNew and Save can change).</summary>
         Public Function ExecuteReader(Optional ByVal editable As Boolean = False) As DataTable
-            Dim dt As New DataTable("", ConnectionName, CommandText)
+            Dim dt As New DataTable("", ConnectionName, CommandText) With {.Parameters = Parameters}
             dt.Load()
             Return dt
         End Function
 
         Public Function ExecuteScalar() As Object
             Using conn = DataTable.Open(ConnectionName), cmd As New SqliteCommand(Translate(CommandText), conn)
+                Parameters.Bind(cmd)
                 Return cmd.ExecuteScalar()
             End Using
         End Function
 
         Public Function ExecuteNonQuery() As Integer
             Using conn = DataTable.Open(ConnectionName), cmd As New SqliteCommand(Translate(CommandText), conn)
+                Parameters.Bind(cmd)
                 Return cmd.ExecuteNonQuery()
             End Using
         End Function
@@ -84,6 +87,22 @@ Namespace Foxtable
             Loop
             Return sql
         End Function
+    End Class
+
+    ''' <summary>The values of a command's parameters: by name ("@ID"), or in order where the SQL marks them with "?".</summary>
+    Public Class SQLParameters
+        Private ReadOnly items As New List(Of KeyValuePair(Of String, Object))
+
+        Public Sub Add(ByVal name As String, ByVal value As Object)
+            items.Add(New KeyValuePair(Of String, Object)(name, value))
+        End Sub
+
+        Friend Sub Bind(ByVal cmd As SqliteCommand)
+            Dim positional As Boolean = cmd.CommandText.Contains("?")
+            For Each p In items
+                cmd.Parameters.Add(New SqliteParameter(If(positional, Nothing, p.Key), If(p.Value, DBNull.Value)))
+            Next
+        End Sub
     End Class
 
 End Namespace
