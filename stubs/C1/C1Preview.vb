@@ -8,6 +8,7 @@ Namespace C1.C1Preview
     Public Enum AlignHorzEnum
         Left
         Center
+        Right
     End Enum
 
     Public Enum AlignVertEnum

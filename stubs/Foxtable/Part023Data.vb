@@ -116,8 +116,8 @@ Namespace Foxtable
         End Sub
 
         ''' <summary>Adds (or replaces) a style that DrawCell can give a cell by its name.</summary>
-        Public Function AddUserStyle(ByVal name As String, ByVal backColor As Color, Optional ByVal foreColor As Object = Nothing) As UserStyle
-            Dim style As New UserStyle(name) With {.BackColor = backColor, .ForeColor = If(foreColor Is Nothing, Color.Black, CType(foreColor, Color))}
+        Public Function AddUserStyle(ByVal name As String, ByVal backColor As Color, Optional ByVal foreColor As Color = Nothing) As UserStyle
+            Dim style As New UserStyle(name) With {.BackColor = backColor, .ForeColor = If(foreColor.IsEmpty, Color.Black, foreColor)}
             Styles.Add(style)
             Return style
         End Function
@@ -457,7 +457,7 @@ Namespace Foxtable
             If state <> System.Data.DataRowState.Added Then
                 r.ItemArray = original
                 r.AcceptChanges()
-                r.ItemArray = current
+                If state = System.Data.DataRowState.Modified Then r.ItemArray = current
             End If
             view = New System.Data.DataView(DataTable.BaseTable, view.RowFilter, "", System.Data.DataViewRowState.CurrentRows)
             gridRows = Nothing

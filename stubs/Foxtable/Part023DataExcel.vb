@@ -69,9 +69,11 @@ Namespace Foxtable
                 End If
                 styles.Add(style)
             Next
+            Dim number As Integer = 0
             For i As Integer = 0 To rows.Count - 1
                 Dim line As IRow = sheet.CreateRow(i + 1)
-                If flags.RowNumber AndAlso Not rows(i).IsGroup Then line.CreateCell(0).SetCellValue(i + 1)
+                If Not rows(i).IsGroup Then number += 1
+                If flags.RowNumber AndAlso Not rows(i).IsGroup Then line.CreateCell(0).SetCellValue(number)
                 For c As Integer = 0 To columns.Count - 1
                     Dim v As Object = rows(i).BaseRow(columns(c))
                     If IsDBNull(v) OrElse v Is Nothing Then Continue For
