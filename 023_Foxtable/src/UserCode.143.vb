@@ -172,14 +172,14 @@ Partial Public Module UserCode
         sqlkf.CommandText = "Select * From [V招聘模块_招聘人才库] where 职位 = '医药代表' and 沟通日期 between '" & CStr(sd) & "' And '" & CStr(ed) & "'"
         Dim dt As Foxtable.DataTable = sqlkf.ExecuteReader
         dt.DataCols.Add("上岗考核后三个月", GetType(Date))
-        For Each r In dt.DataRows
+        For Each r As Foxtable.DataRow In dt.DataRows
             ' Derived per row so the filter below can compare it with today, e.g. an assessment on
             ' Jan 10 gives Apr 10.
             r("上岗考核后三个月") = r("节点统计_上岗考核中").addmonths(3)
         Next
         If dtkfpr.DataRows.Count > 0 Then
             Dim fll As Integer = 1
-            For Each r In dtkfpr.DataRows
+            For Each r As Foxtable.DataRow In dtkfpr.DataRows
                 MessageBox.Show(r("电话沟通人"))
                 ' Counts, per communicator, campus-recruited rows where they were phone or video
                 ' contact and three months have passed since the onboarding assessment. Rows count

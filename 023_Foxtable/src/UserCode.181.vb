@@ -342,7 +342,7 @@ Partial Public Module UserCode
 
 
         ' Every loaded row starts out checked.
-        For Each r In T1.Rows
+        For Each r As Foxtable.Row In T1.Rows
             r.Checked = True
         Next
 

@@ -256,6 +256,7 @@ Namespace Foxtable
         Public Property GrandTotal As Boolean
         Public Property AllowEdit As Boolean = True
         Public Property AllowAddNew As Boolean = True
+        Public Property AllowResizeRow As Boolean = True
         Public Property ShowCheckBox As Boolean
         Public Property DefaultRowHeight As Integer = 20
         Public Property Font As Font = SystemFonts.DefaultFont
