@@ -49,14 +49,20 @@ Namespace Foxtable
             If LoadOver > "" Then order.Add("[" & LoadOver & "]" & If(LoadReverse, " Desc", ""))
             If LoadOrder.Trim() > "" Then order.Add(LoadOrder)
             If order.Count > 0 Then sql &= " Order By " & String.Join(", ", order)
-            If LoadTop > 0 Then sql &= " Limit " & LoadTop & " Offset " & LoadPage * LoadTop
+            If LoadTop > 0 Then sql &= PageClause
             Return sql
         End Function
+
+        Private Const PageClause As String = " Limit @loadTop Offset @loadSkip"
 
         ''' <summary>Adds the rows of a SELECT on the table's data source to the loaded rows.</summary>
         Friend Sub Fill(ByVal sql As String)
             Using conn = Open(dataSource), da As New SqliteDataAdapter(SQLCommand.Translate(sql), conn)
                 If Parameters IsNot Nothing Then Parameters.Bind(da.SelectCommand)
+                If sql.EndsWith(PageClause) Then
+                    da.SelectCommand.Parameters.Add(New SqliteParameter("@loadTop", LoadTop))
+                    da.SelectCommand.Parameters.Add(New SqliteParameter("@loadSkip", LoadPage * LoadTop))
+                End If
                 da.Fill(BaseTable)
             End Using
         End Sub
