@@ -86,9 +86,13 @@ Namespace Foxtable
             End Get
         End Property
 
-        ''' <summary>Loads the rows of the filter from the data source besides those already loaded.</summary>
+        ''' <summary>Loads the rows of the filter from the data source besides those already loaded (by _Identify).</summary>
         Public Sub AppendLoad(ByVal filter As String, Optional ByVal async As Boolean = False, Optional ByVal adapter As Object = Nothing)
-            Fill(FilteredSql(filter))
+            Dim keyed As Boolean = BaseTable.Columns.Contains("_Identify")
+            Dim loaded As New HashSet(Of String)(From r As System.Data.DataRow In BaseTable.Rows Where keyed AndAlso r.RowState <> System.Data.DataRowState.Deleted Select r("_Identify").ToString())
+            For Each r As System.Data.DataRow In SqlRows(filter, "").BaseTable.Rows
+                If Not keyed OrElse loaded.Add(r("_Identify").ToString()) Then BaseTable.ImportRow(r)
+            Next
         End Sub
 
         ''' <summary>The rows of the data source that the filter keeps, in a table of their own (its Save writes back).</summary>
@@ -157,10 +161,6 @@ Namespace Foxtable
                 Return items(name)
             End Get
         End Property
-
-        Public Function Contains(ByVal name As String) As Boolean
-            Return items.ContainsKey(name)
-        End Function
 
         Friend Sub Add(ByVal style As UserStyle)
             items(style.Name) = style
@@ -569,12 +569,6 @@ Namespace Foxtable
         Public Sub Delete(ByVal name As String)
             owner.BaseTable.Columns.Remove(name)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return owner.BaseTable.Columns.Count
-            End Get
-        End Property
 
         Public Function GetEnumerator() As IEnumerator(Of DataCol) Implements IEnumerable(Of DataCol).GetEnumerator
             Return (From c As System.Data.DataColumn In owner.BaseTable.Columns Select New DataCol(c)).ToList().GetEnumerator()
