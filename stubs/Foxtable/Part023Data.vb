@@ -89,7 +89,7 @@ Namespace Foxtable
         ''' <summary>Loads the rows of the filter from the data source besides those already loaded (by _Identify).</summary>
         Public Sub AppendLoad(ByVal filter As String, Optional ByVal async As Boolean = False, Optional ByVal adapter As Object = Nothing)
             Dim keyed As Boolean = BaseTable.Columns.Contains("_Identify")
-            Dim loaded As New HashSet(Of String)(From r As System.Data.DataRow In BaseTable.Rows Where keyed AndAlso r.RowState <> System.Data.DataRowState.Deleted Select r("_Identify").ToString())
+            Dim loaded As New HashSet(Of String)(From r As System.Data.DataRow In BaseTable.Rows Where keyed AndAlso r.RowState <> System.Data.DataRowState.Deleted Select id = r("_Identify").ToString())
             For Each r As System.Data.DataRow In SqlRows(filter, "").BaseTable.Rows
                 If Not keyed OrElse loaded.Add(r("_Identify").ToString()) Then BaseTable.ImportRow(r)
             Next
