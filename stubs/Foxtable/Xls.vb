@@ -291,15 +291,7 @@ Namespace Foxtable.XLS
         ''' writes text, numbers, dates, True/False, or a Picture; Nothing empties the cell.</summary>
         Public Property Value As Object
             Get
-                Dim cell As ICell = Existing
-                If cell Is Nothing Then Return Nothing
-                Dim type As CellType = If(cell.CellType = CellType.Formula, cell.CachedFormulaResultType, cell.CellType)
-                Select Case type
-                    Case CellType.String : Return cell.StringCellValue
-                    Case CellType.Numeric : Return If(DateUtil.IsCellDateFormatted(cell), CObj(cell.DateCellValue), cell.NumericCellValue)
-                    Case CellType.Boolean : Return cell.BooleanCellValue
-                    Case Else : Return Nothing
-                End Select
+                Return ValueOf(Existing)
             End Get
             Set(ByVal value As Object)
                 Dim cell As ICell = Made()
@@ -321,6 +313,18 @@ Namespace Foxtable.XLS
                 End If
             End Set
         End Property
+
+        ''' <summary>The value a cell holds: text, a number, a date, True/False, or Nothing.</summary>
+        Friend Shared Function ValueOf(ByVal cell As ICell) As Object
+            If cell Is Nothing Then Return Nothing
+            Dim type As CellType = If(cell.CellType = CellType.Formula, cell.CachedFormulaResultType, cell.CellType)
+            Select Case type
+                Case CellType.String : Return cell.StringCellValue
+                Case CellType.Numeric : Return If(DateUtil.IsCellDateFormatted(cell), CObj(cell.DateCellValue), cell.NumericCellValue)
+                Case CellType.Boolean : Return cell.BooleanCellValue
+                Case Else : Return Nothing
+            End Select
+        End Function
 
         ''' <summary>The value as the sheet shows it, "" for an empty cell.</summary>
         Public ReadOnly Property Text As String
