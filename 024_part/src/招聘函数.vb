@@ -195,4 +195,48 @@ Public Module 招聘函数
         staff.Save()
         Return True
     End Function
+
+    ''' <summary>Rebuilds the status tree (TreeView1) of the resume library window V招聘模块_招聘人才库 from the
+    ''' resumes of V招聘模块_招聘人才库: a root "全部(n)" named 0, under it a node for each status 1 to 28 named
+    ''' by its number (the names the tree's NodeClick loads by) and showing "status(count)"; status 22 (优秀人才集)
+    ''' counts the resumes marked 优秀人才集 = 1.</summary>
+    Public Function 刷新简历库状态(ByVal ParamArray Args() As Object) As Object
+        Dim counts As New Dictionary(Of Integer, Long)
+        Dim total As Long = 0
+        For Each r As Foxtable.DataRow In 参数命令(DtSourceOne, "Select 状态, Count(*) As num From {V招聘模块_招聘人才库} Where 状态 Is Not Null Group By 状态").ExecuteReader().DataRows
+            If Not IsNumeric(r("状态")) Then Continue For
+            counts(CInt(r("状态"))) = If(counts.ContainsKey(CInt(r("状态"))), counts(CInt(r("状态"))), 0) + CLng(r("num"))
+            total += CLng(r("num"))
+        Next
+        counts(22) = CLng(参数命令(DtSourceOne, "Select Count(*) From {V招聘模块_招聘人才库} Where 优秀人才集 = 1").ExecuteScalar())
+        Dim tree As Foxtable.WinForm.TreeView = Forms("V招聘模块_招聘人才库").Controls("TreeView1")
+        tree.Nodes.Clear()
+        Dim root As Foxtable.WinForm.TreeNode = tree.Nodes.Add("0", "全部(" & total & ")")
+        For status As Integer = 1 To 28
+            root.Nodes.Add(CStr(status), GetHRStatus(status) & "(" & If(counts.ContainsKey(status), counts(status), 0) & ")")
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Updates today's statistics of the direct managers (lyg_hr_direct_manager_stat: statDate, managerId,
+    ''' managerName, staffCount, newCount): for each superior (上级编号, 上级姓名) of staff in service (基础档案_员工,
+    ''' 雇佣状态 在职), today's row (made when missing) takes the number of those staff and of those who joined
+    ''' today (入职日期). Returns the number of managers counted.</summary>
+    Public Function 更新直管干部当日新增统计情况(ByVal ParamArray Args() As Object) As Object
+        Dim staffs = 全表("基础档案_员工").DataRows.Where(Function(s) s("雇佣状态") = "在职" AndAlso CStr(s("上级编号")) > "").GroupBy(Function(s) CStr(s("上级编号"))).ToList()
+        Dim stats As Foxtable.DataTable = 全表("lyg_hr_direct_manager_stat")
+        For Each manager In staffs
+            Dim r As Foxtable.DataRow = stats.DataRows.Find(Function(x) x("managerId") = manager.Key AndAlso Not x.IsNull("statDate") AndAlso CDate(x("statDate")).Date = Date.Today)
+            If r Is Nothing Then
+                r = stats.AddNew()
+                r("statDate") = Date.Today
+                r("managerId") = manager.Key
+            End If
+            r("managerName") = manager.First()("上级姓名")
+            r("staffCount") = manager.Count()
+            r("newCount") = manager.Count(Function(s) Not s.IsNull("入职日期") AndAlso CDate(s("入职日期")).Date = Date.Today)
+        Next
+        stats.Save()
+        Return staffs.Count
+    End Function
 End Module

@@ -64,4 +64,21 @@ Public Module 数据函数
     Public Function 获取系统参数(ByVal ParamArray Args() As Object) As Object
         Return "" & 参数命令(DtSourceOne, "Select paramValue From lyg_system_param Where paramName = @p0", CStr(Args(0))).ExecuteScalar()
     End Function
+
+    ''' <summary>Refreshes the members of the research project Args(0) (实验记录本_研发项目: id, 参与人员) from its participants
+    ''' (实验记录本_研发项目_参与人员: projectId, 员工姓名, beDel): 参与人员 becomes the names of those not deleted,
+    ''' joined by ",", also in the project's row when its table is loaded. Returns that text.</summary>
+    Public Function 更新项目成员(ByVal ParamArray Args() As Object) As Object
+        Dim members As Foxtable.DataTable = 参数命令(DtSourceOne, "Select 员工姓名 From {实验记录本_研发项目_参与人员} Where projectId = @p0 And beDel = 0", CInt(Args(0))).ExecuteReader()
+        Dim names As String = String.Join(",", members.DataRows.Select(Function(r) CStr(r("员工姓名"))))
+        参数命令(DtSourceOne, "Update {实验记录本_研发项目} Set 参与人员 = @p0 Where id = @p1", names, CInt(Args(0))).ExecuteNonQuery()
+        If DataTables.Contains("实验记录本_研发项目") Then
+            Dim project As Foxtable.DataRow = DataTables("实验记录本_研发项目").Find("id = " & CInt(Args(0)))
+            If project IsNot Nothing Then
+                project("参与人员") = names
+                project.Save()
+            End If
+        End If
+        Return names
+    End Function
 End Module

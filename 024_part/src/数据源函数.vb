@@ -4,6 +4,10 @@ Imports Foxtable
 ''' <summary>The application's data-source functions, called through Functions.Execute: each registers an outside
 ''' data source under the name its callers then fill from, with the connection string of the globals, once a session.</summary>
 Public Module 数据源函数
+    '嘉华追溯系统数据库(中号、大号与批号的追溯码)
+    Public 嘉华数据源 As String = "Provider=SQLOLEDB.1;Password=YOUR_PASSWORD;Persist Security Info=True;User ID=YOUR_USER;Initial Catalog=E9_Track;Data Source=jiahua.corp.example"
+    '追溯码(电子监管码)数据库
+    Public 追溯码数据源 As String = "Provider=SQLOLEDB.1;Password=YOUR_PASSWORD;Persist Security Info=True;User ID=YOUR_USER;Initial Catalog=TraceCode;Data Source=tracecode.corp.example"
 
     ''' <summary>Registers the data source unless a source of that name is there already.</summary>
     Private Function 注册数据源(ByVal name As String, ByVal connectionString As String) As Object
@@ -44,5 +48,16 @@ Public Module 数据源函数
     ''' <summary>Registers OA数据源 (the OA system's database, read only).</summary>
     Public Function 连接OA数据库(ByVal ParamArray Args() As Object) As Object
         Return 注册数据源("OA数据源", OA数据源)
+    End Function
+
+    ''' <summary>Registers 嘉华数据源 (the 嘉华 traceability system, E9_Track), whose codes SQLGetValue looks up.</summary>
+    Public Function 连接嘉华数据源(ByVal ParamArray Args() As Object) As Object
+        Return 注册数据源("嘉华数据源", 嘉华数据源)
+    End Function
+
+    ''' <summary>Registers the traceability-code database as "电子监管码", the name its forms query through
+    ''' DataTableSQLSelect.</summary>
+    Public Function 连接追溯码数据源(ByVal ParamArray Args() As Object) As Object
+        Return 注册数据源("电子监管码", 追溯码数据源)
     End Function
 End Module

@@ -151,6 +151,18 @@ Public Module 考勤函数
         Return count
     End Function
 
+    ''' <summary>The overtime hours of the day d of an attendance sheet's row, rounded down to the half hour: on a
+    ''' weekend day the hours between its first and last clock-in, on a working day those after 18:00. 0 when
+    ''' the day has not both, or is not of the kind asked (weekend or not); Nothing asks for either.</summary>
+    Private Function 加班小时(ByVal r As Foxtable.DataRow, ByVal d As Integer, ByVal weekendOnly As Boolean?) As Double
+        If r.IsNull("day" & d & "A") OrElse r.IsNull("day" & d & "B") Then Return 0
+        Dim a As Date = r("day" & d & "A"), b As Date = r("day" & d & "B")
+        Dim weekend As Boolean = a.DayOfWeek = DayOfWeek.Saturday OrElse a.DayOfWeek = DayOfWeek.Sunday
+        If weekendOnly.HasValue AndAlso weekendOnly.Value <> weekend Then Return 0
+        Dim span As TimeSpan = If(weekend, b - a, b - b.Date.AddHours(18))
+        Return If(span > TimeSpan.Zero, Math.Floor(span.TotalHours * 2) / 2, 0)
+    End Function
+
     ''' <summary>Computes the compensatory leave (调休) the non-sales staff have earned, from all their attendance
     ''' sheets: the hours between the first and last clock-in of a weekend day, and those after 18:00 of a
     ''' working day, rounded down to the half hour each day. Each staff's row of lyg_hr_rest_hours (员工编号,
@@ -164,11 +176,7 @@ Public Module 考勤函数
             If person Is Nothing OrElse person("职员身份") <> "非销售" Then Continue For
             Dim earned As Double = 0
             For d As Integer = 1 To Date.DaysInMonth(r("belongedYear"), r("belongedMonth"))
-                If r.IsNull("day" & d & "A") OrElse r.IsNull("day" & d & "B") Then Continue For
-                Dim a As Date = r("day" & d & "A"), b As Date = r("day" & d & "B")
-                Dim weekend As Boolean = a.DayOfWeek = DayOfWeek.Saturday OrElse a.DayOfWeek = DayOfWeek.Sunday
-                Dim span As TimeSpan = If(weekend, b - a, b - b.Date.AddHours(18))
-                If span > TimeSpan.Zero Then earned += Math.Floor(span.TotalHours * 2) / 2
+                earned += 加班小时(r, d, Nothing)
             Next
             hours(CStr(r("staffId"))) = If(hours.ContainsKey(CStr(r("staffId"))), hours(CStr(r("staffId"))), 0) + earned
         Next
@@ -185,5 +193,94 @@ Public Module 考勤函数
         Next
         rest.Save()
         Return True
+    End Function
+
+    ''' <summary>The working days of the month that starts on first within the employment from joined to left
+    ''' (either no date: no bound).</summary>
+    Private Function 在职工作日(ByVal first As Date, ByVal joined As Object, ByVal left As Object) As List(Of Date)
+        Return 工作日(first).Where(Function(d) (Not IsDate(joined) OrElse d >= CDate(joined).Date) AndAlso (Not IsDate(left) OrElse d <= CDate(left).Date)).ToList()
+    End Function
+
+    ''' <summary>Fetches the sales staff's attendance of the payroll month (返回当前薪资年月) into the sales attendance
+    ''' sheet (lyg_hr_sales_attendance: belongedYear, belongedMonth, staffType, 员工编号, 员工姓名, 部门名称, 省份,
+    ''' 入职日期, 离职日期, 起始日, 截止日, 出勤天数, 在职状态, 计薪天数): a row for each sales staff (职员身份 销售)
+    ''' employed in the month, made when missing; each takes afresh the staff's information, the first and last
+    ''' day of the employment in the month (起始日, 截止日) and the days clocked in between them (出勤天数). A row
+    ''' made now also gets its 在职状态 (新入职, 离职, 入离职 or 在职, by the dates in the month) and as 计薪天数 the
+    ''' working days between 起始日 and 截止日; the coordinators set those two afterwards. Returns the number of rows made.</summary>
+    Public Function 按指定年月获取销售考勤数据(ByVal ParamArray Args() As Object) As Object
+        Dim first As Date = 返回当前薪资年月()
+        Dim last As Date = first.AddMonths(1).AddDays(-1)
+        Dim sheet As Foxtable.DataTable = 全表("lyg_hr_sales_attendance")
+        Dim days As ILookup(Of String, Date) = 全表(打卡表).DataRows.ToLookup(Function(c) CStr(c("staffId")), Function(c) CDate(c("checkinTime")).Date)
+        Dim made As Integer = 0
+        For Each staff As Foxtable.DataRow In 全表("基础档案_员工").DataRows
+            If staff("职员身份") <> "销售" OrElse staff.IsNull("入职日期") OrElse CDate(staff("入职日期")).Date > last Then Continue For
+            If Not staff.IsNull("离职日期") AndAlso CDate(staff("离职日期")).Date < first Then Continue For
+            Dim startDay As Date = If(CDate(staff("入职日期")).Date > first, CDate(staff("入职日期")).Date, first)
+            Dim endDay As Date = If(Not staff.IsNull("离职日期") AndAlso CDate(staff("离职日期")).Date < last, CDate(staff("离职日期")).Date, last)
+            Dim r As Foxtable.DataRow = sheet.Find("员工编号 = " & 文本值(staff("员工编号")) & " And belongedYear = " & first.Year & " And belongedMonth = " & first.Month)
+            If r Is Nothing Then
+                r = sheet.AddNew()
+                r("belongedYear") = first.Year
+                r("belongedMonth") = first.Month
+                r("staffType") = "销售"
+                r("员工编号") = staff("员工编号")
+                Dim joins As Boolean = startDay > first, leaves As Boolean = endDay < last
+                r("在职状态") = If(joins AndAlso leaves, "入离职", If(joins, "新入职", If(leaves, "离职", "在职")))
+                r("计薪天数") = 在职工作日(first, startDay, endDay).Count
+                made += 1
+            End If
+            For Each col As String In {"员工姓名", "部门名称", "省份", "入职日期", "离职日期"}
+                r(col) = staff(col)
+            Next
+            r("起始日") = startDay
+            r("截止日") = endDay
+            r("出勤天数") = days(CStr(staff("员工编号"))).Where(Function(d) d >= startDay AndAlso d <= endDay).Distinct().Count()
+        Next
+        sheet.Save()
+        Return made
+    End Function
+
+    ''' <summary>Computes the absence, sick leave and overtime of the payroll of the month Args(0)/Args(1)
+    ''' (lyg_hr_payment_month: staffId, 职员身份, 入职日期, 离职日期, calWorkDaysNum, sickDaysNum, overtimeHoursNum,
+    ''' overtime2HoursNum). A sales row takes its paid and sick days (计薪天数, 病假天数) from the sales attendance
+    ''' sheet (lyg_hr_sales_attendance). A non-sales row takes them from its attendance sheet (lyg_hr_attendance_month)
+    ''' and the confirmed leaves (lyg_hr_leave: staffId, type, startDate, totalDays, ensured 1, beDel 0) that start
+    ''' in the month: the sick days are its 病假; the days without clock-in (absentDays) that no leave covers are
+    ''' absence, unpaid as 事假 is, so the paid days are the working days of its employment in the month less
+    ''' absence, 事假 and sick days; its overtime is the hours after 18:00 of working days (overtimeHoursNum) and
+    ''' those of weekends (overtime2HoursNum). A row without its sheet is left as it is. Returns the rows computed.</summary>
+    Public Function 计算缺勤病假加班(ByVal ParamArray Args() As Object) As Object
+        Dim year As Integer = CInt(Args(0)), month As Integer = CInt(Args(1))
+        Dim first As New Date(year, month, 1)
+        Dim salesSheet As Foxtable.DataTable = 全表("lyg_hr_sales_attendance")
+        Dim sheet As Foxtable.DataTable = 全表("lyg_hr_attendance_month")
+        Dim leaves = 全表("lyg_hr_leave").DataRows.Where(Function(l) l("ensured") = 1 AndAlso l("beDel") = 0 AndAlso Not l.IsNull("startDate") AndAlso CDate(l("startDate")) >= first AndAlso CDate(l("startDate")) < first.AddMonths(1)).ToList()
+        Dim leaveDays = Function(staffId As Object, type As String) leaves.Where(Function(l) l("staffId") = staffId AndAlso (type Is Nothing OrElse l("type") = type)).Sum(Function(l) CDbl(l("totalDays")))
+        Dim payroll As Foxtable.DataTable = 全表("lyg_hr_payment_month")
+        Dim count As Integer = 0
+        For Each r As Foxtable.DataRow In payroll.DataRows
+            If r("belongedYear") <> year OrElse r("belongedMonth") <> month Then Continue For
+            Dim filter As String = " = " & 文本值(r("staffId")) & " And belongedYear = " & year & " And belongedMonth = " & month
+            If r("职员身份") = "销售" Then
+                Dim sales As Foxtable.DataRow = salesSheet.Find("员工编号" & filter)
+                If sales Is Nothing Then Continue For
+                r("calWorkDaysNum") = sales("计薪天数")
+                r("sickDaysNum") = sales("病假天数")
+            Else
+                Dim a As Foxtable.DataRow = sheet.Find("staffId" & filter)
+                If a Is Nothing Then Continue For
+                Dim sick As Double = leaveDays(r("staffId"), "病假")
+                Dim absence As Double = Math.Max(0, a("absentDays") - leaveDays(r("staffId"), Nothing))
+                r("calWorkDaysNum") = Math.Max(0, 在职工作日(first, r("入职日期"), r("离职日期")).Count - absence - leaveDays(r("staffId"), "事假") - sick)
+                r("sickDaysNum") = sick
+                r("overtimeHoursNum") = Enumerable.Range(1, Date.DaysInMonth(year, month)).Sum(Function(d) 加班小时(a, d, False))
+                r("overtime2HoursNum") = Enumerable.Range(1, Date.DaysInMonth(year, month)).Sum(Function(d) 加班小时(a, d, True))
+            End If
+            count += 1
+        Next
+        payroll.Save()
+        Return count
     End Function
 End Module
