@@ -8,65 +8,34 @@ Imports Newtonsoft.Json.Linq
 Namespace Exam
 
     Public Class ExamServer
-        Implements IDisposable
-        Private ReadOnly listener As New HttpListener
-        ''' <summary>The address the application's setting points at, e.g. http://127.0.0.1:port.</summary>
-        Public ReadOnly Property Url As String
+        Inherits LocalServer.HttpServer
         ''' <summary>The papers the system holds: subjectId, id, name.</summary>
         Public ReadOnly Property Papers As New List(Of JObject)
         ''' <summary>The accounts opened, by user name, as the request bodies received.</summary>
         Public ReadOnly Property Accounts As New Concurrent.ConcurrentDictionary(Of String, JObject)
 
-        Public Sub New()
-            Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
-            probe.Start()
-            Url = "http://127.0.0.1:" & CType(probe.LocalEndpoint, IPEndPoint).Port
-            probe.Stop()
-            listener.Prefixes.Add(Url & "/")
-            listener.Start()
-            Threading.Tasks.Task.Run(AddressOf Serve)
-        End Sub
-
-        Private Sub Serve()
-            Do While listener.IsListening
-                Dim context As HttpListenerContext
-                Try
-                    context = listener.GetContext()
-                Catch ex As HttpListenerException
-                    Exit Do
-                End Try
-                Dim answer As JObject
-                If context.Request.Url.AbsolutePath = "/api/paper/list" Then
-                    Dim subject As String = context.Request.QueryString("subjectId")
-                    SyncLock Papers
-                        answer = New JObject From {{"code", "200"}, {"msg", "ok"}, {"data", New JArray(Papers.Where(Function(p) CStr(p("subjectId")) = subject).Select(Function(p) New JObject From {{"id", p("id")}, {"name", p("name")}}))}}
-                    End SyncLock
-                ElseIf context.Request.Url.AbsolutePath = "/api/account/open" AndAlso context.Request.HttpMethod = "POST" Then
-                    Dim account As JObject
-                    Using reader As New StreamReader(context.Request.InputStream, Text.Encoding.UTF8)
-                        account = JObject.Parse(reader.ReadToEnd())
-                    End Using
-                    Dim name As String = CStr(account("username"))
-                    If String.IsNullOrEmpty(name) Then
-                        answer = New JObject From {{"code", "400"}, {"msg", "username不能为空"}}
-                    ElseIf Not Accounts.TryAdd(name, account) Then
-                        answer = New JObject From {{"code", "409"}, {"msg", "账号已存在"}}
-                    Else
-                        answer = New JObject From {{"code", "200"}, {"msg", "ok"}}
-                    End If
+        Protected Overrides Function Reply(ByVal context As HttpListenerContext) As String
+            Dim answer As JObject
+            If context.Request.Url.AbsolutePath = "/api/paper/list" Then
+                Dim subject As String = context.Request.QueryString("subjectId")
+                SyncLock Papers
+                    answer = New JObject From {{"code", "200"}, {"msg", "ok"}, {"data", New JArray(Papers.Where(Function(p) CStr(p("subjectId")) = subject).Select(Function(p) New JObject From {{"id", p("id")}, {"name", p("name")}}))}}
+                End SyncLock
+            ElseIf context.Request.Url.AbsolutePath = "/api/account/open" AndAlso context.Request.HttpMethod = "POST" Then
+                Dim account As JObject = JObject.Parse(BodyText(context))
+                Dim name As String = CStr(account("username"))
+                If String.IsNullOrEmpty(name) Then
+                    answer = New JObject From {{"code", "400"}, {"msg", "username不能为空"}}
+                ElseIf Not Accounts.TryAdd(name, account) Then
+                    answer = New JObject From {{"code", "409"}, {"msg", "账号已存在"}}
                 Else
-                    answer = New JObject From {{"code", "404"}, {"msg", "not found"}}
+                    answer = New JObject From {{"code", "200"}, {"msg", "ok"}}
                 End If
-                Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(answer.ToString())
-                context.Response.ContentType = "application/json; charset=utf-8"
-                context.Response.OutputStream.Write(bytes, 0, bytes.Length)
-                context.Response.Close()
-            Loop
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            listener.Close()
-        End Sub
+            Else
+                answer = New JObject From {{"code", "404"}, {"msg", "not found"}}
+            End If
+            Return answer.ToString()
+        End Function
     End Class
 
 End Namespace

@@ -10,12 +10,9 @@ Imports Newtonsoft.Json.Linq
 Namespace JxcApi
 
     Public Class JxcServer
-        Implements IDisposable
-        Private ReadOnly listener As New HttpListener
+        Inherits LocalServer.HttpServer
         Private ReadOnly gate As New Object
         Private lastId As Integer
-        ''' <summary>The address the application's setting points at, e.g. http://127.0.0.1:port.</summary>
-        Public ReadOnly Property Url As String
         ''' <summary>The stock points: id and the distributor whose point it is.</summary>
         Public ReadOnly Property Storages As New Dictionary(Of Integer, String)
         ''' <summary>The market matches: id, then the stock point and the hospital.</summary>
@@ -23,42 +20,18 @@ Namespace JxcApi
         ''' <summary>The province and city nodes: id and the manager's staff id.</summary>
         Public ReadOnly Property Areas As New Dictionary(Of Integer, String)
 
-        Public Sub New()
-            Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
-            probe.Start()
-            Url = "http://127.0.0.1:" & CType(probe.LocalEndpoint, IPEndPoint).Port
-            probe.Stop()
-            listener.Prefixes.Add(Url & "/")
-            listener.Start()
-            Threading.Tasks.Task.Run(AddressOf Serve)
-        End Sub
-
         Private Shared Function Answer(ByVal code As Integer, ByVal msg As String, Optional ByVal data As JToken = Nothing) As JObject
             Return New JObject From {{"code", code}, {"errmsg", msg}, {"data", data}}
         End Function
 
-        Private Sub Serve()
-            Do While listener.IsListening
-                Dim context As HttpListenerContext
-                Try
-                    context = listener.GetContext()
-                Catch ex As HttpListenerException
-                    Exit Do
-                End Try
-                Dim body As JObject
-                Using reader As New StreamReader(context.Request.InputStream, Text.Encoding.UTF8)
-                    body = JObject.Parse(reader.ReadToEnd())
-                End Using
-                Dim result As JObject
-                SyncLock gate
-                    result = Handle(context.Request.Url.AbsolutePath, body)
-                End SyncLock
-                Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(result.ToString())
-                context.Response.ContentType = "application/json; charset=utf-8"
-                context.Response.OutputStream.Write(bytes, 0, bytes.Length)
-                context.Response.Close()
-            Loop
-        End Sub
+        Protected Overrides Function Reply(ByVal context As HttpListenerContext) As String
+            Dim body As JObject = JObject.Parse(BodyText(context))
+            Dim result As JObject
+            SyncLock gate
+                result = Handle(context.Request.Url.AbsolutePath, body)
+            End SyncLock
+            Return result.ToString()
+        End Function
 
         Private Function Handle(ByVal path As String, ByVal body As JObject) As JObject
             Select Case path
@@ -86,10 +59,6 @@ Namespace JxcApi
                     Return Answer(404, "not found")
             End Select
         End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            listener.Close()
-        End Sub
     End Class
 
 End Namespace

@@ -8,83 +8,59 @@ Imports Newtonsoft.Json.Linq
 Namespace LygPlatform
 
     Public Class LygServer
-        Implements IDisposable
-        Private ReadOnly listener As New HttpListener
+        Inherits LocalServer.HttpServer
         Private ReadOnly clients As New Dictionary(Of String, String)
         Private ReadOnly tokens As New Concurrent.ConcurrentDictionary(Of String, Boolean)
-        ''' <summary>The host and port the application's setting points at, e.g. 127.0.0.1:port.</summary>
-        Public ReadOnly Property HostAndPort As String
         ''' <summary>The uploaded files: uuid, then file name and content.</summary>
         Public ReadOnly Property Files As New Concurrent.ConcurrentDictionary(Of String, KeyValuePair(Of String, Byte()))
         ''' <summary>The messages sent, as the JSON bodies received.</summary>
         Public ReadOnly Property Messages As New Concurrent.ConcurrentQueue(Of JObject)
-
-        Public Sub New()
-            Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
-            probe.Start()
-            HostAndPort = "127.0.0.1:" & CType(probe.LocalEndpoint, IPEndPoint).Port
-            probe.Stop()
-            listener.Prefixes.Add("http://" & HostAndPort & "/")
-            listener.Start()
-            Threading.Tasks.Task.Run(AddressOf Serve)
-        End Sub
 
         ''' <summary>Registers a client: its id and secret.</summary>
         Public Sub AddClient(ByVal clientId As String, ByVal secret As String)
             clients(clientId) = secret
         End Sub
 
-        Private Sub Serve()
-            Do While listener.IsListening
-                Dim context As HttpListenerContext
-                Try
-                    context = listener.GetContext()
-                Catch ex As HttpListenerException
-                    Exit Do
-                End Try
-                Dim body() As Byte
-                Using buffer As New MemoryStream
-                    context.Request.InputStream.CopyTo(buffer)
-                    body = buffer.ToArray()
-                End Using
-                Dim status As Integer = 200
-                Dim answer As JObject
-                Dim auth As String = If(context.Request.Headers("Authorization"), "")
-                Dim authorized As Boolean = auth.StartsWith("Bearer ", StringComparison.OrdinalIgnoreCase) AndAlso tokens.ContainsKey(auth.Substring(7))
-                Dim path As String = context.Request.Url.AbsolutePath
-                If path = "/oauth/token" Then
-                    Dim form As New Dictionary(Of String, String)
-                    For Each pair As String In Text.Encoding.UTF8.GetString(body).Split("&"c)
-                        Dim kv() As String = pair.Split({"="c}, 2)
-                        If kv.Length = 2 Then form(Uri.UnescapeDataString(kv(0).Replace("+", " "))) = Uri.UnescapeDataString(kv(1).Replace("+", " "))
-                    Next
-                    Dim secret As String = Nothing
-                    If form.ContainsKey("client_id") AndAlso form.ContainsKey("client_secret") AndAlso form.ContainsKey("grant_type") AndAlso form("grant_type") = "client_credentials" AndAlso clients.TryGetValue(form("client_id"), secret) AndAlso secret = form("client_secret") Then
-                        Dim token As String = Guid.NewGuid().ToString("N")
-                        tokens(token) = True
-                        answer = New JObject From {{"access_token", token}, {"token_type", "Bearer"}, {"expires_in", 7200}}
-                    Else
-                        status = 401
-                        answer = New JObject From {{"error", "invalid_client"}}
-                    End If
-                ElseIf path <> "/file/upload" AndAlso path <> "/message/send" Then
-                    status = 404
-                    answer = New JObject From {{"success", False}, {"msg", "not found"}}
-                ElseIf Not authorized Then
-                    status = 401
-                    answer = New JObject From {{"success", False}, {"msg", "invalid token"}}
-                ElseIf path = "/file/upload" Then
-                    answer = Upload(context.Request.ContentType, body)
+        Protected Overrides Function Reply(ByVal context As HttpListenerContext) As String
+            Dim body() As Byte
+            Using buffer As New MemoryStream
+                context.Request.InputStream.CopyTo(buffer)
+                body = buffer.ToArray()
+            End Using
+            Dim status As Integer = 200
+            Dim answer As JObject
+            Dim auth As String = If(context.Request.Headers("Authorization"), "")
+            Dim authorized As Boolean = auth.StartsWith("Bearer ", StringComparison.OrdinalIgnoreCase) AndAlso tokens.ContainsKey(auth.Substring(7))
+            Dim path As String = context.Request.Url.AbsolutePath
+            If path = "/oauth/token" Then
+                Dim form As New Dictionary(Of String, String)
+                For Each pair As String In Text.Encoding.UTF8.GetString(body).Split("&"c)
+                    Dim kv() As String = pair.Split({"="c}, 2)
+                    If kv.Length = 2 Then form(Uri.UnescapeDataString(kv(0).Replace("+", " "))) = Uri.UnescapeDataString(kv(1).Replace("+", " "))
+                Next
+                Dim secret As String = Nothing
+                If form.ContainsKey("client_id") AndAlso form.ContainsKey("client_secret") AndAlso form.ContainsKey("grant_type") AndAlso form("grant_type") = "client_credentials" AndAlso clients.TryGetValue(form("client_id"), secret) AndAlso secret = form("client_secret") Then
+                    Dim token As String = Guid.NewGuid().ToString("N")
+                    tokens(token) = True
+                    answer = New JObject From {{"access_token", token}, {"token_type", "Bearer"}, {"expires_in", 7200}}
                 Else
-                    answer = Send(JObject.Parse(Text.Encoding.UTF8.GetString(body)))
+                    status = 401
+                    answer = New JObject From {{"error", "invalid_client"}}
                 End If
-                Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(answer.ToString())
-                context.Response.StatusCode = status
-                context.Response.ContentType = "application/json; charset=utf-8"
-                context.Response.OutputStream.Write(bytes, 0, bytes.Length)
-                context.Response.Close()
-            Loop
-        End Sub
+            ElseIf path <> "/file/upload" AndAlso path <> "/message/send" Then
+                status = 404
+                answer = New JObject From {{"success", False}, {"msg", "not found"}}
+            ElseIf Not authorized Then
+                status = 401
+                answer = New JObject From {{"success", False}, {"msg", "invalid token"}}
+            ElseIf path = "/file/upload" Then
+                answer = Upload(context.Request.ContentType, body)
+            Else
+                answer = Send(JObject.Parse(Text.Encoding.UTF8.GetString(body)))
+            End If
+            context.Response.StatusCode = status
+            Return answer.ToString()
+        End Function
 
         ''' <summary>Keeps the part named "file" of a multipart body.</summary>
         Private Function Upload(ByVal contentType As String, ByVal body() As Byte) As JObject
@@ -117,10 +93,6 @@ Namespace LygPlatform
             Messages.Enqueue(message)
             Return New JObject From {{"success", True}, {"msg", "发送成功"}}
         End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            listener.Close()
-        End Sub
     End Class
 
 End Namespace

@@ -9,27 +9,14 @@ Imports Newtonsoft.Json.Linq
 Namespace YywApi
 
     Public Class YywServer
-        Implements IDisposable
-        Private ReadOnly listener As New HttpListener
+        Inherits LocalServer.HttpServer
         Private ReadOnly secrets As New Dictionary(Of String, String)
-        ''' <summary>The address the application's setting points at, e.g. http://127.0.0.1:port.</summary>
-        Public ReadOnly Property Url As String
         ''' <summary>The prescription orders by number, and their status.</summary>
         Public ReadOnly Property Orders As New Concurrent.ConcurrentDictionary(Of String, String)
         ''' <summary>The mall orders by number, and their status.</summary>
         Public ReadOnly Property MallOrders As New Concurrent.ConcurrentDictionary(Of String, String)
         ''' <summary>The points kept, by doctor id and month ("id|yyyyMM").</summary>
         Public ReadOnly Property Points As New Concurrent.ConcurrentDictionary(Of String, Decimal)
-
-        Public Sub New()
-            Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
-            probe.Start()
-            Url = "http://127.0.0.1:" & CType(probe.LocalEndpoint, IPEndPoint).Port
-            probe.Stop()
-            listener.Prefixes.Add(Url & "/")
-            listener.Start()
-            Threading.Tasks.Task.Run(AddressOf Serve)
-        End Sub
 
         ''' <summary>Registers a client: its id and secret.</summary>
         Public Sub AddClient(ByVal client As String, ByVal secret As String)
@@ -46,47 +33,33 @@ Namespace YywApi
             Return New JObject From {{"code", code}, {"msg", msg}}
         End Function
 
-        Private Sub Serve()
-            Do While listener.IsListening
-                Dim context As HttpListenerContext
-                Try
-                    context = listener.GetContext()
-                Catch ex As HttpListenerException
-                    Exit Do
-                End Try
-                Dim q = context.Request.QueryString
-                Dim body As JObject
-                Using reader As New StreamReader(context.Request.InputStream, Text.Encoding.UTF8)
-                    body = JObject.Parse(If(reader.ReadToEnd(), "{}"))
-                End Using
-                Dim secret As String = Nothing
-                Dim result As JObject
-                If Not secrets.TryGetValue(If(q("client"), ""), secret) OrElse q("sign") <> Md5(q("client") & q("timestamp") & secret) Then
-                    result = Answer(401, "签名错误")
-                Else
-                    Select Case context.Request.Url.AbsolutePath
-                        Case "/order/confirmReceive"
-                            result = Confirm(Orders, CStr(body("orderNo")))
-                        Case "/mall/order/confirmReceive"
-                            result = Confirm(MallOrders, CStr(body("orderNo")))
-                        Case "/doctor/points/sync"
-                            Dim money As Decimal
-                            If Not Text.RegularExpressions.Regex.IsMatch(CStr(body("month")), "^\d{4}(0[1-9]|1[0-2])$") OrElse Not Decimal.TryParse(CStr(body("moneyBeforeCerti")), money) OrElse CStr(body("doctorId")) = "" Then
-                                result = Answer(400, "参数错误")
-                            Else
-                                Points(CStr(body("doctorId")) & "|" & CStr(body("month"))) = money
-                                result = Answer(200, "同步成功")
-                            End If
-                        Case Else
-                            result = Answer(404, "not found")
-                    End Select
-                End If
-                Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(result.ToString())
-                context.Response.ContentType = "application/json; charset=utf-8"
-                context.Response.OutputStream.Write(bytes, 0, bytes.Length)
-                context.Response.Close()
-            Loop
-        End Sub
+        Protected Overrides Function Reply(ByVal context As HttpListenerContext) As String
+            Dim q = context.Request.QueryString
+            Dim body As JObject = JObject.Parse(If(BodyText(context), "{}"))
+            Dim secret As String = Nothing
+            Dim result As JObject
+            If Not secrets.TryGetValue(If(q("client"), ""), secret) OrElse q("sign") <> Md5(q("client") & q("timestamp") & secret) Then
+                result = Answer(401, "签名错误")
+            Else
+                Select Case context.Request.Url.AbsolutePath
+                    Case "/order/confirmReceive"
+                        result = Confirm(Orders, CStr(body("orderNo")))
+                    Case "/mall/order/confirmReceive"
+                        result = Confirm(MallOrders, CStr(body("orderNo")))
+                    Case "/doctor/points/sync"
+                        Dim money As Decimal
+                        If Not Text.RegularExpressions.Regex.IsMatch(CStr(body("month")), "^\d{4}(0[1-9]|1[0-2])$") OrElse Not Decimal.TryParse(CStr(body("moneyBeforeCerti")), money) OrElse CStr(body("doctorId")) = "" Then
+                            result = Answer(400, "参数错误")
+                        Else
+                            Points(CStr(body("doctorId")) & "|" & CStr(body("month"))) = money
+                            result = Answer(200, "同步成功")
+                        End If
+                    Case Else
+                        result = Answer(404, "not found")
+                End Select
+            End If
+            Return result.ToString()
+        End Function
 
         Private Shared Function Confirm(ByVal orders As Concurrent.ConcurrentDictionary(Of String, String), ByVal orderNo As String) As JObject
             Dim status As String = Nothing
@@ -95,10 +68,6 @@ Namespace YywApi
             orders(orderNo) = "已收货"
             Return Answer(200, "确认收货成功")
         End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            listener.Close()
-        End Sub
     End Class
 
 End Namespace
