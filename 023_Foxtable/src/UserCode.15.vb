@@ -84,7 +84,7 @@ Partial Public Module UserCode
     Public Sub AWwSj7K9ttQQDKr4B(e As Foxtable.ControlEventArgs)
         Dim span As TimeSpan
         Dim t As Table = Tables(e.Form.Name & "_Table1")
-        t.DataTable.DataCols.Add("在职时长", GetType(Integer))
+        t.DataTable.DataCols.Add("在职时长", GetType(Double))
         Dim entryDate, leaveDate As Date
         Dim dr As Row
         For Each dr In t.Rows
@@ -92,7 +92,7 @@ Partial Public Module UserCode
             leaveDate = dr("离职日期")
             span = leaveDate - entryDate
             ' Months are counted as 30-day blocks. For example, 365 days gives 12.17.
-            dr("在职时长") = span.Days / 30
+            dr("在职时长") = Math.Round(span.Days / 30, 2)
         Next
     End Sub
 
@@ -187,7 +187,7 @@ Partial Public Module UserCode
             cb.ComboList = "纪律|业绩|其他"
         Else
             Dim cb As WinForm.ComboBox = e.Form.Controls("离职原因")
-            cb.ComboList = "连续矿工|其他"
+            cb.ComboList = "连续旷工|其他"
         End If
     End Sub
 

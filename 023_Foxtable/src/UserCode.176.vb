@@ -378,7 +378,7 @@ Partial Public Module UserCode
         ElseIf e.Form.Controls("离职类别").text = "被动" Then
             c.ComboList = "纪律|业绩|其他"
         Else
-            c.ComboList = "连续矿工|其他"
+            c.ComboList = "连续旷工|其他"
         End If
     End Sub
 
