@@ -6,7 +6,11 @@ Imports Xunit
 Public Class Part023Q01Tests
 
     Public Sub New()
-        Start("023_Foxtable")
+        Dim db As String = Path.Combine(Start("023_Foxtable"), "data.db")
+        For Each source As String In {"瓜道士数据源", "精武门最高数据源", "黑匣子数据源", "hrnew", "测评结果数据源", "官网数据源", "用友数据源", "考试系统数据源"}
+            Connections.Add(source, db)
+        Next
+        Exec("create table lyg_table_caption (tableName text, fieldName text, caption text)")
         Grant()
     End Sub
 
@@ -136,5 +140,340 @@ Public Class Part023Q01Tests
         tree.SelectedNode = Nothing
         Assert.Equal({"尚未选择节点!"}, Run(f, "AmcfRVTVRFApDw4D0"))
         Assert.False(Forms("组织架构添加子节点").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub SalaryChangesCountActiveChangesPerStaffAndSumTheBasicPay()
+        Exec("create table lyg_hr_salary_change (staffId text, status text, company text, formerCompany text, beDel integer, belongedYear integer, belongedMonth integer)",
+             "insert into lyg_hr_salary_change values ('S1', '已审核', 'A', 'B', 0, 2024, 5), ('S1', '待审', 'A', 'B', 0, 2024, 5), ('S1', '已作废', 'A', 'B', 0, 2024, 5), ('S2', '待审', 'C', 'B', 0, 2024, 5), ('S3', '待审', 'C', 'B', 1, 2024, 5)")
+        Dim f As WinForm.Form = FormWith(Of WinForm.ComboBox)("薪资变更", "year", 2024, "month", 5, "company", "", "formerCompany", "")
+        f.Controls.Add(Of WinForm.Button)("button13")
+        Dim t As Table = Grid("薪资变更_Table1", "Select a.* From lyg_hr_salary_change a")
+        Assert.Equal({"以下员工本月有重复薪资变更:S1"}, Run(f, "APHL0PkHOimR3IXMB"))
+        Assert.Equal({2, 2, 2, 1}, t.Rows.Select(Function(r) CInt(r("数量"))))
+        Assert.Equal("全部|A|C", f.Controls("company").ComboList)
+        Dim g As WinForm.Form = FormWith(Of WinForm.TextBox)("薪资编辑", "paymentBasicContract", 3000, "paymentBasicAllowance", 500, "paymentBasic", 0)
+        Run(g, "AlHrJfQ3x0znlSJ8H", "ValueChanged")
+        Assert.Equal(3500, CInt(g.Controls("paymentBasic").Value))
+    End Sub
+
+    <Fact>
+    Public Sub SocialSecurityRemovalZeroesTheBasesAndReportsTheFunctionsError()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("社保变更", "SS_basic", 5000, "AF_basic", 3000, "id", 7)
+        Dim kind As WinForm.ComboBox = f.Controls.Add(Of WinForm.ComboBox)("changeType")
+        kind.Text = "增员"
+        Run(f, "AAmRyLTQywdRX8kwq", "SelectedIndexChanged", sender:="changeType")
+        Assert.Equal(5000, CInt(f.Controls("SS_basic").Value))
+        kind.Text = "减员"
+        Run(f, "AAmRyLTQywdRX8kwq", "SelectedIndexChanged", sender:="changeType")
+        Assert.Equal({0, 0}, {CInt(f.Controls("SS_basic").Value), CInt(f.Controls("AF_basic").Value)})
+        Exec("create table lyg_hr_social_security_change (id integer, staffId text, staffName text, changeType text, statusSS text)",
+             "insert into lyg_hr_social_security_change values (7, 'S1', 'O''Hara', '减员', '待处理')",
+             "create table lyg_hr_payment_basic (staffId text, socialSecurityType text, SS_basic real)")
+        Assert.Equal({"是否确认?", "O'Hara没有参保信息"}, Run(f, "AVE0f702Vdg8e3RiA"))
+    End Sub
+
+    <Fact>
+    Public Sub PayrollExportNeedsThePermission()
+        Dim f As WinForm.Form = Forms.Add("薪资导出")
+        Assert.Equal({"你没有权限"}, Run(f, "AUKxe6qofmyeevirU"))
+        Assert.Empty(Directory.GetFiles(ProjectPath, "*.xls"))
+    End Sub
+
+    <Fact>
+    Public Sub PayslipCountsAndWithholdingsOfTheMonthBefore()
+        Exec("create table 工资条 (员工编号 text, result text, readTime datetime, confirmTime datetime)",
+             "insert into 工资条 values ('1', '已发送', '2025-07-02', null), ('2', '已发送', null, null), ('3', '已发送', '2025-07-03', '2025-07-04'), ('4', '未发送', null, null), ('5', '失败', null, null)")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("工资条", "统计", "")
+        Grid("工资条_Table1", "Select * From 工资条")
+        Run(f, "A8HipBm2x4IFgqRuT")
+        Assert.Equal("下表总人数【5】人,已发送【3】人,已阅读【2】人,已确认【1】人", f.Controls("统计").Text)
+        Dim d As Date = Today.AddDays(-17)
+        Exec("create table ralrinor_hr_paymentStaff_record_otherWithholding (staffId text, staffName text, withholdingType text, withholdingMoney real, belongedYear integer, belongedMonth integer)",
+             "create table ralrinor_sales_dormPerson_rent (staffId text, staffName text, moneyTotal real, rentYear integer, rentMonth integer)",
+             "insert into ralrinor_hr_paymentStaff_record_otherWithholding values ('1', 'a', '水电', 20, " & d.Year & ", " & d.Month & "), ('2', 'b', '水电', 30, 2000, 1)",
+             "insert into ralrinor_sales_dormPerson_rent values ('3', 'c', 500, " & d.Year & ", " & d.Month & ")")
+        Dim g As WinForm.Form = Forms.Add("其他代扣")
+        Dim t As Table = Grid("其他代扣_Table1", "Select 1 As x")
+        g.Bind("AfterLoad", "AS7UOmhyBxZL2wuf1")
+        g.Show()
+        Assert.Equal({"水电", "办事处租押金"}, t.Rows.Select(Function(r) CStr(r("其他代扣类型"))).OrderByDescending(Function(x) x = "水电"))
+    End Sub
+
+    <Fact>
+    Public Sub AttendanceSampleTakesTheShareOfSalesStaffAndRefusesABadScale()
+        Exec("create table 基础档案_员工 (_Identify integer primary key, 省份 text, 城市 text, 员工姓名 text, 员工编号 text, 入职日期 datetime, 负责内勤 text, 通讯电话 text, 雇佣状态 text, 职员身份 text, 职位 text)",
+             "insert into 基础档案_员工 (员工编号, 雇佣状态, 职员身份) values ('1', '在职', '销售'), ('2', '在职', '销售'), ('3', '在职', '销售'), ('4', '在职', '销售'), ('5', '离职', '销售'), ('6', '在职', '非销售')")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("考勤抽查", "scale", 1.5)
+        f.Controls.Add(Of WinForm.CheckBox)("checkpeople").Checked = True
+        f.Controls.Add(Of WinForm.CheckBox)("checkrange")
+        Dim t As Table = Grid("考勤抽查_Table1", "Select * From 基础档案_员工 Where 1 = 0")
+        Assert.Equal({"比例范围在0-1,请重新输入"}, Run(f, "AlejQ2XNrSuH9iyS2"))
+        Assert.Equal(0, t.Rows.Count)
+        f.Controls("scale").Value = 0.5
+        Run(f, "AlejQ2XNrSuH9iyS2")
+        Assert.Equal(2, t.Rows.Count)
+        Assert.All(t.Rows, Sub(r) Assert.Contains(CStr(r("员工编号")), {"1", "2", "3", "4"}))
+    End Sub
+
+    <Fact>
+    Public Sub AttendanceMonthOpensOnTheMonthOfAWeekAgoAndRefusesANegativeReward()
+        Dim d As Date = Today.AddDays(-7)
+        Exec("create table 考勤 (belongedYear text, belongedMonth integer, staffType text, 在职状态 text, 工资结算建议 text)",
+             "insert into 考勤 values ('" & d.Year & "', " & d.Month & ", '销售', '在职', '正常'), ('" & d.Year & "', " & d.Month & ", '非销售', '在职', '正常'), ('2000', 1, '销售', '在职', '正常')")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("销售考勤", "y", "", "m", "", "Label1", "", "Label11", "")
+        Dim t As Table = Grid("销售考勤_Table1", "Select a.* From 考勤 a")
+        Grid("销售考勤_Table2", "Select * From 考勤")
+        f.Bind("AfterLoad", "ACcs9Eq5vJVeLnyav")
+        f.Show()
+        Assert.Equal(1, t.Rows.Count)
+        Assert.Equal(d.Year & "年" & d.Month & "月销售考勤数据", f.Controls("Label1").Text)
+        Dim first As New Date(d.Year, d.Month, 1)
+        Dim workdays As Integer = Enumerable.Range(0, Date.DaysInMonth(d.Year, d.Month)).Count(Function(i) first.AddDays(i).DayOfWeek Mod 6 <> 0)
+        Assert.Equal("共" & workdays & "个工作日", f.Controls("Label11").Text)
+        Dim reward As WinForm.TextBox = f.Controls.Add(Of WinForm.TextBox)("奖励")
+        reward.Value = -3
+        reward.Bind("Validating", "AQ17p5tN5nDZ2LWGY")
+        Dim e As Object = Nothing
+        Assert.Equal({"该处奖励不能为负值"}, MessageBoxes.Answer(Sub() e = reward.Raise("Validating")))
+        Assert.True(CBool(e.Cancel))
+    End Sub
+
+    <Fact>
+    Public Sub SignInGridGetsTwoCaptionedColumnsADayOfThisMonth()
+        Dim cols As String = String.Join(", ", Enumerable.Range(1, 31).Select(Function(i) "day" & i & "A datetime, day" & i & "B datetime"))
+        Exec("create table 签到 (区域 text, 员工姓名 text, 工号 text, 年份 integer, 月份 integer, " & cols & ")", "insert into 签到 (工号) values ('1')")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("签到", "userNo", "x", "userName", "y", "sYear", "", "sMonth", "")
+        Dim t As Table = Grid("签到_Table3", "Select * From 签到")
+        Run(f, "ResetAttendanceFilter")
+        Dim days As Integer = Date.DaysInMonth(Today.Year, Today.Month)
+        Assert.Equal(0, t.Rows.Count)
+        Assert.Equal("", f.Controls("userNo").Value)
+        Assert.Equal(5 + 2 * days, t.Cols.Cast(Of Col)().Count(Function(c) c.Visible))
+        Assert.Equal("日期_" & days & "_签退", t.Cols("day" & days & "B").Caption)
+        Assert.Equal(7, t.Cols.Frozen)
+    End Sub
+
+    <Fact>
+    Public Sub LeaveListFiltersNegativeBalancesAndLoadsByRole()
+        Exec("create table 年假 (员工编号 text, staffType text, startDate text, 开始日期 text, 年假剩余天数 text, 年假统计年 text)",
+             "insert into 年假 values ('1', '销售', '2024-02-01', '2024-02-01', '-1', null), ('2', '非销售', '2024-03-01', '2024-03-01', '3', null), ('3', '非销售', '2023-03-01', '2023-03-01', '2', null)")
+        Dim f As WinForm.Form = Forms.Add("年假")
+        Dim t As Table = Grid("年假_Table1", "Select * From 年假")
+        Run(f, "AdLXXCJV8r2I6u91i")
+        Assert.Equal("1=1 and startDate >= '2024-01-01'", t.DataTable.LoadFilter)
+        Assert.Equal(Today.Year & "|" & (Today.Year - 1), t.Cols("年假统计年").ComboList)
+        Grant("劳资_日常工作_考勤管理_考勤专员")
+        Run(f, "AdLXXCJV8r2I6u91i")
+        Assert.Equal({"2"}, t.Rows.Select(Function(r) CStr(r("员工编号"))))
+        Run(f, "AmyyGLsGa7Oehs0CH")
+        Assert.Empty(t.Rows)
+    End Sub
+
+    <Fact>
+    Public Sub FourTypeResultIsSplitIntoItsFourColumns()
+        Exec("create table 人才 (四型结果 text, 我 text, 武 text, 生 text, 物 text)", "insert into 人才 (四型结果) values ('a:b:c:d'), ('a:b')")
+        Dim f As WinForm.Form = Forms.Add("简历卡片")
+        Dim t As Table = Grid("V招聘模块_招聘人才库", "Select * From 人才")
+        Run(f, "ADDtvnzSi7HDFnCQl")
+        Assert.Equal({"a", "b", "c", "d"}, {"我", "武", "生", "物"}.Select(Function(c) CStr(t.Current(c))))
+        t.Position = 1
+        Assert.Equal({"四型测试结果格式不正确"}, Run(f, "ADDtvnzSi7HDFnCQl"))
+        Assert.True(t.Current.IsNull("我"))
+    End Sub
+
+    <Fact>
+    Public Sub PostSaveNeedsItsFieldsAndAUniqueName()
+        Exec("create table 岗位 (_Identify integer primary key, 岗位分组 text, 岗位名称 text, 所属部门 text)",
+             "insert into 岗位 (岗位分组, 岗位名称, 所属部门) values ('销售', '代表', '销售部'), ('销售', '代表', '销售部'), (null, '经理', '销售部'), ('行政', '专员', null)")
+        Dim f As WinForm.Form = Forms.Add("岗位编辑")
+        Dim t As Table = Grid("V招聘模块_人事管理_岗位管理", "Select * From 岗位")
+        f.Show()
+        t.Position = 1
+        Assert.Equal({"已有该岗位名称,岗位名称不可重复!"}, Run(f, "AyfuqWhaXv8N7k6Cu"))
+        t.Position = 2
+        Assert.Equal({"岗位分组不可为空!"}, Run(f, "AyfuqWhaXv8N7k6Cu"))
+        t.Position = 3
+        Assert.Equal({"所属部门不可为空!不然发送录用通知缺字段"}, Run(f, "AyfuqWhaXv8N7k6Cu"))
+        t.Current("所属部门") = "行政部"
+        Run(f, "AyfuqWhaXv8N7k6Cu")
+        Assert.Equal("行政部", New SQLCommand With {.CommandText = "Select 所属部门 From 岗位 Where 岗位名称 = '专员'"}.ExecuteScalar())
+        Assert.False(t.AllowEdit)
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub InterviewWeekRunsMondayToSundayAndTestSearchChecksTheRange()
+        Dim f As WinForm.Form = FormWith(Of WinForm.DateTimePicker)("面试安排", "interviewDateStart", Nothing, "interviewDateEnd", Nothing)
+        f.Controls.Add(Of WinForm.Button)("刷新")
+        Grid("面试安排_Table1", "Select 1 As x")
+        f.Bind("AfterLoad", "AwaLEyQu2PJU2zeMm")
+        f.Show()
+        Dim monday As Date = CDate(f.Controls("interviewDateStart").Value)
+        Assert.Equal(DayOfWeek.Monday, monday.DayOfWeek)
+        Assert.InRange(Today, monday, monday.AddDays(6))
+        Assert.Equal(monday.AddDays(6), f.Controls("interviewDateEnd").Value)
+        Exec("create table 测评 (姓名 text, 手机 text, 招聘地点 text, 开始时间 datetime)",
+             "insert into 测评 values ('O''Hara', '1', '杭州', '2025-03-10 09:00:00'), ('O''Hara', '1', '杭州', '2025-04-10 09:00:00'), ('李四', '2', '杭州', '2025-03-11 09:00:00')")
+        Dim g As WinForm.Form = FormWith(Of WinForm.DateTimePicker)("测评", "开始日期", #3/12/2025#, "结束日期", #3/1/2025#)
+        For Each n As String In {"姓名", "手机", "招聘地点"}
+            g.Controls.Add(Of WinForm.TextBox)(n)
+        Next
+        Dim t As Table = Grid("测评_Table1", "Select * From 测评")
+        Assert.Equal({"开始日期不能大于结束日期"}, Run(g, "A64caPLjyB0A08ycK"))
+        Assert.Equal(3, t.Rows.Count)
+        g.Controls("开始日期").Value = #3/1/2025#
+        g.Controls("结束日期").Value = #3/31/2025#
+        g.Controls("姓名").Text = "O'Hara"
+        Run(g, "A64caPLjyB0A08ycK")
+        Assert.Equal(1, t.Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub InvestorNoticeGoesIntoItsCategory()
+        Exec("create table cms_news (_Identify integer primary key, bigname text, bigid integer, sortname text, sortid integer, SMALLID integer, SMALLNAME text, title text, about text, addtime datetime)")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("发布公告", "公告分类", "其他", "公告标题", "O'Hara", "公告链接", "http://x")
+        f.Controls.Add(Of WinForm.DateTimePicker)("发布日期").Value = #3/1/2025#
+        Dim list As Table = Grid("投资者关系_Table1", "Select 1 As x")
+        Assert.Equal({"非指定的分类"}, Run(f, "AGnFbtbQ0gpm5Hezy"))
+        f.Controls("公告分类").Text = "临时公告"
+        f.Show()
+        Assert.Equal({"公告已发布!"}, Run(f, "AGnFbtbQ0gpm5Hezy"))
+        Assert.Equal("17|投资者关系|O'Hara", New SQLCommand With {.CommandText = "Select SMALLID || '|' || bigname || '|' || title From cms_news"}.ExecuteScalar())
+        Assert.Equal("O'Hara", list.Rows(0)("公告标题"))
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub PatientMedicationDateAddsTheWeeksOfEachPack()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("患者档案", "畅迪1号", 2, "畅迪2号", 0, "畅迪3号", 0, "畅迪4号", 1, "畅迪5号", 1, "日期", #1/1/2024#, "预计用药时间", Nothing, "总数量", 0)
+        Run(f, "AnEvJVL5xjMRsu6i6")
+        Assert.Equal(#2/19/2024#, f.Controls("预计用药时间").Value)
+        Assert.Equal(4, CInt(f.Controls("总数量").Value))
+    End Sub
+
+    <Fact>
+    Public Sub SubordinatesPlansLoadOnlyForTheListedStaff()
+        Exec("create table 计划 (_Identify integer primary key, 代表工号 text, 工作周 integer)", "insert into 计划 (代表工号, 工作周) values ('A1', 1), ('A2', 2), ('B', 3)")
+        Dim f As WinForm.Form = Forms.Add("OA")
+        Dim tabs As WinForm.TabControl = f.Controls.Add(Of WinForm.TabControl)("TabControl1")
+        tabs.TabPages.Add(New WinForm.TabPage With {.Name = "p", .Text = "下属待审周计划"})
+        Dim t As Table = Grid("OA_下属待审计划", "Select * From 计划")
+        Vars("直接下属工号数组") = ""
+        Run(f, "OaDirectoryTabChanged", "SelectedIndexChanged", sender:="TabControl1")
+        Assert.Equal(" _Identify is null", t.DataTable.LoadFilter)
+        Assert.Empty(t.Rows)
+        Vars("直接下属工号数组") = "'A1','A2'"
+        Run(f, "OaDirectoryTabChanged", "SelectedIndexChanged", sender:="TabControl1")
+        Assert.Equal({"A2", "A1"}, t.Rows.Select(Function(r) CStr(r("代表工号"))))
+    End Sub
+
+    <Fact>
+    Public Sub ReportMailVoidTakesOnlyUnsentRows()
+        Exec("create table 邮件 (id integer, status text)", "insert into 邮件 values (12, '未发送'), (15, '发送失败'), (16, '发送成功')")
+        Dim f As WinForm.Form = Forms.Add("报量邮件")
+        Forms.Add("销售模块_报量邮件作废")
+        Dim t As Table = Grid("报量邮件_Table1", "Select * From 邮件")
+        Assert.Equal({"请选择需要作废的数据!"}, Run(f, "A6Wx7THm1aZ74YMfR"))
+        t.Rows(0).Checked = True
+        t.Rows(2).Checked = True
+        Assert.Equal({"发送成功的数据无法作废!作废的数据请勿重复作废!"}, Run(f, "A6Wx7THm1aZ74YMfR"))
+        Assert.False(Forms("销售模块_报量邮件作废").Opened)
+        t.Rows(2).Checked = False
+        t.Rows(1).Checked = True
+        Assert.Equal({"确认作废选中的2条数据?"}, Run(f, "A6Wx7THm1aZ74YMfR", answer:=Windows.Forms.DialogResult.Yes))
+        Assert.Equal("12,15", Vars("窗口传递参数文本"))
+        Assert.True(Forms("销售模块_报量邮件作废").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub TFeeAndCommissionRatioFollowTheirRules()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("T费", "T费计算模式", "x", "今年纯销总金额", 120000, "去年纯销总金额", 100000, "计划销量", 0, "T费计算结果", "")
+        Run(f, "APleMQdMA25jtmMW9")
+        Assert.Equal("6800.00", f.Controls("T费计算结果").Value)
+        f.Controls("今年纯销总金额").Value = 75000
+        f.Controls("去年纯销总金额").Value = 0
+        f.Controls("计划销量").Value = 100000
+        Run(f, "APleMQdMA25jtmMW9")
+        Assert.Equal("3750", f.Controls("T费计算结果").Value)
+        f.Controls("去年纯销总金额").Value = -1
+        Assert.Equal({"出现了去年纯销总金额为负的异常情况,运算停止!"}, Run(f, "APleMQdMA25jtmMW9"))
+        Dim g As WinForm.Form = FormWith(Of WinForm.TextBox)("提成", "method", "", "standardDay", 20, "commissionRatio", Nothing, "ratio", "30")
+        Run(g, "AjYxoEx8hmbAjxNH2", "TextChanged", sender:="ratio")
+        Assert.Equal(1.5, CDbl(g.Controls("commissionRatio").Value))
+        g.Controls("method").Value = "新老交接"
+        g.Controls("ratio").Text = "40"
+        Run(g, "AjYxoEx8hmbAjxNH2", "TextChanged", sender:="ratio")
+        Assert.Equal(1.5, CDbl(g.Controls("commissionRatio").Value))
+    End Sub
+
+    <Fact>
+    Public Sub MonthOverMonthMarksZeroAndNegativeBases()
+        Exec("create table 销量 (Jan real, Feb real, Mar real, Apr real, May real, Jun real, Jul real, Aug real, Sep real, Oct real, Nov real, Decs real)",
+             "insert into 销量 values (100, 120, 0, 5, -1, 1, 1, 1, 1, 1, 1, 1)")
+        Dim f As WinForm.Form = Forms.Add("环比")
+        Dim t As Table = Grid("环比_Table1", "Select * From 销量")
+        Run(f, "AZgNaXLOAcxthIKCX")
+        Dim r As Row = t.Rows(0)
+        Assert.True(r.IsNull("m1"))
+        Assert.Equal("20.00%", CStr(r("m2")).Replace(" ", ""))
+        Assert.Equal("new", r("m4"))
+        Assert.Equal("error", r("m6"))
+    End Sub
+
+    <Fact>
+    Public Sub StockPointsAreMadeForEveryDistributorWithProgress()
+        Using jxc As New JxcApi.JxcServer
+            jxcApiHost = jxc.Url
+            Exec("create table 纯销 (三级分销 text)", "insert into 纯销 values ('甲药房'), ('乙药房'), ('丙药房')")
+            Grid("销售纯销表", "Select * From 纯销")
+            Dim bar As WinForm.Form = Forms.Add("进度条")
+            bar.Controls.Add(Of WinForm.ProgressBar)("ProgressBar1")
+            Run(Forms.Add("库存"), "AliEdIb1iw3YQ2cVx")
+            Assert.Equal({"甲药房", "乙药房", "丙药房"}, jxc.Storages.Values)
+            Assert.Equal("3|丙药房", bar.Text)
+            Assert.False(bar.Opened)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProvinceManagerChangesOnlyOnCode200()
+        Using ch As New JxcApi.JxcServer
+            chJxcApiHost = ch.Url
+            ch.Areas(5) = "E1"
+            Exec("create table 区域 (id integer, parentId integer, areaName text)", "insert into 区域 values (5, 0, '浙江'), (6, 5, '杭州')")
+            Dim areas As DataTable = Grid("区域", "Select * From 区域").DataTable
+            Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("省市管理", "managerName", "张三/E7", "id", 6, "currentManagerName", "")
+            Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("treeView1")
+            Dim node As WinForm.TreeNode = tree.Nodes.Add("浙江(李四)")
+            node.DataRow = areas.DataRows(0)
+            tree.SelectedNode = node
+            Dim texts As List(Of String) = Run(f, "A8uocjc81eiZXfkTw", answer:=Windows.Forms.DialogResult.OK)
+            Assert.Equal("是否确认变更?", texts(0))
+            Assert.Equal(2, texts.Count)
+            Assert.Equal("浙江(李四)", node.Text)
+            f.Controls("id").Value = 5
+            Run(f, "A8uocjc81eiZXfkTw", answer:=Windows.Forms.DialogResult.OK)
+            Assert.Equal("浙江(张三)", node.Text)
+            Assert.Equal("E7", ch.Areas(5))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TransferNeedsTheNewDepartmentAndDefaultGroupsKeepTheirStaff()
+        Exec("create table 调岗 (审核人 text)", "insert into 调岗 values (null)")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("销售模块_调岗申请", "原市场科室", "内科", "原市场是否交接", "是", "新市场科室", "", "交接人", "x")
+        Dim t As Table = Grid("销售模块_调岗申请_table1", "Select * From 调岗")
+        Assert.Equal({"请填写新市场科室"}, Run(f, "AMhdscYe18x9Awl6s"))
+        Assert.Same(f.Controls("新市场科室"), f.ActiveControl)
+        Assert.True(t.Current.IsNull("审核人"))
+        Exec("create table 分组 (_Identify integer primary key, is_default integer, staff_id text, staff_name text, last_update_time datetime)",
+             "insert into 分组 (is_default, staff_id, staff_name) values (1, 'S1', 'a'), (0, 'S2', 'b')")
+        Dim g As WinForm.Form = Forms.Add("分组")
+        Dim groups As Table = Grid("分组_Table1", "Select * From 分组")
+        Assert.Equal({"不能清空默认分组里的人员"}, Run(g, "A7f1kyc9nRnceq52F"))
+        groups.Position = 1
+        Run(g, "A7f1kyc9nRnceq52F")
+        Assert.Equal("S1|", String.Join("|", New SQLCommand With {.CommandText = "Select staff_id From 分组"}.ExecuteReader().DataRows.Select(Function(r) CStr(r("staff_id")))))
     End Sub
 End Class
