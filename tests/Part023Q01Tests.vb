@@ -476,4 +476,109 @@ Public Class Part023Q01Tests
         Run(g, "A7f1kyc9nRnceq52F")
         Assert.Equal("S1|", String.Join("|", New SQLCommand With {.CommandText = "Select staff_id From 分组"}.ExecuteReader().DataRows.Select(Function(r) CStr(r("staff_id")))))
     End Sub
+
+    <Fact>
+    Public Sub MarketOverviewFindsTheNextMatchAndRowEditsNeedThePermission()
+        Exec("create table 总览 (省份 text, 区域 text, 人员 text, 促销市场 text, 兼管市场 text, 开发市场 text, 待开发市场 text, 岗位类别 text)",
+             "insert into 总览 (省份, 岗位类别) values ('浙江', '代表'), ('江苏', '代表'), ('浙江', '代表'), ('浙江', '代表')")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("市场安排总览", "TextBox1", "浙江")
+        Dim t As Table = Grid("市场安排总览_Table1", "Select * From 总览")
+        Run(f, "查找下一个市场")
+        Assert.Equal(2, t.Position)
+        Run(f, "查找下一个市场")
+        Assert.Equal(3, t.Position)
+        Assert.Equal({"您好,您没有权限"}, Run(f, "AedJ6AD0bVPyOd1D2"))
+        Assert.Equal(0L, CLng(New SQLCommand With {.CommandText = "Select Count(*) From 总览 Where 岗位类别 <> '代表'"}.ExecuteScalar()))
+    End Sub
+
+    <Fact>
+    Public Sub MoveInIsRefusedOnceTheWholePlanIsConfirmed()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("销量计划数", "整体进度", "确认完成")
+        Forms.Add("销量计划数_移入市场")
+        Assert.Equal({"已最终完成,无法修改"}, Run(f, "AEHOEbc9U1OVn2K0x"))
+        Assert.False(Forms("销量计划数_移入市场").Opened)
+        f.Controls("整体进度").Text = "进行中"
+        Run(f, "AEHOEbc9U1OVn2K0x")
+        Assert.True(Forms("销量计划数_移入市场").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub ManagementBonusCarriesThePreviousQuarterOver()
+        Exec("create table lyg_sales_manageBonus_detail (staffId text, officeId integer, belongedYear integer, quarter text)",
+             "insert into lyg_sales_manageBonus_detail values ('S''1', 1, 2023, '第四季度'), ('S''1', 2, 2023, '第四季度'), ('S''1', 2, 2024, '第一季度'), ('S''1', 3, 2024, '第一季度')")
+        Dim f As WinForm.Form = Forms.Add("管理奖")
+        Dim t As Table = Grid("管理奖_Table1", "Select * From lyg_sales_manageBonus_detail")
+        f.Bind("AfterLoad", "AZqkWvbhE7U1dqMYR")
+        Vars("窗口传递参数文本") = "2024|第一季度|S'1"
+        f.Show()
+        Assert.StartsWith("belongedYear=2023 and quarter='第四季度'", t.DataTable.LoadFilter)
+        Assert.Equal({1}, t.Rows.Select(Function(r) CInt(r("officeId"))))
+        f.Close()
+        Vars("窗口传递参数文本") = "2024|第五季度|S1"
+        Assert.Equal({"季度错误！"}, MessageBoxes.Answer(Sub() f.Show()))
+    End Sub
+
+    <Fact>
+    Public Sub FlowClearIsBlockedByArchivedRowsAndRawFlowsLoadTheMonth()
+        Exec("create table 流向 (_Identify integer primary key, 状态 text, 日期 datetime)",
+             "insert into 流向 (状态, 日期) values ('已归档', '2024-01-31'), ('未归档', '2024-02-01'), ('未归档', '2024-02-29'), ('未归档', '2024-03-01')")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("流向_原始数据", "年", "2024", "月", "2")
+        Dim t As Table = Grid("流向_原始数据_Table1", "Select * From 流向")
+        Assert.Equal({"当前存在已归档数据,无法执行清除操作!"}, Run(f, "A8hIydrMELjyiAV6V"))
+        Assert.Equal(4, t.Rows.Count)
+        Run(f, "AowQ8hMN1qWKPce5V")
+        Assert.Equal({"2024-02-01", "2024-02-29"}, t.Rows.Select(Function(r) CDate(r("日期")).ToString("yyyy-MM-dd")))
+        Assert.Equal({"确认删除吗?点击是将删除当前显示的所有数据!", "已删除"}, Run(f, "A8hIydrMELjyiAV6V", answer:=Windows.Forms.DialogResult.Yes))
+        Assert.Equal(2L, CLng(New SQLCommand With {.CommandText = "Select Count(*) From 流向"}.ExecuteScalar()))
+    End Sub
+
+    <Fact>
+    Public Sub ResettingTheProvinceClearsTheMatch()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("流向匹配", "matchName", "一院", "matchId", 5, "province", "浙江")
+        Run(f, "ATBQOKhq2AG9D6EVv", "SelectedIndexChanged")
+        Assert.Equal({"", Nothing, ""}, {f.Controls("matchName").Text, f.Controls("matchId").Value, f.Controls("province").Text})
+    End Sub
+
+    <Fact>
+    Public Sub LicencesAreStoredAsNameDatePairs()
+        Exec("create table 客户 (_Identify integer primary key, 证照 text)", "insert into 客户 (证照) values (null)",
+             "create table 证照 (证照名称 text, 有效期 datetime)", "insert into 证照 values ('A', '2025-03-01'), ('', '2025-04-01'), ('B', '2026-01-02')")
+        Dim f As WinForm.Form = Forms.Add("商务模块_客户管理_编辑客户")
+        Grid("商务模块_客户管理_Table1", "Select * From 客户")
+        Grid("商务模块_客户管理_编辑客户_Table1", "Select * From 证照")
+        Run(f, "AllHdKwBBWZMYHznp")
+        Dim stored As String = CStr(New SQLCommand With {.CommandText = "Select 证照 From 客户"}.ExecuteScalar())
+        Assert.Matches("^A\|[^,]*2025[^,]*,B\|[^,]*2026[^,]*$", stored)
+        Assert.DoesNotContain("00:00:00", stored)
+    End Sub
+
+    <Fact>
+    Public Sub BidPriceDeleteNeedsThePermissionAndAnIdleRow()
+        Exec("create table 中标价 (_Identify integer primary key, isUsed integer, beDel integer)", "insert into 中标价 (isUsed, beDel) values (1, 0), (0, 0)")
+        Dim f As WinForm.Form = Forms.Add("中标价格")
+        Dim t As Table = Grid("中标价格_Table1", "Select * From 中标价")
+        Assert.Equal({"你没有权限"}, Run(f, "AvivrAai9X3opM7nd"))
+        Grant("商务_销售_商务销售管理_商务组权限")
+        Assert.Equal({"选中行正在执行,请先标记为未执行后才可删除"}, Run(f, "AvivrAai9X3opM7nd"))
+        Assert.Equal(2, t.Rows.Count)
+        t.Position = 1
+        Run(f, "AvivrAai9X3opM7nd", answer:=Windows.Forms.DialogResult.OK)
+        Assert.Equal(1, t.Rows.Count)
+        Assert.Equal(1L, CLng(New SQLCommand With {.CommandText = "Select beDel From 中标价 Where _Identify = 2"}.ExecuteScalar()))
+    End Sub
+
+    <Fact>
+    Public Sub CourierAddressIsSplitAndUnknownCompaniesRefused()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("快递单", "收件地址", "甲省乙市丙区xx路", "收件省", "", "收件市", "", "收件区", "", "快递公司", "韵达")
+        Run(f, "AWDDSDmCjpBHDk2la", "Leave")
+        Assert.Equal({"甲", "乙", "丙"}, {f.Controls("收件省").Text, f.Controls("收件市").Text, f.Controls("收件区").Text})
+        f.Controls("收件地址").Text = "丁@戊@己"
+        Run(f, "AWDDSDmCjpBHDk2la", "Leave")
+        Assert.Equal({"丁", "戊", "己"}, {f.Controls("收件省").Text, f.Controls("收件市").Text, f.Controls("收件区").Text})
+        Forms.Add("常用工具顺丰快递单")
+        Assert.Equal({"尚未支持的快递公司!"}, Run(f, "A80lVz5WC8q4KOZ9j"))
+        f.Controls("快递公司").Text = "顺丰快递"
+        Run(f, "A80lVz5WC8q4KOZ9j")
+        Assert.True(Forms("常用工具顺丰快递单").Opened)
+    End Sub
 End Class
