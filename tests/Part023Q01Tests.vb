@@ -581,4 +581,159 @@ Public Class Part023Q01Tests
         Run(f, "A80lVz5WC8q4KOZ9j")
         Assert.True(Forms("常用工具顺丰快递单").Opened)
     End Sub
+
+    <Fact>
+    Public Sub CalculationSettingNeedsANoteForManualMode()
+        Exec("create table 设定 (_Identify integer primary key, 终端医院名称 text, 是否按渠道区分库存 text, 计算模式 text, 计算模式备注 text)",
+             "insert into 设定 values (1, '一院', '是', '人工计算', null)")
+        Dim f As WinForm.Form = Forms.Add("计算设定")
+        Dim t As Table = Grid("内勤模块_计算设定", "Select * From 设定")
+        Host.AddTable("内勤模块_费用管理_计算设定_Table1", t.DataTable)
+        f.Show()
+        Assert.Equal({"计算模式备注不可为空!"}, Run(f, "Awjo5leBIoVLaoZCB"))
+        Assert.True(f.Opened)
+        t.Current("计算模式") = ""
+        Assert.Equal({"计算模式不可为空!"}, Run(f, "Awjo5leBIoVLaoZCB"))
+        t.Current("计算模式") = "人工计算"
+        t.Current("计算模式备注") = "O'Hara"
+        Run(f, "Awjo5leBIoVLaoZCB")
+        Assert.False(f.Opened)
+        Assert.Equal("O'Hara", New SQLCommand With {.CommandText = "Select 计算模式备注 From 设定"}.ExecuteScalar())
+    End Sub
+
+    <Fact>
+    Public Sub PendingPlansLoadForTheSelectedProvince()
+        Exec("create table 代表 (省份 text)", "insert into 代表 values ('O''省'), ('乙')",
+             "create table 计划 (审核状态 text, 省份 text, 名称 text)", "insert into 计划 values ('待审', 'O''省', 'a'), ('已审', 'O''省', 'b'), ('待审', '乙', 'c')")
+        Dim f As WinForm.Form = Forms.Add("内勤模块_代表计划管理")
+        Grid("内勤模块_代表计划管理_table1", "Select * From 代表")
+        Dim plans As Table = Grid("内勤模块_代表计划管理_table3", "Select * From 计划")
+        Run(f, "AEUx5QTfN91RHEcNd")
+        Assert.Equal({"a"}, plans.Rows.Select(Function(r) CStr(r("名称"))))
+    End Sub
+
+    <Fact>
+    Public Sub OfficeRentWarnsOfDuplicatePeopleInOneMonth()
+        Exec("create table 房租 (staffId text, belongedYear integer, belongedMonth integer, rent real, deposit real, otherFee real, moneyTotal real)",
+             "insert into 房租 values ('a', 2024, 5, 1, 0, 0, 1), ('a', 2024, 5, 1, 0, 0, 1), ('b', 2024, 5, 1, 0, 0, 1), ('b', 2024, 5, 1, 0, 0, 1), ('c', 2024, 5, 1, 0, 0, 1), ('a', 2024, 6, 1, 0, 0, 1)")
+        Dim f As WinForm.Form = FormWith(Of WinForm.ComboBox)("房租", "belongedYear", 2024, "belongedMonth", "5")
+        Dim t As Table = Grid("房租_Table1", "Select * From 房租")
+        Assert.Equal({"存在2条重复的人员数据,请检查"}, Run(f, "AcblDLMTiIgaTpcCs"))
+        Assert.Equal(5, t.Rows.Count)
+        Assert.True(t.GrandTotal)
+        f.Controls("belongedMonth").Text = "全部"
+        Assert.Empty(Run(f, "AcblDLMTiIgaTpcCs"))
+        Assert.Equal(6, t.Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub AssetTransferPutsTheCheckedRowsInTheChosenPlace()
+        Exec("create table 资产 (cLocationId integer)", "insert into 资产 values (1), (1), (1)")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("资产转仓", "positionId", 0)
+        Dim t As Table = Grid("资产转仓_table1", "Select * From 资产")
+        t.Rows(0).Checked = True
+        t.Rows(2).Checked = True
+        Assert.Equal({"请先选择位置"}, Run(f, "AEME3vxU67cfbKk2H"))
+        Assert.Equal({1, 1, 1}, t.Rows.Select(Function(r) CInt(r("cLocationId"))))
+        f.Controls("positionId").Value = 7
+        Run(f, "AEME3vxU67cfbKk2H")
+        Assert.Equal({7, 1, 7}, t.Rows.Select(Function(r) CInt(r("cLocationId"))))
+    End Sub
+
+    <Fact>
+    Public Sub MaterialCategoryPickerWritesNameAndTid()
+        Exec("create table 分类 (tid integer)", "insert into 分类 values (5)")
+        Dim box As WinForm.DropDownBox = Forms.Add("物料").Controls.Add(Of WinForm.DropDownBox)("分类")
+        box.DropForm = "分类选择"
+        Dim f As WinForm.Form = Forms.Add("分类选择")
+        Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("TreeView1")
+        tree.Bind("NodeClick", "AnUyCOwdJtl9yM9et")
+        box.OpenDropDown()
+        Assert.Equal({"请选择明细分类"}, MessageBoxes.Answer(Sub() tree.Raise("NodeClick", tree.Nodes.Add("物料"))))
+        Assert.True(f.Opened)
+        Dim steel As WinForm.TreeNode = tree.Nodes.Add("钢材")
+        steel.DataRow = Grid("分类", "Select * From 分类").DataTable.DataRows(0)
+        tree.Raise("NodeClick", steel)
+        Assert.Equal("钢材(5)", box.Value)
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveNumberJoinsItsPartsAndDomesticPatentsHideTheStatus()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("档案", "一类编号", "A", "二类编号", "", "三类编号", "C", "卷内序号", "1", "档案编号", "")
+        Run(f, "A9EbQp55tfQTYEC1D", "TextChanged")
+        Assert.Equal("A--C-1", f.Controls("档案编号").Text)
+        Dim g As WinForm.Form = FormWith(Of WinForm.TextBox)("专利", "patentType", "国内专利", "patentType1", "", "label04", "", "enterStatus", "已进入")
+        Run(g, "AqqEADdvK2vJfiT8W", "SelectedIndexChanged", sender:="patentType")
+        Assert.Equal({"国内专利", ""}, {g.Controls("patentType1").Text, g.Controls("enterStatus").Text})
+        Assert.False(g.Controls("enterStatus").Visible)
+        g.Controls("patentType").Text = "PCT专利"
+        Run(g, "AqqEADdvK2vJfiT8W", "SelectedIndexChanged", sender:="patentType")
+        Assert.True(g.Controls("enterStatus").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub MailboxIsOpenedOnlyForSalesWithoutOne()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("人员档案", "公司邮箱", "", "职员身份", "非销售", "员工编号", "E1")
+        Forms.Add("劳资模块_人员档案_开通邮箱")
+        Assert.Equal({"仅支持销售开通系统"}, Run(f, "A3SxfbDa7xzH2hRFA"))
+        f.Controls("公司邮箱").Text = "a@company.example"
+        Assert.Equal({"已开通公司邮箱,无需重复开通,如开通错误,请联系IT管理员"}, Run(f, "A3SxfbDa7xzH2hRFA"))
+        Assert.False(Forms("劳资模块_人员档案_开通邮箱").Opened)
+        f.Controls("公司邮箱").Text = ""
+        f.Controls("职员身份").Text = "销售"
+        Run(f, "A3SxfbDa7xzH2hRFA")
+        Assert.Equal("E1", Vars("窗口传递参数文本"))
+        Assert.True(Forms("劳资模块_人员档案_开通邮箱").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub MaintenanceFrequencySetsMonthsAndIcon()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("维护计划", "频率", "1年", "keepFreqMonth", Nothing, "keepFreqIcon", "")
+        Run(f, "AN4Ue1Mdci7arLjDt", "SelectedIndexChanged", sender:="频率")
+        Assert.Equal({"12", "★"}, {CStr(f.Controls("keepFreqMonth").Value), f.Controls("keepFreqIcon").Text})
+        f.Controls("频率").Text = "3个月"
+        Run(f, "AN4Ue1Mdci7arLjDt", "SelectedIndexChanged", sender:="频率")
+        Assert.Equal({"3", "▲"}, {CStr(f.Controls("keepFreqMonth").Value), f.Controls("keepFreqIcon").Text})
+    End Sub
+
+    <Fact>
+    Public Sub YonyouViewsOpenOnTheirRangeAndHideZeroPriceDifferences()
+        Exec("create table 入库 (单号 text)", "insert into 入库 values ('1')")
+        Dim f As WinForm.Form = FormWith(Of WinForm.DateTimePicker)("用友入库", "startDate", Nothing, "endDate", Nothing)
+        f.Controls.Add(Of WinForm.TextBox)("数据源")
+        Dim t As Table = Grid("用友入库_Table1", "Select * From 入库")
+        f.Bind("AfterLoad", "Ar7xSt6aEM9b8zbzE")
+        f.Show()
+        Dim first As New Date(Today.Year, Today.Month, 1)
+        Assert.Equal(first.AddMonths(-1), f.Controls("startDate").Value)
+        Assert.Equal(first.AddMonths(1).AddDays(-1), f.Controls("endDate").Value)
+        Assert.Empty(t.Rows)
+        Assert.True(t.Cols.Contains("是否已导入"))
+        Dim d As String = Today.ToString("yyyy-MM-dd")
+        Exec("create table DispatchList (cCusCode text, cCusName text, dDate datetime, cInvCode text, cInvName text, iTaxUnitPrice real, iinvnowcost real, priceDifference real)",
+             "insert into DispatchList values ('C1', 'a', '" & d & "', 'I', 'x', 10, 8, 2), ('C2', 'b', '" & d & "', 'I', 'x', 10, 10, 0), ('C3', 'c', '2000-01-01', 'I', 'x', 10, 9, 1)")
+        Dim g As WinForm.Form = FormWith(Of WinForm.TextBox)("差价", "sql", "Select * From DispatchList Where 条件", "y", "", "m", "")
+        Dim prices As Table = Grid("差价_Table1", "Select * From DispatchList Where 1 = 0")
+        g.Bind("AfterLoad", "PriceDifferenceForm_AfterLoad")
+        g.Show()
+        Assert.Equal({"C1"}, prices.Rows.Select(Function(r) CStr(r("cCusCode"))))
+        Assert.Equal("差价", prices.Cols("priceDifference").Caption)
+    End Sub
+
+    <Fact>
+    Public Sub BankPaymentFileNeedsBoCommPayersAndFlagsTheReceivers()
+        Exec("create table 付款 (金额 real, 付款人帐号 text, companyFullName text, 付款帐号开户行 text, 收款帐号开户行 text, 收款人帐号 text, 收款人名称 text, 付款用途 text, 收款银行 text, 收款地区 text)",
+             "insert into 付款 values (100, 'P1', '甲', '交行漕河泾支行', '交通银行上海分行', 'R1', 'O''Hara', '货款', '交通银行', '上海'), (50, 'P1', '甲', '工行德清支行', '工行', 'R2', '乙', '货款', '工商银行', '北京')")
+        Dim f As WinForm.Form = Forms.Add("交行付款")
+        Dim t As Table = Grid("交行付款_Table1", "Select * From 付款")
+        Dim file As String = Path.Combine(ProjectPath, "pay.xls")
+        Assert.Equal({"存在非交行的付款,请核对"}, Part025Tests.ChoosingFile(file, Sub() Run(f, "AHF4gXZ1voYYAOAKM")))
+        Assert.False(IO.File.Exists(file))
+        t.Filter = "金额 = 100"
+        Part025Tests.ChoosingFile(file, Sub() Run(f, "AHF4gXZ1voYYAOAKM"))
+        Dim sheet As XLS.Sheet = New XLS.Book(file).Sheets(0)
+        Assert.Equal({"是否交行账号", "0", "0"}, {sheet(0, 8).Text, sheet(1, 8).Text, sheet(1, 9).Text})
+        Assert.Equal("O'Hara", sheet(1, 6).Text)
+    End Sub
 End Class

@@ -67,13 +67,14 @@ Namespace Foxtable
             End Using
         End Function
 
-        ''' <summary>Gives the T-SQL forms {table}, TOP n, GetDate(), NewId(), IsNull, @@IDENTITY and the date literals
+        ''' <summary>Gives the T-SQL forms {table}, TOP n, GetDate(), NewId(), Year(), Month(), IsNull, @@IDENTITY and the date literals
         ''' of the culture's dates ('3/1/2025 0:00:00', as SQL Server reads them) their SQLite meaning.</summary>
         Friend Shared Function Translate(ByVal sql As String) As String
             sql = Regex.Replace(sql, "'\d{1,2}/\d{1,2}/\d{4}( \d{1,2}:\d{2}:\d{2})?'", Function(m) Date.Parse(m.Value.Trim("'"c), Globalization.CultureInfo.InvariantCulture).ToString(If(m.Groups(1).Value.Trim() Like "*[1-9]*", "\'yyyy-MM-dd HH:mm:ss\'", "\'yyyy-MM-dd\'")))
             sql = Regex.Replace(sql, "\{([^{}]+)\}", "[$1]")
             sql = Regex.Replace(sql, "\bgetdate\s*\(\s*\)", "datetime('now','localtime')", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bnewid\s*\(\s*\)", "random()", RegexOptions.IgnoreCase)
+            sql = Regex.Replace(sql, "\b(year|month)\s*\(([^()]*)\)", Function(m) "cast(strftime('%" & If(m.Groups(1).Value.ToLower() = "year", "Y", "m") & "', " & m.Groups(2).Value & ") as integer)", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bisnull\s*\(", "ifnull(", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "@@identity", "last_insert_rowid()", RegexOptions.IgnoreCase)
             Dim top As Match = Regex.Match(sql, "\bselect\s+top\s+(\d+)\s+", RegexOptions.IgnoreCase)
