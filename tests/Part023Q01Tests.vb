@@ -736,4 +736,132 @@ Public Class Part023Q01Tests
         Assert.Equal({"是否交行账号", "0", "0"}, {sheet(0, 8).Text, sheet(1, 8).Text, sheet(1, 9).Text})
         Assert.Equal("O'Hara", sheet(1, 6).Text)
     End Sub
+
+    <Fact>
+    Public Sub DoctorPriceFollowsThePositionAndPointSyncNeedsMatchedRows()
+        Exec("create table 医生 (position text)", "insert into 医生 values ('副主任医师'), ('主任医师'), ('住院医师')")
+        Dim f As WinForm.Form = Forms.Add("医易网医生")
+        Dim t As Table = Grid("医易网医生_Table1", "Select * From 医生")
+        Run(f, "ALdQb6aZmBrJpxZJ5")
+        Assert.Equal({80, 100, 50}, t.Rows.Select(Function(r) CInt(r("price"))))
+        Exec("create table 积分 (匹配结果 text)", "insert into 积分 values ('匹配成功'), ('匹配失败')")
+        Dim g As WinForm.Form = Forms.Add("易积分")
+        Forms.Add("进度条")
+        Dim points As Table = Grid("易积分_Table1", "Select * From 积分")
+        Assert.Equal({"存在未匹配成功的数据,请先校验数据"}, Run(g, "AAOUHF8KmVSipZMmF"))
+        Assert.Equal(1, points.Position)
+        Assert.False(Forms("进度条").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub SupplierChoiceIsLockedOnceConfirmedAndConfirmNeedsCheckedRows()
+        Exec("create table 供应商 (beChosen text)", "insert into 供应商 values (null)")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("药库", "status", "已确认")
+        Dim t As Table = Grid("药库_Table1", "Select * From 供应商")
+        Assert.Equal({"当前状态已确认,无法进行修改"}, Run(f, "AaluJ3dbHo4Qgv3Xs"))
+        Assert.True(t.Current.IsNull("beChosen"))
+        f.Controls("status").Text = "待确认"
+        Run(f, "AaluJ3dbHo4Qgv3Xs")
+        Assert.Equal("是", t.Current("beChosen"))
+        Dim g As WinForm.Form = Forms.Add("客户账密")
+        Grid("客户账密_Table1", "Select * From 供应商")
+        Assert.Equal({"请选择要确认的数据"}, Run(g, "AGTMNi4xlPGIFi2Dj"))
+    End Sub
+
+    <Fact>
+    Public Sub ReviewTypeFollowsTheMonth()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("考评", "类型", "")
+        f.Controls.Add(Of WinForm.Button)("button1")
+        f.Bind("AfterLoad", "ALPKEmHpD4NaTRd7e")
+        f.Show()
+        Assert.Equal(If(Today.Month > 4 AndAlso Today.Month < 11, "半年度考评", "年度考评"), f.Controls("类型").Text)
+    End Sub
+
+    <Fact>
+    Public Sub PasswordFormOpensOnlyForTheAccountsManager()
+        Exec("create table 账号 (id integer, accountMainManagerId text, accountManagerId text)", "insert into 账号 values (3, 'M1', 'M2')")
+        Grid("账号", "Select * From 账号")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("账号密码管理", "id", 3)
+        Forms.Add("系统_账号密码管理_设置新密码")
+        Dim code As Type = Host.LoadPart("024_part").GetType("UserCode")
+        code.GetField("_UserID").SetValue(Nothing, "X")
+        Assert.Equal({"您没有权限"}, Run(f, "AeMwh78XHXSFAz1LY"))
+        Assert.False(Forms("系统_账号密码管理_设置新密码").Opened)
+        code.GetField("_UserID").SetValue(Nothing, "M2")
+        Run(f, "AeMwh78XHXSFAz1LY")
+        Assert.Equal(3, CInt(Vars("窗口传递参数数字")))
+        Assert.True(Forms("系统_账号密码管理_设置新密码").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub RemovingAPermissionTakesItsKeyOutOfTheRole()
+        Exec("create table 权限 (分组 text, 模块 text, 窗口 text, 权限 text)", "insert into 权限 values ('A', 'B', 'C', 'D')",
+             "create table 角色 (_Identify integer primary key, 权限集 text)")
+        Dim f As WinForm.Form = Forms.Add("角色权限")
+        Grid("角色权限_Table1", "Select * From 权限")
+        Dim roles As Table = Grid("角色权限_Table2", "Select * From 角色")
+        Assert.Equal({"尚未选中角色!"}, Run(f, "AuA1KIfWSKmyYw929"))
+        Exec("insert into 角色 values (1, '【X_Y_Z_W】【A_B_C_D】')")
+        roles.DataTable.Load()
+        Assert.Equal({"成功从该权限中移除该角色!"}, Run(f, "AuA1KIfWSKmyYw929"))
+        Assert.Equal("【X_Y_Z_W】", New SQLCommand With {.CommandText = "Select 权限集 From 角色"}.ExecuteScalar())
+    End Sub
+
+    <Fact>
+    Public Sub MailTextGetsTheStaffNameEverywhere()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("邮件", "content", "*员工姓名*您好,*公司简称*欢迎*员工姓名*", "staffName", "O'Hara", "belongedCompanyShort", "甲")
+        Run(f, "AqbUD474WEi70GJuq")
+        Assert.Equal("O'Hara您好,甲欢迎O'Hara", f.Controls("content").Text)
+    End Sub
+
+    <Fact>
+    Public Sub BugListTogglesBetweenAllAndPending()
+        Exec("create table 工单 (class text, status text, createTime datetime)", "insert into 工单 values ('bug', '待处理', '2024-01-01'), ('bug', '已处理', '2024-01-02'), ('需求', '待处理', '2024-01-03')")
+        Dim f As WinForm.Form = FormWith(Of WinForm.Button)("反馈", "切换", "显示所有")
+        Dim t As Table = Grid("反馈_Table2", "Select * From 工单")
+        Run(f, "AdA7WO4jPlkaqmz5O", sender:="切换")
+        Assert.Equal("class = 'bug' ", t.DataTable.LoadFilter)
+        Assert.Equal("显示待处理", f.Controls("切换").Text)
+        Assert.Equal(2, t.Rows.Count)
+        Run(f, "AdA7WO4jPlkaqmz5O", sender:="切换")
+        Assert.Equal(1, t.Rows.Count)
+        Assert.Equal("显示所有", f.Controls("切换").Text)
+    End Sub
+
+    <Fact>
+    Public Sub ChangeLogsNeedARowOrAnId()
+        Exec("create table lyg_resourceRecord (id integer, resourceId integer, staffId text, content text, modifyTime datetime)",
+             "insert into lyg_resourceRecord values (1, 5, 'E1', '改''名', '2024-05-01 08:30:00')")
+        Dim f As WinForm.Form = Forms.Add("考勤主管")
+        Dim t As Table = Grid("考勤主管_Table1", "Select 5 As resourceId Where 0")
+        Assert.Equal({"未选中要查看的考勤主管"}, Run(f, "A799QNLJFRhLZjMy5"))
+        t.DataTable.LoadFilter = ""
+        Grid("考勤主管_Table1", "Select 5 As resourceId")
+        Assert.Equal({"2024-05-01 08:30 E1 改'名"}, Run(f, "A799QNLJFRhLZjMy5"))
+        Dim g As WinForm.Form = Forms.Add("任务日志")
+        Dim log As Table = Grid("任务日志_Table1", "Select a.* From lyg_resourceRecord a")
+        g.Bind("AfterLoad", "AnjxZvNOPlLEnJ6aY")
+        Vars("窗口传递参数数字") = 0
+        Assert.Equal({"参数错误"}, MessageBoxes.Answer(Sub() g.Show()))
+        Assert.False(g.Opened)
+        Vars("窗口传递参数数字") = 6
+        g.Show()
+        Assert.Empty(log.Rows)
+    End Sub
+
+    <Fact>
+    Public Sub BlackBoxLoadsLiveRowsAndTheSplitImportGuardsItsFolder()
+        Exec("create table yyw_mb_split_order (isdelete integer, order_no text)", "insert into yyw_mb_split_order values (0, 'a'), (1, 'b')")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("黑匣子", "table_name", "yyw_mb_split_order")
+        Dim t As Table = Grid("黑匣子_Table1", "Select 1 As x")
+        Run(f, "加载黑匣子数据")
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("order_no"))))
+        Assert.Equal({"右侧类型选择错误,请选择【yyw_mb_hf_split_order】"}, Run(f, "AFppQ4pQ2fvrlCsXC"))
+        Assert.Equal(1, t.Rows.Count)
+        Dim inside As Reflection.MethodInfo = Host.LoadPart("023_Foxtable").GetType("UserCode").GetMethod("IsInsideFolder", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim dir As String = ProjectPath & "x\解析"
+        Assert.False(CBool(inside.Invoke(Nothing, {dir, dir & "2\a.txt"})))
+        Assert.False(CBool(inside.Invoke(Nothing, {dir, dir & "\..\a.txt"})))
+        Assert.True(CBool(inside.Invoke(Nothing, {dir, dir & "\a.txt"})))
+    End Sub
 End Class
