@@ -864,4 +864,101 @@ Public Class Part023Q01Tests
         Assert.False(CBool(inside.Invoke(Nothing, {dir, dir & "\..\a.txt"})))
         Assert.True(CBool(inside.Invoke(Nothing, {dir, dir & "\a.txt"})))
     End Sub
+
+    <Fact>
+    Public Sub CloseButtonsCloseTheirForm()
+        Dim f As WinForm.Form = Forms.Add("任意")
+        f.Show()
+        Run(f, "A4H1ylsFJY24EpnJo")
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub ForwardingClicksTheNamedControlOnceAndOnlyWhenConfirmed()
+        Dim f As WinForm.Form = FormWith(Of WinForm.Button)("转发", "查询", "", "删除", "", "询问", "查询")
+        f.Controls("查询").Bind("Click", "A4H1ylsFJY24EpnJo")
+        f.Show()
+        Assert.Equal({"是否要【查询】？"}, Run(f, "ADVI9frSgXWghZhd0", answer:=Windows.Forms.DialogResult.No, sender:="询问"))
+        Assert.True(f.Opened)
+        Run(f, "ADVI9frSgXWghZhd0", answer:=Windows.Forms.DialogResult.Yes, sender:="询问")
+        Assert.False(f.Opened)
+        f.Controls("删除").Bind("Click", "A4H1ylsFJY24EpnJo")
+        f.Show()
+        Dim menu As WinForm.Button = f.Controls("询问")
+        menu.Bind("ItemClick", "A4lh32C29KPC6PbyO")
+        menu.Raise("ItemClick", New WinForm.StripItem With {.Name = "删除"})
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub KeywordFiltersTrimTheLeadingOrAndTurnCommasIntoAnInList()
+        Exec("create table 人员 (mobile text, status text, createTime datetime)", "insert into 人员 values ('13800', 'a', null), ('15900', 'b', null), ('13100', 'c', null)")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("人员", "手机", "13", "sStatus", "a,b")
+        Dim t As Table = Grid("人员_Table1", "Select * From 人员")
+        Run(f, "FilterMobile_TextChanged", "TextChanged", sender:="手机")
+        Assert.Equal(" mobile like '%13%'", t.Filter)
+        Assert.Equal(2, t.Rows.Count)
+        Run(f, "AUECOZSohjqdjTrbc", "TextChanged", sender:="sStatus")
+        Assert.Equal("status in ('a','b')", t.Filter)
+        f.Controls("sStatus").Text = ""
+        Run(f, "AUECOZSohjqdjTrbc", "TextChanged", sender:="sStatus")
+        Assert.Equal("1=1", t.Filter)
+        Assert.Equal(3, t.Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub PreviousPageStopsAtTheFirst()
+        Exec("create table 页 (n integer)", "insert into 页 values " & String.Join(", ", Enumerable.Range(1, 14).Select(Function(i) "(" & i & ")")))
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("分页", "Label1", "")
+        Dim t As Table = Host.AddTable("分页_table4", "", "Select * From 页")
+        t.DataTable.LoadTop = 2
+        t.DataTable.LoadPage = 2
+        t.DataTable.Load()
+        Run(f, "A8fGYTwpynk9vOZhI")
+        Assert.Equal("2/7", f.Controls("Label1").Text)
+        Assert.Equal({3, 4}, t.Rows.Select(Function(r) CInt(r("n"))))
+        Run(f, "A8fGYTwpynk9vOZhI")
+        f.Controls("Label1").Text = ""
+        Run(f, "A8fGYTwpynk9vOZhI")
+        Assert.Equal("", f.Controls("Label1").Text)
+        Assert.Equal(0, t.DataTable.LoadPage)
+    End Sub
+
+    <Fact>
+    Public Sub GridExportWritesTheVisibleRowsAndColumnsOrNothingOnCancel()
+        Exec("create table 导出 (名称 text, 密码 text)", "insert into 导出 values ('O''Hara', 'x'), ('b', 'y')")
+        Dim f As WinForm.Form = Forms.Add("导出")
+        Dim t As Table = Grid("导出_Table1", "Select * From 导出")
+        t.Cols("密码").Visible = False
+        t.Filter = "名称 = 'O''Hara'"
+        Dim file As String = Path.Combine(ProjectPath, "grid.xls")
+        Part025Tests.ChoosingFile(Nothing, Sub() Run(f, "ASVPXJIqCE9BYfEMK"))
+        Assert.False(IO.File.Exists(file))
+        Part025Tests.ChoosingFile(file, Sub() Run(f, "ASVPXJIqCE9BYfEMK"))
+        Dim sheet As XLS.Sheet = New XLS.Book(file).Sheets(0)
+        Assert.Equal({"名称", "O'Hara", ""}, {sheet(0, 1).Text, sheet(1, 1).Text, sheet(2, 1).Text})
+        Assert.Equal("", sheet(0, 2).Text)
+        Assert.Contains("Process.Start(" & file & ")", Host.Ran)
+    End Sub
+
+    <Fact>
+    Public Sub SpreadsheetImportTakesHeadersAndRowsUpToTheFirstBlank()
+        Dim file As String = Path.Combine(ProjectPath, "in.xls")
+        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim sheet As NPOI.SS.UserModel.ISheet = book.CreateSheet("S")
+        For Each r As Object() In {New Object() {0, "A", "B"}, New Object() {1, "1", "x"}, New Object() {2, "2", "y"}, New Object() {3, "3", "z"}, New Object() {5, "5", "w"}}
+            sheet.CreateRow(CInt(r(0))).CreateCell(0).SetCellValue(CStr(r(1)))
+            sheet.GetRow(CInt(r(0))).CreateCell(1).SetCellValue(CStr(r(2)))
+        Next
+        Using s As New FileStream(file, FileMode.Create)
+            book.Write(s)
+        End Using
+        Exec("create table 旧 (c integer)", "insert into 旧 values (1)")
+        Dim f As WinForm.Form = Forms.Add("导入")
+        Dim t As Table = Grid("导入_Table1", "Select * From 旧")
+        Part025Tests.ChoosingFile(file, Sub() Run(f, "AxnGMrXI6Rh0glMbD"))
+        Assert.Equal({"A", "B"}, t.Cols.Cast(Of Col)().Select(Function(c) c.Name))
+        Assert.Equal({"1x", "2y", "3z"}, t.Rows.Select(Function(r) CStr(r("A")) & CStr(r("B"))))
+        Assert.Equal(GetType(String), t.DataTable.BaseTable.Columns("A").DataType)
+    End Sub
 End Class
