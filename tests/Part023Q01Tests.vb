@@ -961,4 +961,105 @@ Public Class Part023Q01Tests
         Assert.Equal({"1x", "2y", "3z"}, t.Rows.Select(Function(r) CStr(r("A")) & CStr(r("B"))))
         Assert.Equal(GetType(String), t.DataTable.BaseTable.Columns("A").DataType)
     End Sub
+
+    <Fact>
+    Public Sub InputHelpersGiveYearListsMonthEndsAndBareProvinceNames()
+        Dim f As WinForm.Form = FormWith(Of WinForm.DateTimePicker)("输入", "月初", #5/17/2024#, "月末", #2/10/2024#, "旧", #6/1/1999#)
+        Dim years As WinForm.ComboBox = f.Controls.Add(Of WinForm.ComboBox)("年份")
+        Run(f, "AE2638F5fzkpb9Dg9", "DropDown", sender:="年份")
+        Assert.Equal(String.Concat(Enumerable.Range(2023, Today.Year - 2022).Reverse().Select(Function(y) "|" & y)), years.ComboList)
+        Run(f, "FirstOfMonth_ValueChanged", "ValueChanged", sender:="月初")
+        Run(f, "A0OXAVMJEJkSJFEyz", "ValueChanged", sender:="月末")
+        Run(f, "FirstOfMonth_ValueChanged", "ValueChanged", sender:="旧")
+        Assert.Equal({#5/1/2024#, #2/29/2024#, #6/1/1999#}, {f.Controls("月初").Value, f.Controls("月末").Value, f.Controls("旧").Value})
+        Dim place As WinForm.TextBox = f.Controls.Add(Of WinForm.TextBox)("地址")
+        place.Text = " 浙江省杭州市 "
+        Run(f, "AVkRCnHrVHowgPvaG", "Leave", sender:="地址")
+        Assert.Equal("浙江杭州", place.Text)
+    End Sub
+
+    <Fact>
+    Public Sub PickersPassTheirFieldsAndIntakeRefusesAMissingId()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("主窗口", "staffId", "", "staffName", "")
+        Forms.Add("通用模块_人员信息_快速查询")
+        Run(f, "PickStaffFromMain")
+        Assert.Equal({"主窗口", "员工编号|员工姓名", "staffId|staffName"}, {Vars("通用模块_传递窗口名称"), Vars("通用模块_传递数据来源字段"), Vars("通用模块_传递控件接收字段")})
+        Assert.True(Forms("通用模块_人员信息_快速查询").Opened)
+        Dim picker As WinForm.Form = Forms.Add("组织架构选择")
+        Dim tree As WinForm.TreeView = picker.Controls.Add(Of WinForm.TreeView)("TreeView1")
+        tree.Bind("NodeDoubleClick", "AciviX7l9zyHIiATF")
+        picker.Show()
+        tree.SelectedNode = tree.Nodes.Add("销售部")
+        tree.Raise("NodeDoubleClick", tree.SelectedNode)
+        Assert.Equal({"销售部", "销售部"}, {f.Controls("staffId").Text, f.Controls("staffName").Text})
+        Assert.Equal("", Vars("通用模块_传递控件接收字段"))
+        Assert.False(picker.Opened)
+        Dim g As WinForm.Form = FormWith(Of WinForm.TextBox)("编辑", "id", Nothing)
+        g.Bind("AfterLoad", "AnUmmBUYOfRLMyrsN")
+        Vars("窗口传递参数数字") = 0
+        Assert.Equal({"找不到对应的数据！"}, MessageBoxes.Answer(Sub() g.Show()))
+        Assert.False(g.Opened)
+        Vars("窗口传递参数数字") = 12
+        g.Show()
+        Assert.Equal(12, CInt(g.Controls("id").Value))
+    End Sub
+
+    <Fact>
+    Public Sub RowOperationsDeleteOnConfirmAndMoveUpSwapsTheOrder()
+        Exec("create table 排序 (_Identify integer primary key, 名称 text, qOrder integer)", "insert into 排序 (名称, qOrder) values ('a', 1), ('b', 2), ('c', 3), ('d', 4)")
+        Dim f As WinForm.Form = Forms.Add("排序")
+        Dim t As Table = Grid("排序_Table1", "Select * From 排序")
+        Assert.Equal({"该行已经是最上层了"}, Run(f, "A5CycG6wGOX7qjKQr"))
+        t.Position = 3
+        Run(f, "A5CycG6wGOX7qjKQr")
+        Assert.Equal({"a", "b", "d", "c"}, t.Rows.Select(Function(r) CStr(r("名称"))))
+        Assert.Equal({1, 2, 3, 4}, t.Rows.Select(Function(r) CInt(r("qOrder"))))
+        Assert.Equal("d", t.Current("名称"))
+        Dim g As WinForm.Form = Forms.Add("删除")
+        Dim rows As Table = Grid("删除_table1", "Select * From 排序")
+        Run(g, "AlS32r8lhAVdccpL9", answer:=Windows.Forms.DialogResult.Cancel)
+        Assert.Equal(4, rows.Rows.Count)
+        Run(g, "AlS32r8lhAVdccpL9", answer:=Windows.Forms.DialogResult.OK)
+        Assert.Equal(3L, CLng(New SQLCommand With {.CommandText = "Select Count(*) From 排序"}.ExecuteScalar()))
+    End Sub
+
+    <Fact>
+    Public Sub EditorTimerWritesTheTextOnceThenReadsTheFrameBack()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("编辑器", "内容", "<p>x</p>")
+        Dim browser As WinForm.WebBrowser = f.Controls.Add(Of WinForm.WebBrowser)("WebBrowser1")
+        f.Bind("TimerTick", "AvV6IRYx4NpSCoK39")
+        Vars("编辑器校验") = 0
+        f.Raise("TimerTick")
+        Assert.Equal(0, CInt(Vars("编辑器校验")))
+        browser.Address = "http://editor.example/default.html"
+        f.Raise("TimerTick")
+        Dim body As Object = CType(browser.BaseControl, WinForm.BrowserPage).Document.Window.Frames(0).Document.Body
+        Assert.Equal("<p>x</p>", body.InnerHtml)
+        Assert.Equal(1, CInt(Vars("编辑器校验")))
+        body.InnerHtml = "<p>y</p>"
+        f.Raise("TimerTick")
+        Assert.Equal("<p>y</p>", f.Controls("内容").Text)
+    End Sub
+
+    <Fact>
+    Public Sub AutoRefreshToggleDrivesTheTimerAndRightClickMenusAreDisabled()
+        Dim f As WinForm.Form = FormWith(Of WinForm.Button)("刷新", "自动刷新", "已关闭自动刷新")
+        Run(f, "AhsVc2AhgC9WZHRJP", sender:="自动刷新")
+        Assert.Equal("已开启自动刷新", f.Controls("自动刷新").Text)
+        Assert.True(f.TimerEnabled)
+        Run(f, "AhsVc2AhgC9WZHRJP", sender:="自动刷新")
+        Assert.Equal("已关闭自动刷新", f.Controls("自动刷新").Text)
+        Assert.False(f.TimerEnabled)
+        Dim box As WinForm.TextBox = f.Controls.Add(Of WinForm.TextBox)("备注")
+        Run(f, "DisableContextMenu_MouseDown", "MouseDown", sender:="备注")
+        Dim native As Windows.Forms.TextBox = CType(box.BaseControl, Windows.Forms.TextBox)
+        Assert.Empty(native.ContextMenu.MenuItems)
+        Assert.False(native.ShortcutsEnabled)
+    End Sub
+
+    <Fact>
+    Public Sub EmptyDatePickerShowsOne()
+        Dim f As WinForm.Form = FormWith(Of WinForm.DateTimePicker)("测试", "DateTimePicker1", Nothing)
+        Assert.Equal({"1"}, Run(f, "AZvH6DoPJZJabCoLv"))
+    End Sub
 End Class
