@@ -7,7 +7,7 @@ Public Class Part023Q01Tests
 
     Public Sub New()
         Dim db As String = Path.Combine(Start("023_Foxtable"), "data.db")
-        For Each source As String In {"瓜道士数据源", "精武门最高数据源", "黑匣子数据源", "hrnew", "测评结果数据源", "官网数据源", "用友数据源", "考试系统数据源"}
+        For Each source As String In {"瓜道士数据源", "精武门最高数据源", "hrnew", "测评结果数据源", "官网数据源", "用友数据源", "考试系统数据源"}
             Connections.Add(source, db)
         Next
         Exec("create table lyg_table_caption (tableName text, fieldName text, caption text)")
@@ -851,7 +851,20 @@ Public Class Part023Q01Tests
 
     <Fact>
     Public Sub BlackBoxLoadsLiveRowsAndTheSplitImportGuardsItsFolder()
-        Exec("create table yyw_mb_split_order (isdelete integer, order_no text)", "insert into yyw_mb_split_order values (0, 'a'), (1, 'b')")
+        ' The blackbox source is the test's own file, left without its captions table for the other tests.
+        Connections.Add("黑匣子数据源", Path.Combine(ProjectPath, "bbox.db"))
+        Dim blackbox = Sub(sql As String) Call New SQLCommand With {.ConnectionName = "黑匣子数据源", .CommandText = sql}.ExecuteNonQuery()
+        blackbox("create table lyg_table_caption (tableName text, fieldName text, caption text)")
+        blackbox("create table yyw_mb_split_order (isdelete integer, order_no text)")
+        blackbox("insert into yyw_mb_split_order values (0, 'a'), (1, 'b')")
+        Try
+            BlackBoxLoadsAndGuards()
+        Finally
+            blackbox("drop table lyg_table_caption")
+        End Try
+    End Sub
+
+    Private Sub BlackBoxLoadsAndGuards()
         Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("黑匣子", "table_name", "yyw_mb_split_order")
         Dim t As Table = Grid("黑匣子_Table1", "Select 1 As x")
         Run(f, "加载黑匣子数据")
@@ -1061,5 +1074,54 @@ Public Class Part023Q01Tests
     Public Sub EmptyDatePickerShowsOne()
         Dim f As WinForm.Form = FormWith(Of WinForm.DateTimePicker)("测试", "DateTimePicker1", Nothing)
         Assert.Equal({"1"}, Run(f, "AZvH6DoPJZJabCoLv"))
+    End Sub
+
+    <Fact>
+    Public Sub InputChecksFollowTheirMessages()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("参考周", "周数", 53, "姓名", " 张 三 ")
+        Dim week As WinForm.Control = f.Controls("周数")
+        week.Bind("Validating", "AA7vcEeb1HRZ4KcP5")
+        For Each v As Integer In {0, 53, 52}
+            week.Value = v
+            Dim e As Object = Nothing
+            Dim texts As List(Of String) = MessageBoxes.Answer(Sub() e = week.Raise("Validating"))
+            Assert.Equal(v <> 52, CBool(e.Cancel))
+            Assert.Equal(If(v = 52, 0, 1), texts.Count)
+        Next
+        Run(f, "AtoVqcvrSe4WuSdbu", "Validated", sender:="姓名")
+        Assert.Equal("张三", f.Controls("姓名").Value)
+        Dim years As WinForm.ComboBox = f.Controls.Add(Of WinForm.ComboBox)("年")
+        Run(f, "AfV0QsIONXFQUmxzG", "DropDown", sender:="年")
+        Assert.StartsWith("2024|", years.ComboList & "|")
+    End Sub
+
+    <Fact>
+    Public Sub FiltersTakeEmptyDatesAndPartOfAHospitalName()
+        Exec("create table 请求 (doctorName text, hospital text, beLocked integer, transTime datetime, createTime datetime)",
+             "insert into 请求 values ('甲', '杭州第一医院', 0, '2024-05-01', null), ('乙', '宁波医院', 0, '2024-06-01', null)")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("医易网请求", "parm", "杭州", "ComboBox1", "全部", "y", "", "m", "")
+        f.Controls.Add(Of WinForm.DateTimePicker)("beginDate").Value = #5/15/2024#
+        f.Controls.Add(Of WinForm.DateTimePicker)("endDate")
+        Dim t As Table = Grid("医易网请求_Table1", "Select * From 请求")
+        Run(f, "A7pMhWsm9oRC8YRHo")
+        Assert.Equal({"甲"}, t.Rows.Select(Function(r) CStr(r("doctorName"))))
+        t.Filter = ""
+        Run(f, "A6lyldu9TNVWguUKp")
+        Assert.Equal({"乙"}, t.Rows.Select(Function(r) CStr(r("doctorName"))))
+    End Sub
+
+    <Fact>
+    Public Sub MapAndIntakeFormsUseWhatTheCallerPassed()
+        Dim f As WinForm.Form = Forms.Add("地图")
+        f.Controls.Add(Of WinForm.WebBrowser)("WebBrowser1")
+        f.Bind("AfterLoad", "AiYFmlAzUsvW0TP27")
+        Vars("窗口传递参数文本") = "120.1|30.2"
+        f.Show()
+        Assert.EndsWith("?lat=30.2&lng=120.1", CType(f.Controls("WebBrowser1"), WinForm.WebBrowser).Address)
+        Dim g As WinForm.Form = FormWith(Of WinForm.TextBox)("人员", "staffId", "")
+        g.Bind("AfterLoad", "A3y3p4if8CIN8V0d9")
+        Vars("窗口传递参数文本") = "E'9"
+        g.Show()
+        Assert.Equal("E'9", g.Controls("staffId").Text)
     End Sub
 End Class

@@ -132,7 +132,7 @@ Partial Public Module UserCode
 		With DirectCast(e.Sender, Foxtable.WinForm.ListView)
 			' The limit applies only to drops from another list. Reordering inside the same list
 			' is never blocked, however many rows it holds.
-			If .Rows.Count >= 100 AndAlso e.Source.Name <> .Name Then
+			If .Rows.Count >= 20 AndAlso e.Source.Name <> .Name Then
 				MessageBox.Show("最多添加20个菜单!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
 				e.cancel = True
 				Return

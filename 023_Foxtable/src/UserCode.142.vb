@@ -260,7 +260,7 @@ Partial Public Module UserCode
     Public Sub AA7vcEeb1HRZ4KcP5(ByVal e As Foxtable.ControlEventArgs)
 
 
-        If e.Sender.value < 0 Or e.Sender.value > 53 Then
+        If e.Sender.value < 1 Or e.Sender.value > 52 Then
             MsgBox("周数要在1到52之间")
             e.Cancel = True
 

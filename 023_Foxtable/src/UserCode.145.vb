@@ -46,7 +46,7 @@ Partial Public Module UserCode
 #Region "MK083_成本暂估"
     Public Sub AfV0QsIONXFQUmxzG(e As Foxtable.ControlEventArgs)
 
-        Functions.Execute("获取下拉有效年", 2024)
+        e.Sender.ComboList = Functions.Execute("获取下拉有效年", 2024)
 
     End Sub
 #End Region

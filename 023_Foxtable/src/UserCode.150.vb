@@ -110,7 +110,7 @@ Partial Public Module UserCode
     Public Sub AmTtGK4WqynQwL7XJ(ByVal e As Foxtable.ControlEventArgs)
         ' sCode and sCaption are paired by index and must keep the same length and order.
         Dim sCode() As String = {"orderid", "request_id", "source_id", "pay_type", "pay_num", "pay_status", "pay_time", "create_time"}
-        Dim sCaption() As String = {"业务订单号", "请求订单号", "渠道订单号", "支付类型", "支付金额", "支付状态", "创建时间", "创建时间2"}
+        Dim sCaption() As String = {"业务订单号", "请求订单号", "渠道订单号", "支付类型", "支付金额", "支付状态", "支付时间", "创建时间"}
 
         For i As Int32 = 0 To sCode.Length - 1
             Tables.Item(e.Form.Name & "_Table1").Cols(sCode(i)).Caption = sCaption(i)

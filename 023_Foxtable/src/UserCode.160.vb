@@ -291,7 +291,7 @@ Partial Public Module UserCode
         ' Starting with "1=1 " lets every later condition begin with "and".
         Dim filt As String = "1=1 "
         If e.Form.Controls("parm").Text <> "" Then
-            filt += "and (doctorName like '%" & e.Form.Controls("parm").Text & "%' or hospital like '" & e.Form.Controls("parm").Text & "') "
+            filt += "and (doctorName like '%" & e.Form.Controls("parm").Text & "%' or hospital like '%" & e.Form.Controls("parm").Text & "%') "
 
         End If
         '同步修改

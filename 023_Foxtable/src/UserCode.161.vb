@@ -43,11 +43,11 @@ Partial Module UserCode
     End Sub
     Public Sub AtoVqcvrSe4WuSdbu(ByVal e As Foxtable.ControlEventArgs)
         '================= Code Written By Hand ==================
-        e.Sender.name = Functions.Execute("姓名预处理", e.Sender.name)
+        e.Sender.Value = Functions.Execute("姓名预处理", e.Sender.Value)
     End Sub
     Public Sub AFnLXl5QXYNsI8jiU(ByVal e As Foxtable.ControlEventArgs)
         '================= Code Written By Hand ==================
-        Functions.Execute("获取下拉有效年", 2018)
+        e.Sender.ComboList = Functions.Execute("获取下拉有效年", 2018)
     End Sub
     Public Sub AqkNXrL6XRNoPHIGX(ByVal e As Foxtable.ControlEventArgs)
         '================= Code Written By Hand ==================

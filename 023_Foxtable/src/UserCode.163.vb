@@ -294,7 +294,7 @@ Public Module UserCode
 
 #Region " .Form_ReadRecord 2024/08/06 16:56:16"
     Public Sub ATgTG3hluvov7JYSV(ByVal e As Foxtable.ControlEventArgs)
-        e.Sender.ComboList = {Functions.Execute("获取下拉有效年", 2024)}
+        e.Sender.ComboList = Functions.Execute("获取下拉有效年", 2024)
     End Sub
 #End Region
 

@@ -26,12 +26,12 @@ Partial Public Module UserCode
 
 
         '设置表的过滤
-        If Not BeginDate = "" And Not BeginDate = Nothing Then
+        If Not BeginDate = Nothing Then
             strFilter = strFilter & " and transTime>='" & BeginDate & "' "
         End If
 
         '设置表的过滤
-        If Not EndDate = "" And Not EndDate = Nothing Then
+        If Not EndDate = Nothing Then
             strFilter = strFilter & " and transTime<'" & EndDate.AddDays(1) & "' "
         End If
 

@@ -15,7 +15,6 @@ Partial Public Module UserCode
     End Sub
 
     Sub AbvH3bYbUv2X0UP7H(ByVal e As Foxtable.FormEventArgs)
-        Vars.Var("窗口传递参数文本")="编辑|74"
         e.Form.Controls("status").text=Vars.Var("窗口传递参数文本")        
     End Sub
 

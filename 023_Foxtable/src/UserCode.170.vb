@@ -224,7 +224,7 @@ Partial Public Module UserCode
             MessageBox.Show("岗位分组不可为空!")
         ElseIf Tables("V招聘模块_人事管理_岗位管理").current("岗位名称") is Nothing OR Tables("V招聘模块_人事管理_岗位管理").current("岗位名称") = "" Then
             MessageBox.Show("岗位名称不可为空!")
-        ElseIf Tables("V招聘模块_人事管理_岗位管理").current("岗位名称") is Nothing OR Tables("V招聘模块_人事管理_岗位管理").current("所属部门") = "" Then
+        ElseIf Tables("V招聘模块_人事管理_岗位管理").current("所属部门") is Nothing OR Tables("V招聘模块_人事管理_岗位管理").current("所属部门") = "" Then
             MessageBox.Show("所属部门不可为空!不然发送录用通知缺字段")
         Else
             Dim q1 As List(Of Foxtable.DataRow) = Tables("V招聘模块_人事管理_岗位管理").DataTable.Select("岗位名称='" & CStr(Tables("V招聘模块_人事管理_岗位管理").current("岗位名称") & "").Replace("'", "''") & "' ")

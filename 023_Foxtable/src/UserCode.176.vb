@@ -118,7 +118,7 @@ Partial Public Module UserCode
             .TreeVisible = True
             .SpillNode = True
             Dim Subtotal As New SubtotalGroup()
-            Subtotal.Aggregate = AggregateEnum.Count
+            Subtotal.Aggregate = AggregateEnum.Sum
             Subtotal.GroupOn = "部门大类"
             Subtotal.TotalOn = "人数"
             Subtotal.Caption = "{0} 小计"

@@ -126,7 +126,6 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub A3y3p4if8CIN8V0d9(ByVal e As Foxtable.FormEventArgs)
-        Vars("窗口传递参数文本") = "07498"
         e.Form.Controls("staffId").text = Vars("窗口传递参数文本")
     End Sub
 
@@ -234,7 +233,6 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub A5Bsc6jxNVaKvi9tN(ByVal e As Foxtable.FormEventArgs)
-        Vars("窗口传递参数数字") = 1380
         e.Form.Controls("site_id").value = Vars("窗口传递参数数字")
     End Sub
 

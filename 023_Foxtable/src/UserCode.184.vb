@@ -185,9 +185,6 @@ Partial Public Module UserCode
 
     Public Sub A1qbV7d87AripdKZw(ByVal e As Foxtable.FormEventArgs)
 
-        ' The variable is overwritten here, so the form always shows this table name.
-        OO_00oOO.Vars("窗口传递参数文本") = "yyw_mb_split_order"
-
         Dim fileName As String = OO_00oOO.Vars("窗口传递参数文本")
         e.Form.Controls("table_name").text = fileName
         e.Form.Text = "导入" & fileName & "数据"

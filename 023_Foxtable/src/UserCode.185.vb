@@ -16,7 +16,7 @@ Partial Public Module UserCode
             e.Form.Controls("label49").visible = True
             e.Form.Controls("内部推荐人").visible = True
         Else
-            e.Form.Controls("label49").visible = True
+            e.Form.Controls("label49").visible = False
             e.Form.Controls("内部推荐人").visible = False
         End If
     End Sub

@@ -161,7 +161,7 @@ Partial Public Module UserCode
         Dim sLng As String = Vars("窗口传递参数文本").split("|")(0)
         Dim sLat As String = Vars("窗口传递参数文本").split("|")(1)
         Dim obs As Foxtable.WinForm.WebBrowser = e.Form.Controls("WebBrowser1")
-        obs.Address = ProjectPath & "Attachments\amap-syretia.html?lat=" & sLng & "&lng=" & sLat
+        obs.Address = ProjectPath & "Attachments\amap-syretia.html?lat=" & sLat & "&lng=" & sLng
 
     End Sub
 End Module

@@ -56,15 +56,15 @@ Partial Public Module UserCode
         Dim yjfl As Integer = e.Form.Controls("wId").value
         Dim table As Table = Tables.Item(e.Form.Name & "_Table1")
         Dim s As DateTime = e.Form.Controls("startDate").value
-        ' The end bound is moved forward one day and compared with <=, so records made at any time
-        ' on the chosen end date D are included, up to D+1 at midnight.
-        Dim en As DateTime = e.Form.Controls("endDate").value.adddays(1)
         Dim sql = "a.fType = '出库单' and b.wId =" & yjfl
         If e.Form.Controls("startDate").value IsNot Nothing Then
             sql &= " and b.createTime >='" & s & "'"
         End If
 
         If e.Form.Controls("endDate").value IsNot Nothing Then
+            ' The end bound is moved forward one day and compared with <=, so records made at any time
+            ' on the chosen end date D are included, up to D+1 at midnight.
+            Dim en As DateTime = e.Form.Controls("endDate").value.adddays(1)
             sql &= " and b.createTime <='" & en & "'"
         End If
         table.DataTable.LoadFilter = sql
