@@ -479,7 +479,7 @@ Public Class Part023Q01Tests
 
     <Fact>
     Public Sub MarketOverviewFindsTheNextMatchAndRowEditsNeedThePermission()
-        Exec("create table 总览 (省份 text, 区域 text, 人员 text, 促销市场 text, 兼管市场 text, 开发市场 text, 待开发市场 text, 岗位类别 text)",
+        Exec("create table 总览 (_Identify integer primary key, 省份 text, 区域 text, 人员 text, 促销市场 text, 兼管市场 text, 开发市场 text, 待开发市场 text, 岗位类别 text)",
              "insert into 总览 (省份, 岗位类别) values ('浙江', '代表'), ('江苏', '代表'), ('浙江', '代表'), ('浙江', '代表')")
         Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("市场安排总览", "TextBox1", "浙江")
         Dim t As Table = Grid("市场安排总览_Table1", "Select * From 总览")
@@ -489,6 +489,9 @@ Public Class Part023Q01Tests
         Assert.Equal(3, t.Position)
         Assert.Equal({"您好,您没有权限"}, Run(f, "AedJ6AD0bVPyOd1D2"))
         Assert.Equal(0L, CLng(New SQLCommand With {.CommandText = "Select Count(*) From 总览 Where 岗位类别 <> '代表'"}.ExecuteScalar()))
+        Grant("销售协调_市场_市场安排总览_行编辑")
+        Run(f, "AedJ6AD0bVPyOd1D2")
+        Assert.Equal("浙江", New SQLCommand With {.CommandText = "Select 省份 From 总览 Where 岗位类别 = '协调代表'"}.ExecuteScalar())
     End Sub
 
     <Fact>
