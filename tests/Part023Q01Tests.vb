@@ -47,6 +47,27 @@ Public Class Part023Q01Tests
     End Sub
 
     <Fact>
+    Public Sub DepartmentCodeFillsIdentityChainAndTheSalesTab()
+        Exec("create table 基础档案_组织架构 (部门代码 text, 部门名称 text, 职员身份 text, 部门分组 text, 负责人 text, 负责人工号 text)",
+             "insert into 基础档案_组织架构 values ('01', '销售中心', '销售', '销售', '王总', 'E1'), ('0101', '华东', '销售', '华东组', 'O''Hara', 'E2'), ('02', '行政部', '非销售', '行政', '李', 'E3')")
+        Dim names As String() = {"所属部门代码", "员工编号", "职员身份", "部门名称", "部门分组", "上级编号", "上级姓名", "架构", "销售总监", "销售总监编号", "销售经理", "销售经理编号", "区域经理", "区域经理编号", "销售组长", "销售组长编号", "协调代表", "协调代表编号"}
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("人员信息编辑", names.SelectMany(Function(n) New Object() {n, ""}).ToArray())
+        Dim tabs As WinForm.TabControl = f.Controls.Add(Of WinForm.TabControl)("TabControl1")
+        For i As Integer = 0 To 4
+            tabs.TabPages.Add(New WinForm.TabPage With {.Name = "p" & i})
+        Next
+        f.Controls("所属部门代码").Value = "0101"
+        f.Controls("员工编号").Value = "E2"
+        Run(f, "AbOYqGt1EUuXRRnhJ", "SelectedIndexChanged", sender:="所属部门代码")
+        Assert.Equal({"销售", "华东"}, {f.Controls("职员身份").Value, f.Controls("部门名称").Value})
+        Assert.Equal({"华东组", "E1", "王总", "销售中心\华东"}, {"部门分组", "上级编号", "上级姓名", "架构"}.Select(Function(n) f.Controls(n).Text))
+        Assert.True(tabs.TabPages(4).Visible)
+        f.Controls("所属部门代码").Value = "02"
+        Run(f, "AbOYqGt1EUuXRRnhJ", "SelectedIndexChanged", sender:="所属部门代码")
+        Assert.False(tabs.TabPages(4).Visible)
+    End Sub
+
+    <Fact>
     Public Sub RosterSearchJoinsTheLikeConditionsAndLeavesEmptyExactOnesOut()
         Exec("create table 员工 (员工编号 text, 员工姓名 text, 公司邮箱 text, 省份 text, 城市 text, 劳动合同类型 text, 人员类别 text, 职员身份 text, 是否选中 integer)",
              "insert into 员工 values ('1', '张三', '', '', '', '', '', '', null), ('2', '李四', '', '', '', '', '', '', null), ('3', '张五', '', '', '', '', '', '', 1)")
