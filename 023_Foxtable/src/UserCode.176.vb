@@ -118,7 +118,7 @@ Partial Public Module UserCode
             .TreeVisible = True
             .SpillNode = True
             Dim Subtotal As New SubtotalGroup()
-            Subtotal.Aggregate = AggregateEnum.Count
+            Subtotal.Aggregate = AggregateEnum.Sum
             Subtotal.GroupOn = "部门大类"
             Subtotal.TotalOn = "人数"
             Subtotal.Caption = "{0} 小计"
@@ -180,7 +180,7 @@ Partial Public Module UserCode
 
     Sub AedJ6AD0bVPyOd1D2(e As Foxtable.ControlEventArgs)
         If Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑") Then
-            Tables((e.form.name & "_Table1")).Current("岗位类别").Value = "协调代表"
+            Tables((e.form.name & "_Table1")).Current("岗位类别") = "协调代表"
             Tables((e.form.name & "_Table1")).Current.Save()
         Else
             MessageBox.Show("您好,您没有权限")
@@ -378,7 +378,7 @@ Partial Public Module UserCode
         ElseIf e.Form.Controls("离职类别").text = "被动" Then
             c.ComboList = "纪律|业绩|其他"
         Else
-            c.ComboList = "连续矿工|其他"
+            c.ComboList = "连续旷工|其他"
         End If
     End Sub
 
