@@ -474,8 +474,8 @@ Partial Public Module UserCode
     Public Sub A6yAuI463CslX9vS6(ByVal e As Foxtable.FormEventArgs)  'Form: Load
 
         Functions.Execute("表头中文化函数", e.Form.Name & "_Table1")
-        e.Form.Controls("y").Value = System.DateTime.Now.Year
-        e.Form.Controls("m").Value = System.DateTime.Now.Month - 1
+        e.Form.Controls("y").Value = System.DateTime.Now.AddMonths(-1).Year
+        e.Form.Controls("m").Value = System.DateTime.Now.AddMonths(-1).Month
 
         Dim t As Table
 

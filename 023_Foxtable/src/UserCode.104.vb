@@ -122,7 +122,7 @@ Partial Public Module UserCode
     End Sub
 
     Sub weekReportEnd_ControlValidating(e As Foxtable.ControlEventArgs)
-        If e.Sender.value < 0 Or e.Sender.value > 53 Then
+        If e.Sender.value < 1 Or e.Sender.value > 52 Then
             MsgBox("周数要在1到52之间")
             ' Setting e.Cancel rejects the value and keeps focus on the control.
             e.Cancel = True

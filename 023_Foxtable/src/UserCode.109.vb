@@ -96,11 +96,11 @@ Partial Public Module UserCode
         Dim table1 As Table = Tables(e.Form.Name & "_Table2")
         Dim rows As List(Of Row) = table1.GetCheckedRows
         If rows.Count = 0 Then
-            MessageBox.Show("请选择需要移除的用户！")
+            MessageBox.Show("请选择需要线上结算的用户！")
             Exit Sub
         End If
 
-        Dim result As DialogResult = MessageBox.Show("是否移除选中的" & rows.Count & "人？", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+        Dim result As DialogResult = MessageBox.Show("是否将选中的" & rows.Count & "人改为线上结算？", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         If result = DialogResult.Yes Then
             '打开进度窗口
             Foxtable.Forms("进度条").Open()

@@ -220,10 +220,10 @@ Partial Public Module UserCode
         te = e.Form.Controls("te").Value
         Dim filter As String = "b.companyId='" & CStr(e.Form.Controls("id").Value).Replace("'", "''") & "' "
 
-        If ts <> "" And ts <> Nothing Then
+        If ts <> Nothing Then
             filter = filter & " and transTime>='" & ts & "' "
         End If
-        If te <> "" And te <> Nothing Then
+        If te <> Nothing Then
             ' Adding one day with "<" makes the end date inclusive. An end of the 5th loads rows
             ' up to, but not including, the 6th.
             filter = filter & " and transTime<'" & te.AddDays(1) & "' "

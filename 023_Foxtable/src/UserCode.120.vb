@@ -172,7 +172,7 @@ Partial Public Module UserCode
 
     Public Sub AqyG04tVyq9htHJoz(ByVal e As Foxtable.ControlEventArgs)
         If Tables("内勤模块_进出存管理_Table1").Current() IsNot Nothing Then
-            MessageBox.Show("您已选择医院:" & Tables("内勤模块_费用管理_Table1").Current.Item("终端医院名称"))
+            MessageBox.Show("您已选择医院:" & Tables("内勤模块_进出存管理_Table1").Current.Item("终端医院名称"))
         Else
             MessageBox.Show("您当前没有选择任何一家医院!无法进行下一步操作")
         End If

@@ -456,13 +456,14 @@ Partial Public Module UserCode
         xing小计组.TotalOn = "记录数,基本工资,计薪天数,缺勤应扣,病假天数,病假工资,考勤罚扣,工资调整,加班工资,考核工资"
         xing小计组.Caption = "{0} 小计"
         xing生成薪资.SubtotalGroups.Add(xing小计组)
+        xing生成薪资.Subtotal()
 
     End Sub
 
     Public Sub AXPzwPtdvAzlDLlis(ByVal e As Foxtable.FormEventArgs)
 
         '默认参保年月
-        e.Form.Controls("belongedYear").value = Now.Year
+        e.Form.Controls("belongedYear").value = Now.AddMonths(-1).Year
         ' Defaults to the previous month.
         e.Form.Controls("belongedMonth").value = Now.AddMonths(-1).Month
 

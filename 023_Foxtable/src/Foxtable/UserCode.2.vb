@@ -53,7 +53,7 @@ Partial Public Module UserCode
         ' 1 to 12 makes New DateTime throw.
         Dim d As Integer = Functions.Execute("工作日天数计算", New DateTime(year, month, 1), New DateTime(year, month, DateTime.DaysInMonth(year, month)))
         ' Rows with fewer paid days than d are shown, but rows holding exactly 20.83 are left out.
-        Tables(e.Form.Name & "_Table1").Filter = "计薪天数 < " & d & "and 计薪天数 <> 20.83"
+        Tables(e.Form.Name & "_Table1").Filter = "计薪天数 < " & d & " and 计薪天数 <> 20.83"
     End Sub
 
     Public Sub Agrq27XJhEgiGq3dj(ByVal e As Foxtable.FormEventArgs)

@@ -60,7 +60,7 @@ Partial Public Module UserCode
         Dim totalDays As System.TimeSpan = endDate - startDate
 
         If staffTable.GetCheckedRows.Count = 1 Then
-            If (totalDays.TotalDays < 0) Or totalDays.TotalDays > 31 Then
+            If (totalDays.TotalDays < 0) Or totalDays.TotalDays > 30 Then
                 MsgBox("日期设置有误,或者日期间隔不能超过30天")
                 Return
             End If

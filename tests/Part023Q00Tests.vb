@@ -1,0 +1,730 @@
+Imports System.IO
+Imports Foxtable
+Imports Xunit
+
+''' <summary>023_Foxtable, the handlers of shared/jobs/f023_q00: one test a job, then the branches they rest on.</summary>
+Public Class Part023Q00Tests
+
+    Public Sub New()
+        Connections.Add("瓜道士数据源", Path.Combine(Start("023_Foxtable"), "data.db"))
+        Exec("create table lyg_table_caption (tableName text, fieldName text, caption text)")
+    End Sub
+
+    ''' <summary>A form with controls of the given type, named.</summary>
+    Private Shared Function Form(Of T As {WinForm.Control, New})(ByVal name As String, ByVal ParamArray controls() As String) As WinForm.Form
+        Dim f As WinForm.Form = Forms.Add(name)
+        For Each c As String In controls
+            f.Controls.Add(Of T)(c)
+        Next
+        Return f
+    End Function
+
+    ''' <summary>Binds a control's event to a handler and raises it.</summary>
+    Private Shared Function Fire(ByVal c As WinForm.Control, ByVal eventName As String, ByVal handler As String, ByVal ParamArray data() As Object) As Object
+        c.Bind(eventName, handler)
+        Return c.Raise(eventName, data)
+    End Function
+
+    Private Shared Function Says(ByVal c As WinForm.Control, ByVal eventName As String, ByVal handler As String) As List(Of String)
+        Return MessageBoxes.Answer(Sub() Fire(c, eventName, handler))
+    End Function
+
+    ' J023.GEN.1
+    <Fact>
+    Public Sub CloseButtonsCloseTheFormAndFixedMessagesShow()
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("窗口", "关闭", "添加")
+        f.Show()
+        Fire(f.Controls("关闭"), "Click", "ASGxOCjAGAQZCXFSJ")
+        Assert.False(f.Opened)
+        Assert.Equal({"暂无权限添加,请在有问必答提交"}, Says(f.Controls("添加"), "Click", "AlzFJReUDoW30X4cS"))
+    End Sub
+
+    ' J023.GEN.2
+    <Fact>
+    Public Sub ProxyEventsClickTheirTargetOnceAndOnlyOnOpenForms()
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("窗口", "清零", "归零")
+        f.Controls("归零").Bind("Click", "AlzFJReUDoW30X4cS")
+        Assert.Single(Says(f.Controls("清零"), "Click", "AxV3SqGzCxUmOZpST"))
+        Dim editor As WinForm.Form = Form(Of WinForm.Button)("劳资模块_人员档案_编辑员工", "刷新家庭成员")
+        Form(Of WinForm.Button)("劳资模块_人员档案_员工家属档案", "Button4").Controls("Button4").Bind("Click", "AlzFJReUDoW30X4cS")
+        editor.Controls("刷新家庭成员").Bind("Click", "AlzFJReUDoW30X4cS")
+        Dim family As WinForm.Form = Forms.Add("家庭成员")
+        family.Bind("AfterClose", "AcfUoiIXA3nJ371Sp")
+        Assert.Empty(MessageBoxes.Answer(Sub() family.Raise("AfterClose")))
+        editor.Show()
+        Assert.Single(MessageBoxes.Answer(Sub() family.Raise("AfterClose")))
+    End Sub
+
+    ' J023.GEN.3
+    <Fact>
+    Public Sub QuickSearchFiltersTheLoadedRowsWithQuotesDoubled()
+        Exec("create table 员工 (staffName text, staffId text)", "insert into 员工 values ('O''Neil', 'E1'), ('张三', 'E2'), ('李四', 'O''x')")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("查询", "关键字")
+        Dim t As Table = Grid("查询_Table1", "Select * From 员工")
+        f.Controls("关键字").Text = "O'"
+        Fire(f.Controls("关键字"), "TextChanged", "AWCSEsHNlF9xMxwDo")
+        Assert.Equal(" staffName like '%O''%' or staffId like '%O''%'", t.Filter)
+        Assert.Equal({"E1", "O'x"}, t.Rows.Select(Function(r) CStr(r("staffId"))))
+        f.Controls("关键字").Text = ""
+        f.Controls("关键字").Raise("TextChanged")
+        Assert.Equal(3, t.Rows.Count)
+    End Sub
+
+    ' J023.GEN.4
+    <Fact>
+    Public Sub TemplateDownloadCopiesTheAttachmentAndOpensIt()
+        Directory.CreateDirectory(Path.Combine(ProjectPath, "Attachments"))
+        File.WriteAllBytes(Path.Combine(ProjectPath, "Attachments", "个体户费用导入模板.xls"), {1, 2, 3, 0, 255})
+        Dim target As String = Path.Combine(ProjectPath, "模板.xls")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("费用", "下载")
+        Part025Tests.ChoosingFile(target, Sub() Fire(f.Controls("下载"), "Click", "A21GHwmYwmPwVyeeF"))
+        Assert.Equal({1, 2, 3, 0, 255}, File.ReadAllBytes(target))
+        Assert.Contains("Process.Start(" & target & ")", Host.Ran)
+    End Sub
+
+    ' J023.GEN.4
+    <Fact>
+    Public Sub GridExportWritesTheNamedSheetOfVisibleRows()
+        Exec("create table 发送 (名称 text, 数量 integer)", "insert into 发送 values ('a', 1), ('b', 2)")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("短信", "导出")
+        Dim t As Table = Grid("短信_Table2", "Select * From 发送")
+        t.Filter = "数量 = 2"
+        Dim target As String = Path.Combine(ProjectPath, "发送.xls")
+        Part025Tests.ChoosingFile(target, Sub() Fire(f.Controls("导出"), "Click", "AM1WAQrtSv1ZpnLwC"))
+        Dim sheet As XLS.Sheet = New XLS.Book(target).Sheets("发送列表")
+        Assert.Equal("b", sheet(1, 1).Text)
+        Assert.Equal("", sheet(2, 1).Text)
+    End Sub
+
+    ' J023.GEN.5
+    <Fact>
+    Public Sub StaffPickerGetsItsFieldMappingAndOpens()
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("签约", "选人")
+        Forms.Add("通用模块_人员信息_全自定义查询")
+        Fire(f.Controls("选人"), "Click", "AP6NB8JZCmztfOd9E")
+        Assert.Equal("qyjlStaffId|qyjl", Vars("通用模块_传递控件接收字段"))
+        Assert.Equal("签约", Vars("通用模块_传递窗口名称"))
+        Assert.True(Forms("通用模块_人员信息_全自定义查询").Opened)
+    End Sub
+
+    ' J023.GEN.6
+    <Fact>
+    Public Sub HelperWindowOpens()
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("进销存", "提交")
+        Forms.Add("销售模块_工作台_提交有问必答")
+        Fire(f.Controls("提交"), "Click", "AwMGfbuOT40QyCc8t")
+        Assert.True(Forms("销售模块_工作台_提交有问必答").Opened)
+    End Sub
+
+    ' J023.GEN.7
+    <Fact>
+    Public Sub YearListsRunFromThisYearAndThePeriodDefaultsToLastMonth()
+        Dim f As WinForm.Form = Form(Of WinForm.ComboBox)("统计", "年", "belongedYear", "belongedMonth")
+        f.Controls.Add(Of WinForm.Button)("button4").Bind("Click", "AlzFJReUDoW30X4cS")
+        Fire(f.Controls("年"), "DropDown", "ApG37x1ZEuHe3re6m")
+        Assert.Equal(String.Concat(Enumerable.Range(2023, Now.Year - 2022).Reverse().Select(Function(y) "|" & y)), f.Controls("年").ComboList)
+        f.Bind("AfterLoad", "AawkkVs2OceSTYvAQ")
+        Assert.Single(MessageBoxes.Answer(Sub() f.Show()))
+        Assert.Equal(Now.AddMonths(-1).Year, CInt(f.Controls("belongedYear").Value))
+        Assert.Equal(Now.AddMonths(-1).Month, CInt(f.Controls("belongedMonth").Value))
+    End Sub
+
+    ' J023.GEN.8
+    <Fact>
+    Public Sub MailFormLoadsItsMailOrClosesWithoutOne()
+        Exec("create table 邮件 (mailId integer, createTime text, 内容 text)", "insert into 邮件 values (42, '2024-01-01', 'a'), (7, '2024-01-02', 'b')",
+             "insert into lyg_table_caption values ('邮件记录_Table1', '内容', '邮件内容')")
+        Dim f As WinForm.Form = Forms.Add("邮件记录")
+        Dim t As Table = Host.AddTable("邮件记录_Table1", "", "Select * From 邮件")
+        f.Bind("AfterLoad", "AkD2s9H141tDnKPH4")
+        Vars("窗口传递参数数字") = 0
+        Assert.Equal({"参数错误！"}, MessageBoxes.Answer(Sub() f.Show()))
+        Assert.False(f.Opened)
+        Vars("窗口传递参数数字") = 42
+        f.Show()
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("内容"))))
+        Assert.Equal("邮件内容", t.Cols("内容").Caption)
+    End Sub
+
+    ' J023.GEN.9
+    <Fact>
+    Public Sub SoftDeleteMarksTheRowSavesAndReloads()
+        Exec("create table 单据 (_Identify integer primary key, 状态 text)", "insert into 单据 (状态) values ('正常'), ('正常')")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("单据管理", "删除")
+        Dim t As Table = Grid("单据管理_table2", "Select * From 单据")
+        t.Position = 1
+        Assert.Equal({"确认删除吗?"}, MessageBoxes.Answer(Sub() Fire(f.Controls("删除"), "Click", "A2xN0mSr5mluRYj2d"), Windows.Forms.DialogResult.Yes))
+        Assert.Equal("已删除", New SQLCommand With {.CommandText = "select 状态 from 单据 where _Identify = 2"}.ExecuteScalar())
+        MessageBoxes.Answer(Sub() f.Controls("删除").Raise("Click"), Windows.Forms.DialogResult.No)
+        Assert.Equal(1L, New SQLCommand With {.CommandText = "select count(*) from 单据 where 状态 = '已删除'"}.ExecuteScalar())
+    End Sub
+
+    ' J023.GEN.9
+    <Fact>
+    Public Sub BillDeletionRefusesOldBillsAndFlagsRecentOnes()
+        Exec("create table 单 (_Identify integer primary key, billNum text, createTime datetime, beDel integer)")
+        Exec("insert into 单 (billNum, createTime, beDel) values ('B1', '" & Now.AddDays(-5).ToString("yyyy-MM-dd HH:mm:ss") & "', 0), ('B''2', '" & Now.ToString("yyyy-MM-dd HH:mm:ss") & "', 0)")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("出库", "删除单据")
+        Dim t As Table = Grid("出库_Table1", "Select * From 单")
+        Assert.Equal({"只能删除创建日期3天内的单据"}, Says(f.Controls("删除单据"), "Click", "AhCrQsYoSTrgd2RYI"))
+        t.Position = 1
+        Assert.Equal({"确认删除单据【B'2】?"}, MessageBoxes.Answer(Sub() f.Controls("删除单据").Raise("Click")))
+        Assert.Equal(1L, New SQLCommand With {.CommandText = "select beDel from 单 where billNum = 'B''2'"}.ExecuteScalar())
+        Assert.Equal(1, t.Rows.Count)
+    End Sub
+
+    ' J023.GEN.10
+    <Fact>
+    Public Sub WindowParametersAreReadOnLoad()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("编辑窗", "id", "操作")
+        f.Bind("AfterLoad", "AnBmk3RWT6Ux0fVdF")
+        Vars("窗口传递参数文本") = "编辑|42"
+        f.Show()
+        Assert.Equal("42", CStr(f.Controls("id").Value))
+        Assert.Equal("编辑", f.Controls("操作").Text)
+    End Sub
+
+    ' J023.GEN.11
+    <Fact>
+    Public Sub HintsShowOnEnterAndHideOnLeave()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("协调", "备注")
+        Dim c As WinForm.Control = f.Controls("备注")
+        Fire(c, "Enter", "AEyzwCqIZGiAIpqFo")
+        Assert.Equal("此处协调填写", c.ToolTip)
+        Assert.Equal(1500, c.ToolTipDuration)
+        Fire(c, "Leave", "A17HZvJQ92ZtEcRsa")
+        Assert.Null(c.ToolTip)
+    End Sub
+
+    ' J023.GEN.12
+    <Fact>
+    Public Sub FieldHelpersClampTrimAndFormat()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("字段", "分数", "编号", "金额")
+        f.Controls("分数").Value = 120
+        Fire(f.Controls("分数"), "ValueChanged", "AED7CKDKAn7kXCSQB")
+        Assert.Equal(100, CInt(f.Controls("分数").Value))
+        f.Controls("分数").Value = -5
+        f.Controls("分数").Raise("ValueChanged")
+        Assert.Equal(0, CInt(f.Controls("分数").Value))
+        f.Controls("编号").Value = " 001 "
+        Fire(f.Controls("编号"), "Validated", "AsrZuijGTNqxdWtQ1")
+        Assert.Equal("001", f.Controls("编号").Value)
+        f.Controls("金额").Value = 3
+        Fire(f.Controls("金额"), "Validated", "AKbqm1xY1A6Kqr6rv")
+        Assert.Equal("3.00", f.Controls("金额").Value)
+    End Sub
+
+    ' J023.GEN.13
+    <Fact>
+    Public Sub NextButtonStepsOnceAndIgnoresADoubleClick()
+        Exec("create table 员工 (staffId text)", "insert into 员工 values ('E1'), ('E2'), ('E3')")
+        Forms.Add("名单").Show()
+        Dim list As Table = Grid("名单_Table1", "Select * From 员工")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("详情", "sourceWindow", "sourceTable", "staffId")
+        f.Controls.Add(Of WinForm.Button)("button1")
+        f.Controls("sourceWindow").Text = "名单"
+        f.Controls("sourceTable").Text = "名单_Table1"
+        Fire(f.Controls.Add(Of WinForm.Button)("下一个"), "Click", "AxqjmXMpnwaJFhwNN")
+        f.Controls("下一个").Raise("Click")
+        Assert.Equal("E2", f.Controls("staffId").Text)
+        Threading.Thread.Sleep(600)
+        f.Controls("下一个").Raise("Click")
+        Assert.Equal("E3", f.Controls("staffId").Text)
+        Threading.Thread.Sleep(600)
+        Assert.Equal({"已经是最后一个了"}, MessageBoxes.Answer(Sub() f.Controls("下一个").Raise("Click")))
+    End Sub
+
+    ' J023.GEN.14
+    <Fact>
+    Public Sub LeavingEditModeLocksTheGridAndSwapsTheButtons()
+        Exec("create table 流向 (a text)")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("流向", "清除未归档数据", "导入数据", "导出数据", "归档", "撤销归档", "增加", "删除", "进入编辑模式", "退出编辑模式")
+        Dim t As Table = Grid("流向_Table1", "Select * From 流向")
+        f.Controls("进入编辑模式").Enabled = False
+        Fire(f.Controls("退出编辑模式"), "Click", "A2c6bGF4esBCoheBG")
+        Assert.False(t.AllowEdit)
+        Assert.True(f.Controls("进入编辑模式").Enabled)
+        Assert.False(f.Controls("退出编辑模式").Enabled)
+    End Sub
+
+    ' J023.GEN.15
+    <Fact>
+    Public Sub ConditionBuilderAddsCheckedConditions()
+        Exec("create table 数据 (金额 real, 名称 text)", "create table 条件 (fieldName text, fieldCondition text, fieldParameter text, condition text)")
+        Grid("数据表", "Select * From 数据")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("筛选", "tableName", "fieldName", "fieldParameter", "condition")
+        f.Controls.Add(Of WinForm.ComboBox)("fieldCondition")
+        Dim conditions As Table = Grid("筛选_Table2", "Select * From 条件")
+        f.Controls("tableName").Text = "数据表"
+        f.Controls("fieldName").Text = "金额"
+        f.Controls("fieldCondition").Text = "大于"
+        f.Controls("fieldParameter").Text = "x"
+        Dim add As WinForm.Control = f.Controls.Add(Of WinForm.Button)("添加")
+        Assert.Equal({"条件参数需要是数值"}, Says(add, "Click", "添加条件_ControlButtonClick"))
+        f.Controls("fieldParameter").Text = "5"
+        add.Raise("Click")
+        Assert.Equal({"金额>'5'"}, conditions.Rows.Select(Function(r) CStr(r("condition"))))
+        f.Controls("fieldName").Text = "名称"
+        f.Controls("fieldCondition").Text = "包含"
+        f.Controls("fieldParameter").Text = "甲"
+        add.Raise("Click")
+        Assert.Equal("名称 like '%甲%'", f.Controls("condition").Text)
+    End Sub
+
+    ' J023.GEN.16
+    <Fact>
+    Public Sub MovingARowDownSwapsOrdersOrRespectsTheLock()
+        Exec("create table 列 (名称 text, qOrder integer)", "insert into 列 values ('a', 3), ('b', 4)")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("列序", "下移")
+        Dim t As Table = Grid("列序_Table1", "Select * From 列")
+        Fire(f.Controls("下移"), "Click", "A8LXTY91zpzELc6Wo")
+        Assert.Equal({"b", "a"}, t.Rows.Select(Function(r) CStr(r("名称"))))
+        Assert.Equal({3, 4}, t.Rows.Select(Function(r) CInt(r("qOrder"))))
+        Assert.Equal(1, t.Position)
+        Dim g As WinForm.Form = Form(Of WinForm.NumericComboBox)("表头", "lockNum")
+        Dim cols As Table = Grid("表头_Table1", "Select * From 列")
+        g.Controls("lockNum").Value = 1
+        Assert.Equal({"当前列已锁定,无法下移"}, Says(g.Controls.Add(Of WinForm.Button)("下"), "Click", "AwexhvEPm2HX6ni7z"))
+    End Sub
+    ' J023.GEN.17
+    <Fact>
+    Public Sub StaffPrintHasAHeaderRowThatRepeatsAndOneRowAPerson()
+        Exec("create table 员工 (员工编号 text, 员工姓名 text, 部门代码 text, 性别 text, 雇佣状态 text, 人员类别 text)",
+             "insert into 员工 values ('E1', '张三', '01', '男', '在职', 'a'), ('E2', '李四', '02', '女', '离职', 'b')")
+        Grid("基础档案_员工", "Select * From 员工")
+        PrintDoc.Output.Clear()
+        Fire(Form(Of WinForm.Button)("员工", "打印").Controls("打印"), "Click", "AVoznPVHx8nyfg5ah")
+        Dim rt As C1.C1Preview.RenderTable = PrintDoc.Output.Single().Value.Body.Children.Cast(Of C1.C1Preview.RenderTable)().Single()
+        Assert.Equal(3, rt.Rows.Count)
+        Assert.Equal({"员工编号", "E1", "E2"}, Enumerable.Range(0, 3).Select(Function(r) rt.Cells(r, 0).Text))
+        Assert.Equal("李四", rt.Cells(2, 1).Text)
+        Assert.Equal(C1.C1Preview.TableHeaderEnum.All, rt.RowGroups(0, 1).Header)
+    End Sub
+
+    ' J023.GEN.18
+    <Fact>
+    Public Sub ExcelImportRebuildsTheGridFromTheHeaderRow()
+        Exec("create table 工资 (旧 text)", "insert into 工资 values ('x')")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("导入", "导入")
+        Dim t As Table = Grid("导入_Table1", "Select * From 工资")
+        Dim book As New XLS.Book()
+        Dim sheet As XLS.Sheet = book.Sheets(0)
+        Dim cells As String()() = {New String() {"A", "社保"}, New String() {"1", "10"}, New String() {"2", "20"}, New String() {"3", "30"}, New String() {"", "40"}}
+        For r As Integer = 0 To cells.Length - 1
+            For c As Integer = 0 To 1
+                sheet(r, c).Value = cells(r)(c)
+            Next
+        Next
+        Dim file As String = Path.Combine(ProjectPath, "工资.xls")
+        book.Save(file)
+        Part025Tests.ChoosingFile(file, Sub() Fire(f.Controls("导入"), "Click", "ALxeF3FDfcEZoxy2L"))
+        Assert.Equal({"A", "社保"}, t.Cols.Cast(Of Col)().Select(Function(c) c.Name))
+        Assert.Equal({"10", "20", "30"}, t.Rows.Select(Function(r) CStr(r("社保"))))
+        Assert.Equal(Color.Lime, t.HeaderCellBackColors("社保|0"))
+    End Sub
+
+    ' J023.GEN.19
+    <Fact>
+    Public Sub RegionCodeFillsCountryProvinceAndCity()
+        Exec("create table 区域 (地区编码 text, 地区名称 text)", "insert into 区域 values ('11', '中国'), ('1101', '北京'), ('110102', '西城')")
+        Host.AddTable("基础档案_行政区域", "", "Select * From 区域").DataTable.Load()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("地址", "编码", "国", "省", "市", "县")
+        f.Controls("县").Text = "旧"
+        f.Controls("编码").Text = "110102"
+        Fire(f.Controls("编码"), "TextChanged", "A2jZMYD1DzCoz1k2B")
+        Assert.Equal({"中国", "北京", "西城", ""}, {"国", "省", "市", "县"}.Select(Function(c) f.Controls(c).Text))
+    End Sub
+
+    ' J023.GEN.20
+    <Fact>
+    Public Sub EmptyHandlersChangeNothing()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("空", "a")
+        f.Controls("a").Text = "x"
+        Fire(f.Controls("a"), "Click", "AsUAXI2SBiboveiFD")
+        Assert.Equal("x", f.Controls("a").Text)
+    End Sub
+    Private Shared Function Scalar(ByVal sql As String) As Object
+        Return New SQLCommand With {.CommandText = sql}.ExecuteScalar()
+    End Function
+
+    ' J023.PAY.1
+    <Fact>
+    Public Sub SalaryExportNeedsThePayrollPermission()
+        Exec("create table 薪资 (姓名 text, 工资 real)", "insert into 薪资 values ('张三', 3500)")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("薪资数据", "导出")
+        Grid("薪资数据_Table1", "Select * From 薪资")
+        Dim target As String = Path.Combine(ProjectPath, "薪资.xls")
+        Assert.Equal({"你没有权限"}, Part025Tests.ChoosingFile(target, Sub() Fire(f.Controls("导出"), "Click", "AnlkYw6bNNEQ8xV9E")))
+        Assert.False(File.Exists(target))
+        Part025Tests.Grant("劳资_日常工作_薪资模块_薪资管理")
+        Part025Tests.ChoosingFile(target, Sub() f.Controls("导出").Raise("Click"))
+        Assert.Equal("张三", New XLS.Book(target).Sheets("薪资数据")(1, 1).Text)
+    End Sub
+
+    ' J023.PAY.1
+    <Fact>
+    Public Sub PaidDaysBelowTheMonthsWorkingDaysAreShown()
+        Exec("create table 薪资 (姓名 text, 计薪天数 real)", "insert into 薪资 values ('a', 20), ('b', 23), ('c', 20.83)")
+        Dim f As WinForm.Form = Form(Of WinForm.NumericComboBox)("计薪", "y", "m")
+        Dim t As Table = Grid("计薪_Table1", "Select * From 薪资")
+        f.Controls("y").Value = 2024
+        f.Controls("m").Value = 5
+        Fire(f.Controls.Add(Of WinForm.Button)("筛选"), "Click", "AZ49yrtKkulPqYSmv")
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("姓名"))))
+    End Sub
+
+    ' J023.PAY.1
+    <Fact>
+    Public Sub GeneratedSalaryGetsSubtotalRows()
+        Exec("create table 薪资 (所属公司 text, 工资部门 text, 记录数 real, 基本工资 real, 计薪天数 real, 缺勤应扣 real, 病假天数 real, 病假工资 real, 考勤罚扣 real, 工资调整 real, 加班工资 real, 考核工资 real)",
+             "insert into 薪资 values ('甲', '销售', 1, 100, 0, 0, 0, 0, 0, 0, 0, 0), ('甲', '销售', 1, 200, 0, 0, 0, 0, 0, 0, 0, 0)")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("薪资模块_生成薪资", "生成")
+        Dim t As Table = Grid("薪资模块_生成薪资_Table1", "Select * From 薪资")
+        Fire(f.Controls("生成"), "Click", "A0shLhjUlJFE2n6el")
+        Assert.Equal(4, t.Rows.Count(True))
+        Assert.Contains(300.0, Enumerable.Range(0, 4).Select(Function(i) CDbl(t.Rows(i, True)("基本工资"))))
+    End Sub
+
+    ' J023.PAY.2
+    <Fact>
+    Public Sub RentQueryLoadsTheMonthAndHidesRowsFromPayroll()
+        Exec("create table 房租 (姓名 text, status1 text, rentYear integer, rentMonth integer, lzNotSee integer)",
+             "insert into 房租 values ('a', '已确认', 2024, 3, null), ('b', '已确认', 2024, 3, 1), ('c', '待确认', 2024, 3, 0), ('d', '已确认', 2024, 4, 0)")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("房租", "rentYear", "rentMonth", "Label1")
+        Dim t As Table = Host.AddTable("房租_Table1", "", "Select * From 房租")
+        f.Controls("rentYear").Text = "2024"
+        f.Controls("rentMonth").Text = "3"
+        Fire(f.Controls.Add(Of WinForm.Button)("查询"), "Click", "查询销售员房租情况")
+        Assert.Equal("status1= '已确认' and rentYear = 2024 and rentMonth =3", t.DataTable.LoadFilter)
+        Assert.Equal({"a", "b"}, t.Rows.Select(Function(r) CStr(r("姓名"))))
+        Assert.Equal("当前显示的是2024年3月销售员房租情况", f.Controls("Label1").Text)
+        Part025Tests.Grant("销售协调_人员_办事处_劳资不可见")
+        f.Controls("查询").Raise("Click")
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("姓名"))))
+    End Sub
+
+    ' J023.PAY.3
+    <Fact>
+    Public Sub SocialSecurityRemovalClicksRefreshOnlyWhenProcessed()
+        Exec("create table lyg_hr_social_security_change (id integer primary key, staffId text, staffName text, belongedCompany text, changeType text, statusSS text, statusAF text, socialSecurityType text, SS_basic real, accumulateFundType text, AF_basic real)",
+             "insert into lyg_hr_social_security_change values (1, 'E1', '张三', '甲', '离职减员', '已操作', '', '', 0, '', 0), (2, 'E2', '李四', '甲', '离职减员', '待处理', '', '', 0, '', 0)",
+             "create table lyg_hr_payment_basic (staffId text primary key, belongedCompany text, socialSecurityType text, SS_basic real, accumulateFundType text, AF_basic real)",
+             "insert into lyg_hr_payment_basic values ('E2', '甲', '上海', 5000, '', 0)")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("社保", "减员", "button3")
+        f.Controls("button3").Bind("Click", "AlzFJReUDoW30X4cS")
+        f.Controls.Add(Of WinForm.TextBox)("id").Value = 1
+        Assert.Equal({"是否确认?", "当前的数据已处理"}, MessageBoxes.Answer(Sub() Fire(f.Controls("减员"), "Click", "ADmCySh8jHxxrsS5X")))
+        f.Controls("id").Value = 2
+        Assert.Equal({"是否确认?", "暂无权限添加,请在有问必答提交"}, MessageBoxes.Answer(Sub() f.Controls("减员").Raise("Click")))
+        Assert.Equal("封存", Scalar("select statusSS from lyg_hr_social_security_change where id = 2"))
+        Assert.Equal(0.0, Scalar("select SS_basic from lyg_hr_payment_basic"))
+    End Sub
+
+    ' J023.ATT.1
+    <Fact>
+    Public Sub AttendanceWorkbookHasASheetADayForSeveralReps()
+        Exec("create table 基础档案_员工 (员工编号 text, 员工姓名 text, 性别 text, 部门分组 text)", "insert into 基础档案_员工 values ('7', '张三', '男', '上海'), ('8', '李四', '女', '德清')")
+        Form(Of WinForm.ProgressBar)("进度条", "ProgressBar1")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("签到", "sql", "staffsId")
+        f.Controls.Add(Of WinForm.DateTimePicker)("startDate").Value = #5/1/2024#
+        f.Controls.Add(Of WinForm.DateTimePicker)("endDate").Value = #5/4/2024#
+        f.Controls("sql").Text = "select *, '' as inImgPath, '' as outImgPath, '选择日期' as d from 基础档案_员工 where 筛选条件"
+        f.Controls("staffsId").Text = "'7','8'"
+        Dim t As Table = Grid("签到_Table1", "Select * From 基础档案_员工")
+        t.CheckRow(0, True)
+        Dim target As String = Path.Combine(ProjectPath, "考勤.xls")
+        Part025Tests.ChoosingFile(target, Sub() Fire(f.Controls.Add(Of WinForm.Button)("导出"), "Click", "Command1_Click"))
+        Dim book As New XLS.Book(target)
+        Assert.Equal("销售考勤表", book.Sheets(0).Name)
+        Assert.Equal("00007", book.Sheets(0)(4, 1).Text)
+        t.CheckRow(1, True)
+        Part025Tests.ChoosingFile(target, Sub() f.Controls("导出").Raise("Click"))
+        book = New XLS.Book(target)
+        Assert.Equal({"2024-05-01", "2024-05-02", "2024-05-03", "2024-05-04"}, Enumerable.Range(0, book.Sheets.Count).Select(Function(i) book.Sheets(i).Name))
+        Assert.Equal("签退备注", book.Sheets(3)(0, 12).Text)
+        Assert.Equal("李四", book.Sheets(3)(2, 2).Text)
+        Assert.False(Forms("进度条").Opened)
+    End Sub
+
+    ' J023.ATT.1
+    <Fact>
+    Public Sub AttendanceRangeIsCheckedBeforeTheFileIsAskedFor()
+        Exec("create table 员工 (员工编号 text)", "insert into 员工 values ('7'), ('8')")
+        Dim f As WinForm.Form = Form(Of WinForm.DateTimePicker)("签到", "startDate", "endDate")
+        Dim t As Table = Grid("签到_Table1", "Select * From 员工")
+        Assert.Equal({"没有选中员工"}, Says(f.Controls.Add(Of WinForm.Button)("导出"), "Click", "Command1_Click"))
+        t.CheckRow(0, True)
+        f.Controls("startDate").Value = #5/1/2024#
+        f.Controls("endDate").Value = #6/1/2024#
+        Assert.Equal({"日期设置有误,或者日期间隔不能超过30天"}, MessageBoxes.Answer(Sub() f.Controls("导出").Raise("Click")))
+        t.CheckRow(1, True)
+        f.Controls("endDate").Value = #5/12/2024#
+        Assert.Equal({"日期设置有误,或者日期间隔不能超过10天"}, MessageBoxes.Answer(Sub() f.Controls("导出").Raise("Click")))
+    End Sub
+
+    ' J023.ATT.1
+    <Fact>
+    Public Sub AttendanceStatusFiltersLateArrivals()
+        Exec("create table 签到 (姓名 text, inCreateTime text, outCreateTime text)", "insert into 签到 values ('a', '8:30', '18:30'), ('b', '7:50', null), ('c', null, '17:00')")
+        Dim f As WinForm.Form = Form(Of WinForm.ComboBox)("签到管理", "状态")
+        Dim t As Table = Grid("签到管理_Table1", "Select * From 签到")
+        f.Controls("状态").Text = "迟到"
+        Fire(f.Controls("状态"), "ValueChanged", "ARXx6wI4cU0jQfTKZ")
+        Assert.Equal("inCreateTime > '8:01'", t.Filter)
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("姓名"))))
+        f.Controls("状态").Text = "未签退"
+        f.Controls("状态").Raise("ValueChanged")
+        Assert.Equal({"b"}, t.Rows.Select(Function(r) CStr(r("姓名"))))
+    End Sub
+
+    ' J023.ATT.2
+    <Fact>
+    Public Sub AttendanceStaffListIsScopedToTheClerksArea()
+        Exec("create table 考勤 (员工编号 text, belongedArea text, beDel integer)", "insert into 考勤 values ('a', '上海', 0), ('b', '德清', 0), ('c', '上海', 1)",
+             "create table 人员 (_Identify integer primary key, 员工编号 text, 职员身份 text, moneyBeClear integer, 部门分组 text)", "create table lyg_hr_sales_special_resign (staffId text)",
+             "create table 基础档案_员工 (员工编号 text, 员工姓名 text, 授权 text)", "insert into 基础档案_员工 values ('1', '王五', '【劳资_日常工作_考勤管理_考勤专员上海】')")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("考勤管理", "考勤专员德清", "考勤专员上海")
+        Dim t As Table = Host.AddTable("考勤管理_Table1", "", "Select * From 考勤 a")
+        Host.AddTable("考勤管理_Table2", "", "Select * From 人员")
+        Grid("考勤管理_Table3", "Select * From 人员")
+        f.Bind("AfterLoad", "AWfJtQrIEUgkejM7p")
+        Part025Tests.Grant("劳资_日常工作_考勤管理_考勤专员上海")
+        f.Show()
+        Assert.Equal("(a.belongedArea = '上海') and  a.beDel = 0", t.DataTable.LoadFilter)
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("员工编号"))))
+        Assert.Equal("王五", f.Controls("考勤专员上海").Text)
+    End Sub
+
+    ' J023.ATT.3
+    <Fact>
+    Public Sub LeaveListLoadsByRoleWithAYearChoice()
+        Exec("create table 年假 (员工编号 text, staffType text, 开始日期 text, 年假统计年 integer)", "insert into 年假 values ('a', '非销售', '2024-01-01', 2024), ('b', '销售', '2024-02-01', 2024)")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("年假", "加载")
+        Dim t As Table = Host.AddTable("年假_Table1", "", "Select * From 年假")
+        Part025Tests.Grant("劳资_日常工作_考勤管理_考勤专员")
+        Fire(f.Controls("加载"), "Click", "AXxkRxqTS8pwIMR4h")
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("员工编号"))))
+        Assert.Equal(Now.Year & "|" & Now.Year - 1, t.Cols("年假统计年").ComboList)
+        Part025Tests.Grant("劳资_日常工作_考勤管理_劳资主管")
+        f.Controls("加载").Raise("Click")
+        Assert.Equal({"b", "a"}, t.Rows.Select(Function(r) CStr(r("员工编号"))))
+    End Sub
+
+    ' J023.HR.1
+    <Fact>
+    Public Sub PostLocksTheSalesLevelAndLeaveKindPicksTheReasons()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("编辑员工", "职位", "销售级别")
+        f.Controls("职位").Text = "区域经理"
+        Fire(f.Controls("职位"), "TextChanged", "AB9qhSoKaLS7BG0iy")
+        Assert.Equal("销售管理层", f.Controls("销售级别").Text)
+        Assert.False(f.Controls("销售级别").Enabled)
+        f.Controls("职位").Text = "专员"
+        f.Controls("职位").Raise("TextChanged")
+        Assert.Equal("", f.Controls("销售级别").Text)
+        Assert.True(f.Controls("销售级别").Enabled)
+        Dim leave As WinForm.Form = Form(Of WinForm.ComboBox)("劳资模块_人员离职_新增离职", "离职类别", "离职原因")
+        leave.Controls("离职类别").Text = "被动"
+        Fire(leave.Controls("离职类别"), "TextChanged", "AmzqgSVdwk22saWFn")
+        Assert.Equal("纪律|业绩|其他", leave.Controls("离职原因").ComboList)
+    End Sub
+
+    ' J023.HR.2
+    <Fact>
+    Public Sub ContractCannotTakeEffectUnconfirmedOrWithoutRights()
+        Exec("create table 合同 (id integer, isConfirmed integer, personType text, belongedCompany text, staffName text, contractType text, isEnabled text)",
+             "insert into 合同 values (1, 0, '非销售', '甲', '张三', '劳动合同', '否'), (2, 1, '非销售', '甲', '李四', '劳动合同', '否')")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("合同管理", "标记生效")
+        Dim t As Table = Grid("合同管理_Table1", "Select * From 合同")
+        Assert.Equal({"当前数据尚未确认,请先确认数据后才能生效"}, Says(f.Controls("标记生效"), "Click", "ApTD00Wh5rQHcAXHT"))
+        t.Position = 1
+        Assert.Equal({"您没有权限"}, MessageBoxes.Answer(Sub() f.Controls("标记生效").Raise("Click")))
+        Assert.Equal("否", t.Rows(1)("isEnabled"))
+    End Sub
+
+    ' J023.HR.2
+    <Fact>
+    Public Sub OpenEndedContractHidesTheExpiryDate()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("新合同", "期限类型", "Label4")
+        f.Controls.Add(Of WinForm.DateTimePicker)("到期日期").Value = #1/1/2025#
+        f.Controls("期限类型").Text = "无固定期限"
+        Fire(f.Controls("期限类型"), "TextChanged", "AkwUpX6QvHk9N5Qq4")
+        Assert.Null(f.Controls("到期日期").Value)
+        Assert.False(f.Controls("到期日期").Visible)
+    End Sub
+
+    ' J023.HR.3
+    <Fact>
+    Public Sub BirthdayListLoadsTheMonthsActiveStaff()
+        Exec("create table 员工 (姓名 text, 出生日期 datetime, 雇佣状态 text, 入职日期 text)",
+             "insert into 员工 values ('a', '1990-05-03 00:00:00', '在职', '2020-01-01'), ('b', '1991-05-20 00:00:00', '在职', '2019-01-01'), ('c', '1990-05-03 00:00:00', '离职', '2018-01-01'), ('d', '1990-06-03 00:00:00', '在职', '2017-01-01')")
+        Dim f As WinForm.Form = Form(Of WinForm.NumericComboBox)("生日", "年", "月")
+        Dim t As Table = Host.AddTable("生日_table1", "", "Select * From 员工")
+        f.Controls("年").Value = 2024
+        f.Controls("月").Value = 5
+        Fire(f.Controls.Add(Of WinForm.Button)("查询"), "Click", "AWQYcU2qQkVoLU98N")
+        Assert.Equal({"b", "a"}, t.Rows.Select(Function(r) CStr(r("姓名"))))
+    End Sub
+    ' J023.ORG.1
+    <Fact>
+    Public Sub OrgTreeIsBuiltAndANodeFiltersItsStaff()
+        Exec("create table 组织 (部门代码 text, 部门名称 text, 负责人 text)", "insert into 组织 values ('01', '销售', ''), ('0101', '华东', ''), ('02', '生产', '')",
+             "create table 员工 (姓名 text, 部门代码 text)", "insert into 员工 values ('a', '0101'), ('b', '02'), ('c', null)")
+        Host.AddTable("基础档案_组织架构", "", "Select * From 组织").DataTable.Load()
+        Dim f As WinForm.Form = Forms.Add("组织架构")
+        Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("TreeView1")
+        f.Bind("AfterLoad", "Al0ljxyog6yuZs6H7")
+        f.Show()
+        Assert.Equal({"01", "02"}, tree.Nodes.Cast(Of WinForm.TreeNode)().Select(Function(n) n.Name))
+        Assert.Equal("01 销售", tree.Nodes(0).Text)
+        Dim staff As Table = Grid("基础档案_权限管理_table1", "Select * From 员工")
+        tree.SelectedNode = tree.Nodes(0)
+        Fire(tree, "AfterSelect", "ABfgwQR5QhUrASSlC", tree.Nodes(0))
+        Assert.Equal({"a"}, staff.Rows.Select(Function(r) CStr(r("姓名"))))
+    End Sub
+
+    ' J023.ORG.1
+    <Fact>
+    Public Sub CheckingAGroupChecksAllItsDescendants()
+        Dim f As WinForm.Form = Forms.Add("基础档案_权限管理_分配权限")
+        Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("TreeView1")
+        Dim group As WinForm.TreeNode = tree.Nodes.Add("销售")
+        group.Nodes.Add("市场").Nodes.Add("编辑")
+        group.Nodes.Add("人员")
+        tree.Nodes.Add("生产")
+        tree.SelectedNode = group
+        group.Checked = True
+        Fire(tree, "AfterCheck", "A7O0Hv9goUhIVlCl6", group)
+        Assert.True(group.AllNodes.All(Function(n) n.Checked))
+        Assert.False(tree.Nodes(1).Checked)
+    End Sub
+
+    ' J023.REC.1
+    <Fact>
+    Public Sub ResumeStatusNeedsAPhoneRecordThenTakesTheMenuName()
+        Dim resume As WinForm.Form = Form(Of WinForm.TextBox)("V招聘模块_简历查看new", "电话沟通记录", "状态")
+        Dim menu As WinForm.Form = Form(Of WinForm.Button)("状态菜单", "已面试")
+        menu.Show()
+        Assert.Equal({"请先添加电话沟通记录"}, Says(menu.Controls("已面试"), "Click", "AHRVnrHYaV6eqJpwa"))
+        Assert.Null(resume.Controls("状态").Value)
+        resume.Controls("电话沟通记录").Text = "已沟通"
+        menu.Controls("已面试").Raise("Click")
+        Assert.Equal("已面试", resume.Controls("状态").Value)
+        Assert.False(menu.Opened)
+    End Sub
+
+    ' J023.REC.1
+    <Fact>
+    Public Sub FourTypeResultIsSplitIntoItsColumns()
+        Exec("create table 人才 (四型结果 text, 我 text, 武 text, 生 text, 物 text)", "insert into 人才 values ('1:2:3:4', '', '', '', ''), ('1:2', '', '', '', '')")
+        Dim t As Table = Grid("V招聘模块_招聘人才库", "Select * From 人才")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("简历", "拆分")
+        Fire(f.Controls("拆分"), "Click", "拆分四型测试结果")
+        Assert.Equal({"1", "2", "3", "4"}, {"我", "武", "生", "物"}.Select(Function(c) CStr(t.Rows(0)(c))))
+        t.Position = 1
+        Assert.Equal({"四型测试结果格式不正确"}, MessageBoxes.Answer(Sub() f.Controls("拆分").Raise("Click")))
+    End Sub
+
+    ' J023.REC.2
+    <Fact>
+    Public Sub CampusFilterTakesTheSeasonOfThisMonth()
+        Exec("create table 校招 (年度 integer, 类别 text)", "insert into 校招 values (" & Now.AddMonths(-1).Year & ", '春招'), (" & Now.AddMonths(-1).Year & ", '秋招')")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("校招", "本季")
+        Dim t As Table = Grid("校招_Table1", "Select * From 校招")
+        Fire(f.Controls("本季"), "Click", "AXw2pTiYZQ7gmW0FS")
+        Dim season As String = If(Now.Month >= 2 AndAlso Now.Month <= 7, "春招", "秋招")
+        Assert.Equal("年度 = " & Now.AddMonths(-1).Year & " and 类别 = '" & season & "'", t.Filter)
+        Assert.Equal({season}, t.Rows.Select(Function(r) CStr(r("类别"))))
+    End Sub
+
+    ' J023.REC.3
+    <Fact>
+    Public Sub EvaluationNeedsEveryScoreThenSetsTheStageDone()
+        Exec("create table 评估 (_Identify integer primary key, 积极性1 text, 学习能力1 text, 沟通能力1 text, 执行力1 text, 并发能力1 text, 特殊关注1 text)", "insert into 评估 (积极性1) values ('')",
+             "create table 员工 (_Identify integer primary key, 一阶段状态 integer)", "insert into 员工 (一阶段状态) values (1)")
+        Grid("MK006_新员工胜任度评估_Table1", "Select * From 员工")
+        Grid("MK006_新员工胜任度评估_Table2", "Select * From 评估")
+        Dim fields As String() = {"积极性1", "学习能力1", "沟通能力1", "执行力1", "并发能力1", "特殊关注1"}
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("评估表", fields)
+        f.Show()
+        f.Controls("积极性1").Text = "5"
+        Assert.Equal({"尚未填写学习能力"}, Says(f.Controls.Add(Of WinForm.Button)("提交"), "Click", "A3W5nvhlq6brTZ67S"))
+        Assert.Equal(1L, Scalar("select 一阶段状态 from 员工"))
+        For Each c As String In fields
+            f.Controls(c).Text = "4"
+        Next
+        Vars("MK006_阶段") = "一阶段"
+        Assert.Equal({"提交成功"}, MessageBoxes.Answer(Sub() f.Controls("提交").Raise("Click")))
+        Assert.Equal(4L, Scalar("select 一阶段状态 from 员工"))
+        Assert.Equal("4", Scalar("select 特殊关注1 from 评估"))
+        Assert.False(f.Opened)
+    End Sub
+
+    ' J023.MAIL.1
+    <Fact>
+    Public Sub TemplateEditorOpensOnTheSalesTemplateWithThePermission()
+        Exec("create table ZM_基础档案_邮件模版 (分类 text, 内容 text)", "insert into ZM_基础档案_邮件模版 values ('面试', 'a'), ('销售开通协作系统', 'b')")
+        Forms.Add("通用邮件模板")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("代表管理", "编辑入职邮件")
+        Assert.Equal({"你没有权限,请找协调主管开通权限"}, Says(f.Controls("编辑入职邮件"), "Click", "AUmebwXX5jlYB8vbF"))
+        Assert.False(Forms("通用邮件模板").Opened)
+        Part025Tests.Grant("销售协调_人员_代表管理_编辑入职邮件")
+        f.Controls("编辑入职邮件").Raise("Click")
+        Assert.Equal(1, Vars("r"))
+        Assert.Equal("b", Tables("ZM_基础档案_邮件模版").Current("内容"))
+        Assert.True(Forms("通用邮件模板").Opened)
+    End Sub
+
+    ' J023.MKT.1
+    <Fact>
+    Public Sub MarketRowColourNeedsTheRowEditPermission()
+        Exec("create table 市场 (_Identify integer primary key, 人员类别 text)", "insert into 市场 (人员类别) values ('白色')")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("市场安排总览", "灰色")
+        Grid("市场安排总览_Table1", "Select * From 市场")
+        Assert.Equal({"您好,您没有权限"}, Says(f.Controls("灰色"), "Click", "AfCGIECowwtXz5beK"))
+        Assert.Equal("白色", Scalar("select 人员类别 from 市场"))
+        Part025Tests.Grant("销售协调_市场_市场安排总览_行编辑")
+        f.Controls("灰色").Raise("Click")
+        Assert.Equal("灰色", Scalar("select 人员类别 from 市场"))
+    End Sub
+
+    ' J023.MKT.2
+    <Fact>
+    Public Sub MeetingIsDrawnOnlyForAValidMonth()
+        Exec("create table 基础档案_行政区域 (地区编码 text, 地区名称 text)", "insert into 基础档案_行政区域 values ('33', '浙江'), ('3301', '杭州')")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("会议", "belongedYear", "belongedMonth", "meetingType", "province", "city", "meetingName")
+        f.Controls("belongedYear").Value = 2024
+        f.Controls("belongedMonth").Value = 13
+        Assert.Equal({"归属月错误"}, Says(f.Controls.Add(Of WinForm.Button)("生成"), "Click", "ABfV4aXhOZqlQ0FnP"))
+        Assert.Equal("", f.Controls("meetingType").Text)
+        f.Controls("belongedMonth").Value = 5
+        f.Controls("生成").Raise("Click")
+        Assert.Contains(f.Controls("meetingType").Text, {"城市会", "学术论坛", "沙龙会"})
+        Assert.Equal({"浙江", "杭州"}, {f.Controls("province").Text, f.Controls("city").Text})
+        Assert.StartsWith("2024年5月", f.Controls("meetingName").Text)
+    End Sub
+
+    ' J023.REP.1
+    <Fact>
+    Public Sub CoordinatorNodeLoadsTheirActiveReps()
+        Exec("create table 员工 (员工编号 text, 协调人员 text, 职员身份 text, 雇佣状态 text)",
+             "insert into 员工 values ('1', 'O''Hara', '销售', '在职'), ('2', 'O''Hara', '销售', '在职'), ('3', 'O''Hara', '销售', '离职'), ('4', '李四', '销售', '在职')")
+        Dim f As WinForm.Form = Form(Of WinForm.RadioButton)("协调人员", "全部3", "在职3", "离职3")
+        Dim t As Table = Host.AddTable("协调人员_Table1", "", "Select * From 员工")
+        Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("TreeView1")
+        Dim node As WinForm.TreeNode = tree.Nodes.Add("上海").Nodes.Add("O'Hara")
+        f.Controls("在职3").Checked = True
+        Fire(tree, "AfterSelect", "AgTIMif5spvpWS21a", node)
+        Assert.Equal("协调人员 = 'O''Hara' and 职员身份 ='销售'and 雇佣状态='在职'", t.DataTable.LoadFilter)
+        Assert.Equal({"2", "1"}, t.Rows.Select(Function(r) CStr(r("员工编号"))))
+    End Sub
+
+    ' J023.REP.2
+    <Fact>
+    Public Sub PhoneCountReloadsAndCountsEveryPhone()
+        Exec("create table 手机 (_Identify integer primary key, 号码 text)", "insert into 手机 (号码) values ('1'), ('2'), ('3')")
+        Dim t As Table = Host.AddTable("内勤模块_手机及卡号管理_Table1", "", "Select * From 手机")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("内勤模块_手机及卡号管理", "统计")
+        Assert.Equal({"当前共有手机3部"}, Says(f.Controls("统计"), "Click", "手机及卡号管理_统计手机数量_Click"))
+        Assert.Equal(3, t.Rows.Count)
+    End Sub
+End Class
