@@ -601,14 +601,14 @@ Public Class Part023Q00Tests
     ' J023.REC.1
     <Fact>
     Public Sub ResumeStatusNeedsAPhoneRecordThenTakesTheMenuName()
-        Dim resume As WinForm.Form = Form(Of WinForm.TextBox)("V招聘模块_简历查看new", "电话沟通记录", "状态")
+        Dim cv As WinForm.Form = Form(Of WinForm.TextBox)("V招聘模块_简历查看new", "电话沟通记录", "状态")
         Dim menu As WinForm.Form = Form(Of WinForm.Button)("状态菜单", "已面试")
         menu.Show()
         Assert.Equal({"请先添加电话沟通记录"}, Says(menu.Controls("已面试"), "Click", "AHRVnrHYaV6eqJpwa"))
-        Assert.Null(resume.Controls("状态").Value)
-        resume.Controls("电话沟通记录").Text = "已沟通"
+        Assert.Null(cv.Controls("状态").Value)
+        cv.Controls("电话沟通记录").Text = "已沟通"
         menu.Controls("已面试").Raise("Click")
-        Assert.Equal("已面试", resume.Controls("状态").Value)
+        Assert.Equal("已面试", cv.Controls("状态").Value)
         Assert.False(menu.Opened)
     End Sub
 
@@ -663,6 +663,7 @@ Public Class Part023Q00Tests
     <Fact>
     Public Sub TemplateEditorOpensOnTheSalesTemplateWithThePermission()
         Exec("create table ZM_基础档案_邮件模版 (分类 text, 内容 text)", "insert into ZM_基础档案_邮件模版 values ('面试', 'a'), ('销售开通协作系统', 'b')")
+        DataTables.Load("ZM_基础档案_邮件模版")
         Forms.Add("通用邮件模板")
         Dim f As WinForm.Form = Form(Of WinForm.Button)("代表管理", "编辑入职邮件")
         Assert.Equal({"你没有权限,请找协调主管开通权限"}, Says(f.Controls("编辑入职邮件"), "Click", "AUmebwXX5jlYB8vbF"))
