@@ -728,4 +728,313 @@ Public Class Part023Q00Tests
         Assert.Equal({"当前共有手机3部"}, Says(f.Controls("统计"), "Click", "手机及卡号管理_统计手机数量_Click"))
         Assert.Equal(3, t.Rows.Count)
     End Sub
+    ' J023.SALES.1
+    <Fact>
+    Public Sub SalesStatisticsSumOnlyMatchedRows()
+        Dim cols As String = "终端医院 text, 终端科室 text, 库存点名称 text, 年 integer, 月 integer, 报销人 text, 报销人工号 text, hospitalId integer, officeId integer, storageId integer, 纯销1号 real, 纯销2号 real, 纯销3号 real, 纯销4号 real, 纯销5号 real, 匹配结果 text"
+        Exec("create table 纯销 (" & cols & ")",
+             "insert into 纯销 values ('甲院', '内科', 'k', 2024, 5, '张三', 'E1', 1, 1, 1, 2, 0, 0, 0, 0, '匹配成功'), ('甲院', '内科', 'k', 2024, 5, '张三', 'E1', 1, 1, 1, 3, 0, 0, 0, 1, '匹配成功'), ('甲院', '内科', 'k', 2024, 5, '张三', 'E1', 1, 1, 1, 100, 0, 0, 0, 0, '匹配失败')")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("纯销统计", "统计")
+        Grid("纯销统计_Table1", "Select * From 纯销")
+        Dim shown As Table = Grid("纯销统计_Table2", "Select * From 纯销")
+        Fire(f.Controls("统计"), "Click", "AmmvBT6rOdc7QosUD")
+        Assert.Same(DataTables("销量统计表"), shown.DataTable)
+        Assert.Equal(5.0, CDbl(shown.Rows.Single()("纯销1号")))
+        Assert.Equal(1.0, CDbl(shown.Rows.Single()("纯销5号")))
+    End Sub
+
+    ' J023.SALES.2
+    <Fact>
+    Public Sub StockEditUnlocksTheFieldsAndSwapsTheButtons()
+        Dim fields As String() = {"二级分销", "库存_畅迪1号", "库存_畅迪2号", "库存_畅迪3号", "库存_畅迪4号", "库存_畅迪5号", "年", "配送商业", "三级分销", "省", "市", "医院代码", "月", "终端医院名称", "审核人", "审核人工号", "审核日期", "录入人工号", "录入人姓名", "录入日期"}
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("进出存", fields)
+        f.Controls.Add(Of WinForm.Button)("Button1").Enabled = False
+        For Each c As String In fields
+            f.Controls(c).Enabled = False
+        Next
+        Fire(f.Controls.Add(Of WinForm.Button)("Button3"), "Click", "ABxuxo5oq3jb5Py4r")
+        Assert.True(fields.All(Function(c) CBool(f.Controls(c).Enabled)))
+        Assert.False(f.Controls("Button3").Enabled)
+        Assert.True(f.Controls("Button1").Enabled)
+    End Sub
+
+    ' J023.SALES.3
+    <Fact>
+    Public Sub BankFileNeedsEveryPaymentFromTheCommunicationsBank()
+        Exec("create table 报销 (付款帐号开户行 text, 收款人帐号 text, 收款人名称 text, 金额 real, 收款银行 text, 付款用途 text)",
+             "insert into 报销 values ('交行上海', '6222', '张三', 100, '交通银行上海分行', '差旅'), ('工行', '6217', '李四', 250, '工商银行', '会务')")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("报销", "申报")
+        Dim t As Table = Grid("报销_Table1", "Select * From 报销")
+        Dim target As String = Path.Combine(ProjectPath, "申报.xls")
+        Assert.Equal({"存在非交行的付款,请核对"}, Part025Tests.ChoosingFile(target, Sub() Fire(f.Controls("申报"), "Click", "销售费用_报销管理_V2_申报数据_Click")))
+        Assert.False(File.Exists(target))
+        t.Rows(1)("付款帐号开户行") = "交行杭州"
+        Part025Tests.ChoosingFile(target, Sub() f.Controls("申报").Raise("Click"))
+        Dim sheet As XLS.Sheet = New XLS.Book(target).Sheets(0)
+        Assert.Equal({"6222", "张三", "100", "A", "差旅"}, Enumerable.Range(0, 5).Select(Function(c) sheet(0, c).Text))
+        Assert.Equal("B", sheet(1, 3).Text)
+    End Sub
+
+    ' J023.FEE.1
+    <Fact>
+    Public Sub HospitalPickLocksTheStepsAndNamesTheHospital()
+        Exec("create table 医院 (终端医院名称 text)")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("费用计算", "选择医院", "选择科室", "计算提成", "确认", "查看")
+        f.Controls("计算提成").Enabled = False
+        Dim t As Table = Grid("内勤模块_进出存管理_Table1", "Select * From 医院")
+        Assert.Equal({"您当前没有选择任何一家医院!无法进行下一步操作"}, Says(f.Controls("确认"), "Click", "ArB59BVks8YCalTLs"))
+        Assert.True(f.Controls("选择医院").Enabled)
+        Exec("insert into 医院 values ('甲院')")
+        t.DataTable.Load()
+        Assert.StartsWith("您已选择医院:甲院.", MessageBoxes.Answer(Sub() f.Controls("确认").Raise("Click")).Single())
+        Assert.False(f.Controls("选择医院").Enabled)
+        Assert.True(f.Controls("计算提成").Enabled)
+        Assert.Equal({"您已选择医院:甲院"}, Says(f.Controls("查看"), "Click", "AqyG04tVyq9htHJoz"))
+    End Sub
+
+    ' J023.FLOW.1
+    <Fact>
+    Public Sub ProductNameCorrectionNeedsBothNamesBeforeSaving()
+        Exec("create table 品名 (_Identify integer primary key, 导入品名 text, 官方品名 text)", "insert into 品名 (导入品名, 官方品名) values ('', '')")
+        Dim t As Table = Grid("商务模块_品名矫正", "Select * From 品名")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("品名矫正", "保存")
+        f.Show()
+        Assert.Equal({"导入品名不可为空!"}, Says(f.Controls("保存"), "Click", "ACdkpROYOX2y8xyWf"))
+        t.Current("导入品名") = "畅迪 1号"
+        Assert.Equal({"官方品名不可为空!"}, MessageBoxes.Answer(Sub() f.Controls("保存").Raise("Click")))
+        Assert.Equal("", Scalar("select 导入品名 from 品名"))
+        t.Current("官方品名") = "畅迪1号"
+        f.Controls("保存").Raise("Click")
+        Assert.Equal("畅迪1号", Scalar("select 官方品名 from 品名"))
+        Assert.False(f.Opened)
+    End Sub
+
+    ' J023.FLOW.2
+    <Fact>
+    Public Sub HistoryWindowLoadsTheStockTableOnce()
+        Exec("create table 商务模块_商业公司进出存 (商业 text)", "insert into 商务模块_商业公司进出存 values ('a')")
+        Forms.Add("商务模块_流向管理_商业公司历史进出存")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("流向", "历史")
+        Fire(f.Controls("历史"), "Click", "AzFmhqqjRYl0VCeFo")
+        Dim loaded As DataTable = DataTables("商务模块_商业公司进出存")
+        Assert.Equal(1, loaded.DataRows.Count)
+        f.Controls("历史").Raise("Click")
+        Assert.Same(loaded, DataTables("商务模块_商业公司进出存"))
+        Assert.True(Forms("商务模块_流向管理_商业公司历史进出存").Opened)
+    End Sub
+
+    ' J023.BIZ.1
+    <Fact>
+    Public Sub ExpectedMedicationDateCountsTheBoxes()
+        Dim f As WinForm.Form = Form(Of WinForm.NumericComboBox)("患者", "畅迪1号", "畅迪2号", "畅迪3号", "畅迪4号", "畅迪5号", "总数量")
+        f.Controls.Add(Of WinForm.DateTimePicker)("日期").Value = #1/1/2024#
+        f.Controls.Add(Of WinForm.DateTimePicker)("预计用药时间")
+        For Each c As String In {"畅迪2号", "畅迪3号", "畅迪4号"}
+            f.Controls(c).Value = 0
+        Next
+        f.Controls("畅迪1号").Value = 2
+        f.Controls("畅迪5号").Value = 1
+        Fire(f.Controls("畅迪5号"), "ValueChanged", "AHJDC8iD97d3zxBih")
+        Assert.Equal(#2/5/2024#, f.Controls("预计用药时间").Value)
+        Assert.Equal(3, CInt(f.Controls("总数量").Value))
+    End Sub
+
+    ' J023.DIRECT.1
+    <Fact>
+    Public Sub BatchReceiptConfirmsOnlyPendingOrdersThatAreNotRefundedOrT()
+        Exec("create table 订单 (_Identify integer primary key, receive_tag text, 订单状态 text, 订单号 text)",
+             "insert into 订单 (receive_tag, 订单状态, 订单号) values ('待处理', '已发货', 'T123'), ('待处理', '已退款', 'A2'), ('待处理', '已发货', 'A1'), ('已处理', '已发货', 'A3')")
+        Form(Of WinForm.ProgressBar)("进度条", "ProgressBar1")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("商城订单", "确认收货")
+        Grid("商城订单_Table1", "Select * From 订单")
+        Using yyw As New YywApi.YywServer
+            yyw.AddClient(YYWClient, YYWSecret)
+            YYWApiHost = yyw.Url
+            For Each no As String In {"T123", "A2", "A1", "A3"}
+                yyw.MallOrders(no) = "待收货"
+            Next
+            Fire(f.Controls("确认收货"), "Click", "ABot8S3mbJ5ii1VDf")
+            Assert.Equal({"待收货", "待收货", "已收货", "待收货"}, {"T123", "A2", "A1", "A3"}.Select(Function(n) yyw.MallOrders(n)))
+        End Using
+        Assert.False(Forms("进度条").Opened)
+    End Sub
+
+    ' J023.DIRECT.2
+    <Fact>
+    Public Sub AddressIsSplitIntoProvinceCityAndDistrict()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("快递", "收件地址", "收件省", "收件市", "收件区")
+        f.Controls("收件地址").Text = "广东省深圳市南山区科技园"
+        Fire(f.Controls("收件地址"), "TextChanged", "AG2vs2qaH5WtYUwT2")
+        Assert.Equal({"广东", "深圳", "南山"}, {"收件省", "收件市", "收件区"}.Select(Function(c) f.Controls(c).Text))
+        f.Controls("收件地址").Text = "浙江@杭州@西湖"
+        f.Controls("收件地址").Raise("TextChanged")
+        Assert.Equal({"浙江", "杭州", "西湖"}, {"收件省", "收件市", "收件区"}.Select(Function(c) f.Controls(c).Text))
+    End Sub
+
+    ' J023.PROD.1
+    <Fact>
+    Public Sub QuarterTargetIsLastYearPlusThirtyPercent()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("生产意向", "去年当前季度销量", "季度增长30需发货")
+        f.Controls("去年当前季度销量").Value = 1000
+        Fire(f.Controls("去年当前季度销量"), "TextChanged", "A9IMIy9Ak7PNGe5Pi")
+        Assert.Equal(1300.0, CDbl(f.Controls("季度增长30需发货").Value))
+        f.Controls("去年当前季度销量").Value = 0
+        f.Controls("去年当前季度销量").Raise("TextChanged")
+        Assert.Equal(1300.0, CDbl(f.Controls("季度增长30需发货").Value))
+    End Sub
+
+    ' J023.PROD.1
+    <Fact>
+    Public Sub BlackBoxFillRefusesAnInvalidTableName()
+        Exec("create table 导入 (id integer, 值 text)", "insert into 导入 values (null, 'a'), (1, 'b')")
+        Connections.Add("黑匣子数据源", Path.Combine(ProjectPath, "data.db"))
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("黑匣子", "table_name")
+        Dim t As Table = Grid("黑匣子_Table1", "Select * From lyg_table_caption")
+        f.Controls("table_name").Text = "导入; drop table 导入"
+        Assert.Equal({"表名无效"}, Says(f.Controls.Add(Of WinForm.Button)("获取"), "Click", "AeHCTnSSfVT0srBhG"))
+        Assert.Equal(2L, Scalar("select count(*) from 导入"))
+        f.Controls("table_name").Text = "导入"
+        f.Controls("获取").Raise("Click")
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("值"))))
+        Assert.True(t.Cols.Contains("导入结果"))
+    End Sub
+
+    ' J023.ASSET.1
+    <Fact>
+    Public Sub DeviceCodeTakesItsTypeFromTheRadioGroups()
+        Exec("create table lyg_fa_cards (id integer, sCompanyName text, newDeviceNum text)", "insert into lyg_fa_cards values (1, '甲', 'B#" & Today.Year & "004')")
+        Dim f As WinForm.Form = Form(Of WinForm.RadioButton)("设备", "RadioButton1", "RadioButton2", "RadioButton3", "RadioButton4", "RadioButton5", "RadioButton6")
+        For Each c As String In {"newDeviceNumType", "newDeviceNum", "sCompanyName", "id"}
+            f.Controls.Add(Of WinForm.TextBox)(c)
+        Next
+        f.Controls("sCompanyName").Text = "甲"
+        f.Controls("id").Value = 2
+        f.Controls("RadioButton2").Checked = True
+        Fire(f.Controls("RadioButton2"), "CheckedChanged", "AraSXbuRzAa58daZr")
+        Assert.Equal("B#", f.Controls("newDeviceNumType").Text)
+        Assert.Equal("B#" & Today.Year & "005", f.Controls("newDeviceNum").Text)
+    End Sub
+
+    ' J023.MAT.1
+    <Fact>
+    Public Sub MaterialRowIsDeletedOnlyWhenOneIsSelected()
+        Exec("create table 物料 (_Identify integer primary key, 名称 text)")
+        Dim t As Table = Grid("物料管理子表", "Select * From 物料")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("物料", "删除")
+        Assert.Equal({"请先选择要删除的数据"}, Says(f.Controls("删除"), "Click", "A9yvADe8kr4vZvY98"))
+        Exec("insert into 物料 (名称) values ('酶'), ('盐')")
+        t.DataTable.Load()
+        f.Controls("删除").Raise("Click")
+        Assert.Equal({"盐"}, t.Rows.Select(Function(r) CStr(r("名称"))))
+    End Sub
+
+    ' J023.MAT.2
+    <Fact>
+    Public Sub WarehouseChoiceLoadsItsIssuesOfTheLastThreeDays()
+        Exec("create table 单据 (id integer, fType text)", "create table 明细 (billId integer, wId integer, createTime text, 物料 text)",
+             "insert into 单据 values (1, '出库单'), (2, '入库单')",
+             "insert into 明细 values (1, 3, '" & Now.ToString("yyyy-MM-dd HH:mm:ss") & "', 'a'), (1, 3, '" & Now.AddDays(-5).ToString("yyyy-MM-dd HH:mm:ss") & "', 'b'), (2, 3, '" & Now.ToString("yyyy-MM-dd HH:mm:ss") & "', 'c'), (1, 4, '" & Now.ToString("yyyy-MM-dd HH:mm:ss") & "', 'd')")
+        Dim f As WinForm.Form = Form(Of WinForm.ComboBox)("出库", "仓位")
+        Dim t As Table = Host.AddTable("出库_Table1", "", "Select b.* From 单据 a join 明细 b on a.id = b.billId")
+        f.Controls("仓位").Value = 3
+        Fire(f.Controls("仓位"), "ValueChanged", "AhHU4YkMMfwjfgl7u")
+        Assert.Equal("a.fType = '出库单' and b.wId =3 and b.createTime > '" & Now.AddDays(-3).Date & "'", t.DataTable.LoadFilter)
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("物料"))))
+    End Sub
+
+    ' J023.ARCH.1
+    <Fact>
+    Public Sub ArchiveNumberJoinsItsFourParts()
+        Exec("create table 档案 (一类编号 text, 二类编号 text, 三类编号 text, 卷内序号 text, 档案编号 text)", "insert into 档案 values ('A', '03', '2', '15', '')")
+        Dim t As Table = Grid("档案模块_常规档案", "Select * From 档案")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("档案", "卷内序号")
+        Fire(f.Controls("卷内序号"), "Validated", "ASQrJYxBOuT6uUjXV")
+        Assert.Equal("A-03-2-15", t.Current("档案编号"))
+    End Sub
+
+    ' J023.SYS.1
+    <Fact>
+    Public Sub ZoomStopsAtTheScreenAndTheCountdownExits()
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("窗口", "放大", "button1")
+        f.BaseForm.Width = 1800
+        f.BaseForm.Height = 600
+        Assert.Equal({"已缩放至最大！"}, Says(f.Controls("放大"), "Click", "放大窗口"))
+        Assert.Equal(1920, f.BaseForm.Width)
+        Assert.Equal(660, f.BaseForm.Height)
+        f.Controls.Add(Of WinForm.NumericComboBox)("倒计时").Value = 1
+        f.Bind("TimerTick", "AGvMuRyZJ7GmDr7Gj")
+        Host.Ran.Clear()
+        f.Raise("TimerTick")
+        Assert.Equal("确认(1)", f.Controls("button1").Text)
+        Assert.Empty(Host.Ran)
+        f.Raise("TimerTick")
+        Assert.Equal("确认(0)", f.Controls("button1").Text)
+        Assert.NotEmpty(Host.Ran)
+    End Sub
+
+    ' J023.MISC.1
+    <Fact>
+    Public Sub DomesticPatentClearsAndHidesTheEntryStatus()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("专利", "patentType1", "label04", "enterStatus")
+        Dim kind As WinForm.Control = f.Controls.Add(Of WinForm.ComboBox)("类型")
+        f.Controls("enterStatus").Text = "已进入"
+        kind.Text = "PCT专利"
+        Fire(kind, "TextChanged", "A2xIPtYXKEpFSpmIs")
+        Assert.True(f.Controls("enterStatus").Visible)
+        Assert.Equal("已进入", f.Controls("enterStatus").Text)
+        kind.Text = "国内专利"
+        kind.Raise("TextChanged")
+        Assert.Equal("国内专利", f.Controls("patentType1").Text)
+        Assert.Equal("", f.Controls("enterStatus").Text)
+        Assert.False(f.Controls("enterStatus").Visible)
+    End Sub
+    ' J023.REP.1 (weekly report range)
+    <Fact>
+    Public Sub WeekRangeMustLieInOneToFiftyTwoAndSpanAtMostFiveWeeks()
+        Dim f As WinForm.Form = Form(Of WinForm.NumericComboBox)("周报", "weekReportStart", "weekReportEnd")
+        Dim week As WinForm.Control = f.Controls("weekReportEnd")
+        f.Controls("weekReportStart").Value = 48
+        week.Bind("Validating", "weekReportEnd_ControlValidating")
+        For Each bad As Integer In {0, 53}
+            week.Value = bad
+            Dim e As Object = Nothing
+            Assert.Equal({"周数要在1到52之间"}, MessageBoxes.Answer(Sub() e = week.Raise("Validating")))
+            Assert.True(e.Cancel)
+        Next
+        week.Value = 52
+        Assert.Empty(MessageBoxes.Answer(Sub() week.Raise("Validating")))
+        week.Value = 47
+        Assert.Equal({"结束周不能小于开始周"}, MessageBoxes.Answer(Sub() week.Raise("Validating")))
+    End Sub
+
+    ' J023.SALES.3 (bank transactions)
+    <Fact>
+    Public Sub BankTransactionsLoadWithOrWithoutADateRange()
+        Exec("create table 流水 (companyId text, transTime text, createTime text, 金额 real)",
+             "insert into 流水 values ('O''K', '2024-05-01 10:00:00', '1', 1), ('O''K', '2024-05-05 23:00:00', '2', 2), ('O''K', '2024-05-06 08:00:00', '3', 3), ('X', '2024-05-02 00:00:00', '4', 4)")
+        Dim f As WinForm.Form = Form(Of WinForm.DateTimePicker)("个体户", "ts", "te")
+        f.Controls.Add(Of WinForm.TextBox)("id").Value = "O'K"
+        Dim t As Table = Host.AddTable("个体户_Table3", "", "Select * From 流水 b")
+        Fire(f.Controls.Add(Of WinForm.Button)("查询"), "Click", "ARxc3Xa7WkA4gnmor")
+        Assert.Equal({3.0, 2.0, 1.0}, t.Rows.Select(Function(r) CDbl(r("金额"))))
+        f.Controls("ts").Value = #5/2/2024#
+        f.Controls("te").Value = #5/5/2024#
+        f.Controls("查询").Raise("Click")
+        Assert.Equal({2.0}, t.Rows.Select(Function(r) CDbl(r("金额"))))
+    End Sub
+
+    ' J023.DIRECT.1 (settlement type)
+    <Fact>
+    Public Sub OnlineSettlementAsksForCheckedRowsAndSetsThem()
+        Exec("create table 结算 (_Identify integer primary key, 姓名 text, settleType text)", "insert into 结算 (姓名, settleType) values ('a', '线下结算'), ('b', '线下结算')")
+        Form(Of WinForm.ProgressBar)("进度条", "ProgressBar1")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("结算", "线上")
+        Grid("结算_Table1", "Select * From 结算")
+        Dim t As Table = Grid("结算_Table2", "Select * From 结算")
+        Assert.Equal({"请选择需要线上结算的用户！"}, Says(f.Controls("线上"), "Click", "批量线上结算"))
+        t.CheckRow(1, True)
+        Assert.Equal({"是否将选中的1人改为线上结算？", "操作成功！"}, MessageBoxes.Answer(Sub() f.Controls("线上").Raise("Click"), Windows.Forms.DialogResult.Yes))
+        Assert.Equal("线上结算", Scalar("select settleType from 结算 where 姓名 = 'b'"))
+        Assert.Equal("线下结算", Scalar("select settleType from 结算 where 姓名 = 'a'"))
+    End Sub
 End Class
