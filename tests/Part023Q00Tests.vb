@@ -1037,4 +1037,69 @@ Public Class Part023Q00Tests
         Assert.Equal("线上结算", Scalar("select settleType from 结算 where 姓名 = 'b'"))
         Assert.Equal("线下结算", Scalar("select settleType from 结算 where 姓名 = 'a'"))
     End Sub
+    ' J023.GEN.5
+    <Fact>
+    Public Sub TreePickFillsTheDropDownAndClosesIt()
+        Dim picker As WinForm.Form = Forms.Add("部门下拉")
+        Dim tree As WinForm.TreeView = picker.Controls.Add(Of WinForm.TreeView)("TreeView1")
+        Dim box As WinForm.DropDownBox = Forms.Add("个人资料").Controls.Add(Of WinForm.DropDownBox)("部门")
+        box.DropForm = "部门下拉"
+        box.OpenDropDown()
+        Fire(tree, "AfterSelect", "AumQ7CUhC0iQC8NNZ", tree.Nodes.Add("销售部"))
+        Assert.Equal("销售部", box.Value)
+        Assert.False(picker.Opened)
+    End Sub
+
+    ' J023.GEN.15
+    <Fact>
+    Public Sub ColumnChooserAddsAndRemovesTheCheckedColumn()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("列选择", "显示列名")
+        Dim list As WinForm.CheckedListBox = f.Controls.Add(Of WinForm.CheckedListBox)("显示列表")
+        list.Items.AddRange({"A", "B"})
+        f.Controls("显示列名").Text = "A|-1|"
+        Fire(list, "ItemCheck", "AQejpbf2W1ElRtvjp", 1, True)
+        Assert.Equal("A|-1|B|-1|", f.Controls("显示列名").Text)
+        list.Raise("ItemCheck", 1, False)
+        Assert.Equal("A|-1|", f.Controls("显示列名").Text)
+    End Sub
+
+    ' J023.GEN.17
+    <Fact>
+    Public Sub FormPagePrintsOnATwoHundredByOneFortyPageWithoutMargins()
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("凭证", "打印")
+        f.Show()
+        PrintDoc.Output.Clear()
+        Fire(f.Controls("打印"), "Click", "A63YdSaNd8OnhUPP3")
+        Assert.Equal({200, 140, 0, 0, 0, 0}, {f.Page.Width, f.Page.Height, f.Page.LeftMargin, f.Page.RightMargin, f.Page.TopMargin, f.Page.BottomMargin}.Select(Function(v) CInt(v)))
+        Assert.Equal("Print", PrintDoc.Output.Single().Key)
+        Assert.False(f.Opened)
+    End Sub
+
+    ' J023.HR.2
+    <Fact>
+    Public Sub ProbationEndsTheGivenMonthsAfterTheStart()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("合同", "合同开始日期", "试用期限", "试用到期日期")
+        f.Controls("合同开始日期").Text = "2024-01-15"
+        Fire(f.Controls("试用期限"), "TextChanged", "ARDDseVxLXezdNCH2")
+        Assert.Equal("", f.Controls("试用到期日期").Text)
+        f.Controls("试用期限").Text = "3"
+        f.Controls("试用期限").Raise("TextChanged")
+        Assert.Equal(#4/15/2024#, CDate(f.Controls("试用到期日期").Text))
+    End Sub
+
+    ' J023.MAT.2
+    <Fact>
+    Public Sub StockInGridLoadsThePassedBatchWithItsLookups()
+        Exec("create table 入库 (batchNum text, wId integer, cLocationId integer, tId integer, cInvCode text, cInvEnabledDate text)",
+             "insert into 入库 values ('B1', 1, 1, 1, 'x', null), ('0437520191205192208', 1, 1, 1, 'y', null)",
+             "create table lyg_warehouse (wId integer, wName text, beDel integer)", "insert into lyg_warehouse values (1, '一号库', 0)",
+             "create table lyg_fa_cards_position (id integer, completeName text)", "create table lyg_inventory_type (tid integer, typeName text, typeHierarchy text)")
+        Dim f As WinForm.Form = Forms.Add("物料入库")
+        Dim t As Table = Host.AddTable("物料入库_Table1", "", "Select * From 入库")
+        f.Bind("AfterLoad", "Aun4Ri2XWchSHBQuI")
+        Vars("窗口传递参数文本") = "B1"
+        f.Show()
+        Assert.Equal({"x"}, t.Rows.Select(Function(r) CStr(r("cInvCode"))))
+        Assert.Equal("下拉窗口_用友存货档案", t.Cols("cInvCode").DropForm)
+    End Sub
 End Class

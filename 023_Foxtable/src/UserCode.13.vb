@@ -220,9 +220,6 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub Aun4Ri2XWchSHBQuI(ByVal e As Foxtable.FormEventArgs)
-        ' The shared variable is overwritten here, so the load below always uses this fixed batch
-        ' number.
-        Vars("窗口传递参数文本") = "0437520191205192208"
         Dim str1 As String = Vars("窗口传递参数文本")
 
         Dim col2, col3, col4, col5 As Foxtable.Col
