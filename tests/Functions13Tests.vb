@@ -77,7 +77,7 @@ Public Class Functions13Tests
             Assert.Equal(1L, Run("SQLGetValue", account, "select 1"))
 
             ' the blackbox's captions are the blackbox database's
-            For Each s As String In {"create table lyg_table_caption (id integer primary key, tableName text, fieldName text, caption text)", "insert into lyg_table_caption (tableName, fieldName, caption) values ('bbox_product_info', 'code', '编码')"}
+            For Each s As String In {"create table if not exists lyg_table_caption (id integer primary key, tableName text, fieldName text, caption text)", "insert into lyg_table_caption (tableName, fieldName, caption) values ('bbox_product_info', 'code', '编码')"}
                 Call New SQLCommand With {.ConnectionName = "黑匣子数据源", .CommandText = s}.ExecuteNonQuery()
             Next
             Exec("create table 产品 (code text, name text)")

@@ -886,13 +886,16 @@ Public Class Part023Q00Tests
     ' J023.PROD.1
     <Fact>
     Public Sub BlackBoxFillRefusesAnInvalidTableName()
-        Exec("create table 导入 (id integer, 值 text)", "insert into 导入 values (null, 'a'), (1, 'b')")
-        Connections.Add("黑匣子数据源", Path.Combine(ProjectPath, "data.db"))
+        ' The blackbox source keeps the file another test pointed it at; its captions table may be there already.
+        If Not Connections.Contains("黑匣子数据源") Then Connections.Add("黑匣子数据源", Path.Combine(ProjectPath, "bbox.db"))
+        For Each sql As String In {"create table if not exists lyg_table_caption (tableName text, fieldName text, caption text)", "create table 导入 (id integer, 值 text)", "insert into 导入 values (null, 'a'), (1, 'b')"}
+            Call New SQLCommand With {.ConnectionName = "黑匣子数据源", .CommandText = sql}.ExecuteNonQuery()
+        Next
         Dim f As WinForm.Form = Form(Of WinForm.TextBox)("黑匣子", "table_name")
         Dim t As Table = Grid("黑匣子_Table1", "Select * From lyg_table_caption")
         f.Controls("table_name").Text = "导入; drop table 导入"
         Assert.Equal({"表名无效"}, Says(f.Controls.Add(Of WinForm.Button)("获取"), "Click", "AeHCTnSSfVT0srBhG"))
-        Assert.Equal(2L, Scalar("select count(*) from 导入"))
+        Assert.Equal(2L, New SQLCommand With {.ConnectionName = "黑匣子数据源", .CommandText = "select count(*) from 导入"}.ExecuteScalar())
         f.Controls("table_name").Text = "导入"
         f.Controls("获取").Raise("Click")
         Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("值"))))
