@@ -1105,4 +1105,155 @@ Public Class Part023Q00Tests
         Assert.Equal({"x"}, t.Rows.Select(Function(r) CStr(r("cInvCode"))))
         Assert.Equal("下拉窗口_用友存货档案", t.Cols("cInvCode").DropForm)
     End Sub
+    ' J023.FLOW.1
+    <Fact>
+    Public Sub ClearingTheShownFlowRowsIsRefusedWhenAnyIsArchived()
+        Exec("create table 流向 (_Identify integer primary key, 状态 text, 月 integer)", "insert into 流向 (状态, 月) values ('已归档', 4), ('未归档', 5), ('未归档', 5)")
+        Dim t As Table = Grid("流向_原始数据_Table1", "Select * From 流向")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("流向_原始数据", "清除")
+        Assert.Equal({"当前存在已归档数据,无法执行清除操作!"}, Says(f.Controls("清除"), "Click", "A5eQ3FdOhKpVwX2vf"))
+        Assert.Equal(3L, Scalar("select count(*) from 流向"))
+        t.Filter = "月 = 5"
+        Assert.Equal(2, MessageBoxes.Answer(Sub() f.Controls("清除").Raise("Click"), Windows.Forms.DialogResult.Yes).Count)
+        Assert.Equal("已归档", Scalar("select group_concat(状态) from 流向"))
+    End Sub
+
+    ' J023.ASSET.1
+    <Fact>
+    Public Sub OnlyAKeeperMayAddADevice()
+        Exec("create table lyg_fa_cards (sKeeperStaffId text)", "insert into lyg_fa_cards values ('E''7')")
+        Forms.Add("固定资产管理_新增设备")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("固定资产", "新增")
+        Dim user As Reflection.FieldInfo = Host.LoadPart("024_part").GetType("UserCode").GetField("_UserID")
+        Dim signedIn As Object = user.GetValue(Nothing)
+        user.SetValue(Nothing, "E8")
+        Assert.Equal({"仅保管人有权限新增"}, Says(f.Controls("新增"), "Click", "A2RiefhbEFc7R8OGP"))
+        Assert.False(Forms("固定资产管理_新增设备").Opened)
+        user.SetValue(Nothing, "E'7")
+        f.Controls("新增").Raise("Click")
+        Assert.True(Forms("固定资产管理_新增设备").Opened)
+        user.SetValue(Nothing, signedIn)
+    End Sub
+
+    ' J023.MAT.1
+    <Fact>
+    Public Sub MaterialSearchCanLeaveOutEmptyStock()
+        Exec("create table 物料 (cInvName text, cInvStd text, alias text, CAS text, cInvNum real)", "insert into 物料 values ('蛋白酶', '', '', '', 0), ('淀粉酶', '', '', '', 2), ('盐', '', '酶''x', '', 1)")
+        Dim f As WinForm.Form = Form(Of WinForm.CheckBox)("物料查询", "不含0库存数据")
+        Dim t As Table = Grid("物料查询_Table2", "Select * From 物料")
+        f.Controls("不含0库存数据").Checked = True
+        Dim box As WinForm.Control = f.Controls.Add(Of WinForm.TextBox)("TextBox1")
+        box.Text = "酶"
+        Fire(box, "AfterEdit", "AGgp8z0tWTTnPCpmb")
+        Assert.Equal("( cInvName like '%酶%' or cInvStd like '%酶%' or alias like '%酶%' or CAS like '%酶%') and cInvNum > 0.000001", t.Filter)
+        Assert.Equal({"淀粉酶", "盐"}, t.Rows.Select(Function(r) CStr(r("cInvName"))))
+        box.Text = "酶'x"
+        f.Controls("不含0库存数据").Checked = False
+        box.Raise("AfterEdit")
+        Assert.Equal({"盐"}, t.Rows.Select(Function(r) CStr(r("cInvName"))))
+    End Sub
+
+    ' J023.ARCH.1
+    <Fact>
+    Public Sub ArchiveQueryLoadsByTheFilledFieldsOnly()
+        Exec("create table 档案 (文件名称 text, 存放处 text, 状态 text)", "insert into 档案 values ('合同', '柜1', '在档'), ('O''Neil', '柜2', '借出'), ('章程', '柜1', '借出')")
+        Dim fields As String() = {"文件名称", "存放处", "录入时间", "归档人", "归档日期", "档案编号", "原件", "存储介质", "操作员", "状态"}
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("行政模块_档案管理", fields)
+        Dim t As Table = Host.AddTable("行政模块_档案管理_table5", "", "Select * From 档案")
+        f.Controls("存放处").Value = "柜1"
+        Fire(f.Controls.Add(Of WinForm.Button)("查询"), "Click", "A1iIQlg1VGB6uEQhh")
+        Assert.Equal(" 存放处 like '%柜1%'", t.DataTable.LoadFilter)
+        Assert.Equal(2, t.Rows.Count)
+        f.Controls("存放处").Value = Nothing
+        f.Controls("文件名称").Value = "O'Neil"
+        f.Controls("状态").Value = "借出"
+        f.Controls("查询").Raise("Click")
+        Assert.Equal({"柜2"}, t.Rows.Select(Function(r) CStr(r("存放处"))))
+    End Sub
+
+    ' J023.MISC.1
+    <Fact>
+    Public Sub ProjectMembersWaitForTheProjectToBeSaved()
+        Forms.Add("实验记录本_研发项目_新增参与人员")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("研发项目", "operate", "id")
+        f.Controls("operate").Value = "新增"
+        Assert.Equal({"请先保存项目,再调整项目人员"}, Says(f.Controls.Add(Of WinForm.Button)("参与人员"), "Click", "A65zZ72L7B0NyqYNE"))
+        Assert.False(Forms("实验记录本_研发项目_新增参与人员").Opened)
+        f.Controls("operate").Value = "编辑"
+        f.Controls("id").Value = "12"
+        f.Controls("参与人员").Raise("Click")
+        Assert.Equal("编辑|12", Vars("窗口传递参数文本"))
+        Assert.True(Forms("实验记录本_研发项目_新增参与人员").Opened)
+    End Sub
+    ' J023.DIRECT.2
+    <Fact>
+    Public Sub CourierSlipsPrintOnePageAnOrderAndNeedAReceiver()
+        Exec("create table 订单 (orderId text, receiveName text, goodsTitle text)", "insert into 订单 values ('D1', '张三', '畅迪1号'), ('D1', '张三', '畅迪2号'), ('D2', ' ', '畅迪3号'), ('D3', '李四', '畅迪5号')")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("发货", "打印")
+        Dim t As Table = Grid("发货_Table1", "Select * From 订单")
+        PrintDoc.Output.Clear()
+        Assert.Equal({"没有选择数据"}, Says(f.Controls("打印"), "Click", "AfHYCxAo3Ufb6sTPG"))
+        For Each i As Integer In {0, 1, 2}
+            t.CheckRow(i, True)
+        Next
+        Assert.Equal({"存在没有收件人的数据,请先完善"}, MessageBoxes.Answer(Sub() f.Controls("打印").Raise("Click")))
+        Assert.Empty(PrintDoc.Output)
+        t.CheckRow(2, False)
+        t.CheckRow(3, True)
+        f.Controls("打印").Raise("Click")
+        Dim tables = PrintDoc.Output.Single().Value.Body.Children.Cast(Of C1.C1Preview.RenderTable)().ToList()
+        Assert.Equal(4, tables.Count)
+        Assert.Equal({"张三", "李四"}, {tables(0).Cells(1, 1).Text, tables(2).Cells(1, 1).Text})
+        Assert.Equal("畅迪2号", tables(1).Cells(2, 1).Text)
+        Assert.Equal(C1.C1Preview.BreakEnum.Page, tables(1).BreakAfter)
+        Assert.Null(tables(3).BreakAfter)
+    End Sub
+
+    ' J023.HR.1
+    <Fact>
+    Public Sub FamilyMemberNeedsANameAndARelation()
+        Exec("create table 家属 (_Identify integer primary key, 姓名 text, 关系 text, 职务 text, 出生时间 text, 工作单位 text, 联系电话 text, 政治面貌 text, 证件号码 text)")
+        Grid("未入职人员档案_编辑_Table1", "Select * From 家属")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("编辑家庭成员", "姓名", "关系", "职务", "出生时间", "工作单位", "联系电话", "政治面貌", "证件号码")
+        f.Show()
+        Assert.Equal({"姓名不可为空"}, Says(f.Controls.Add(Of WinForm.Button)("保存"), "Click", "AbhzCyZxn22sGhUkR"))
+        Assert.Same(f.Controls("姓名"), f.ActiveControl)
+        f.Controls("姓名").Text = "O'Neil"
+        Assert.Equal({"关系不可为空"}, MessageBoxes.Answer(Sub() f.Controls("保存").Raise("Click")))
+        Assert.Equal(0L, Scalar("select count(*) from 家属"))
+        f.Controls("关系").Text = "父亲"
+        Assert.Equal({"保存成功"}, MessageBoxes.Answer(Sub() f.Controls("保存").Raise("Click")))
+        Assert.Equal("O'Neil", Scalar("select 姓名 from 家属 where 关系 = '父亲'"))
+        Assert.False(f.Opened)
+    End Sub
+
+    ' J023.GEN.10
+    <Fact>
+    Public Sub FormClosesWhenAParameterIsMissing()
+        Dim f As WinForm.Form = Forms.Add("参数窗")
+        f.Bind("AfterLoad", "检查窗口传递参数")
+        Vars("窗口传递参数文本") = "编辑"
+        Vars("窗口传递参数数字") = 0
+        Assert.Equal({"参数错误！"}, MessageBoxes.Answer(Sub() f.Show()))
+        Assert.False(f.Opened)
+        Vars("窗口传递参数数字") = 3
+        Assert.Empty(MessageBoxes.Answer(Sub() f.Show()))
+        Assert.True(f.Opened)
+    End Sub
+
+    ' J023.BIZ.1
+    <Fact>
+    Public Sub PriceCheckWindowNeedsABusinessRoleAndIgnoresARepeatClick()
+        Forms.Add("商务模块_用友发货单价校验")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("商务", "单价校验")
+        Assert.Equal({"你没有权限"}, Says(f.Controls("单价校验"), "Click", "Ad1JEdzEBnScbNUoy"))
+        Assert.False(Forms("商务模块_用友发货单价校验").Opened)
+        Part025Tests.Grant("商务_销售_商务销售管理_管理层")
+        Threading.Thread.Sleep(1100)
+        f.Controls("单价校验").Raise("Click")
+        Assert.True(Forms("商务模块_用友发货单价校验").Opened)
+        Forms("商务模块_用友发货单价校验").Close()
+        f.Controls("单价校验").Raise("Click")
+        Assert.False(Forms("商务模块_用友发货单价校验").Opened)
+    End Sub
 End Class

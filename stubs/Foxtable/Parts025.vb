@@ -131,12 +131,13 @@ Namespace Foxtable
             End Select
         End Function
 
-        ''' <summary>Adds a row to the table's data and returns it as the grid shows it.</summary>
+        ''' <summary>Adds a row to the table's data and returns it as the grid shows it; the (last) new row is current.</summary>
         Public Function AddNew(Optional ByVal count As Integer = 1) As Row
             Dim r As Row = Nothing
             For i As Integer = 1 To count
                 r = New Row(DataTable.AddNew().BaseRow)
             Next
+            If r IsNot Nothing Then _position = Rows.FindIndex(Function(x) x.BaseRow Is r.BaseRow)
             Return r
         End Function
 
