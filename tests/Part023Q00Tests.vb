@@ -1256,4 +1256,49 @@ Public Class Part023Q00Tests
         f.Controls("单价校验").Raise("Click")
         Assert.False(Forms("商务模块_用友发货单价校验").Opened)
     End Sub
+    ' J023.ATT.3
+    <Fact>
+    Public Sub ParentalLeaveCycleRunsFromThisYearsAnniversary()
+        Dim iso = Function(d As Date) "'" & d.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+        Exec("create table 员工 (_Identify integer primary key, 员工编号 text, 人员类别 text, cDate1 datetime, cDate2 datetime, cDate3 datetime, area text, 雇佣状态 text, 职员身份 text, 当前周期_是否有育儿假 text, 当前周期_开始日期 datetime, 当前周期_结束日期 datetime, 当前周期_总天数 real, 当前周期_已请天数 real)",
+             "insert into 员工 (员工编号, 人员类别, cDate1, area, 雇佣状态, 职员身份) values ('E1', '劳动合同', " & iso(Today.AddYears(-1)) & ", '上海', '在职', '非销售'), ('E2', '劳务合同', null, '上海', '在职', '非销售')",
+             "create table 假期 (id integer, staffId text, type text, beDel integer, ensured integer, startDate datetime, staffType text, totalDays real)",
+             "insert into 假期 values (1, 'E1', '育儿假', 0, 1, " & iso(Today.AddDays(1)) & ", '非销售', 2), (2, 'E1', '育儿假', 0, 1, " & iso(Today.AddMonths(-6)) & ", '非销售', 1), (3, 'E2', '育儿假', 0, 1, " & iso(Today.AddMonths(-6)) & ", '非销售', 3)")
+        Dim f As WinForm.Form = Form(Of WinForm.ComboBox)("育儿假", "雇佣状态", "职员身份")
+        Dim t As Table = Host.AddTable("育儿假_Table1", "", "Select a.* From 员工 a")
+        Host.AddTable("育儿假_Table2", "", "Select * From 假期")
+        f.Controls("职员身份").Text = "非销售"
+        Fire(f.Controls.Add(Of WinForm.Button)("发放提醒"), "Click", "AXYHh55tolADasQw6")
+        Dim e1 As Row = t.Rows.Single(Function(r) CStr(r("员工编号")) = "E1")
+        Assert.Equal("是", e1("当前周期_是否有育儿假"))
+        Assert.Equal(5.0, CDbl(e1("当前周期_总天数")))
+        Assert.Equal(Today, CDate(e1("当前周期_开始日期")))
+        Assert.Equal(Today.AddYears(1).AddDays(-1), CDate(e1("当前周期_结束日期")))
+        Assert.Equal(2.0, CDbl(e1("当前周期_已请天数")))
+        Dim e2 As Row = t.Rows.Single(Function(r) CStr(r("员工编号")) = "E2")
+        Assert.Equal("否", e2("当前周期_是否有育儿假"))
+        Assert.Equal(3.0, CDbl(e2("当前周期_已请天数")))
+    End Sub
+
+    ' J023.FEE.1
+    <Fact>
+    Public Sub MonthsDispatchesFillWithTheirTotalsAndLastYearsComparisons()
+        Dim cols As String() = {"dDate", "cCusName", "cSOCode", "cCusDefine1", "cDepName", "moneySum", "changdi1", "changdi2", "changdi3", "changdi4", "changdi5", "dianci", "bloodPrick", "discountSum", "cSTName", "customerType"}
+        Exec("create table DispatchList (" & String.Join(", ", cols) & ")",
+             "insert into DispatchList (dDate, moneySum, discountSum, cSTName) values ('2024-05-03', 100, 1, '畅迪销售'), ('2024-05-20', 50, 2, '畅迪销售'), ('2024-05-21', 30, 0, '畅点销售'), ('2024-06-01', 1000, 0, '畅迪销售'), ('2023-05-10', 80, 0, '畅迪销售'), ('2023-07-10', 9, 0, '畅迪销售')")
+        Connections.Add("用友数据源", Path.Combine(ProjectPath, "data.db"))
+        Dim boxes As String() = {"畅迪合计", "点刺合计", "采血针合计", "销售合计", "返利合计", "去年销量", "月度对比", "季度对比", "去年当前季度销量", "今年当前季度销量", "今年合计", "上年同期"}
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("内勤模块_费用计算_数据源", boxes.Concat({"y", "m", "sql", "header"}).ToArray())
+        Dim t As Table = Host.AddTable("内勤模块_费用计算_数据源_Table1", "", "Select * From DispatchList")
+        f.Controls("y").Value = 2024
+        f.Controls("m").Value = 5
+        f.Controls("sql").Text = "select * from DispatchList where 条件"
+        f.Controls("header").Text = "dDate|80|moneySum|80"
+        Assert.Equal({"select * from DispatchList where year(DispatchList.dDate) = 2023 And month(DispatchList.dDate) = 5"},
+                     MessageBoxes.Answer(Sub() Fire(f.Controls.Add(Of WinForm.Button)("数据源"), "BeforeFillData", "ApecaILavajImjVpJ")))
+        Assert.Equal(3, t.Rows.Count)
+        Assert.Equal("价税合计", t.Cols("moneySum").Caption)
+        Assert.Equal({150.0, 30.0, 180.0, 3.0, 80.0, 80.0, 1177.0, 1177.0, 80.0}, {"畅迪合计", "点刺合计", "销售合计", "返利合计", "去年销量", "去年当前季度销量", "今年当前季度销量", "今年合计", "上年同期"}.Select(Function(c) CDbl(f.Controls(c).Value)))
+        Assert.Equal("2季度对比", f.Controls("季度对比").Text)
+    End Sub
 End Class
