@@ -1301,4 +1301,49 @@ Public Class Part023Q00Tests
         Assert.Equal({150.0, 30.0, 180.0, 3.0, 80.0, 80.0, 1177.0, 1177.0, 80.0}, {"畅迪合计", "点刺合计", "销售合计", "返利合计", "去年销量", "去年当前季度销量", "今年当前季度销量", "今年合计", "上年同期"}.Select(Function(c) CDbl(f.Controls(c).Value)))
         Assert.Equal("2季度对比", f.Controls("季度对比").Text)
     End Sub
+    ' J023.SALES.2
+    <Fact>
+    Public Sub StockTypeLocksWhileDetailRowsExistAndNegativeStockIsFound()
+        Exec("create table 明细 (a text)", "create table 库存 (名称 text, storageRowType text, cd1Num real, cd2Num real, cd3Num real, cd4Num real, cd5Num real)",
+             "insert into 库存 values ('a', '月底值', -1, 0, 0, 0, 0), ('b', '月初值', -1, 0, 0, 0, 0), ('c', '当月数据不变', 0, 0, 0, 0, 2)")
+        Dim f As WinForm.Form = Form(Of WinForm.ComboBox)("库存", "类型")
+        Dim detail As Table = Grid("库存_table2", "Select * From 明细")
+        Dim kind As WinForm.Control = f.Controls("类型")
+        Fire(kind, "Enter", "AgX5HBhP5LccTiqa1")
+        Assert.Equal(BooleanEnum.No, kind.ReadOnly)
+        Exec("insert into 明细 values ('x')")
+        detail.DataTable.Load()
+        kind.Raise("Enter")
+        Assert.Equal(BooleanEnum.Yes, kind.ReadOnly)
+        Assert.Equal("存在清单明细,已锁定", kind.ToolTip)
+        Dim stock As Table = Grid("库存_Table1", "Select * From 库存")
+        Fire(f.Controls.Add(Of WinForm.Button)("CheckButton"), "Click", "AIWCRkCrNxxcmq8W0")
+        Assert.Equal({"a"}, stock.Rows.Select(Function(r) CStr(r("名称"))))
+    End Sub
+
+    ' J023.FLOW.2
+    <Fact>
+    Public Sub LargeCodesAreLookedUpOncePerMiddleCode()
+        Exec("create table TRC_TrackCode_Export (JCode text, ParentJCode text)", "insert into TRC_TrackCode_Export values ('M''00001', 'L1'), ('M00002', 'L2')",
+             "create table 追溯 (中号 text, 大号 text)", "insert into 追溯 values ('M''00001', ''), ('M00002', ''), ('M''00001', ''), ('M1', 'old')")
+        Connections.Add("嘉华数据源", Path.Combine(ProjectPath, "data.db"))
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("追溯码", "追大号")
+        Dim t As Table = Grid("追溯码_Table2", "Select * From 追溯")
+        Fire(f.Controls("追大号"), "Click", "AwSi1zcUAyanKmbsG")
+        Assert.Equal({"L1", "L2", "L1", "old"}, t.Rows.Select(Function(r) CStr(r("大号"))))
+    End Sub
+
+    ' J023.GEN.8
+    <Fact>
+    Public Sub MatchFormStartsEmptyWithItsFailureStyle()
+        Exec("create table 匹配 (a text)", "insert into 匹配 values ('x')")
+        Dim f As WinForm.Form = Forms.Add("匹配")
+        Dim t1 As Table = Grid("匹配_Table1", "Select * From 匹配")
+        Dim t2 As Table = Grid("匹配_Table2", "Select * From 匹配")
+        f.Bind("AfterLoad", "AimYcX7VUM9LtxaQY")
+        f.Show()
+        Assert.Equal(0, t1.Rows.Count + t2.Rows.Count)
+        Assert.Equal(1L, Scalar("select count(*) from 匹配"))
+        Assert.Equal(Color.Red, t1.DataTable.Styles("匹配失败").BackColor)
+    End Sub
 End Class
