@@ -1346,4 +1346,45 @@ Public Class Part023Q00Tests
         Assert.Equal(1L, Scalar("select count(*) from 匹配"))
         Assert.Equal(Color.Red, t1.DataTable.Styles("匹配失败").BackColor)
     End Sub
+    ' J023.MAIL.1
+    <Fact>
+    Public Sub MailTemplateFillsTheStaffsPlaceholders()
+        Exec("create table ZM_基础档案_邮件模版 (标题 text, 内容 text)", "insert into ZM_基础档案_邮件模版 values ('您好*员工姓名*', '工号*员工工号*,密码*员工密码*')",
+             "create table 开通 (员工姓名 text, 员工编号 text, 员工密码 text)", "insert into 开通 values ('张三', '00042', '" & EncryptText("p'w", "d8", "7$") & "')")
+        DataTables.Load("ZM_基础档案_邮件模版")
+        Grid("协作系统开通_Table1", "Select * From 开通")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("通用邮件模板", "邮件标题", "textbox1")
+        f.Controls.Add(Of WinForm.WebBrowser)("WebBrowser1")
+        f.Bind("AfterLoad", "ABmvDIWx2n6LesZg4")
+        Assert.Equal({"错误的参数传递!"}, MessageBoxes.Answer(Sub() f.Show()))
+        f.Close()
+        Vars("r") = 0
+        f.Show()
+        Assert.Equal("您好张三", f.Controls("邮件标题").Text)
+        Assert.Equal("工号00042,密码p'w", f.Controls("textbox1").Text)
+        Assert.Equal(0, Vars("编辑器校验"))
+        Assert.True(f.TimerEnabled)
+    End Sub
+    ' J023.SALES.1
+    <Fact>
+    Public Sub SalesFlashReachesWeComWithTheDaysAndLastYearsFigures()
+        Dim day = Function(d As Date) "'" & d.ToString("yyyy-MM-dd") & " 00:00:00'"
+        Exec("create table DispatchList (dDate text, dailyTotalMoney real)",
+             "insert into DispatchList values (" & day(Today) & ", 10000), (" & day(New Date(Today.Year - 1, Today.Month, 1)) & ", 30000)")
+        Connections.Add("用友数据源", Path.Combine(ProjectPath, "data.db"))
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("销量快报", "sql")
+        f.Controls("sql").Text = "select * from DispatchList where 条件"
+        Using wecom As New WeCom.WeComServer
+            wecom.AddApp(WXCorpID, WXSecret_lyg, WXAgentID_lyg)
+            WXApiHost = wecom.Url
+            Fire(f.Controls.Add(Of WinForm.Button)("推送"), "Click", "AQMZZ7LXMEoFDCawg")
+            Dim sent As Newtonsoft.Json.Linq.JObject = Nothing
+            Assert.True(wecom.Messages.TryDequeue(sent))
+            Assert.Equal("00000", CStr(sent("touser")))
+            Dim text As String = CStr(sent("text")("content"))
+            Assert.Contains("今天完成销量1.00万元", text)
+            Assert.Contains("去年同月销量为3.00万元", text)
+            Assert.Contains("去年总销量为3.00万元", text)
+        End Using
+    End Sub
 End Class

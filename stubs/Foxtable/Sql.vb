@@ -69,13 +69,13 @@ Namespace Foxtable
 
         ''' <summary>Gives the T-SQL forms {table}, TOP n, GetDate(), IsNull, Year(), Month(), DatePart(quarter, ...),
         ''' @@IDENTITY, names qualified by database and dbo, and dates written
-        ''' in the culture's form ('2024/5/1 8:00:00', compared as dates) their SQLite meaning.</summary>
+        ''' in the culture's form ('2024/5/1', compared as the date and time the data source keeps) their SQLite meaning.</summary>
         Friend Shared Function Translate(ByVal sql As String) As String
             sql = Regex.Replace(sql, "\{([^{}]+)\}", "[$1]")
             sql = Regex.Replace(sql, "\bgetdate\s*\(\s*\)", "datetime('now','localtime')", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bisnull\s*\(", "ifnull(", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "@@identity", "last_insert_rowid()", RegexOptions.IgnoreCase)
-            sql = Regex.Replace(sql, "'(\d{1,4}/\d{1,2}/\d{1,4})( \d{1,2}:\d{2}(:\d{2})?( ?[AP]M)?)?'", Function(m) If(IsDate(m.Value.Trim("'"c)), "'" & CDate(m.Value.Trim("'"c)).ToString(If(m.Groups(2).Success, "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd")) & "'", m.Value))
+            sql = Regex.Replace(sql, "'(\d{1,4}/\d{1,2}/\d{1,4})( \d{1,2}:\d{2}(:\d{2})?( ?[AP]M)?)?'", Function(m) If(IsDate(m.Value.Trim("'"c)), "'" & CDate(m.Value.Trim("'"c)).ToString("yyyy-MM-dd HH:mm:ss") & "'", m.Value))
             sql = Regex.Replace(sql, "\b(\w+\.)?dbo\.", "", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bdatepart\s*\(\s*quarter\s*,\s*([^()]*)\)", "((cast(strftime('%m', $1) as integer) + 2) / 3)", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\b(year|month)\s*\(([^()]*)\)", Function(m) "cast(strftime('%" & If(m.Groups(1).Value.Length = 4, "Y", "m") & "', " & m.Groups(2).Value & ") as integer)", RegexOptions.IgnoreCase)
