@@ -1387,4 +1387,13 @@ Public Class Part023Q00Tests
             Assert.Contains("去年总销量为3.00万元", text)
         End Using
     End Sub
+    ' J023.ORG.1
+    <Fact>
+    Public Sub NewDepartmentProposesTheNextWeComId()
+        Exec("create table DepartmentList (WXDepId integer)", "insert into DepartmentList values (12), (57), (3)")
+        Dim f As WinForm.Form = Form(Of WinForm.NumericComboBox)("新增部门", "WXDepId")
+        f.Bind("AfterLoad", "ApBqzXHQVNj69qWEf")
+        f.Show()
+        Assert.Equal(58, CInt(f.Controls("WXDepId").Value))
+    End Sub
 End Class
