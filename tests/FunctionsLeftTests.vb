@@ -35,7 +35,7 @@ Public Class FunctionsLeftTests
             ConnectionCollection.Servers(servers(0)) = IO.Path.Combine(dir, "other.db")
             Functions.Execute("连接嘉华数据源")
             Assert.Equal(expected, names.Select(Function(n) Connections(n).File))
-            For Each s As String In {"create table TRC_TrackCode_Export (JCode text, ParentJCode text)", "insert into TRC_TrackCode_Export values ('J1', 'P1')"}
+            For Each s As String In {"create table if not exists TRC_TrackCode_Export (JCode text, ParentJCode text)", "insert into TRC_TrackCode_Export values ('J1', 'P1')"}
                 Call New SQLCommand With {.ConnectionName = "嘉华数据源", .CommandText = s}.ExecuteNonQuery()
             Next
             Assert.Equal("P1", Functions.Execute("SQLGetValue", "嘉华数据源", "select ParentJCode from TRC_TrackCode_Export where JCode = 'J1'"))

@@ -545,7 +545,7 @@ Public Class Part023Q01Tests
     <Fact>
     Public Sub FlowClearIsBlockedByArchivedRowsAndRawFlowsLoadTheMonth()
         Exec("create table 流向 (_Identify integer primary key, 状态 text, 日期 datetime)",
-             "insert into 流向 (状态, 日期) values ('已归档', '2024-01-31'), ('未归档', '2024-02-01'), ('未归档', '2024-02-29'), ('未归档', '2024-03-01')")
+             "insert into 流向 (状态, 日期) values ('已归档', '2024-01-31 00:00:00'), ('未归档', '2024-02-01 00:00:00'), ('未归档', '2024-02-29 00:00:00'), ('未归档', '2024-03-01 00:00:00')")
         Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("流向_原始数据", "年", "2024", "月", "2")
         Dim t As Table = Grid("流向_原始数据_Table1", "Select * From 流向")
         Assert.Equal({"当前存在已归档数据,无法执行清除操作!"}, Run(f, "A8hIydrMELjyiAV6V"))

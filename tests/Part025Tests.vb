@@ -74,7 +74,7 @@ Public Class Part025Tests
     End Sub
 
     ''' <summary>The signed-in user's permission keys (the host's login).</summary>
-    Private Shared Sub Grant(ByVal ParamArray keys() As String)
+    Friend Shared Sub Grant(ByVal ParamArray keys() As String)
         Host.LoadPart("024_part").GetType("UserCode").GetField("_初始加载权限").SetValue(Nothing, String.Concat(keys.Select(Function(k) "【" & k & "】")))
     End Sub
 
