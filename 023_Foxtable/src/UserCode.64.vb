@@ -24,7 +24,7 @@ Partial Public Module UserCode
             .TreeVisible = True
             .SpillNode = True
             Dim sg1 As New SubtotalGroup
-            sg1.Aggregate = AggregateEnum.Count
+            sg1.Aggregate = AggregateEnum.Sum
             sg1.GroupOn = "secondSalor"
 
             sg1.TotalOn = "cd1Num,cd2Num,cd3Num,cd4Num,cd5Num,moneyTotal,backMoneyTotal,moneyTotalFinal"
@@ -33,7 +33,7 @@ Partial Public Module UserCode
 
             Dim sg2 As New SubtotalGroup
 
-            sg2.Aggregate = AggregateEnum.Count
+            sg2.Aggregate = AggregateEnum.Sum
             sg2.GroupOn = "firstSalor"
 
             sg2.TotalOn = "cd1Num,cd2Num,cd3Num,cd4Num,cd5Num,moneyTotal,backMoneyTotal,moneyTotalFinal"
@@ -42,7 +42,7 @@ Partial Public Module UserCode
 
             Dim sg3 As New SubtotalGroup
 
-            sg3.Aggregate = AggregateEnum.Count
+            sg3.Aggregate = AggregateEnum.Sum
             sg3.GroupOn = "province"
 
             sg3.TotalOn = "cd1Num,cd2Num,cd3Num,cd4Num,cd5Num,moneyTotal,backMoneyTotal,moneyTotalFinal"
@@ -50,7 +50,7 @@ Partial Public Module UserCode
             .SubtotalGroups.Add(sg3)
 
             Dim sg4 As New SubtotalGroup
-            sg4.Aggregate = AggregateEnum.Count
+            sg4.Aggregate = AggregateEnum.Sum
             sg4.GroupOn = "drugType"
 
             sg4.TotalOn = "cd1Num,cd2Num,cd3Num,cd4Num,cd5Num,moneyTotal,backMoneyTotal,moneyTotalFinal"
@@ -59,7 +59,7 @@ Partial Public Module UserCode
 
 
             Dim sg As New SubtotalGroup
-            sg.Aggregate = AggregateEnum.Count
+            sg.Aggregate = AggregateEnum.Sum
             sg.GroupOn = "*"
             sg.TotalOn = "cd1Num,cd2Num,cd3Num,cd4Num,cd5Num,moneyTotal,backMoneyTotal,moneyTotalFinal"
             sg.Caption = "总计"

@@ -373,7 +373,7 @@ Partial Public Module UserCode
         Dim r As Row
         For Each r In Tables(e.Form.Name & "_Table1").Rows
             i = r.Item("createDate")
-            If i.Month = Now.Month Then r.Checked = True
+            If i.Month = Now.Month AndAlso i.Year = Now.Year Then r.Checked = True
         Next
 
     End Sub

@@ -62,8 +62,8 @@ Partial Public Module UserCode
     End Sub
     Sub A4aZEXXYzBBQ9o2Nk(ByVal e As Foxtable.FormEventArgs)
         Functions.Execute("表头中文化函数", e.Form.Name + "_Table1")
-        e.Form.Controls("y").Value = Now.Year
-        e.Form.Controls("m").Value = Now.Month - 1
+        e.Form.Controls("y").Value = Now.AddMonths(-1).Year
+        e.Form.Controls("m").Value = Now.AddMonths(-1).Month
         Dim tb As Foxtable.Table = Tables(e.Form.Name + "_Table1")
         tb.DataTable.AddUserStyle("不结算", Color.Gray, Color.Black)
         tb.DataTable.AddUserStyle("我武线下", Color.Orange, Color.Black)

@@ -186,7 +186,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub Al7Mv2kHfCzHnXBwQ(ByVal e As Foxtable.ControlEventArgs)
-        If e.Sender.value < 0 Or e.Sender.value > 53 Then
+        If e.Sender.value < 1 Or e.Sender.value > 52 Then
             MsgBox("周数要在1到52之间")
             e.Cancel = True
         End If

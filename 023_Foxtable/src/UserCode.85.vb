@@ -352,7 +352,7 @@ Public Partial Module UserCode '注意：此行代码之前的代码不允许修
                     "协调代表","职位","销售级别","岗位","入职日期","协调专员","所负责市场","考勤记录","费用使用特点","费用使用点数","积极性","沟通能力","负项","总评","冲击力","传播力","意志力","思辨力"}
 
         For Each FieldName In FieldNames
-            AllFlds = AllFlds & FieldName & "|-1"
+            AllFlds = AllFlds & If(AllFlds <> "", "|", "") & FieldName & "|-1"
             If e.Form.Controls(FieldName).Checked Then
                 ShowColName = ShowColName & "【" & FieldName & "】"
                 If ShowFlds <> "" Then    '非首个列要加分隔符

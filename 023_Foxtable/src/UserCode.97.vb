@@ -155,7 +155,7 @@ Partial Public Module UserCode
 
         ' The id reaches the attachment form through this shared variable, so it must be set
         ' before Show.
-        Var("窗口传递数字") = e.Form.Controls("id").value
+        Var("窗口传递参数数字") = e.Form.Controls("id").value
 
         Forms("证券模块_专利数据_添加附件").Show(Integer.MaxValue, Integer.MaxValue)
     End Sub

@@ -320,7 +320,7 @@ Partial Public Module UserCode
     Public Sub ArrbGBzZ8C4yIviW3(ByVal e As Foxtable.ControlEventArgs) '查询_Click
         Dim searchText As String = e.Form.Controls("TextBox1").text
         ' A percent sign becomes [%] so it matches literally instead of acting as a wildcard.
-        searchText = searchText.Replace("'", "''''").Replace("%", "[%]")
+        searchText = searchText.Replace("'", "''").Replace("%", "[%]")
         Dim fiterString As String
         Dim containFields As String() = {"cInvName", "cInvStd", "alias", "CAS"}
         Dim filters As String

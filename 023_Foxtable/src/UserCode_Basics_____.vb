@@ -59,8 +59,8 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ArtjdvOUZG9U7C0c0(e As Foxtable.ControlEventArgs)
-        ' Only values from 0 to 0.5 inclusive pass; anything else cancels the entry.
-        If e.Sender.value > 0.5 Or e.Sender.value < 0 Then
+        ' Only values from 0 up to 1 pass; anything else cancels the entry.
+        If e.Sender.value >= 1 Or e.Sender.value < 0 Then
             e.Cancel = True
             MsgBox("该数字应小于1")
         End If
