@@ -453,6 +453,16 @@ Public Class Part023Q03Tests
         Threading.Thread.Sleep(1000)
         add.PerformClick()
         Assert.True(Forms("商务模块_流向管理新_返利管理").Opened)
+
+        Dim nums As String = "cd1Num,cd2Num,cd3Num,cd4Num,cd5Num,moneyTotal,backMoneyTotal,moneyTotalFinal"
+        Exec("create table 返利 (name text, secondSalor text, firstSalor text, province text, drugType text, " & String.Join(", ", nums.Split(","c).Select(Function(c) c & " double")) & ")",
+             "insert into 返利 (secondSalor, firstSalor, province, drugType, moneyTotal) values ('乙', '甲', '浙江', '畅迪', 100), ('乙', '甲', '浙江', '畅迪', 50)")
+        Dim t As Table = Grid("商务模块_流向管理新_Table1", "Select * From 返利")
+        f.Controls.Add(Of WinForm.TextBox)("label4").Visible = False
+        Bound(Of WinForm.Button)(f, "小计", "Click", "ACw77wGWcfh5IoMwx").PerformClick()
+        Dim total As Row = Enumerable.Range(0, t.Rows.Count(True)).Select(Function(i) t.Rows(i, True)).First(Function(r) r.IsGroup AndAlso r("name") & "" = "总计")
+        Assert.Equal(150.0, CDbl(total("moneyTotal")))
+        Assert.True(f.Controls("label4").Visible)
     End Sub
 
     <Fact>
@@ -487,7 +497,7 @@ Public Class Part023Q03Tests
         Assert.True(CBool(f.Controls("applyDate").ReadOnly))
 
         Dim g As WinForm.Form = Forms.Add("直销系统_快递编辑")
-        Exec("create table 快递 (快递公司 text, 收件人 text, 收件人联系电话 text)", "insert into 快递 values ('顺丰', '', '1')")
+        Exec("create table 快递 (_Identify integer primary key, 快递公司 text, 收件人 text, 收件人联系电话 text)", "insert into 快递 (快递公司, 收件人, 收件人联系电话) values ('顺丰', '', '1')")
         Dim t As Table = Grid("直销系统_快递管理", "Select * From 快递")
         g.Show()
         Dim save As WinForm.Button = Bound(Of WinForm.Button)(g, "保存", "Click", "ADsKCJxo2zmKLqPLJ")
@@ -513,5 +523,528 @@ Public Class Part023Q03Tests
         End Using
         Assert.Equal({"2|乙药房", "2"}, {Forms("进度条").Text, CStr(Forms("进度条").Controls("ProgressBar1").Value)})
         Assert.False(Forms("进度条").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub YouzanCsvImportNeedsItsPaymentColumnAndSubtotalsNeedTheAdminView()
+        Dim f As WinForm.Form = Session("医易网_订单", "", "当前数据")
+        f.Controls.Add(Of WinForm.Button)("button6")
+        Exec("create table 订单 (id integer)")
+        Dim t As Table = Grid("医易网_订单_Table1", "Select * From 订单 Where 1 = 0")
+        Dim import As WinForm.Button = Bound(Of WinForm.Button)(f, "导入", "Click", "A6CZzUUx5Wvpi0LXN")
+        Dim csv As String = Path.Combine(ProjectPath, "youzan.csv")
+        File.WriteAllText(csv, "订单号,买家付款时间" & vbLf & "=""A1"",2024-03-01" & vbLf & "A2,2024-03-02")
+        Part025Tests.ChoosingFile(csv, Sub() import.PerformClick())
+        Assert.Equal({"A1", "A2"}, Texts(t, "订单号"))
+        Assert.Equal("明细表", f.Controls("当前数据").Text)
+
+        Dim g As WinForm.Form = Forms.Add("医易网_订单2")
+        g.Controls.Add(Of WinForm.Button)("button6")
+        Grid("医易网_订单2_Table1", "Select * From 订单 Where 1 = 0")
+        File.WriteAllText(csv, "订单号,付款" & vbLf & "A1,2024-03-01")
+        Assert.Equal({"所导入的表非有赞明细表,请检查"}, Part025Tests.ChoosingFile(csv, Sub() Bound(Of WinForm.Button)(g, "导入", "Click", "A6CZzUUx5Wvpi0LXN").PerformClick()))
+
+        Exec("create table 销量 (drug_shop text, changdi_1 double, changdi_2 double, changdi_3 double, changdi_4 double, changdi_5 double, sum_money double)")
+        Dim sales As Table = Grid("医易网销量_Table1", "Select changdi_1 From 销量")
+        Dim subtotal As WinForm.Button = Bound(Of WinForm.Button)(f, "小计行", "Click", "Awe9d16SCFiu0fDG9")
+        Assert.Equal({"请选择管理员视图"}, MessageBoxes.Answer(Sub() subtotal.PerformClick()))
+        Assert.Empty(sales.SubtotalGroups)
+    End Sub
+
+    <Fact>
+    Public Sub AcceptanceBillFilterReadsNormalAsNotDiscountedAndJournalDeleteRecounts()
+        Dim f As WinForm.Form = Session("财务_承兑汇票", "", "endDateStart", "endDateEnd", "receiveDateStart", "receiveDateEnd", "billType", "financeStatus", "billNum")
+        Exec("create table 票据 (endDate datetime, receiveDate datetime, billType text, financeStatus text, billNum text)",
+             "insert into 票据 values ('2024-05-01', '2024-01-01', '银承', '已贴现或已转让', 'B1'), ('2024-05-01', '2024-02-01', '银承', '在手', 'B2'), ('2024-05-01', '2024-03-01', '商承', '在手', 'B3')")
+        Dim t As Table = Grid("财务_承兑汇票_Table1", "Select * From 票据")
+        f.Controls("financeStatus").Text = "正常"
+        f.Controls("billType").Text = "银承"
+        Bound(Of WinForm.Button)(f, "查询", "Click", "AQemphOUB2QboQaa1").PerformClick()
+        Assert.Equal(" billType = '银承'  AND financeStatus <> '已贴现或已转让'", t.Filter)
+        Assert.Equal({"B2"}, Texts(t, "billNum"))
+
+        Dim g As WinForm.Form = Forms.Add("财务_日记账")
+        g.Controls.Add(Of WinForm.TextBox)("总笔数")
+        g.Controls.Add(Of WinForm.TextBox)("总金额")
+        Exec("create table 日记 (_Identify integer primary key, 金额 double, beDel integer)", "insert into 日记 (金额, beDel) values (10, 0), (20, 0), (5, 0)")
+        Dim journal As Table = Grid("财务_日记账_Table1", "Select * From 日记")
+        journal.Position = 1
+        Assert.Equal({"删除一行"}, MessageBoxes.Answer(Sub() Bound(Of WinForm.Button)(g, "删除", "Click", "AsskKVWpgaNfp9WmF").PerformClick()))
+        Assert.Equal({2.0, 15.0}, {CDbl(g.Controls("总笔数").Value), CDbl(g.Controls("总金额").Value)})
+    End Sub
+
+    <Fact>
+    Public Sub SpotCheckNeedsAProbabilityAndRepairButtonsCountTheirStatus()
+        Dim f As WinForm.Form = Session("固定资产管理_抽查", "", "probability", "sKeeper", "miniMoney")
+        f.Controls.Add(Of WinForm.CheckBox)("CheckBox1")
+        Exec("create table 卡片 (sState text, sType text, dblValueAndTax double, sKeeper text, 随机种子 integer)")
+        Dim t As Table = Grid("固定资产管理_抽查_Table1", "Select * From 卡片")
+        f.Controls("probability").Value = 0
+        Dim pick As WinForm.Button = Bound(Of WinForm.Button)(f, "抽取", "Click", "A71UYCsScRs3yQN8g")
+        Assert.Equal({"抽查概率不能为0"}, MessageBoxes.Answer(Sub() pick.PerformClick()))
+        f.Controls("probability").Value = 30
+        Assert.Equal({"请选择保管人"}, MessageBoxes.Answer(Sub() pick.PerformClick()))
+        Assert.Equal("", t.DataTable.LoadFilter & "")
+
+        Dim g As WinForm.Form = Forms.Add("固定资产管理_维修")
+        g.Controls.Add(Of WinForm.Button)("刷新")
+        For Each n As String In {"待维修", "维修中", "维修完成"}
+            g.Controls.Add(Of WinForm.Button)(n).Text = n
+        Next
+        Exec("create table lyg_table_caption (tableName text, fieldName text, caption text)",
+             "create table lyg_fa_cards_repair (id integer, repairStatus text)", "insert into lyg_fa_cards_repair values (1, '待维修'), (2, '待维修'), (3, '维修中'), (4, '报废')")
+        Grid("固定资产管理_维修_Table1", "Select * From lyg_fa_cards_repair")
+        g.Bind("AfterLoad", "AI71D28vDbSmzGIrV")
+        g.Show()
+        Assert.Equal({"待维修(2)", "维修中(1)", "维修完成"}, {"待维修", "维修中", "维修完成"}.Select(Function(n) CStr(g.Controls(n).Text)))
+    End Sub
+
+    <Fact>
+    Public Sub MaterialIssueChecksTheQuantityAndAddsADetailRow()
+        Dim fields As String() = {"物料编号", "名称", "规格型号", "CAS", "批号", "是否批次相关", "单位类别", "单位", "数量", "生产厂家", "存放位置", "质检状态"}
+        Dim f As WinForm.Form = Session("物料管理_出库", "", fields.Concat({"主单位最大值", "第二单位最大值"}).ToArray())
+        f.Controls.Add(Of WinForm.CheckBox)("选择第二单位")
+        f.Controls.Add(Of WinForm.TabControl)("tabControl1").SelectedIndex = 1
+        Exec("create table 子表 (" & String.Join(", ", fields.Select(Function(c) c & " text")) & ")", "create table 库存 (是否已调用 text)", "insert into 库存 values ('否')")
+        Dim details As Table = Grid("物料管理子表", "Select * From 子表")
+        Dim stock As Table = Grid("物料管理_出库_Table1", "Select * From 库存")
+        Dim issue As WinForm.Button = Bound(Of WinForm.Button)(f, "出库", "Click", "出库_Click")
+        f.Controls("主单位最大值").Value = 5
+        For Each c In {({0, "请填写要出库的数量"}), ({6, "出库数量超过库存数量,无法出库"})}
+            f.Controls("数量").Value = c(0)
+            Assert.Equal({CStr(c(1))}, MessageBoxes.Answer(Sub() issue.PerformClick()))
+        Next
+        Assert.Equal(0, details.Rows.Count)
+        f.Controls("数量").Value = 5
+        f.Controls("名称").Value = "乙醇"
+        issue.PerformClick()
+        Assert.Equal({"乙醇"}, Texts(details, "名称"))
+        Assert.Equal("是", stock.Current("是否已调用"))
+        Assert.Equal(0, f.Controls("tabControl1").SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveReadingAddsAnOpenEntryAndLabNotebookOpensForAdding()
+        Dim f As WinForm.Form = Session("行政模块_档案管理", "")
+        Exec("create table 登记 (操作方式 text, 状态 text)")
+        Dim t As Table = Grid("行政模块_档案管理_Table6", "Select * From 登记")
+        Forms.Add("行政模块_档案管理_操作登记")
+        Bound(Of WinForm.Button)(f, "档案查阅", "Click", "A6vj0bETDsBciN6rq").PerformClick()
+        Assert.Equal({"查阅|未结"}, t.Rows.Select(Function(r) r("操作方式") & "|" & r("状态")))
+        Assert.True(Forms("行政模块_档案管理_操作登记").Opened)
+
+        Forms.Add("实验记录本_总库_新增编辑")
+        Bound(Of WinForm.Button)(f, "新增", "Click", "A3SWnh50NK0K2ystS").PerformClick()
+        Assert.Equal("新增", Vars("窗口传递参数文本"))
+        Assert.True(Forms("实验记录本_总库_新增编辑").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub DormImportTakesRowsUntilTheFirstBlankAndCancelLeavesAnEmptyTable()
+        Dim f As WinForm.Form = Session("行政模块_宿舍管理", "")
+        Exec("create table 宿舍 (旧列 text)", "insert into 宿舍 values ('x')")
+        Dim t As Table = Grid("行政模块_宿舍管理_Table1", "Select * From 宿舍")
+        Dim import As WinForm.Button = Bound(Of WinForm.Button)(f, "导入", "Click", "AisTJIaYAwBbWODf0")
+        Part025Tests.ChoosingFile(Nothing, Sub() import.PerformClick())
+        Assert.Equal({0, 0}, {t.Rows.Count, t.Cols.Count})
+
+        Dim file As String = Path.Combine(ProjectPath, "dorm.xls")
+        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim sheet = book.CreateSheet("宿舍")
+        For Each r In {({"宿舍名称", "押金"}), ({"一号楼", "500"}), ({"二号楼", "600"}), ({"", "700"}), ({"三号楼", "800"})}
+            Dim row = sheet.CreateRow(sheet.PhysicalNumberOfRows)
+            row.CreateCell(0).SetCellValue(r(0))
+            row.CreateCell(1).SetCellValue(r(1))
+        Next
+        Using out As FileStream = IO.File.Create(file)
+            book.Write(out)
+        End Using
+        Part025Tests.ChoosingFile(file, Sub() import.PerformClick())
+        Assert.Equal({"一号楼|500", "二号楼|600"}, t.Rows.Select(Function(r) r("宿舍名称") & "|" & r("押金")))
+    End Sub
+
+    <Fact>
+    Public Sub DispatchChartLabelsTheMonthOnlyWhenItChanges()
+        Dim f As WinForm.Form = Session("用友_发货统计", "", "startDate", "endDate", "sql")
+        Dim chart As WinForm.Chart = f.Controls.Add(Of WinForm.Chart)("Chart1")
+        Connections.Add("用友数据源", Path.Combine(ProjectPath, "u8.db"))
+        Call New SQLCommand With {.ConnectionName = "用友数据源", .CommandText = "create table DispatchList (dDate datetime, dailyTotalMoney double)"}.ExecuteNonQuery()
+        Call New SQLCommand With {.ConnectionName = "用友数据源", .CommandText = "insert into DispatchList values ('2024-01-30', 10), ('2024-01-31', 20), ('2024-02-01', 30)"}.ExecuteNonQuery()
+        f.Controls("sql").Text = "Select dDate, dailyTotalMoney From DispatchList Order By dDate"
+        Exec("create table 发货 (dDate datetime, dailyTotalMoney double)")
+        Grid("用友_发货统计_Table1", "Select * From 发货")
+        f.Bind("AfterLoad", "Al5IG1I89jpd8jr7Q")
+        f.Show()
+        Assert.Equal({" 30" & vbNewLine & "1月", "31", " 1" & vbNewLine & "2月"}, chart.AxisX.ValueLabels.Values)
+        Assert.Equal(30.0, chart.SeriesList(0).Y(2))
+        Assert.Equal(Date.Today, f.Controls("endDate").Value)
+    End Sub
+
+    <Fact>
+    Public Sub DeviceDataNeedsAtMostSixDevicesAndAStartAfterMay2025()
+        Dim f As WinForm.Form = Session("PLC_设备数据", "", "device_id", "startDate", "endDate", "sql")
+        f.Controls.Add(Of WinForm.Button)("button1")
+        Dim query As WinForm.Button = Bound(Of WinForm.Button)(f, "查询", "Click", "APvHHurUviUYcO5x7")
+        Exec("create table lyg_table_caption (tableName text, fieldName text, caption text)", "create table 数据 (device_id text, v double)")
+        Dim t As Table = Grid("PLC_设备数据_Table1", "Select * From 数据")
+        Connections.Add("factory", Path.Combine(ProjectPath, "factory.db"))
+        Call New SQLCommand With {.ConnectionName = "factory", .CommandText = "create table data (device_id text, v double)"}.ExecuteNonQuery()
+        Call New SQLCommand With {.ConnectionName = "factory", .CommandText = "insert into data values ('D1', 1), ('D''2', 2), ('D3', 3)"}.ExecuteNonQuery()
+        f.Controls("device_id").Text = "1,2,3,4,5,6,7"
+        Assert.Equal({"无法同时选择超过6个设备"}, MessageBoxes.Answer(Sub() query.PerformClick()))
+        f.Controls("device_id").Text = "D1,D'2"
+        f.Controls("startDate").Value = #4/30/2025#
+        f.Controls("endDate").Value = #6/1/2025#
+        Assert.Equal({"不能没有开始时间,且不能小于2025.5.1"}, MessageBoxes.Answer(Sub() query.PerformClick()))
+        Assert.Equal(0, t.Rows.Count)
+        f.Controls("startDate").Value = #5/2/2025#
+        f.Controls("sql").Text = "Select device_id, v From data Where device_id in (*deviceId*)"
+        query.PerformClick()
+        Assert.Equal({"D1", "D'2"}, Texts(t, "device_id"))
+    End Sub
+
+    <Fact>
+    Public Sub PatentReminderIsSoftDeletedOnlyWhenNormalAndTheAttachmentGetsItsId()
+        Dim f As WinForm.Form = Session("证券模块_专利提醒", "【证券_知识产权_专利模块_总权限】", "id")
+        Exec("create table 提醒 (_Identify integer primary key, status text)", "insert into 提醒 (status) values ('已完成'), ('正常')")
+        Dim t As Table = Grid("证券模块_专利提醒_Table1", "Select * From 提醒")
+        Dim delete As WinForm.Button = Bound(Of WinForm.Button)(f, "删除", "Click", "AEdOEb6qpgLaCAS05")
+        Assert.Equal({"当前状态不支持删除"}, MessageBoxes.Answer(Sub() delete.PerformClick()))
+        t.Position = 1
+        MessageBoxes.Answer(Sub() delete.PerformClick(), Windows.Forms.DialogResult.Cancel)
+        Assert.Equal("已完成,正常", getScalar("", "select group_concat(status) from 提醒"))
+        MessageBoxes.Answer(Sub() delete.PerformClick())
+        Assert.Equal("已完成,已删除", getScalar("", "select group_concat(status) from 提醒"))
+
+        Forms.Add("证券模块_专利数据_添加附件")
+        f.Controls("id").Value = 12
+        Bound(Of WinForm.Button)(f, "附件", "Click", "A4w7kh0izehj8ZCE3").PerformClick()
+        Assert.Equal(12, Vars("窗口传递参数数字"))
+        Assert.True(Forms("证券模块_专利数据_添加附件").Opened)
+        _初始加载权限 = ""
+        Assert.Equal({"你没有权限"}, MessageBoxes.Answer(Sub() delete.PerformClick()))
+    End Sub
+
+    <Fact>
+    Public Sub DataColumnRightsLeaveOutRightsAndPasswords()
+        Dim f As WinForm.Form = Session("系统_角色权限", "")
+        Exec("create table 角色 (角色 text, 权限 text, 密码 text, 备注 text)")
+        Grid("系统_角色权限_Table1", "Select * From 角色")
+        Forms.Add("通用窗口显示")
+        Bound(Of WinForm.Button)(f, "数据列权限", "Click", "ApcbCnvk8SvBQ7vrp").PerformClick()
+        Assert.Equal("角色|备注|", Vars("数据列"))
+        Assert.Equal("系统_角色权限|系统_角色权限_Table1", Vars("窗口传递参数"))
+        Assert.True(Forms("通用窗口显示").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub SavingANodeRelabelsItAndReturnsToBrowsing()
+        Dim f As WinForm.Form = Session("基础档案_组织架构", "")
+        For Each n As String In {"增加", "修改", "删除", "撤销", "反撤", "放弃", "保存", "选择", "部门代码", "部门名称", "使用"}
+            f.Controls.Add(Of WinForm.Button)(n).Enabled = n = "保存"
+        Next
+        Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("TreeView1")
+        tree.Enabled = False
+        tree.SelectedNode = tree.Nodes.Add("01")
+        Exec("create table 架构 (_Identify integer primary key, 部门代码 text, 部门名称 text)", "insert into 架构 (部门代码, 部门名称) values ('0102', '旧')")
+        Dim t As Table = Grid("基础档案_组织架构", "Select * From 架构")
+        t.Current("部门名称") = "财务"
+        Bound(Of WinForm.Button)(f, "确定", "Click", "AcEDOkNGy1zBwrBmj").PerformClick()
+        Assert.Equal("02 财务", tree.SelectedNode.Text)
+        Assert.Equal("财务", getScalar("", "select 部门名称 from 架构"))
+        Assert.True(f.Controls("增加").Enabled AndAlso f.Controls("删除").Enabled AndAlso tree.Enabled)
+        Assert.False(f.Controls("保存").Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub MailboxGetsTheDomainOnceAndWorkOrdersToggleTheirFilter()
+        Dim f As WinForm.Form = Session("系统_开通邮箱", "", "公司邮箱状态")
+        Dim mail As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "公司邮箱", "LostFocus", "AfWwNJ2SzhEA8YKPC")
+        mail.Text = "zhang"
+        mail.Raise("LostFocus")
+        Assert.Equal({"zhang@company.example", "正常"}, {mail.Text, f.Controls("公司邮箱状态").Text})
+        mail.Text = "li@other.example"
+        f.Controls("公司邮箱状态").Text = ""
+        mail.Raise("LostFocus")
+        Assert.Equal({"li@other.example", ""}, {mail.Text, f.Controls("公司邮箱状态").Text})
+
+        Dim g As WinForm.Form = Forms.Add("琅琊阁管理员后台")
+        Exec("create table 工单 (_Identify integer primary key, 工单状态 text, 提交日期 datetime, status text, solveTime datetime)",
+             "insert into 工单 (工单状态, status, solveTime) values ('待处理', '已处理', '2024-01-01'), ('已完成', '待处理', null)")
+        Dim orders As Table = Grid("琅琊阁管理员后台_Table1", "Select * From 工单")
+        Dim toggle As WinForm.Button = Bound(Of WinForm.Button)(g, "切换", "Click", "AQFop2QKLH8Rdcpa8")
+        toggle.Text = "显示待处理工单"
+        toggle.PerformClick()
+        Assert.Equal({1, "显示所有工单"}, {orders.Rows.Count, toggle.Text})
+        toggle.PerformClick()
+        Assert.Equal({2, "显示待处理工单"}, {orders.Rows.Count, toggle.Text})
+
+        Dim visits As Table = Grid("琅琊阁管理员后台_Table2", "Select * From 工单")
+        Dim mark As WinForm.Button = Bound(Of WinForm.Button)(g, "已处理", "Click", "AMyzbSZsMUBC0xlr1")
+        Assert.Equal({"已经处理完毕了"}, MessageBoxes.Answer(Sub() mark.PerformClick()))
+        Assert.Equal(#1/1/2024#, visits.Current("solveTime"))
+        visits.Position = 1
+        Assert.Equal({"已成功标记为已处理"}, MessageBoxes.Answer(Sub() mark.PerformClick()))
+        Assert.Equal("已处理,已处理", getScalar("", "select group_concat(status) from 工单"))
+    End Sub
+
+    <Fact>
+    Public Sub HospitalDeleteAsksFirstAndDoesNothingWithoutARow()
+        Dim f As WinForm.Form = Session("基础档案_终端医院管理", "")
+        Exec("create table 医院 (_Identify integer primary key, 名称 text)", "insert into 医院 (名称) values ('甲院'), ('乙院')")
+        Dim t As Table = Grid("基础档案_终端医院", "Select * From 医院")
+        Dim delete As WinForm.Button = Bound(Of WinForm.Button)(f, "删除", "Click", "A6YCb3n2HQ6Q6NICl")
+        Assert.Equal({"确认删除吗?"}, MessageBoxes.Answer(Sub() delete.PerformClick(), Windows.Forms.DialogResult.No))
+        Assert.Equal(2L, getScalar("", "select count(*) from 医院"))
+        MessageBoxes.Answer(Sub() delete.PerformClick(), Windows.Forms.DialogResult.Yes)
+        Assert.Equal("乙院", getScalar("", "select group_concat(名称) from 医院"))
+        t.Filter = "名称 = '无'"
+        Assert.Empty(MessageBoxes.Answer(Sub() delete.PerformClick(), Windows.Forms.DialogResult.Yes))
+    End Sub
+
+    <Fact>
+    Public Sub InAppMailNeedsATitleAndLeavesTheResultForTheCaller()
+        Dim f As WinForm.Form = Session("系统_站内信", "", "title", "发件人工号", "发件人姓名", "收件人工号", "抄送人工号", "密抄人工号", "内容暂存", "附件路径")
+        For Each n As String In {"公共账号", "是否加密", "是否在已发送中保留"}
+            f.Controls.Add(Of WinForm.CheckBox)(n)
+        Next
+        Dim send As WinForm.Button = Bound(Of WinForm.Button)(f, "发送", "Click", "AiDIAoNncdxOiQgs7")
+        Using lyg As New LygPlatform.LygServer
+            lyg.AddClient(newLygClientId, newLygClientSecret)
+            newLygIp = lyg.HostAndPort
+            f.Show()
+            Assert.Equal({"请填写站内信标题!"}, MessageBoxes.Answer(Sub() send.PerformClick()))
+            Assert.True(lyg.Messages.IsEmpty)
+            For Each v In {({"title", "会议"}), ({"发件人工号", "E1"}), ({"收件人工号", "E2"}), ({"内容暂存", "明天开会"})}
+                f.Controls(v(0)).Value = v(1)
+            Next
+            send.PerformClick()
+            Dim sent As Newtonsoft.Json.Linq.JObject = Nothing
+            Assert.True(lyg.Messages.TryDequeue(sent))
+            Assert.Equal({"E2"}, sent("toIds").Values(Of String)())
+        End Using
+        Assert.Equal("成功", Vars("邮件发送结果"))
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub PickerVarsAreSetBeforeOpeningAndTheTreePickerWritesTheIdAndClears()
+        Dim f As WinForm.Form = Session("管理模块_全国市场人员管理_变更部门", "", "上级编号", "上级姓名")
+        Dim picker As WinForm.Form = Forms.Add("通用模块_人员信息_查询")
+        Bound(Of WinForm.Button)(f, "变更部门", "Click", "变更部门_Control12_Click").PerformClick()
+        Assert.True(picker.Opened)
+        Assert.Equal({"员工编号|员工姓名", "上级编号|上级姓名"}, {Vars("通用模块_传递数据来源字段"), Vars("通用模块_传递控件接收字段")})
+
+        Exec("create table 架构 (id integer, 名称 text)", "insert into 架构 values (7, '财务')")
+        Dim tree As WinForm.TreeView = Bound(Of WinForm.TreeView)(picker, "TreeView1", "NodeClick", "AP5XGzMGmCgCxJJxZ")
+        Dim node As WinForm.TreeNode = tree.Nodes.Add("财务")
+        node.DataRow = Grid("通用模块_组织架构", "Select * From 架构").DataTable.DataRows(0)
+        tree.Raise("NodeClick", node)
+        Assert.Equal({"7", "7"}, {f.Controls("上级编号").Text, f.Controls("上级姓名").Text})
+        Assert.Equal({"", "", ""}, {Vars("通用模块_传递窗口名称"), Vars("通用模块_传递数据来源字段"), Vars("通用模块_传递控件接收字段")})
+        Assert.False(picker.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub KeywordFiltersDoubleQuotesAndDropTheLeadingOr()
+        Dim f As WinForm.Form = Session("劳资模块_员工查询", "")
+        Exec("create table 员工 (员工编号 text, 员工姓名 text, 公司邮箱 text, 部门分组 text, 年龄 integer)",
+             "insert into 员工 values ('E1', 'O''Brien', 'ob@corp.example', '销售', 30), ('E2', '张三', 'zs@corp.example', 'Bro', 40)")
+        Dim t As Table = Grid("劳资模块_员工查询_Table1", "Select * From 员工")
+        Dim box As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "查询", "TextChanged", "EmployeeSearchBox_TextChanged")
+        box.Text = "O'Brien"
+        box.Raise("TextChanged")
+        Assert.Equal("员工编号 like '%O''Brien%' or 员工姓名 like '%O''Brien%' or 公司邮箱 like '%O''Brien%' or 部门分组 like '%O''Brien%'", t.Filter)
+        Assert.Equal({"E1"}, Texts(t, "员工编号"))
+
+        Dim all As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "全文", "TextChanged", "AZX9uLNOwfiiLOAHK")
+        all.Text = "Br"
+        all.Raise("TextChanged")
+        Assert.Equal(" 员工编号 like '%Br%' or 员工姓名 like '%Br%' or 公司邮箱 like '%Br%' or 部门分组 like '%Br%'", t.Filter)
+        Assert.Equal({"E1", "E2"}, Texts(t, "员工编号"))
+    End Sub
+
+    <Fact>
+    Public Sub MovingAStaffInRefusesADuplicate()
+        Dim f As WinForm.Form = Session("劳资模块_人员移入", "")
+        Exec("create table 员工 (员工编号 text, 员工姓名 text)", "insert into 员工 values ('E1', '张三')", "create table 名单 (员工编号 text, 员工姓名 text)")
+        Grid("劳资模块_人员移入_Table1", "Select * From 员工")
+        Dim list As Table = Grid("劳资模块_人员移入_Table2", "Select * From 名单")
+        Dim move As WinForm.Button = Bound(Of WinForm.Button)(f, "移入", "Click", "AN2Hx706s7euflFco")
+        move.PerformClick()
+        Assert.Equal({"E1|张三"}, list.Rows.Select(Function(r) r("员工编号") & "|" & r("员工姓名")))
+        Assert.Equal({"已存在当前员工,无法添加"}, MessageBoxes.Answer(Sub() move.PerformClick()))
+        Assert.Equal(1, list.Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ChosenColumnExportNeedsAColumnAndACancelledDialogWritesNothing()
+        Dim f As WinForm.Form = Session("销售协调销售考试显示", "")
+        Dim columns As WinForm.CheckedListBox = f.Controls.Add(Of WinForm.CheckedListBox)("CheckedListBox1")
+        columns.Items.AddRange({"姓名", "成绩"})
+        Exec("create table 考试 (姓名 text, 成绩 double)", "insert into 考试 values ('张三', 90)")
+        Grid("销售协调销售考试显示_Table1", "Select * From 考试")
+        Dim export As WinForm.Button = Bound(Of WinForm.Button)(f, "导出", "Click", "AUb1qp7D3Tb8jYxlb")
+        Assert.Equal({"至少要选择一列"}, MessageBoxes.Answer(Sub() export.PerformClick()))
+        columns.SetItemChecked(1, True)
+        Dim file As String = Path.Combine(ProjectPath, "exam.xls")
+        Host.Ran.Clear()
+        Part025Tests.ChoosingFile(Nothing, Sub() export.PerformClick())
+        Assert.False(IO.File.Exists(file))
+        Part025Tests.ChoosingFile(file, Sub() export.PerformClick())
+        Using book As New NPOI.HSSF.UserModel.HSSFWorkbook(IO.File.OpenRead(file))
+            Assert.Equal("成绩", book.GetSheetAt(0).GetRow(0).GetCell(0).StringCellValue)
+            Assert.Equal(90.0, book.GetSheetAt(0).GetRow(1).GetCell(0).NumericCellValue)
+        End Using
+        Assert.Equal({"Process.Start(" & file & ")"}, Host.Ran)
+    End Sub
+
+    <Fact>
+    Public Sub DeDuplicationKeepsTheFirstTrimmedValue()
+        Dim f As WinForm.Form = Session("通用模块_数据导入_去重", "", "窗口传递参数文本")
+        f.Controls("窗口传递参数文本").Text = "导入|名称"
+        Exec("create table 导入 (_Identify integer primary key, 名称 text)", "insert into 导入 (名称) values (' A'), ('A'), (''), ('B')")
+        Grid("通用模块_数据导入_去重_Table1", "Select * From 导入")
+        Bound(Of WinForm.Button)(f, "去重", "Click", "A1o8NXkMg2uqYeYkI").PerformClick()
+        Assert.Equal("A,B", getScalar("", "select group_concat(名称) from 导入"))
+    End Sub
+
+    <Fact>
+    Public Sub CloseAndDelegatingButtonsRunTheirTargetOnce()
+        Dim f As WinForm.Form = Session("通用_按钮", "", "startNum")
+        f.Controls("startNum").Value = 5
+        Dim zero As WinForm.Button = Bound(Of WinForm.Button)(f, "归零", "Click", "AyYfhsOyUpCFJHK92")
+        zero.Value = #3/15/2024#
+        Bound(Of WinForm.Button)(f, "筛选", "Click", "AuJsjTqDwXs2zP8l4").PerformClick()
+        Assert.Equal(#3/1/2024#, zero.Value)
+        zero.Value = #1/1/2000#
+        zero.PerformClick()
+        Assert.Equal(#1/1/2000#, zero.Value)
+        f.Show()
+        Bound(Of WinForm.Button)(f, "关闭", "Click", "AvT11NarlD64YPdME").PerformClick()
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub FormOpenSplitsTheOperationAndNeedsItsParameters()
+        Dim f As WinForm.Form = Session("薪资模块_总流程编辑", "", "operate", "no", "id")
+        f.Controls.Add(Of WinForm.RadioButton)("r1")
+        f.Controls.Add(Of WinForm.RadioButton)("r2")
+        f.Bind("AfterLoad", "A9nvvHJK4zVnKzorh")
+        Vars("窗口传递参数文本") = ""
+        Assert.Equal({"参数不足！"}, MessageBoxes.Answer(Sub() f.Show()))
+        Assert.False(f.Opened)
+        Vars("窗口传递参数文本") = "新增|A001"
+        Vars("窗口传递参数数字") = 0
+        f.Show()
+        Assert.Equal({"新增", "A001", Nothing}, {f.Controls("operate").Value, f.Controls("no").Value, f.Controls("id").Value})
+        Assert.True(f.Controls("r1").Checked)
+        f.Close()
+        Vars("窗口传递参数文本") = "编辑|9"
+        Vars("窗口传递参数数字") = 1
+        f.Show()
+        Assert.Equal("9", f.Controls("id").Value)
+        Assert.True(f.Controls("r2").Checked)
+    End Sub
+
+    <Fact>
+    Public Sub OpenerShowsTheExportSettings()
+        Dim f As WinForm.Form = Session("代表管理", "")
+        Forms.Add("代表管理_导出设置")
+        Bound(Of WinForm.Button)(f, "导出", "Click", "AeqZcfTDLrZiiItk7").PerformClick()
+        Assert.True(Forms("代表管理_导出设置").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub ClearingRefusesArchivedRowsAndElseDeletesTheShownRows()
+        Dim f As WinForm.Form = Session("司库前收计划", "")
+        Exec("create table 计划 (_Identify integer primary key, 月份 integer, 状态 text)", "insert into 计划 (月份, 状态) values (1, '已归档'), (2, '草稿'), (3, '草稿')")
+        Dim t As Table = Grid("司库前收计划_Table1", "Select * From 计划")
+        Dim clear As WinForm.Button = Bound(Of WinForm.Button)(f, "清除", "Click", "Arc7uL3n2DF0zH5oc")
+        Assert.Equal({"当前存在已归档数据,无法执行清除操作!"}, MessageBoxes.Answer(Sub() clear.PerformClick()))
+        t.Filter = "月份 > 1"
+        Assert.Equal({"确认删除吗?点击是将删除当前显示的所有数据!", "已取消"}, MessageBoxes.Answer(Sub() clear.PerformClick(), Windows.Forms.DialogResult.No))
+        Assert.Equal(3L, getScalar("", "select count(*) from 计划"))
+        MessageBoxes.Answer(Sub() clear.PerformClick(), Windows.Forms.DialogResult.Yes)
+        Assert.Equal("已归档", getScalar("", "select group_concat(状态) from 计划"))
+    End Sub
+
+    <Fact>
+    Public Sub ColumnListsAndConditionsJoinAsTheFilterNeeds()
+        Dim f As WinForm.Form = Session("高级筛选", "", "显示列名", "connectCondition", "conditionTotal", "tableName")
+        Dim list As WinForm.CheckedListBox = Bound(Of WinForm.CheckedListBox)(f, "显示列表", "ItemCheck", "显示列表_ItemCheck")
+        list.Items.AddRange({"AB", "CD"})
+        f.Controls("显示列名").Text = "AB|-1|CD|-1|"
+        list.Raise("ItemCheck", 1, False)
+        Assert.Equal("AB|-1|", f.Controls("显示列名").Text)
+        list.Raise("ItemCheck", 1, True)
+        Assert.Equal("AB|-1|CD|-1|", f.Controls("显示列名").Text)
+
+        Exec("create table 条件 (c text)", "insert into 条件 values ('a'), ('b')", "create table 数据 (v integer)", "insert into 数据 values (1), (5)")
+        Grid("高级筛选_Table2", "Select * From 条件")
+        Dim data As Table = Grid("数据表", "Select * From 数据")
+        f.Controls("conditionTotal").Text = "v > 2"
+        f.Controls("tableName").Text = "数据表"
+        Dim apply As WinForm.Button = Bound(Of WinForm.Button)(f, "应用", "Click", "AT2juRfzAEZp81yY1")
+        Assert.Equal({"需要选择条件关系,是OR还是AND"}, MessageBoxes.Answer(Sub() apply.PerformClick()))
+        f.Controls("connectCondition").Text = "AND"
+        apply.PerformClick()
+        Assert.Equal({"5"}, Texts(data, "v"))
+
+        Dim g As WinForm.Form = Forms.Add("销售员管理_显示列")
+        Dim names As String() = {"工号", "姓名", "性别", "省份", "城市", "销售总监", "销售经理", "区域经理", "销售组长", "协调代表", "职位", "销售级别", "岗位", "入职日期", "协调专员", "所负责市场", "考勤记录", "费用使用特点", "费用使用点数", "积极性", "沟通能力", "负项", "总评", "冲击力", "传播力", "意志力", "思辨力"}
+        For Each n As String In names
+            g.Controls.Add(Of WinForm.CheckBox)(n)
+        Next
+        g.Controls.Add(Of WinForm.TextBox)("TextBox1")
+        Exec("create table 销售员 (" & String.Join(", ", names.Select(Function(n) n & " text")) & ")")
+        Grid("销售员管理_显示列_Table1", "Select * From 销售员")
+        Dim show As WinForm.Button = Bound(Of WinForm.Button)(g, "显示列", "Click", "ATeucSTwECj3cwZGt")
+        show.PerformClick()
+        Assert.Equal("", g.Controls("TextBox1").Text & "")
+        g.Controls("姓名").Checked = True
+        show.PerformClick()
+        Assert.Equal("【姓名】", g.Controls("TextBox1").Text)
+    End Sub
+
+    <Fact>
+    Public Sub YearListsCountFromThisYear()
+        Dim f As WinForm.Form = Session("年份", "")
+        Dim box As WinForm.ComboBox = Bound(Of WinForm.ComboBox)(f, "年", "Enter", "AiucoKtNmsUMBIBXs")
+        box.Raise("Enter")
+        Assert.Equal(String.Concat(Enumerable.Range(2023, Date.Now.Year - 2022).Reverse().Select(Function(n) "|" & n)), box.ComboList)
+        Dim pick As WinForm.ComboBox = Bound(Of WinForm.ComboBox)(f, "时间", "Loaded", "下拉选择时间_Loaded")
+        pick.Raise("Loaded")
+        Dim y As Integer = Date.Now.Year
+        Assert.Equal(String.Join("|", Enumerable.Range(y, 5).Concat(Enumerable.Range(2000, y - 2000).Reverse())), pick.ComboList)
+    End Sub
+
+    <Fact>
+    Public Sub DateRangeAddsOneCheckedRowADay()
+        Dim f As WinForm.Form = Session("日期选择", "", "开始时间", "结束时间")
+        Exec("create table 空 (x text)")
+        Dim t As Table = Grid("日期选择_table1", "Select * From 空")
+        f.Controls("开始时间").Value = #3/1/2024#
+        f.Controls("结束时间").Value = #3/3/2024#
+        Bound(Of WinForm.Button)(f, "生成", "Click", "AnVYYZrshb4Zh3Vjm").PerformClick()
+        Assert.Equal({#3/1/2024#, #3/2/2024#, #3/3/2024#}, t.Rows.Select(Function(r) CDate(r("日期"))))
+        Assert.True(t.Rows.All(Function(r) r.Checked))
+    End Sub
+
+    <Fact>
+    Public Sub TreeSearchWrapsToTheStart()
+        Dim f As WinForm.Form = Session("树查找", "", "a", "startNum")
+        Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("treeview1")
+        For i As Integer = 0 To 9
+            tree.Nodes.Add("n" & i, If(i = 2, "财务部", "部门" & i))
+        Next
+        f.Controls("a").Text = "财务"
+        f.Controls("startNum").Value = 7
+        Dim find As WinForm.Button = Bound(Of WinForm.Button)(f, "查找", "Click", "AmtDx54fKsQl7hrF7")
+        find.PerformClick()
+        Assert.Equal("财务部", tree.SelectedNode.Text)
+        Assert.Equal(3, f.Controls("startNum").Value)
+        f.Controls("a").Text = "人事"
+        Assert.Equal({"未找到"}, MessageBoxes.Answer(Sub() find.PerformClick()))
     End Sub
 End Class

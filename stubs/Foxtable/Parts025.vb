@@ -137,6 +137,8 @@ Namespace Foxtable
             For i As Integer = 1 To count
                 r = New Row(DataTable.AddNew().BaseRow)
             Next
+            ' The host makes the last new row current.
+            If r IsNot Nothing Then Position = Enumerable.Range(0, view.Count).Where(Function(i) view(i).Row Is r.BaseRow).DefaultIfEmpty(Position).First()
             Return r
         End Function
 
