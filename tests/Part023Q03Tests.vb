@@ -496,6 +496,20 @@ Public Class Part023Q03Tests
         Assert.Equal({False, False, False, False, False, False, True, True, True}, Enumerable.Range(1, 9).Select(Function(i) CBool(f.Controls("button" & i).Enabled)))
         Assert.True(CBool(f.Controls("applyDate").ReadOnly))
 
+        Dim order As WinForm.Form = Forms.Add("商务模块_点刺液订单")
+        Dim fields As String() = {"备注", "部门", "采血针订单", "出库单回执日期", "客户类型", "点刺液订单", "发票签收回执日期", "方式", "粉尘螨", "负责人", "负责人工号", "金额", "领料原因", "录入人", "录入人工号", "录入日期", "日期", "审核人", "审核人工号", "审核日期", "收货人", "收货地址", "收货人电话", "阳性对照", "一次性实用采血针", "阴性对照", "状态", "总数量", "Button1", "Button3", "Button5", "Button6"}
+        For Each n As String In fields
+            order.Controls.Add(Of WinForm.TextBox)(n).Enabled = n = "Button3"
+        Next
+        Dim unlock As WinForm.Button = Bound(Of WinForm.Button)(order, "修改", "Click", "AZ5UJcarW30izFGWC")
+        order.Controls("状态").Text = "已审核"
+        Assert.Equal({"您好,您没有权限"}, MessageBoxes.Answer(Sub() unlock.PerformClick()))
+        Assert.False(order.Controls("金额").Enabled)
+        order.Controls("状态").Text = "待审核"
+        unlock.PerformClick()
+        Assert.True(order.Controls("金额").Enabled AndAlso order.Controls("Button6").Enabled)
+        Assert.False(order.Controls("Button3").Enabled)
+
         Dim g As WinForm.Form = Forms.Add("直销系统_快递编辑")
         Exec("create table 快递 (_Identify integer primary key, 快递公司 text, 收件人 text, 收件人联系电话 text)", "insert into 快递 (快递公司, 收件人, 收件人联系电话) values ('顺丰', '', '1')")
         Dim t As Table = Grid("直销系统_快递管理", "Select * From 快递")
@@ -632,6 +646,21 @@ Public Class Part023Q03Tests
         Bound(Of WinForm.Button)(f, "档案查阅", "Click", "A6vj0bETDsBciN6rq").PerformClick()
         Assert.Equal({"查阅|未结"}, t.Rows.Select(Function(r) r("操作方式") & "|" & r("状态")))
         Assert.True(Forms("行政模块_档案管理_操作登记").Opened)
+
+        t.Position = 0
+        Bound(Of WinForm.Button)(f, "档案复印", "Click", "AyxoQ2JODDXVKWHtX").PerformClick()
+        Assert.Equal({"查阅|未结", "复印|已结"}, t.Rows.Select(Function(r) r("操作方式") & "|" & r("状态")))
+
+        Exec("create table 档案 (archiveName text, beDel integer, status text, orderNo integer, no integer)",
+             "insert into 档案 values ('O''Brien', 0, '归档', 1, 1), ('O''Brien', 0, '借出', 2, 1), ('O''Brien', 1, '归档', 3, 1), ('O''Brien', 0, '归档', 4, 2), ('甲', 0, '归档', 5, 1)")
+        Dim books As Table = Grid("行政模块_档案管理_Table1", "Select * From 档案 book")
+        Dim name As WinForm.ComboBox = Bound(Of WinForm.ComboBox)(f, "档案名称", "ValueChanged", "A2HML2amNwwYwzZTd")
+        name.Value = "O'Brien"
+        name.Raise("ValueChanged")
+        Assert.Equal({"4", "1"}, Texts(books, "orderNo"))
+        name.Value = ""
+        name.Raise("ValueChanged")
+        Assert.Equal(0, books.Rows.Count)
 
         Forms.Add("实验记录本_总库_新增编辑")
         Bound(Of WinForm.Button)(f, "新增", "Click", "A3SWnh50NK0K2ystS").PerformClick()
@@ -953,6 +982,20 @@ Public Class Part023Q03Tests
         Forms.Add("代表管理_导出设置")
         Bound(Of WinForm.Button)(f, "导出", "Click", "AeqZcfTDLrZiiItk7").PerformClick()
         Assert.True(Forms("代表管理_导出设置").Opened)
+        Host.Ran.Clear()
+        Bound(Of WinForm.Button)(f, "二维码", "Click", "AEHArqBVPm6CObP0k").PerformClick()
+        Assert.Equal({"Process.Start(https://erp.company.example/portal-pc-pro/nologin/ShareFilePreview?id=5225&shareToken=YOUR_SHARE_TOKEN)"}, Host.Ran)
+
+        For Each n As String In {"y", "m", "staffId", "sourceWindow", "sourceTable"}
+            f.Controls.Add(Of WinForm.TextBox)(n)
+        Next
+        Dim query As WinForm.Button = Bound(Of WinForm.Button)(f, "button1", "Click", "AyYfhsOyUpCFJHK92")
+        query.Value = #5/20/2024#
+        Dim param As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "参数", "TextChanged", "A7GDrzbnuCQEQIwps")
+        param.Text = "2024|5|E1|来源窗口|来源表"
+        param.Raise("TextChanged")
+        Assert.Equal({"2024", "5", "E1", "来源窗口", "来源表"}, {"y", "m", "staffId", "sourceWindow", "sourceTable"}.Select(Function(n) CStr(f.Controls(n).Text)))
+        Assert.Equal(#5/1/2024#, query.Value)
     End Sub
 
     <Fact>
@@ -966,6 +1009,15 @@ Public Class Part023Q03Tests
         Assert.Equal({"确认删除吗?点击是将删除当前显示的所有数据!", "已取消"}, MessageBoxes.Answer(Sub() clear.PerformClick(), Windows.Forms.DialogResult.No))
         Assert.Equal(3L, getScalar("", "select count(*) from 计划"))
         MessageBoxes.Answer(Sub() clear.PerformClick(), Windows.Forms.DialogResult.Yes)
+        Assert.Equal("已归档", getScalar("", "select group_concat(状态) from 计划"))
+
+        Exec("insert into 计划 (月份, 状态) values (4, '草稿')")
+        t.Filter = ""
+        t.DataTable.Load()
+        Dim delete As WinForm.Button = Bound(Of WinForm.Button)(f, "删除", "Click", "AbkyjM7XowGjJCd7G")
+        Assert.Equal({"已归档数据无法删除,如需删除请先撤销归档"}, MessageBoxes.Answer(Sub() delete.PerformClick()))
+        t.Position = 1
+        delete.PerformClick()
         Assert.Equal("已归档", getScalar("", "select group_concat(状态) from 计划"))
     End Sub
 
@@ -990,6 +1042,24 @@ Public Class Part023Q03Tests
         f.Controls("connectCondition").Text = "AND"
         apply.PerformClick()
         Assert.Equal({"5"}, Texts(data, "v"))
+
+        Dim operators As WinForm.ComboBox = f.Controls.Add(Of WinForm.ComboBox)("fieldCondition")
+        Dim field As WinForm.ComboBox = Bound(Of WinForm.ComboBox)(f, "field", "TextChanged", "AObQFL67w86ADUpla")
+        Exec("create table 字段 (v integer, s text)")
+        Grid("字段表", "Select * From 字段")
+        f.Controls("tableName").Text = "字段表"
+        field.Text = "s"
+        field.Raise("TextChanged")
+        Assert.Equal("等于|包含", operators.ComboList)
+        field.Text = "v"
+        field.Raise("TextChanged")
+        Assert.Equal("大于|大于等于|等于|小于等于|小于", operators.ComboList)
+
+        Exec("create table 条件2 (condition text)", "insert into 条件2 values ('v > 2'), ('v < 9'), ('v <> 5')")
+        Dim conditions As Table = Grid("高级筛选_Table2", "Select * From 条件2")
+        f.Controls("connectCondition").Text = "or"
+        Bound(Of WinForm.Button)(f, "删除条件", "Click", "Afj8fVahLuA09T55o").PerformClick()
+        Assert.Equal("v < 9 or v <> 5", f.Controls("conditionTotal").Text)
 
         Dim g As WinForm.Form = Forms.Add("销售员管理_显示列")
         Dim names As String() = {"工号", "姓名", "性别", "省份", "城市", "销售总监", "销售经理", "区域经理", "销售组长", "协调代表", "职位", "销售级别", "岗位", "入职日期", "协调专员", "所负责市场", "考勤记录", "费用使用特点", "费用使用点数", "积极性", "沟通能力", "负项", "总评", "冲击力", "传播力", "意志力", "思辨力"}
@@ -1046,5 +1116,507 @@ Public Class Part023Q03Tests
         Assert.Equal(3, f.Controls("startNum").Value)
         f.Controls("a").Text = "人事"
         Assert.Equal({"未找到"}, MessageBoxes.Answer(Sub() find.PerformClick()))
+    End Sub
+
+    <Fact>
+    Public Sub ContractListLoadsStaffInServiceAndFlagsPendingRequests()
+        Dim f As WinForm.Form = Session("劳资人事_合同管理", "", "年", "月")
+        f.Controls.Add(Of WinForm.Button)("银行卡管理")
+        f.Controls.Add(Of WinForm.Button)("button27")
+        Forms.Add("进度条").Controls.Add(Of WinForm.ProgressBar)("ProgressBar1")
+        Exec("create table 基础档案_员工 (员工编号 text, 劳资雇佣状态 text, 雇佣状态 text, 职员身份 text, 入职日期 datetime, startDate datetime, endDate datetime, trialEndDate datetime)",
+             "insert into 基础档案_员工 (员工编号, 劳资雇佣状态, 雇佣状态, 职员身份, 入职日期) values ('B', '在职', '在职', '非销售', '2020-01-01'), ('A', '在职', '在职', '非销售', '2019-01-01'), ('C', '离职', '离职', '非销售', '2018-01-01')",
+             "create table 个人工具_补换卡申请 (员工编号 text, 状态 text)", "insert into 个人工具_补换卡申请 values ('A', '待处理')",
+             "create table lyg_basic_reStaffInfoRecord (staffId text, status text)", "insert into lyg_basic_reStaffInfoRecord values ('C', '待审核')")
+        Dim t As Table = Grid("劳资人事_合同管理_Table1", "Select * From 基础档案_员工 a")
+        f.Bind("AfterLoad", "A6dT6Gy6nxHteIhgV")
+        f.Show()
+        Assert.Equal({"A", "B"}, Texts(t, "员工编号"))
+        Assert.Equal("当前合同_结束日期", t.Cols("endDate").Caption)
+        Assert.Equal(Color.Red, f.Controls("银行卡管理").BackColor)
+        Assert.NotEqual(Color.Red, f.Controls("button27").BackColor)
+        Assert.False(Forms("进度条").Opened)
+
+        Dim g As WinForm.Form = Forms.Add("劳资人事_合同到期")
+        g.Controls.Add(Of WinForm.TabControl)("TabControl1")
+        Exec("create table ralrinor_hr_sales_special_resign (staffId text)", "insert into ralrinor_hr_sales_special_resign values ('S3')",
+             "create table 销售 (员工编号 text, 雇佣状态 text, 职员身份 text)", "insert into 销售 values ('S1', '在职', '销售'), ('S2', '在职', '销售'), ('S3', '在职', '销售')",
+             "create table 合同 (staffId text, contractType text, endDate datetime)",
+             "insert into 合同 values ('S1', '劳务合同', '" & Date.Today.AddMonths(1).ToString("yyyy-MM-dd") & "'), ('S2', '劳动合同', '" & Date.Today.AddYears(2).ToString("yyyy-MM-dd") & "'), ('S3', '劳动合同', '" & Date.Today.ToString("yyyy-MM-dd") & "')")
+        Dim due As Table = Grid("劳资人事_合同到期_Table1", "Select a.员工编号, c.endDate From 销售 a Left Join 合同 c On a.员工编号 = c.staffId")
+        Bound(Of WinForm.Button)(g, "三个月内到期", "Click", "AxVwFzbF3wb1nECw7").PerformClick()
+        Assert.Equal({"S1"}, Texts(due, "员工编号"))
+        Assert.Equal("到期日期", due.Cols("endDate").Caption)
+        Assert.Equal(1, g.Controls("TabControl1").SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub ResignationLayoutFollowsItsFlagAndTheRecordTabShowsTheHistory()
+        Dim f As WinForm.Form = Session("G劳资模块_销售离职流程表", "", "离职类别", "label8", "发起部门", "离职原因类别判断", "label12", "离职原因类别判断详细", "离职原因",
+                                        "节点1是否需要收回第三方社保凭证", "节点9是否收回第三方社保凭证", "button92", "Label25", "操作记录")
+        Exec("create table 流程 (节点9是否收回第三方社保凭证 text, resourceId integer)", "insert into 流程 values ('是', 5)",
+             "create table lyg_resourceRecord (id integer primary key, resourceId integer, staffId text, content text, modifyTime datetime)",
+             "insert into lyg_resourceRecord (resourceId, staffId, content, modifyTime) values (5, 'E1', '提交', '2024-03-01 09:30:00'), (6, 'E2', '其他', '2024-03-02 10:00:00')")
+        Grid("G劳资模块_销售离职流程表_Table2", "Select * From 流程")
+        Grid("G劳资模块_特殊销售再离职流程表_Table2", "Select * From 流程")
+        f.Bind("Switching", "Form1_Switching")
+        f.Controls("离职类别").Text = "劝退"
+        f.Controls("离职原因类别判断").Text = "其他原因"
+        f.Controls("节点1是否需要收回第三方社保凭证").Text = "是"
+        f.Raise("Switching")
+        Assert.Equal("", f.Controls("离职原因").Text)
+        Vars("编辑器校验") = 1
+        f.Raise("Switching")
+        Assert.True(f.Controls("发起部门").Visible AndAlso f.Controls("离职原因类别判断详细").Visible AndAlso f.Controls("button92").Visible)
+        Assert.Equal({"其他原因", "是"}, {f.Controls("离职原因").Text, f.Controls("节点9是否收回第三方社保凭证").Text})
+        Assert.Equal(0, Vars("编辑器校验"))
+
+        Dim tabs As WinForm.TabControl = Bound(Of WinForm.TabControl)(f, "TabControl1", "TabChanging", "TabPage13_Changing")
+        tabs.Raise("TabChanging", 2)
+        Assert.Equal("", f.Controls("操作记录").Text)
+        tabs.Raise("TabChanging", 3)
+        Assert.Equal("2024-03-01 09:30 E1 提交", f.Controls("操作记录").Text)
+    End Sub
+
+    <Fact>
+    Public Sub TaxImportMergesTheWorkbooksFirstSheetAndSaves()
+        Dim f As WinForm.Form = Session("薪资模块_个税导入", "")
+        Exec("create table 个税 (_Identify integer primary key, 工号 text, 个税 double)", "insert into 个税 (工号, 个税) values ('OLD', 1)")
+        Dim t As Table = Grid("个税导入内部表", "Select * From 个税")
+        Dim file As String = Path.Combine(ProjectPath, "tax.xls")
+        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim sheet = book.CreateSheet("Sheet1")
+        For Each r In {({"工号", "个税"}), ({"E1", "12.5"})}
+            Dim row = sheet.CreateRow(sheet.PhysicalNumberOfRows)
+            row.CreateCell(0).SetCellValue(r(0))
+            row.CreateCell(1).SetCellValue(r(1))
+        Next
+        Using out As FileStream = IO.File.Create(file)
+            book.Write(out)
+        End Using
+        Part025Tests.ChoosingFile(file, Sub() Bound(Of WinForm.Button)(f, "导入", "Click", "AxzW8TLdu8WrWdfar").PerformClick())
+        Assert.Equal("E1:12.5", getScalar("", "select 工号 || ':' || 个税 from 个税 where 工号 <> 'OLD'"))
+    End Sub
+
+    <Fact>
+    Public Sub RestDayNeedsAPersonAndAConfirmAndTheAttendanceExportNeedsARight()
+        Dim f As WinForm.Form = Session("代表管理", "")
+        Exec("create table 代表 (工号 text, 员工姓名 text)", "insert into 代表 values ('', ''), ('S1', '王五')")
+        Dim reps As Table = Grid("代表管理_Table3", "Select * From 代表")
+        Forms.Add("代表管理_业务员固休日_编辑")
+        Dim add As WinForm.Button = Bound(Of WinForm.Button)(f, "添加固休日", "Click", "AuJXqvGMoEU12nXC2")
+        Assert.Equal({"请先选择需要添加固休日的人员！"}, MessageBoxes.Answer(Sub() add.PerformClick()))
+        reps.Position = 1
+        Assert.Equal({"是否要为【王五】添加固休日？"}, MessageBoxes.Answer(Sub() add.PerformClick(), Windows.Forms.DialogResult.No))
+        Assert.False(Forms("代表管理_业务员固休日_编辑").Opened)
+        MessageBoxes.Answer(Sub() add.PerformClick(), Windows.Forms.DialogResult.Yes)
+        Assert.True(Forms("代表管理_业务员固休日_编辑").Opened)
+        Assert.Equal("新增|S1|王五", Vars("窗口传递参数文本"))
+
+        Grid("代表管理_Table2", "Select * From 代表")
+        Dim export As WinForm.Button = Bound(Of WinForm.Button)(f, "导出", "Click", "Af6iYhZK9ptvGAyO7")
+        Dim file As String = Path.Combine(ProjectPath, "sales.xls")
+        Assert.Equal({"你没有权限"}, Part025Tests.ChoosingFile(file, Sub() export.PerformClick()))
+        Assert.False(IO.File.Exists(file))
+        _初始加载权限 = "【劳资_日常工作_薪资模块_薪资管理】"
+        Part025Tests.ChoosingFile(file, Sub() export.PerformClick())
+        Using book As New NPOI.HSSF.UserModel.HSSFWorkbook(IO.File.OpenRead(file))
+            Assert.Equal(3, book.GetSheet("销售考勤表").PhysicalNumberOfRows)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MidYearReviewPrintsOnePagePerRowAndStaffPrintsListAndCharts()
+        Dim f As WinForm.Form = Session("人员评估_年中", "")
+        Exec("create table 评估 (被考核者 text, 工号 text, 部门 text, " & String.Join(", ", Split("职位 考核者 日期 积极性1 积极性2 学习能力1 学习能力2 沟通能力1 沟通能力2 执行力1 执行力2 并发能力1 并发能力2 特殊关注1 特殊关注2 领导评语记录 被考核者意见 是否同意考评 本人说明 本人对公司建议").Select(Function(c) c & " text")) & ")",
+             "insert into 评估 (被考核者, 工号, 部门) values ('张三', 'E1', '销售'), ('李四', 'E2', '财务')")
+        CurrentTable = Grid("人员评估_年中_Table1", "Select * From 评估")
+        PrintDoc.Output.Clear()
+        Bound(Of WinForm.Button)(f, "打印", "Click", "PrintMidYearReviewButton_Click").PerformClick()
+        Dim doc As PrintDoc = PrintDoc.Output.Single().Value
+        Assert.Equal(4, doc.Body.Children.Count)
+        Dim second As Object = doc.Body.Children(3)
+        Assert.Equal({"李四", "E2"}, {CStr(second.Cells(0, 1).Text), CStr(second.Cells(0, 3).Text)})
+
+        Exec("create table 基础档案_员工 (员工编号 text, 员工姓名 text, 部门代码 text, 性别 text, 雇佣状态 text, 人员类别 text, 劳动合同类型 text, 部门大类 text)",
+             "insert into 基础档案_员工 values ('E1', '张三', '01', '男', '在职', '劳动合同', '浙江我武生物科技股份有限公司', '销售'), ('E2', '李四', '02', '女', '在职', '劳动合同', '浙江我武生物科技股份有限公司上海分公司', '研发'), ('E3', '王五', '02', '男', '在职', '劳动合同', '浙江我武生物科技股份有限公司', '销售')")
+        Grid("基础档案_员工", "Select * From 基础档案_员工")
+        PrintDoc.Output.Clear()
+        Bound(Of WinForm.Button)(f, "打印员工", "Click", "A8f1ifGfCHWO1PmV4").PerformClick()
+        Dim list As Object = PrintDoc.Output.Single().Value.Body.Children(0)
+        Assert.Equal({"员工编号", "E3", "王五"}, {CStr(list.Cells(0, 0).Text), CStr(list.Cells(3, 0).Text), CStr(list.Cells(3, 1).Text)})
+
+        Dim g As WinForm.Form = Forms.Add("劳资模块_人数统计")
+        Grid("劳资模块_人数统计_Table1", "Select * From 基础档案_员工")
+        PrintDoc.Output.Clear()
+        Bound(Of WinForm.Button)(g, "饼图", "Click", "A7CV2dJofWwvD51qy").PerformClick()
+        Dim charts As Object = PrintDoc.Output.Single().Value.Body.Children(1)
+        Dim counts As Object = charts.Cells(0, 0).Area.Children(1)
+        Assert.Equal({"研发", "1", "33.33"}, {CStr(counts.Cells(2, 0).Text), CStr(counts.Cells(2, 1).Text), CStr(counts.Cells(2, 2).Text)})
+        Assert.Equal({"销售", "2"}, {CStr(counts.Cells(3, 0).Text), CStr(counts.Cells(3, 1).Text)})
+    End Sub
+
+    <Fact>
+    Public Sub PreJobExamAccountOpensOnceThroughTheExamSystem()
+        Dim f As WinForm.Form = Session("招聘模块_预上岗考试", "")
+        f.Controls.Add(Of WinForm.Button)("button3")
+        Exec("create table lyg_hr_pre_job_exam (id integer primary key, resumeId integer, username text, name text, phone text, email text, exam_status text)",
+             "insert into lyg_hr_pre_job_exam (username, name, exam_status) values ('13800000000', '张三', '未开启')")
+        Dim t As Table = Grid("招聘模块_预上岗考试_Table1", "Select * From lyg_hr_pre_job_exam")
+        Dim open As WinForm.Button = Bound(Of WinForm.Button)(f, "开启", "Click", "ArajqNCNkcBRCJdeF")
+        Using exam As New Exam.ExamServer
+            ExamApiHost = exam.Url
+            open.PerformClick()
+            Assert.Equal("开启", t.Current("exam_status"))
+            Assert.True(exam.Accounts.ContainsKey("13800000000"))
+            Assert.Equal({"已开启,无需重复开启"}, MessageBoxes.Answer(Sub() open.PerformClick()))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WorkbenchFiltersByTheFilledBoxesAndSubordinatePlansLoadByTheirNumbers()
+        Dim f As WinForm.Form = Session("销售模块_销售工作台", "", "年度", "工作周", "医院", "审核状态")
+        Exec("create table 计划 (_Identify integer primary key, 年度 integer, 工作周 integer, 医院 text, 审核状态 text, 代表工号 text)",
+             "insert into 计划 (年度, 工作周, 医院, 审核状态, 代表工号) values (2024, 5, '甲院', '待审', 'S1'), (2024, 6, '甲院', '待审', 'S2'), (2024, 5, '乙院', '已审', 'S3')")
+        Dim t As Table = Grid("销售模块_销售工作台_Table3", "Select * From 计划")
+        f.Controls("年度").Value = 2024
+        f.Controls("医院").Value = "甲"
+        Bound(Of WinForm.Button)(f, "查询", "Click", "A6mt1Wm34AMcMzuSy").PerformClick()
+        Assert.Equal(" 年度 = 2024  And  医院 like '%甲%'", t.Filter)
+        Assert.Equal(2, t.Rows.Count)
+
+        Dim plans As Table = Grid("销售模块_销售工作台_下属管理计划", "Select * From 计划")
+        Dim coach As WinForm.Button = Bound(Of WinForm.Button)(f, "下属辅导", "Click", "AHqI6shlZMkcOU92i")
+        Vars("直接下属工号数组") = "'S1','S3'"
+        coach.PerformClick()
+        Assert.Equal({"S1", "S3"}, Texts(plans, "代表工号").OrderBy(Function(x) x))
+        Vars("直接下属工号数组") = ""
+        coach.PerformClick()
+        Assert.Equal(0, plans.Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub WebsiteResumeListComesFromTheAssessmentSource()
+        Dim f As WinForm.Form = Session("官网简历", "")
+        Connections.Add("测评结果数据源", Path.Combine(ProjectPath, "cms.db"))
+        Call New SQLCommand With {.ConnectionName = "测评结果数据源", .CommandText = "create table cms_jobbook (姓名 text, 提交日期 datetime)"}.ExecuteNonQuery()
+        Call New SQLCommand With {.ConnectionName = "测评结果数据源", .CommandText = "insert into cms_jobbook values ('旧', '2024-01-01'), ('新', '2024-02-01')"}.ExecuteNonQuery()
+        Exec("create table 空 (x text)")
+        Dim t As Table = Grid("官网简历_Table1", "Select * From 空")
+        f.Bind("AfterLoad", "A2r2MvPJKwi5Fphte")
+        f.Show()
+        Assert.Equal({"新", "旧"}, Texts(t, "姓名"))
+    End Sub
+
+    <Fact>
+    Public Sub DoctorListFollowsTheMarketAndCharacterNotesPrintInOneParagraph()
+        Dim f As WinForm.Form = Session("销售模块_开单", "")
+        Exec("create table 客户 (终端医院名称 text, 科室名称 text, 医生名称 text, 性格评价 text)",
+             "insert into 客户 values ('O''Hara', '内科', '李医生', '直率'), ('O''Hara', '外科', '王医生', '谨慎'), ('甲院', '内科', '赵医生', '')",
+             "create table 市场 (终端医院名称 text, 科室名称 text)", "insert into 市场 values ('O''Hara', '内科')", "create table 开单 (开单医生 text)")
+        Grid("基础档案_终端客户", "Select * From 客户")
+        Grid("销售模块_销售工作台_Table1", "Select * From 市场")
+        Dim t As Table = Grid("销售模块_开单_Table1", "Select * From 开单")
+        f.Bind("AfterLoad", "A8NdZlZNv4UoiBG9w")
+        f.Show()
+        Assert.Equal("李医生", t.Cols("开单医生").ComboList)
+        Assert.False(t.Cols("开单医生").AllowDirectType)
+
+        Grid("销售模块_开单_Table4", "Select * From 客户 Where 医生名称 <> '赵医生'")
+        PrintDoc.Output.Clear()
+        Bound(Of WinForm.Button)(f, "打印", "Click", "AgNKnaSMhEbik3tH9").PerformClick()
+        Dim text As Object = PrintDoc.Output.Single().Value.Body.Children.Single()
+        Assert.Equal(10, text.Content.Count)
+        Assert.Equal({"李医生", "直率", "王医生"}, {CStr(text.Content(1)), CStr(text.Content(3)), CStr(text.Content(6))})
+    End Sub
+
+    <Fact>
+    Public Sub PlanStatisticsNeedTheRightAndOpenOnThePlanOfTheDrug()
+        Dim f As WinForm.Form = Session("销量计划数_畅皓", "", "planYear", "drugType")
+        Dim stats As WinForm.Form = Forms.Add("销量计划数_统计新")
+        For Each n As String In {"planYear", "drugType", "员工编号", "员工姓名"}
+            stats.Controls.Add(Of WinForm.TextBox)(n)
+        Next
+        stats.Bind("AfterLoad", "AGj8aFBan6AAjgKXx")
+        Exec("create table 计划 (staffId text, staffName text)", "insert into 计划 values ('S1', '王五')")
+        Grid("销量计划数_畅皓_Table2", "Select * From 计划")
+        f.Controls("planYear").Value = 2024
+        f.Controls("drugType").Text = "畅皓"
+        Dim count As WinForm.Button = Bound(Of WinForm.Button)(f, "统计数", "Click", "AmPTEqZLbcY5TgP6x")
+        Assert.Equal({"你没有权限"}, MessageBoxes.Answer(Sub() count.PerformClick()))
+        _初始加载权限 = "【销售协调_市场_销量计划数_总览】"
+        Assert.Equal({"错误"}, MessageBoxes.Answer(Sub() count.PerformClick()))
+        Assert.False(stats.Opened)
+        f.Show()
+        count.PerformClick()
+        Assert.Equal({"2024|畅皓", "S1", "王五"}, {Vars("窗口传递参数文本"), stats.Controls("员工编号").Text, stats.Controls("员工姓名").Text})
+    End Sub
+
+    <Fact>
+    Public Sub BatchCountsTheNeighbouringRowsOfTheAreaAndTheOverviewMergesItsGroups()
+        Dim f As WinForm.Form = Session("市场安排总览", "")
+        Exec("create table 总览 (省份 text, 区域 text, 经理 text, 促销市场 text)", "insert into 总览 (区域) values ('东'), ('西'), ('西'), ('西'), ('东')")
+        Dim t As Table = Grid("市场安排总览_Table1", "Select * From 总览")
+        t.Position = 2
+        Dim batch As WinForm.CheckBox = Bound(Of WinForm.CheckBox)(f, "批量", "CheckedChanged", "AdJflxYWntdIGFoxE")
+        batch.Checked = True
+        batch.Raise("CheckedChanged")
+        Assert.Equal("批量:涉及3行", batch.Text)
+        batch.Checked = False
+        batch.Raise("CheckedChanged")
+        Assert.Equal("批量", batch.Text)
+
+        f.Bind("AfterLoad", "A0P0n6bSyHEhtsNZ3")
+        f.Show()
+        Assert.Equal({"省份", "区域", "经理"}, t.MergeCols)
+        Assert.True(t.AllowMerge)
+        Assert.Equal(300, t.Cols("促销市场").Width)
+    End Sub
+
+    <Fact>
+    Public Sub FlowExportWithFormulasWritesRatesAsLiteralsAndCancelWritesNothing()
+        Dim f As WinForm.Form = Session("商务模块_流向数据", "")
+        Forms.Add("进度条").Controls.Add(Of WinForm.ProgressBar)("ProgressBar1")
+        Dim cols As String() = Enumerable.Range(1, 28).Select(Function(i) "c" & i.ToString("00")).ToArray()
+        Exec("create table 流向 (" & String.Join(", ", cols.Select(Function(c) c & " double")) & ")",
+             "insert into 流向 (c01) values (1)",
+             "insert into 流向 (c01, c19, c20, c21, c22, c23, c24, c25, c26, c27, c28) values (2, 10, 11, 12, 13, 14, 1, 2, 3, 4, 5)")
+        Grid("商务模块_流向数据_Table1", "Select * From 流向")
+        Dim export As WinForm.Button = Bound(Of WinForm.Button)(f, "导出", "Click", "AtKFIWWNCzHbrdmsH")
+        Dim file As String = Path.Combine(ProjectPath, "flow.xls")
+        MessageBoxes.Answer(Sub() export.PerformClick(), Windows.Forms.DialogResult.Cancel)
+        Assert.False(IO.File.Exists(file))
+        Part025Tests.ChoosingFile(file, Sub() export.PerformClick(), Windows.Forms.DialogResult.No)
+        Using book As New NPOI.HSSF.UserModel.HSSFWorkbook(IO.File.OpenRead(file))
+            Dim sheet = book.GetSheetAt(0)
+            Assert.Equal("K3*(10-1)+L3*(11-2)+M3*(12-3)+N3*(13-4)+O3*(14-5)", sheet.GetRow(2).GetCell(15).CellFormula)
+            Assert.Equal("K4*(0-0)+L4*(0-0)+M4*(0-0)+N4*(0-0)+O4*(0-0)", sheet.GetRow(3).GetCell(15).CellFormula)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LogisticsSubtotalCountsWaybillsAndStockCheckFillsSevenHospitals()
+        Dim f As WinForm.Form = Session("快递管理_物流", "")
+        Exec("create table 运单 (trackingNo text, logistics text)", "insert into 运单 values ('SF1', '顺丰'), ('', '顺丰'), ('ZT1', '中通')")
+        Dim t As Table = Grid("快递管理_物流_Table1", "Select * From 运单")
+        Bound(Of WinForm.Button)(f, "小计", "Click", "AtZRZGpcaxz9VepFG").PerformClick()
+        Dim groups = Enumerable.Range(0, t.Rows.Count(True)).Select(Function(i) t.Rows(i, True)).Where(Function(r) r.IsGroup).Select(Function(r) CStr(r("logistics")))
+        Assert.Equal({"合计行数:2,有效运单数:1", "合计行数:1,有效运单数:1"}, groups.OrderByDescending(Function(x) x))
+        Assert.Equal(200, t.Cols("logistics").Width)
+
+        Dim g As WinForm.Form = Forms.Add("畅皓_库存核查")
+        For i As Integer = 1 To 7
+            For Each n As String In {"医院名称", "查库存日期", "1号", "2号", "3号", "4号", "5号"}
+                g.Controls.Add(Of WinForm.TextBox)(n & i)
+            Next
+        Next
+        Dim json As WinForm.TextBox = g.Controls.Add(Of WinForm.TextBox)("测试")
+        json.Text = "[" & String.Join(",", Enumerable.Range(1, 7).Select(Function(i) "{""name"":""院" & i & """,""1号"":" & i & "}")) & "]"
+        Dim fill As WinForm.Button = Bound(Of WinForm.Button)(g, "填充", "Click", "AU2FXcBpcEfjEwEZ0")
+        fill.PerformClick()
+        Assert.Equal({"院1", "院7", "7"}, {CStr(g.Controls("医院名称1").Value), CStr(g.Controls("医院名称7").Value), CStr(g.Controls("1号7").Value)})
+        json.Text = "[{""name"":""院1""}]"
+        Assert.ThrowsAny(Of Exception)(Sub() fill.PerformClick())
+    End Sub
+
+    <Fact>
+    Public Sub WarehouseStockMarksTheBatchesAlreadyIssued()
+        Dim f As WinForm.Form = Session("物料管理_库存选择", "", "wId")
+        Exec("create table 库存 (cInvId integer, cInvName text, cInvStd text, cInvUnit text, cInvNum double, beBatch integer, factoryName text, batchNum text, enabledDate datetime, place text, alias text, wId integer)",
+             "insert into 库存 (cInvId, cInvName, cInvNum, batchNum, wId) values (1, '乙醇', 5, 'B1', 3), (2, '丙酮', 2, 'B2', 3), (3, '空', 0, 'B3', 3), (4, '别库', 9, 'B4', 4)",
+             "create table 子表 (物料编号 integer, 批号 text)", "insert into 子表 values (1, 'B1')")
+        Grid("物料管理子表", "Select * From 子表")
+        Dim t As Table = Grid("物料管理_库存选择_Table1", "Select * From 库存 a")
+        Vars("窗口传递参数数字") = 3
+        f.Bind("AfterLoad", "AgsokIRd21htzlq2O")
+        f.Show()
+        Assert.Equal({"乙醇:是", "丙酮:"}, t.Rows.Select(Function(r) r("cInvName") & ":" & r("是否已调用")))
+        Assert.Equal("物料名称", t.Cols("cInvName").Caption)
+    End Sub
+
+    <Fact>
+    Public Sub WhitelistMovesTheTickedOrdersToOfflineSettlement()
+        Dim f As WinForm.Form = Session("医易网_白名单", "")
+        Forms.Add("进度条").Controls.Add(Of WinForm.ProgressBar)("ProgressBar1")
+        Exec("create table 用户 (_Identify integer primary key, 名称 text, settleType text)", "insert into 用户 (名称, settleType) values ('甲', '线上结算'), ('乙', '线上结算')")
+        Dim t As Table = Grid("医易网_白名单_Table1", "Select * From 用户")
+        Grid("医易网_白名单_Table2", "Select * From 用户")
+        Dim add As WinForm.Button = Bound(Of WinForm.Button)(f, "加入白名单", "Click", "ATXqdzx2SN4JJYn2P")
+        Assert.Equal({"请选择需要添加的用户！"}, MessageBoxes.Answer(Sub() add.PerformClick()))
+        t.CheckRow(1, True)
+        Assert.Equal({"是否添加选中的1人进入白名单？"}, MessageBoxes.Answer(Sub() add.PerformClick(), Windows.Forms.DialogResult.No))
+        Assert.Equal("线上结算,线上结算", getScalar("", "select group_concat(settleType) from 用户"))
+        MessageBoxes.Answer(Sub() add.PerformClick(), Windows.Forms.DialogResult.Yes)
+        Assert.Equal("线上结算,线下结算", getScalar("", "select group_concat(settleType) from 用户 order by _Identify"))
+        Assert.False(Forms("进度条").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub CheckingAPermissionNodeChecksItsChildrenAndCollectsTheNames()
+        Dim f As WinForm.Form = Session("系统_角色权限", "", "权限")
+        Dim tree As WinForm.TreeView = Bound(Of WinForm.TreeView)(f, "TreeView1", "AfterCheck", "ADyNLWmHxgClODbZd")
+        Dim sales As WinForm.TreeNode = tree.Nodes.Add("销售")
+        sales.Nodes.Add("销售_工作台")
+        sales.Nodes.Add("销售_周计划")
+        tree.Nodes.Add("劳资")
+        sales.Checked = True
+        tree.Raise("AfterCheck", sales)
+        Assert.Equal(vbCrLf & "销售" & vbCrLf & "销售_工作台" & vbCrLf & "销售_周计划", f.Controls("权限").Text)
+        sales.Checked = False
+        tree.Raise("AfterCheck", sales)
+        Assert.Equal("", f.Controls("权限").Text & "")
+    End Sub
+
+    <Fact>
+    Public Sub RegionCodeFillsEachLevelAndBlanksTheLowerOnes()
+        Dim f As WinForm.Form = Session("基础档案_区域", "", "国", "省", "市", "县")
+        Exec("create table 区域 (地区编码 text, 地区名称 text)", "insert into 区域 values ('86', '中国'), ('8633', '浙江'), ('863301', '杭州'), ('86330102', '上城')")
+        Grid("基础档案_行政区域", "Select * From 区域")
+        Dim code As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "地区编码", "TextChanged", "AudE2hu7vDmXC9Wob")
+        code.Text = "86330102"
+        code.Raise("TextChanged")
+        Assert.Equal({"中国", "浙江", "杭州", "上城"}, {"国", "省", "市", "县"}.Select(Function(n) CStr(f.Controls(n).Text)))
+        code.Text = "8633"
+        code.Raise("TextChanged")
+        Assert.Equal({"中国", "浙江", "", ""}, {"国", "省", "市", "县"}.Select(Function(n) CStr(f.Controls(n).Text)))
+    End Sub
+
+    <Fact>
+    Public Sub DeviceLogLoadsTheWholeEndDayNewestFirst()
+        Dim f As WinForm.Form = Session("PLC_扣电日志", "", "device_id", "startDate", "endDate")
+        Exec("create table 日志 (id integer, device_id text, time datetime)",
+             "insert into 日志 values (1, 'D''1', '2025-02-28 23:00:00'), (2, 'D''1', '2025-03-01 10:00:00'), (3, 'D''1', '2025-03-02 08:00:00'), (4, 'D''1', '2025-03-03 00:00:01'), (5, 'D2', '2025-03-01 11:00:00')")
+        Dim t As Table = Grid("PLC_扣电日志_Table1", "Select * From 日志")
+        f.Controls("device_id").Text = "D'1"
+        f.Controls("startDate").Value = #3/1/2025#
+        f.Controls("endDate").Value = #3/2/2025#
+        Bound(Of WinForm.Button)(f, "查询", "Click", "AmrHohvdqLrcCSKfz").PerformClick()
+        Assert.Equal({"3", "2"}, Texts(t, "id"))
+        Assert.Equal(5000, t.DataTable.LoadTop)
+    End Sub
+
+    <Fact>
+    Public Sub NoticeDeleteNeedsARowAndTheRightThenReloadsTheList()
+        Dim f As WinForm.Form = Session("证券_投资者关系", "")
+        Connections.Add("测评结果数据源", Path.Combine(ProjectPath, "cms.db"))
+        Call New SQLCommand With {.ConnectionName = "测评结果数据源", .CommandText = "create table cms_news (_Identify integer primary key, smallid integer, smallName text, title text, about text, addtime datetime)"}.ExecuteNonQuery()
+        Call New SQLCommand With {.ConnectionName = "测评结果数据源", .CommandText = "insert into cms_news values (1, 16, '公告', '年报', '', '2024-01-01'), (2, 17, '公告', '季报', '', '2024-02-01'), (3, 5, '新闻', '其他', '', '2024-03-01')"}.ExecuteNonQuery()
+        Exec("create table 公告 (编号 integer, 公告标题 text)")
+        Dim t As Table = Grid("证券_投资者关系_Table1", "Select * From 公告")
+        Dim delete As WinForm.Button = Bound(Of WinForm.Button)(f, "删除", "Click", "AIywawfZMpoyd46jS")
+        Assert.Equal({"没有可删除的行!"}, MessageBoxes.Answer(Sub() delete.PerformClick()))
+        Exec("insert into 公告 values (2, '季报')")
+        t.DataTable.Load()
+        Assert.Equal({"您没有执行该项操作的权限!"}, MessageBoxes.Answer(Sub() delete.PerformClick()))
+        _初始加载权限 = "【证券_官网维护_投资者关系_删除公告】"
+        Assert.Equal({"删除成功!"}, MessageBoxes.Answer(Sub() delete.PerformClick()))
+        Assert.Equal({"年报"}, Texts(t, "公告标题"))
+        Assert.Equal(2L, New SQLCommand With {.ConnectionName = "测评结果数据源", .CommandText = "select count(*) from cms_news"}.ExecuteScalar())
+    End Sub
+
+    <Fact>
+    Public Sub OrgTreeTakesTwoCharacterCodesAtTheTopAndAccountTemplateFillsItsPlaceholders()
+        Dim f As WinForm.Form = Session("基础档案_组织架构", "", "信息账号参数", "电脑账号参数", "email", "信息账号")
+        Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("TreeView1")
+        Exec("create table 架构 (部门代码 text, 部门名称 text, 负责人 text)", "insert into 架构 values ('0101', '会计', ''), ('01', '财务', '张三'), ('02', '人事', ''), ('0201', '招聘', '')")
+        Grid("基础档案_组织架构", "Select * From 架构")
+        Bound(Of WinForm.Button)(f, "刷新", "Click", "Ai5497GDgPqdrOees").PerformClick()
+        Assert.Equal({"01 财务(张三)", "02 人事"}, tree.Nodes.Select(Function(n) n.Text))
+        Assert.Equal({"01", "0101", "02", "0201"}, tree.AllNodes.Select(Function(n) n.Name))
+        Assert.True(tree.Nodes(0).Expanded)
+
+        f.Controls("信息账号参数").Text = "账号:*电脑账号* 邮箱:*公司邮箱*"
+        f.Controls("电脑账号参数").Text = "corp\*电脑用户名*"
+        f.Controls("email").Text = "zs@company.example"
+        Dim user As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "username", "TextChanged", "Aua9vr7nfpvAIevWC")
+        user.Text = " zs "
+        user.Raise("TextChanged")
+        Assert.Equal("账号:corp\zs 邮箱:zs@company.example", f.Controls("信息账号").Text)
+        user.Text = ""
+        user.Raise("TextChanged")
+        Assert.Equal("账号: 邮箱:zs@company.example", f.Controls("信息账号").Text)
+    End Sub
+
+    <Fact>
+    Public Sub WorkOrderEditorTakesTheTemplateOnceAndSyncsBackOnEachTick()
+        Dim f As WinForm.Form = Session("工作单新增", "", "TextBox1", "工作单模版")
+        Dim browser As WinForm.WebBrowser = f.Controls.Add(Of WinForm.WebBrowser)("WebBrowser1")
+        Exec("create table 工作单 (_Identify integer primary key, 内容 text)", "insert into 工作单 (内容) values (null)")
+        Dim t As Table = Grid("基础档案_工作单", "Select * From 工作单")
+        f.Controls("工作单模版").Text = "<p>模板</p>"
+        f.Bind("AfterLoad", "工作单新增_Loaded")
+        f.Bind("TimerTick", "TimerEvent")
+        f.Show()
+        Assert.Equal("<p>模板</p>", t.Current("内容"))
+        Assert.Equal(500, f.TimerInterval)
+        Vars("编辑器校验") = 0
+        f.Raise("TimerTick")
+        Assert.Equal(1, Vars("编辑器校验"))
+        Dim page As Object = browser.BaseControl
+        page.Document.Window.Frames(0).Document.Body.InnerHtml = "<p>改过</p>"
+        f.Raise("TimerTick")
+        Assert.Equal("<p>改过</p>", f.Controls("TextBox1").Text)
+
+        Dim g As WinForm.Form = Forms.Add("基础档案_终端医院管理")
+        Exec("create table 医院 (省份 text, 城市 text, 终端医院名称 text)", "insert into 医院 values ('浙江', '杭州', '甲院'), ('上海', '上海', 'O''Hara'), ('浙江', '宁波', '乙院')")
+        Dim hospitals As Table = Grid("基础档案_终端医院管理_table2", "Select * From 医院")
+        g.Controls.Add(Of WinForm.TextBox)("textbox1").Text = "浙江"
+        Bound(Of WinForm.Button)(g, "搜索", "Click", "A9dgI1UkzA6dY7Jjw").PerformClick()
+        Assert.Equal({"甲院", "乙院"}, Texts(hospitals, "终端医院名称"))
+        g.Controls("textbox1").Text = "O'H"
+        g.Controls("搜索").PerformClick()
+        Assert.Equal({"O'Hara"}, Texts(hospitals, "终端医院名称"))
+    End Sub
+
+    <Fact>
+    Public Sub MultiPickerWritesTheChosenValuesAndTheChooserLeavesOutThoseChosen()
+        Dim caller As WinForm.Form = Session("调用窗口", "", "编号", "姓名")
+        Dim f As WinForm.Form = Forms.Add("通用模块_人员选择")
+        Exec("create table 选中 (员工编号 text, 员工姓名 text)", "insert into 选中 values ('E1', '张三'), ('E2', '李四')")
+        Grid("通用模块_人员选择_Table2", "Select * From 选中")
+        Vars("通用模块_传递窗口名称") = "调用窗口"
+        Vars("通用模块_传递数据来源字段") = "员工编号|员工姓名"
+        Vars("通用模块_传递控件接收字段") = "编号|姓名"
+        f.Show()
+        Bound(Of WinForm.Button)(f, "保存", "Click", "AAhRDL2mGVjmpKbX8").PerformClick()
+        Assert.Equal({"E1|E2", "张三|李四"}, {caller.Controls("编号").Text, caller.Controls("姓名").Text})
+        Assert.False(f.Opened)
+
+        For Each n As String In {"条件一", "条件二", "条件三", "条件四", "条件五", "条件六", "条件汇总"}
+            f.Controls.Add(Of WinForm.TextBox)(n)
+        Next
+        Exec("create table 员工 (员工编号 text, 员工姓名 text, 公司邮箱 text, 省份 text, 城市 text, 劳动合同类型 text, 人员类别 text, 职员身份 text, 性别 text, 是否选中 integer)",
+             "insert into 员工 (员工编号, 员工姓名, 省份, 性别, 是否选中) values ('E1', '张三', '浙江', '男', null), ('E2', '张四', '浙江', '女', 0), ('E3', '张五', '浙江', '男', 1), ('E4', '李六', '上海', '男', null)")
+        f.Controls("条件一").Text = "张"
+        f.Controls("条件四").Text = "男"
+        Grid("通用模块_人员选择_Table2", "Select * From 员工")
+        Bound(Of WinForm.Button)(f, "查询", "Click", "Button24_Click").PerformClick()
+        Assert.Equal({"E1"}, Texts(Tables("通用模块_人员选择_Table2"), "员工编号"))
+        Assert.StartsWith("(是否选中 is null or 是否选中 <> 1 ) and (员工编号 like '%张%'", f.Controls("条件汇总").Text)
+    End Sub
+
+    <Fact>
+    Public Sub RegionNodeLoadsItsRowsAndClosingResetsTheParameters()
+        Dim f As WinForm.Form = Session("办事处管理", "")
+        Exec("create table 区域 (省 text, 市 text)", "insert into 区域 values ('浙江', '杭州')",
+             "create table 办事处 (province text, city text, beDel integer)", "insert into 办事处 values ('浙江', '杭州', 0), ('浙江', '宁波', 0), ('浙江', '杭州', 1), ('上海', '上海', 0)")
+        Dim regions As Table = Grid("办事处管理_区域", "Select * From 区域")
+        Dim t As Table = Grid("办事处管理_Table1", "Select * From 办事处")
+        Dim tree As WinForm.TreeView = Bound(Of WinForm.TreeView)(f, "TreeView1", "NodeClick", "AEkSZTDHXMTX3ijDk")
+        Dim province As WinForm.TreeNode = tree.Nodes.Add("浙江")
+        province.DataRow = regions.DataTable.DataRows(0)
+        Dim city As WinForm.TreeNode = province.Nodes.Add("杭州")
+        city.DataRow = regions.DataTable.DataRows(0)
+        tree.Raise("NodeClick", province)
+        Assert.Equal({"杭州", "宁波"}, Texts(t, "city"))
+        tree.Raise("NodeClick", city)
+        Assert.Equal({"杭州"}, Texts(t, "city"))
+
+        f.Bind("AfterClose", "A8twQEw5Y0phY6GD2")
+        Vars("窗口传递参数数字") = 5
+        Vars("窗口传递参数文本") = "编辑|5"
+        f.Show()
+        f.Close()
+        Assert.Equal({0, ""}, {Vars("窗口传递参数数字"), Vars("窗口传递参数文本")})
     End Sub
 End Class

@@ -502,9 +502,9 @@ Public Class Part025Tests
         Assert.Equal({"Process.Start(" & url & ")"}, Host.Ran)
     End Sub
 
-    ''' <summary>Runs an action that shows the file dialog, answering it with the file (Nothing: Cancel), and
+    ''' <summary>Runs an action that shows the file dialog, answering it with the file (Nothing: Cancel) and its message boxes with answer, and
     ''' returns the texts of the message boxes it shows.</summary>
-    Friend Shared Function ChoosingFile(ByVal file As String, ByVal action As Action) As List(Of String)
+    Friend Shared Function ChoosingFile(ByVal file As String, ByVal action As Action, Optional ByVal answer As Windows.Forms.DialogResult = Windows.Forms.DialogResult.OK) As List(Of String)
         ' Mono keeps the dialog's last folder in ~/.mono/mwf_config, and a dialog that starts in a folder
         ' deleted since never shows: each run starts without that state.
         IO.File.Delete(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ".mono", "mwf_config"))
@@ -521,7 +521,7 @@ Public Class Part025Tests
                     Next
                 End Sub
             timer.Start()
-            Return MessageBoxes.Answer(action)
+            Return MessageBoxes.Answer(action, answer)
         End Using
     End Function
 

@@ -335,7 +335,7 @@ Namespace Foxtable.WinForm
         Public Property OfficeToolBar As Boolean
 
         Protected Overrides Function CreateBaseControl() As System.Windows.Forms.Control
-            Return New System.Windows.Forms.WebBrowser
+            Return New BrowserWindow
         End Function
     End Class
 

@@ -73,6 +73,8 @@ Namespace Foxtable
             sql = Regex.Replace(sql, "\bgetdate\s*\(\s*\)", "datetime('now','localtime')", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bisnull\s*\(", "ifnull(", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "@@identity", "last_insert_rowid()", RegexOptions.IgnoreCase)
+            ' A quoted date in the culture's form compares as a date, as the server converts it.
+            sql = Regex.Replace(sql, "'(\d{1,4}/\d{1,2}/\d{1,4}(?: \d{1,2}:\d{2}(?::\d{2})?(?: [AP]M)?)?)'", AddressOf IsoDate)
             Dim top As Match = Regex.Match(sql, "\bselect\s+top\s+(\d+)\s+", RegexOptions.IgnoreCase)
             Do While top.Success
                 ' LIMIT goes where the statement that TOP begins ends: its closing parenthesis or the text's end.
@@ -86,6 +88,12 @@ Namespace Foxtable
                 top = Regex.Match(sql, "\bselect\s+top\s+(\d+)\s+", RegexOptions.IgnoreCase)
             Loop
             Return sql
+        End Function
+
+        Private Shared Function IsoDate(ByVal m As Match) As String
+            Dim d As Date
+            If Not Date.TryParse(m.Groups(1).Value, d) Then Return m.Value
+            Return "'" & Format(d, If(d.TimeOfDay.Ticks = 0, "yyyy-MM-dd", "yyyy-MM-dd HH:mm:ss")) & "'"
         End Function
     End Class
 
