@@ -1619,4 +1619,101 @@ Public Class Part023Q03Tests
         f.Close()
         Assert.Equal({0, ""}, {Vars("窗口传递参数数字"), Vars("窗口传递参数文本")})
     End Sub
+    ''' <summary>An .xls file of one sheet per entry, each sheet's rows as given.</summary>
+    Private Shared Function Workbook(ByVal name As String, ByVal ParamArray sheets() As KeyValuePair(Of String, String()())) As String
+        Dim file As String = Path.Combine(ProjectPath, name)
+        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        For Each s In sheets
+            Dim sheet = book.CreateSheet(s.Key)
+            For r As Integer = 0 To s.Value.Length - 1
+                Dim row = sheet.CreateRow(r)
+                For c As Integer = 0 To s.Value(r).Length - 1
+                    row.CreateCell(c).SetCellValue(s.Value(r)(c))
+                Next
+            Next
+        Next
+        Using out As FileStream = IO.File.Create(file)
+            book.Write(out)
+        End Using
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub HeaderMappedImportTakesNumberedColumnsAndTheWizardListsSheetsAndFields()
+        Dim f As WinForm.Form = Session("销量导入", "", "TextBox1")
+        Exec("create table 销量 (id text, 畅迪1号 text, 畅迪2号 text, 畅迪3号 text, 畅迪4号 text, 畅迪5号 text, 年 text, 月 text)", "insert into 销量 (id) values ('old')")
+        Dim t As Table = Grid("销量导入_Table1", "Select * From 销量")
+        Dim file As String = Workbook("sales.xls", New KeyValuePair(Of String, String()())("数据", {
+            ({"标题"}), ({"id", "1号", "备注", "年", "月"}), ({"A1", "10", "x", "2024", "3"}), ({"A2", "20", "y", "2024", "3"}), ({"", "30", "z", "2024", "3"})}),
+            New KeyValuePair(Of String, String()())("其他", {({"来源一", "", "来源二"})}))
+        Part025Tests.ChoosingFile(file, Sub() Bound(Of WinForm.Button)(f, "导入数据", "Click", "导入数据_Click").PerformClick())
+        Assert.Equal({"A1:10:2024", "A2:20:2024"}, t.Rows.Select(Function(r) r("id") & ":" & r("畅迪1号") & ":" & r("年")))
+
+        Dim g As WinForm.Form = Forms.Add("通用模块_数据导入")
+        g.Controls.Add(Of WinForm.TextBox)("TextBox1").Value = file
+        Dim sheets As WinForm.ComboBox = Bound(Of WinForm.ComboBox)(g, "ComboBox1", "DropDown", "AhX1hdWm5qZF7lGtP")
+        sheets.Raise("DropDown")
+        Assert.Equal({"数据", "其他"}, sheets.Items)
+        Exec("create table 映射 (来源字段 text, 接收字段 text)")
+        Grid("通用模块_数据导入_Table1", "Select * From 映射")
+        g.Controls.Add(Of WinForm.TableControl)("Table1")
+        Vars("通用模块_数据导入_表名") = "销量导入_Table1"
+        sheets.Bind("ValueChanged", "AFFTwGqjF60R6hblJ")
+        sheets.Value = "其他"
+        sheets.Raise("ValueChanged")
+        Dim map As Table = Tables("通用模块_数据导入_Table1")
+        Assert.Equal({"来源一", "来源二"}, Texts(map, "来源字段"))
+        Assert.Equal("|id|畅迪1号|畅迪2号|畅迪3号|畅迪4号|畅迪5号|年|月", map.Cols("接收字段").ComboList)
+    End Sub
+    <Fact>
+    Public Sub SalarySupermarketOpensOnThePayrollMonthAndHeadcountsGroupByCompanyTypeStaffTypeAndDepartment()
+        Dim f As WinForm.Form = Session("薪资模块_薪资数据表超市", "", "y", "m", "应出勤天数", "Label1")
+        Dim month As Date = New Date(Date.Today.Year, Date.Today.Month, 1)
+        Exec("create table lyg_table_caption (tableName text, fieldName text, caption text)", "insert into lyg_table_caption values ('', 'staffId', '工号')",
+             "create table 薪资 (staffId text, paymentDepartment text, staffType text, belongedCompanyType text, bankName text, pay double, beDel integer, belongedYear text, belongedMonth text)",
+             "insert into 薪资 values ('E2', '财务', '非销售', '正式', '', 10, 0, '" & month.Year & "', '" & month.Month & "'), ('E1', '财务', '非销售', '正式', '', 20, 0, '" & month.Year & "', '" & month.Month & "'), " &
+             "('E3', '销售部', '销售', '正式', '', 30, 0, '" & month.Year & "', '" & month.Month & "'), ('E4', '财务', '非销售', '正式', '', 1, 1, '" & month.Year & "', '" & month.Month & "')")
+        Dim t As Table = Grid("薪资模块_薪资数据表超市_Table1", "Select * From 薪资 a")
+        f.Bind("AfterLoad", "AVGYEbeM6MvKaKppD")
+        f.Show()
+        Assert.Equal(month.Year & "年" & month.Month & "月薪资", f.Text)
+        Assert.Equal({"E1", "E2", "E3"}, Texts(t, "staffId"))
+        Assert.Equal({"工号", "薪资模块_选择银行"}, {t.Cols("staffId").Caption, t.Cols("bankName").DropForm})
+        Assert.True(t.Cols("pay").GrandTotal)
+
+        Bound(Of WinForm.Button)(f, "人数统计", "Click", "AdWlSIracXa4TAuEi").PerformClick()
+        Dim groups = Enumerable.Range(0, t.Rows.Count(True)).Select(Function(i) t.Rows(i, True)).Where(Function(r) r.IsGroup).Select(Function(r) CStr(r("staffId")))
+        Assert.Equal({"正式 合计:3人", "销售 合计:1人", "销售部 合计:1人", "非销售 合计:2人", "财务 合计:2人"}, groups)
+    End Sub
+    <Fact>
+    Public Sub TemplateEditorOpensOnTheChosenTemplateAndSyncsTheEditor()
+        Dim f As WinForm.Form = Session("招聘模块_简历库", "")
+        Exec("create table 模版 (分类 text, 标题 text, 邮件参数 text)", "insert into 模版 values ('录用', '录用通知', 'A'), ('九型性格测试模板', '九型测试', '[姓名]|[日期]')")
+        Grid("ZM_基础档案_邮件模版", "Select * From 模版")
+        Dim editor As WinForm.Form = Forms.Add("通用邮件模板")
+        For Each n As String In {"邮件标题", "编辑", "保存", "内容"}
+            editor.Controls.Add(Of WinForm.TextBox)(n)
+        Next
+        editor.Controls("编辑").Visible = False
+        editor.Controls.Add(Of WinForm.ComboBox)("ComboBox1")
+        Dim browser As WinForm.WebBrowser = editor.Controls.Add(Of WinForm.WebBrowser)("WebBrowser1")
+        editor.Bind("AfterLoad", "AivUidieXZFYzt7pu")
+        editor.Bind("TimerTick", "HtmlEditorSync")
+        Dim open As WinForm.Button = Bound(Of WinForm.Button)(f, "九型模板", "Click", "AKH6VuLkUlP8IOlH3")
+        Assert.Equal({"您没有权限"}, MessageBoxes.Answer(Sub() open.PerformClick()))
+        Assert.False(editor.Opened)
+        _初始加载权限 = "【招聘_人才中心_简历库_录用通知模板编辑】"
+        open.PerformClick()
+        Assert.True(editor.Opened)
+        Assert.Equal({"九型测试", "[姓名]|[日期]"}, {editor.Controls("邮件标题").Text, editor.Controls("ComboBox1").ComboList})
+        Assert.True(editor.Controls("编辑").Visible)
+        Assert.False(editor.Controls("保存").Enabled)
+        editor.Controls("内容").Text = "<p>模板</p>"
+        editor.Raise("TimerTick")
+        Dim page As Object = browser.BaseControl
+        Assert.Equal("<p>模板</p>", page.Document.Window.Frames(0).Document.Body.InnerHtml)
+        page.Document.Window.Frames(0).Document.Body.InnerHtml = "<p>新</p>"
+        editor.Raise("TimerTick")
+        Assert.Equal("<p>新</p>", editor.Controls("内容").Text)
+    End Sub
 End Class
