@@ -1716,4 +1716,22 @@ Public Class Part023Q03Tests
         editor.Raise("TimerTick")
         Assert.Equal("<p>新</p>", editor.Controls("内容").Text)
     End Sub
+    <Fact>
+    Public Sub GateHeadcountCountsDistinctMorningEntriesForEachOf241Days()
+        Dim f As WinForm.Form = Session("考勤管理_门禁人数", "")
+        Connections.Add("考勤机数据源新", Path.Combine(ProjectPath, "gate.db"))
+        Dim today As String = Date.Today.ToString("yyyy-MM-dd")
+        For Each sql As String In {"create table mj_jl_real (user_serial integer, jl_sj datetime, Gate_bh text)", "create table st_door_real (bh text)",
+                                   "insert into mj_jl_real values (1, '" & today & " 08:00:00', '2019121113400705'), (1, '" & today & " 08:30:00', '2019121113514431'), (2, '" & today & " 07:00:00', '2019121113400705'), " &
+                                   "(3, '" & today & " 10:00:00', '2019121113400705'), (4, '" & today & " 08:00:00', '9'), (0, '" & today & " 08:00:00', '2019121113400705')"}
+            Call New SQLCommand With {.ConnectionName = "考勤机数据源新", .CommandText = sql}.ExecuteNonQuery()
+        Next
+        Exec("create table 空 (x text)")
+        Dim t As Table = Grid("考勤管理_门禁人数_Table1", "Select * From 空")
+        f.Bind("AfterLoad", "AnL23gmhktfQLUgpf")
+        f.Show()
+        Assert.Equal(241, t.Rows.Count)
+        Assert.Equal({Date.Today, Date.Today.AddDays(-1)}, {CDate(t.Rows(0)("日期")), CDate(t.Rows(1)("日期"))})
+        Assert.Equal({2, 0}, {CInt(t.Rows(0)("人数")), CInt(t.Rows(1)("人数"))})
+    End Sub
 End Class
