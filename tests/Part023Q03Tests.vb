@@ -1734,4 +1734,19 @@ Public Class Part023Q03Tests
         Assert.Equal({Date.Today, Date.Today.AddDays(-1)}, {CDate(t.Rows(0)("日期")), CDate(t.Rows(1)("日期"))})
         Assert.Equal({2, 0}, {CInt(t.Rows(0)("人数")), CInt(t.Rows(1)("人数"))})
     End Sub
+    <Fact>
+    Public Sub DayCellOpensTheMarkerWithTheRowIdAndItsStateColumn()
+        Dim f As WinForm.Form = Session("考勤管理_非销考勤历史", "")
+        Exec("create table 考勤 (id1 integer, staffName text, day12A text, img12 text)", "insert into 考勤 values (7, '张三', '正常', '')")
+        Dim t As Table = Grid("考勤管理_非销考勤历史_Table3", "Select * From 考勤")
+        Dim marker As WinForm.Form = Forms.Add("考勤管理_非销考勤特殊状态标记")
+        Dim edit As WinForm.Button = Bound(Of WinForm.Button)(f, "标记", "Click", "AVWD6rqf66ngmfgla")
+        t.Select(0, 1, 0, 1)
+        edit.PerformClick()
+        Assert.False(marker.Opened)
+        t.Select(0, 2, 0, 2)
+        edit.PerformClick()
+        Assert.Equal("7|state12", Vars("窗口传递参数文本"))
+        Assert.True(marker.Opened)
+    End Sub
 End Class
