@@ -1749,4 +1749,43 @@ Public Class Part023Q03Tests
         Assert.Equal("7|state12", Vars("窗口传递参数文本"))
         Assert.True(marker.Opened)
     End Sub
+    <Fact>
+    Public Sub RuleBuilderJoinsTheTickedTermsAndSettingsSaveNeedsTheirFields()
+        Dim f As WinForm.Form = Session("点刺_规则公式", "")
+        For i As Integer = 1 To 9
+            f.Controls.Add(Of WinForm.CheckBox)("c" & i).Text = "C" & i
+            f.Controls.Add(Of WinForm.CheckBox)("p" & i).Text = "P" & i
+            f.Controls.Add(Of WinForm.TextBox)("r" & i).Value = ""
+        Next
+        Dim rules As WinForm.Form = Forms.Add("点刺_特殊费用规则")
+        rules.Controls.Add(Of WinForm.TextBox)("公式1")
+        rules.Show()
+        Dim build As WinForm.Button = Bound(Of WinForm.Button)(f, "确定", "Click", "AqTtygH9j4CXzVstM")
+        Vars("窗口传递参数文本") = ""
+        Assert.Equal({"参数错误！"}, MessageBoxes.Answer(Sub() build.PerformClick()))
+        Vars("窗口传递参数文本") = "公式1"
+        f.Controls("c1").Checked = True
+        f.Controls("p1").Checked = True
+        f.Controls("r1").Value = "5"
+        f.Controls("r2").Value = "3"
+        f.Controls("p3").Checked = True
+        f.Controls("r3").Value = "2"
+        f.Show()
+        build.PerformClick()
+        Assert.Equal("C1*P1*5+3+P3*2", rules.Controls("公式1").Value)
+        Assert.False(f.Opened)
+
+        Dim g As WinForm.Form = Forms.Add("内勤模块_计算设定编辑")
+        Exec("create table 设定 (_Identify integer primary key, 终端医院名称 text, 是否按渠道区分库存 text, 计算模式 text, 计算模式备注 text)",
+             "insert into 设定 (终端医院名称, 是否按渠道区分库存, 计算模式) values ('甲院', '是', '人工计算')")
+        Dim t As Table = Grid("内勤模块_计算设定", "Select * From 设定")
+        Host.AddTable("内勤模块_费用管理_计算设定_Table1", t.DataTable)
+        g.Show()
+        Dim save As WinForm.Button = Bound(Of WinForm.Button)(g, "保存", "Click", "AwGy0v2Tyh8tiR8JI")
+        Assert.Equal({"计算模式备注不可为空!"}, MessageBoxes.Answer(Sub() save.PerformClick()))
+        t.Current("计算模式备注") = "按月"
+        save.PerformClick()
+        Assert.Equal("按月", getScalar("", "select 计算模式备注 from 设定"))
+        Assert.False(g.Opened)
+    End Sub
 End Class
