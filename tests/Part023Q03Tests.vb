@@ -1788,4 +1788,31 @@ Public Class Part023Q03Tests
         Assert.Equal("按月", getScalar("", "select 计算模式备注 from 设定"))
         Assert.False(g.Opened)
     End Sub
+    <Fact>
+    Public Sub StaffSearchLeavesOutThoseAlreadyChosenAndThirdTierListSkipsRelatedOnes()
+        Dim f As WinForm.Form = Session("代表可选客户", "")
+        Exec("create table 计划 (名称 text)", "insert into 计划 values ('p')",
+             "create table 已选 (员工编号 text)", "insert into 已选 values ('E1')",
+             "create table 员工 (员工编号 text, 部门分组 text, 部门名称 text, 员工姓名 text, 公司邮箱 text)",
+             "insert into 员工 values ('E1', '', '', '张三', ''), ('E2', '', '', '张四', ''), ('E3', '', '', '李五', '')")
+        Dim plans As Table = Grid("代表可选客户_Table1", "Select * From 计划")
+        Grid("代表可选客户_Table2", "Select * From 已选")
+        Dim staff As Table = Grid("代表可选客户_Table3", "Select * From 员工")
+        Dim search As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "搜索", "TextChanged", "AakuIbhI5KxTl44rP")
+        search.Text = "张"
+        search.Raise("TextChanged")
+        Assert.Equal({"E2"}, Texts(staff, "员工编号"))
+        search.Text = ""
+        search.Raise("TextChanged")
+        Assert.Equal({"E2", "E3"}, Texts(staff, "员工编号"))
+
+        Dim g As WinForm.Form = Forms.Add("商务模块_新增返利_三级分销")
+        Exec("create table lyg_table_caption (tableName text, fieldName text, caption text)",
+             "create table lyg_sales_thirdSalor_relation (thirdSalorId integer)", "insert into lyg_sales_thirdSalor_relation values (1)",
+             "create table 三级 (id integer, name text, createTime datetime)", "insert into 三级 values (1, '甲', '2024-01-01'), (2, '乙', '2024-01-02'), (3, '丙', '2024-01-03')")
+        Dim third As Table = Grid("商务模块_新增返利_三级分销_Table1", "Select * From 三级")
+        g.Bind("AfterLoad", "A7wbMVyjUYk1OLtIS")
+        g.Show()
+        Assert.Equal({"丙", "乙"}, Texts(third, "name"))
+    End Sub
 End Class
