@@ -1815,4 +1815,23 @@ Public Class Part023Q03Tests
         g.Show()
         Assert.Equal({"丙", "乙"}, Texts(third, "name"))
     End Sub
+    <Fact>
+    Public Sub StatusTreeLoadsTheStatusOrTheTalentPoolAPageAtATime()
+        Dim f As WinForm.Form = Session("招聘模块_简历状态", "", "Label1")
+        Exec("create table 简历 (姓名 text, 状态 text, 优秀人才集 integer, 预计到岗时间 datetime)",
+             "insert into 简历 values ('甲', '5', 0, null), ('乙', '12', 1, '2024-03-01'), ('丙', '12', 0, '2024-02-01'), ('丁', '', 1, null)")
+        Dim t As Table = Grid("招聘模块_简历状态_table4", "Select * From 简历")
+        Dim tree As WinForm.TreeView = Bound(Of WinForm.TreeView)(f, "TreeView1", "NodeClick", "A63OBFrcZAxP6bXeI")
+        Dim root As WinForm.TreeNode = tree.Nodes.Add("0", "全部")
+        Dim talent As WinForm.TreeNode = root.Nodes.Add("22", "优秀人才集")
+        Dim training As WinForm.TreeNode = root.Nodes.Add("12", "培训")
+        tree.Raise("NodeClick", root)
+        Assert.Equal({"甲", "乙", "丙"}, Texts(t, "姓名"))
+        Assert.Equal({"2000", "1/1"}, {CStr(t.DataTable.LoadTop), f.Controls("Label1").Text})
+        tree.Raise("NodeClick", talent)
+        Assert.Equal({"乙", "丁"}, Texts(t, "姓名"))
+        tree.Raise("NodeClick", training)
+        Assert.Equal({"丙", "乙"}, Texts(t, "姓名"))
+        Assert.Equal("预计到岗时间", t.Sort)
+    End Sub
 End Class
