@@ -1834,4 +1834,18 @@ Public Class Part023Q03Tests
         Assert.Equal({"丙", "乙"}, Texts(t, "姓名"))
         Assert.Equal("预计到岗时间", t.Sort)
     End Sub
+    <Fact>
+    Public Sub OrderSubtotalsRewriteEachGroupAsCountAndAmount()
+        Dim f As WinForm.Form = Session("医易网_订单查询", "")
+        Exec("create table 订单 (名称 text, province text, city text, hospitalName text, 订单号 text, price double)",
+             "insert into 订单 values ('a', '浙江', '杭州', '甲院', 'O1', 10), ('b', '浙江', '杭州', '甲院', 'O2', 5), ('c', '浙江', '宁波', '乙院', '', 7), ('d', '', '上海', '丙院', 'O3', 1)")
+        Dim t As Table = Grid("医易网_订单查询_Table1", "Select * From 订单")
+        Bound(Of WinForm.Button)(f, "小计", "Click", "AP85bjB3DnCmV9SgP").PerformClick()
+        Dim groups = Enumerable.Range(0, t.Rows.Count(True)).Select(Function(i) t.Rows(i, True)).Where(Function(r) r.IsGroup).ToList()
+        Dim zhejiang As Row = groups.First(Function(r) CStr(r("名称")) = "浙江 省份小计")
+        Assert.Equal("订单量：2；总计金额：15", zhejiang("province"))
+        Assert.Equal("订单量：0；总计金额：0", groups.First(Function(r) CStr(r("名称")) = "乙院 市场小计")("hospitalName"))
+        Assert.Equal("-", t.Rows(3)("province"))
+        Assert.Equal(200, t.Cols("city").Width)
+    End Sub
 End Class
