@@ -1848,4 +1848,31 @@ Public Class Part023Q03Tests
         Assert.Equal("-", t.Rows(3)("province"))
         Assert.Equal(200, t.Cols("city").Width)
     End Sub
+    <Fact>
+    Public Sub NewCustomerGetsALicenceGridWithItsCategoriesAndTheCompanyBoxFiltersWhileDropped()
+        Dim f As WinForm.Form = Session("商务模块_客户管理_新增客户", "")
+        Exec("create table 客户 (_Identify integer primary key, 名称 text)", "create table 分类 (证照分类 text)", "insert into 分类 values ('营业执照'), ('许可证')",
+             "create table 空 (x text)")
+        Dim customers As Table = Grid("商务模块_客户管理_Table1", "Select * From 客户")
+        Grid("商务模块_客户档案_证照分类", "Select * From 分类")
+        Dim licences As Table = Grid("商务模块_客户管理_新增客户_Table1", "Select * From 空")
+        f.Bind("AfterLoad", "Agl0iW2KClRukusYH")
+        f.Show()
+        Assert.Equal(1, customers.Rows.Count)
+        Assert.Equal({"证照名称", "有效期"}, licences.Cols.Cast(Of Col).Select(Function(c) c.Name))
+        Assert.Equal("营业执照|许可证", licences.Cols("证照名称").ComboList)
+
+        Exec("create table 商业 (单位名称 text, 区域 text, 地址 text, 联系人 text)", "insert into 商业 values ('甲医药', '华东', '', ''), ('乙公司', '华北', '', '')")
+        Dim companies As Table = Grid("商业公司客户选择窗口_Table1", "Select * From 商业")
+        Dim box As WinForm.DropDownBox = Bound(Of WinForm.DropDownBox)(f, "商业公司", "TextChanged", "AdXU6SpfUrdqA6xom")
+        box.Text = "华东"
+        box.Raise("TextChanged")
+        Assert.Equal(2, companies.Rows.Count)
+        box.OpenDropDown()
+        box.Raise("TextChanged")
+        Assert.Equal({"甲医药"}, Texts(companies, "单位名称"))
+        box.Text = ""
+        box.Raise("TextChanged")
+        Assert.Equal(2, companies.Rows.Count)
+    End Sub
 End Class
