@@ -1875,4 +1875,29 @@ Public Class Part023Q03Tests
         box.Raise("TextChanged")
         Assert.Equal(2, companies.Rows.Count)
     End Sub
+    <Fact>
+    Public Sub LabelSplitsLongAddressesAndShipmentLockFollowsItsFlags()
+        Dim fields As String() = {"寄件人", "寄件人1", "寄件单位", "寄件地址", "寄件人联系电话", "收件人", "收件单位", "收件人联系电话", "Label11", "Label02"}
+        Dim f As WinForm.Form = Session("快递单打印", "", fields)
+        Exec("create table 快递 (收件地址 text, 寄件人 text, 寄件单位 text, 寄件地址 text, 寄件人联系电话 text, 收件人 text, 收件单位 text, 收件人联系电话 text)",
+             "insert into 快递 (收件地址, 寄件人, 收件人) values ('" & New String("甲"c, 20) & "乙乙乙乙乙乙', '王五', 'O''Hara')")
+        Grid("基础工具快递管理_Table1", "Select * From 快递")
+        f.Bind("AfterLoad", "AxflyevpQ8sgsqqUP")
+        f.Show()
+        Assert.Equal({New String("甲"c, 20), "乙乙乙乙乙乙"}, {f.Controls("Label11").Text, f.Controls("Label02").Text})
+        Assert.Equal({"王五", "王五", "O'Hara"}, {f.Controls("寄件人").Text, f.Controls("寄件人1").Text, f.Controls("收件人").Text})
+
+        Dim lockable As String() = {"shipmentDate", "cSOCode", "customerName", "shipmentNo", "logistics", "trackingNo", "receiptInfo", "returnDate", "beReceipt", "receivingAddress", "consignee", "consigneePhone", "remark", "processNo", "totalWeight", "保存", "beLock", "beSend"}
+        Dim g As WinForm.Form = Session("发货编辑", "", lockable)
+        Dim state As WinForm.ComboBox = Bound(Of WinForm.ComboBox)(g, "状态", "ValueChanged", "AY3I1QFVrqtX8OHF9")
+        g.Controls("beLock").Value = 0
+        g.Controls("beSend").Value = 1
+        state.Value = "1"
+        state.Raise("ValueChanged")
+        Assert.False(g.Controls("logistics").Enabled OrElse g.Controls("remark").Enabled OrElse g.Controls("保存").Visible)
+        state.Value = "0"
+        state.Raise("ValueChanged")
+        Assert.True(g.Controls("logistics").Enabled AndAlso g.Controls("remark").Enabled AndAlso g.Controls("保存").Visible)
+        Assert.False(g.Controls("trackingNo").Enabled OrElse g.Controls("cSOCode").Enabled)
+    End Sub
 End Class
