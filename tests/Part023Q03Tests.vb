@@ -1900,4 +1900,31 @@ Public Class Part023Q03Tests
         Assert.True(g.Controls("logistics").Enabled AndAlso g.Controls("remark").Enabled AndAlso g.Controls("保存").Visible)
         Assert.False(g.Controls("trackingNo").Enabled OrElse g.Controls("cSOCode").Enabled)
     End Sub
+    <Fact>
+    Public Sub InventoryRowRefreshCopiesTheStorageAndItsItemFromTheDataSource()
+        Dim f As WinForm.Form = Session("物料管理_库存", "")
+        Exec("create table lyg_inventory_storage (id integer, cInvId integer, cInvNum double)", "insert into lyg_inventory_storage values (5, 9, 12.5)",
+             "create table lyg_inventory_item (cInvId integer, isBatch integer, alias text, cInvUnit2Num double, cInvUnit2 text, physicalType text, temperatureType text, specialType text)",
+             "insert into lyg_inventory_item values (9, 1, '酒精', 10, '箱', '液体', '常温', '')",
+             "create table 库存 (id integer, cInvId integer, cInvNum double, beBatch text, alias text, cInvUnit2Num double, cInvUnit2 text, physicalType text, temperatureType text, specialType text)",
+             "insert into 库存 (id, cInvId, cInvNum) values (5, 9, 1)")
+        Dim t As Table = Grid("物料管理_库存_Table2", "Select * From 库存")
+        Bound(Of WinForm.Button)(f, "刷新行", "Click", "AhChDcDMdbEUBdx9D").PerformClick()
+        Assert.Equal({"12.5", "是", "酒精", "箱"}, {CStr(t.Current("cInvNum")), t.Current("beBatch"), t.Current("alias"), t.Current("cInvUnit2")})
+
+        Dim g As WinForm.Form = Forms.Add("固定资产管理_查询")
+        g.Controls.Add(Of WinForm.TextBox)("b")
+        Exec("create table 资产 (sDeviceNum text, newDeviceNum text, sStyleRemarks text, sAssetName text, sStyle text, keepStaffId text, keepStaffName text, sFirstDutyName text, sFirstDutyStaffId text)",
+             "insert into 资产 (sDeviceNum, sAssetName, keepStaffName) values ('D1', '电脑', '张三'), ('D2', '电脑', '李四'), ('D3', '桌子', '张三')")
+        Dim assets As Table = Grid("固定资产管理_查询_Table1", "Select * From 资产")
+        Dim a As WinForm.TextBox = Bound(Of WinForm.TextBox)(g, "a", "TextChanged", "AUvWnogChrn62qf6O")
+        a.Text = "电脑"
+        g.Controls("b").Text = "张"
+        a.Raise("TextChanged")
+        Assert.Equal({"D1"}, Texts(assets, "sDeviceNum"))
+        a.Text = ""
+        g.Controls("b").Text = ""
+        a.Raise("TextChanged")
+        Assert.Equal("1=1", assets.Filter)
+    End Sub
 End Class
