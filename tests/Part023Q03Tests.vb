@@ -1927,4 +1927,17 @@ Public Class Part023Q03Tests
         a.Raise("TextChanged")
         Assert.Equal("1=1", assets.Filter)
     End Sub
+    <Fact>
+    Public Sub SelectionReportNeedsItsTitleFieldsAndEverySupplierName()
+        Dim f As WinForm.Form = Session("设备选型", "", "deviceName", "basicRequirement", "type")
+        Exec("create table 供应商 (supplierName text)", "insert into 供应商 values ('甲厂'), ('')")
+        Grid("设备选型_Table1", "Select * From 供应商")
+        Dim export As WinForm.Button = Bound(Of WinForm.Button)(f, "导出报告", "Click", "ExportSelectionReport")
+        f.Controls("deviceName").Text = "离心机"
+        f.Controls("basicRequirement").Text = "  "
+        Assert.Equal({"basicRequirement不能为空"}, MessageBoxes.Answer(Sub() export.PerformClick()))
+        f.Controls("basicRequirement").Text = "高速"
+        f.Controls("type").Text = "台式"
+        Assert.Equal({"供货厂商名称不能为空"}, MessageBoxes.Answer(Sub() export.PerformClick()))
+    End Sub
 End Class
