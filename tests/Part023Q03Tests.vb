@@ -537,6 +537,11 @@ Public Class Part023Q03Tests
         End Using
         Assert.Equal({"2|乙药房", "2"}, {Forms("进度条").Text, CStr(Forms("进度条").Controls("ProgressBar1").Value)})
         Assert.False(Forms("进度条").Opened)
+        Using jxc As New JxcApi.JxcServer
+            jxcApiHost = jxc.Url
+            Bound(Of WinForm.Button)(f, "创建库存点2", "Click", "ALBZwe0oasgRQiVjl").PerformClick()
+            Assert.Equal({"甲药房", "乙药房"}, jxc.Storages.Values)
+        End Using
     End Sub
 
     <Fact>
