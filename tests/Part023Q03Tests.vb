@@ -1945,4 +1945,32 @@ Public Class Part023Q03Tests
         f.Controls("type").Text = "台式"
         Assert.Equal({"供货厂商名称不能为空"}, MessageBoxes.Answer(Sub() export.PerformClick()))
     End Sub
+    <Fact>
+    Public Sub OnboardingTextNeedsAMailboxAndTheLeaveMailFillsItsPlaceholders()
+        Dim f As WinForm.Form = Session("劳资模块_人员档案_员工管理", "", "邮件标题", "离职邮件模版", "TextBox1")
+        Exec("create table 员工 (员工编号 text, 员工姓名 text, 公司邮箱 text, 省份 text, 城市 text, 提出离职时间 text)",
+             "insert into 员工 values ('E1', '张三', '', '浙江', '杭州', '2024-03-01'), ('E2', '李四', 'ls@company.example', '上海', '上海', '')")
+        Dim t As Table = Grid("劳资模块_人员档案_员工管理_Table2", "Select * From 员工")
+        Forms.Add("系统_发送入职通知短信")
+        Dim sms As WinForm.Button = Bound(Of WinForm.Button)(f, "入职短信", "Click", "ArNSpyjviS5OmSjpH")
+        Assert.Equal({"公司邮箱为空格,请先开通邮箱"}, MessageBoxes.Answer(Sub() sms.PerformClick()))
+        Assert.False(Forms("系统_发送入职通知短信").Opened)
+        t.Position = 1
+        sms.PerformClick()
+        Assert.Equal("E2", Vars("窗口传递参数文本"))
+        Assert.True(Forms("系统_发送入职通知短信").Opened)
+
+        Grid("劳资模块_人员档案_员工管理_Table1", "Select * From 员工")
+        Dim mail As WinForm.Form = Forms.Add("通用邮件模板离职")
+        For Each n As String In {"邮件标题", "离职邮件模版", "TextBox1"}
+            mail.Controls.Add(Of WinForm.TextBox)(n)
+        Next
+        mail.Controls.Add(Of WinForm.WebBrowser)("WebBrowser1")
+        mail.Controls("离职邮件模版").Text = "[姓名]([工号])于[开始办理离职日期]在[省份][城市]办理离职,[姓名]"
+        mail.Bind("AfterLoad", "A3MZrrE4TBa3UlMuv")
+        mail.Show()
+        Assert.Equal("【协作系统】【离职通知】浙江 杭州 销售 张三离职通知!", mail.Controls("邮件标题").Text)
+        Assert.Equal("张三(E1)于2024-03-01在浙江杭州办理离职,张三", mail.Controls("TextBox1").Text)
+        Assert.True(mail.TimerEnabled)
+    End Sub
 End Class
