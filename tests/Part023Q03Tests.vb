@@ -1397,6 +1397,13 @@ Public Class Part023Q03Tests
             Assert.Equal("K3*(10-1)+L3*(11-2)+M3*(12-3)+N3*(13-4)+O3*(14-5)", sheet.GetRow(2).GetCell(15).CellFormula)
             Assert.Equal("K4*(0-0)+L4*(0-0)+M4*(0-0)+N4*(0-0)+O4*(0-0)", sheet.GetRow(3).GetCell(15).CellFormula)
         End Using
+        Dim plain As String = Path.Combine(ProjectPath, "plain.xls")
+        Host.Ran.Clear()
+        Part025Tests.ChoosingFile(plain, Sub() Bound(Of WinForm.Button)(f, "下载流向数据", "Click", "下载流向数据_Click").PerformClick(), Windows.Forms.DialogResult.Yes)
+        Using book As New NPOI.HSSF.UserModel.HSSFWorkbook(IO.File.OpenRead(plain))
+            Assert.Equal(NPOI.SS.UserModel.CellType.Numeric, book.GetSheet("流向数据").GetRow(2).GetCell(19).CellType)
+        End Using
+        Assert.Equal({"Process.Start(" & plain & ")"}, Host.Ran)
     End Sub
 
     <Fact>
