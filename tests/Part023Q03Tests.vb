@@ -23,6 +23,14 @@ Public Class Part023Q03Tests
         Return c
     End Function
 
+    ''' <summary>Points the data source at a new SQLite file of the session and runs the statements there.</summary>
+    Private Shared Sub Source(ByVal name As String, ByVal file As String, ByVal ParamArray statements() As String)
+        Connections.Add(name, Path.Combine(ProjectPath, file))
+        For Each sql As String In statements
+            Call New SQLCommand With {.ConnectionName = name, .CommandText = sql}.ExecuteNonQuery()
+        Next
+    End Sub
+
     Private Shared Function Texts(ByVal t As Table, ByVal col As String) As String()
         Return t.Rows.Select(Function(r) CStr(r(col) & "")).ToArray()
     End Function
@@ -286,9 +294,7 @@ Public Class Part023Q03Tests
         Assert.Equal({"参数错误,请联系管理员"}, MessageBoxes.Answer(Sub() f.Show()))
         Assert.False(f.Opened)
 
-        Connections.Add("官网数据源", Path.Combine(ProjectPath, "web.db"))
-        Call New SQLCommand With {.ConnectionName = "官网数据源", .CommandText = "create table jobs (_Identify integer, 岗位介绍 text, 启用 bit, 部门 text, 职位 text, 发布时间 text)"}.ExecuteNonQuery()
-        Call New SQLCommand With {.ConnectionName = "官网数据源", .CommandText = "insert into jobs values (5, '<p>招聘</p>', 1, '销售部', '代表', '2024-01-02')"}.ExecuteNonQuery()
+        Source("官网数据源", "web.db", "create table jobs (_Identify integer, 岗位介绍 text, 启用 bit, 部门 text, 职位 text, 发布时间 text)", "insert into jobs values (5, '<p>招聘</p>', 1, '销售部', '代表', '2024-01-02')")
         Vars("官网招聘编辑传递ID") = 5
         Vars("官网招聘编辑传递表名") = "jobs"
         Forms("官网招聘模块").Show()
@@ -701,9 +707,7 @@ Public Class Part023Q03Tests
     Public Sub DispatchChartLabelsTheMonthOnlyWhenItChanges()
         Dim f As WinForm.Form = Session("用友_发货统计", "", "startDate", "endDate", "sql")
         Dim chart As WinForm.Chart = f.Controls.Add(Of WinForm.Chart)("Chart1")
-        Connections.Add("用友数据源", Path.Combine(ProjectPath, "u8.db"))
-        Call New SQLCommand With {.ConnectionName = "用友数据源", .CommandText = "create table DispatchList (dDate datetime, dailyTotalMoney double)"}.ExecuteNonQuery()
-        Call New SQLCommand With {.ConnectionName = "用友数据源", .CommandText = "insert into DispatchList values ('2024-01-30', 10), ('2024-01-31', 20), ('2024-02-01', 30)"}.ExecuteNonQuery()
+        Source("用友数据源", "u8.db", "create table DispatchList (dDate datetime, dailyTotalMoney double)", "insert into DispatchList values ('2024-01-30', 10), ('2024-01-31', 20), ('2024-02-01', 30)")
         f.Controls("sql").Text = "Select dDate, dailyTotalMoney From DispatchList Order By dDate"
         Exec("create table 发货 (dDate datetime, dailyTotalMoney double)")
         Grid("用友_发货统计_Table1", "Select * From 发货")
@@ -721,9 +725,7 @@ Public Class Part023Q03Tests
         Dim query As WinForm.Button = Bound(Of WinForm.Button)(f, "查询", "Click", "APvHHurUviUYcO5x7")
         Exec("create table lyg_table_caption (tableName text, fieldName text, caption text)", "create table 数据 (device_id text, v double)")
         Dim t As Table = Grid("PLC_设备数据_Table1", "Select * From 数据")
-        Connections.Add("factory", Path.Combine(ProjectPath, "factory.db"))
-        Call New SQLCommand With {.ConnectionName = "factory", .CommandText = "create table data (device_id text, v double)"}.ExecuteNonQuery()
-        Call New SQLCommand With {.ConnectionName = "factory", .CommandText = "insert into data values ('D1', 1), ('D''2', 2), ('D3', 3)"}.ExecuteNonQuery()
+        Source("factory", "factory.db", "create table data (device_id text, v double)", "insert into data values ('D1', 1), ('D''2', 2), ('D3', 3)")
         f.Controls("device_id").Text = "1,2,3,4,5,6,7"
         Assert.Equal({"无法同时选择超过6个设备"}, MessageBoxes.Answer(Sub() query.PerformClick()))
         f.Controls("device_id").Text = "D1,D'2"
@@ -1303,9 +1305,7 @@ Public Class Part023Q03Tests
     <Fact>
     Public Sub WebsiteResumeListComesFromTheAssessmentSource()
         Dim f As WinForm.Form = Session("官网简历", "")
-        Connections.Add("测评结果数据源", Path.Combine(ProjectPath, "cms.db"))
-        Call New SQLCommand With {.ConnectionName = "测评结果数据源", .CommandText = "create table cms_jobbook (姓名 text, 提交日期 datetime)"}.ExecuteNonQuery()
-        Call New SQLCommand With {.ConnectionName = "测评结果数据源", .CommandText = "insert into cms_jobbook values ('旧', '2024-01-01'), ('新', '2024-02-01')"}.ExecuteNonQuery()
+        Source("测评结果数据源", "cms.db", "create table cms_jobbook (姓名 text, 提交日期 datetime)", "insert into cms_jobbook values ('旧', '2024-01-01'), ('新', '2024-02-01')")
         Exec("create table 空 (x text)")
         Dim t As Table = Grid("官网简历_Table1", "Select * From 空")
         f.Bind("AfterLoad", "A2r2MvPJKwi5Fphte")
@@ -1510,9 +1510,7 @@ Public Class Part023Q03Tests
     <Fact>
     Public Sub NoticeDeleteNeedsARowAndTheRightThenReloadsTheList()
         Dim f As WinForm.Form = Session("证券_投资者关系", "")
-        Connections.Add("测评结果数据源", Path.Combine(ProjectPath, "cms.db"))
-        Call New SQLCommand With {.ConnectionName = "测评结果数据源", .CommandText = "create table cms_news (_Identify integer primary key, smallid integer, smallName text, title text, about text, addtime datetime)"}.ExecuteNonQuery()
-        Call New SQLCommand With {.ConnectionName = "测评结果数据源", .CommandText = "insert into cms_news values (1, 16, '公告', '年报', '', '2024-01-01'), (2, 17, '公告', '季报', '', '2024-02-01'), (3, 5, '新闻', '其他', '', '2024-03-01')"}.ExecuteNonQuery()
+        Source("测评结果数据源", "cms.db", "create table cms_news (_Identify integer primary key, smallid integer, smallName text, title text, about text, addtime datetime)", "insert into cms_news values (1, 16, '公告', '年报', '', '2024-01-01'), (2, 17, '公告', '季报', '', '2024-02-01'), (3, 5, '新闻', '其他', '', '2024-03-01')")
         Exec("create table 公告 (编号 integer, 公告标题 text)")
         Dim t As Table = Grid("证券_投资者关系_Table1", "Select * From 公告")
         Dim delete As WinForm.Button = Bound(Of WinForm.Button)(f, "删除", "Click", "AIywawfZMpoyd46jS")
@@ -1631,6 +1629,7 @@ Public Class Part023Q03Tests
         f.Close()
         Assert.Equal({0, ""}, {Vars("窗口传递参数数字"), Vars("窗口传递参数文本")})
     End Sub
+
     ''' <summary>An .xls file of one sheet per entry, each sheet's rows as given.</summary>
     Private Shared Function Workbook(ByVal name As String, ByVal ParamArray sheets() As KeyValuePair(Of String, String()())) As String
         Dim file As String = Path.Combine(ProjectPath, name)
@@ -1677,6 +1676,7 @@ Public Class Part023Q03Tests
         Assert.Equal({"来源一", "来源二"}, Texts(map, "来源字段"))
         Assert.Equal("|id|畅迪1号|畅迪2号|畅迪3号|畅迪4号|畅迪5号|年|月", map.Cols("接收字段").ComboList)
     End Sub
+
     <Fact>
     Public Sub SalarySupermarketOpensOnThePayrollMonthAndHeadcountsGroupByCompanyTypeStaffTypeAndDepartment()
         Dim f As WinForm.Form = Session("薪资模块_薪资数据表超市", "", "y", "m", "应出勤天数", "Label1")
@@ -1697,6 +1697,7 @@ Public Class Part023Q03Tests
         Dim groups = Enumerable.Range(0, t.Rows.Count(True)).Select(Function(i) t.Rows(i, True)).Where(Function(r) r.IsGroup).Select(Function(r) CStr(r("staffId")))
         Assert.Equal({"正式 合计:3人", "销售 合计:1人", "销售部 合计:1人", "非销售 合计:2人", "财务 合计:2人"}, groups)
     End Sub
+
     <Fact>
     Public Sub TemplateEditorOpensOnTheChosenTemplateAndSyncsTheEditor()
         Dim f As WinForm.Form = Session("招聘模块_简历库", "")
@@ -1728,16 +1729,14 @@ Public Class Part023Q03Tests
         editor.Raise("TimerTick")
         Assert.Equal("<p>新</p>", editor.Controls("内容").Text)
     End Sub
+
     <Fact>
     Public Sub GateHeadcountCountsDistinctMorningEntriesForEachOf241Days()
         Dim f As WinForm.Form = Session("考勤管理_门禁人数", "")
-        Connections.Add("考勤机数据源新", Path.Combine(ProjectPath, "gate.db"))
         Dim today As String = Date.Today.ToString("yyyy-MM-dd")
-        For Each sql As String In {"create table mj_jl_real (user_serial integer, jl_sj datetime, Gate_bh text)", "create table st_door_real (bh text)",
-                                   "insert into mj_jl_real values (1, '" & today & " 08:00:00', '2019121113400705'), (1, '" & today & " 08:30:00', '2019121113514431'), (2, '" & today & " 07:00:00', '2019121113400705'), " &
-                                   "(3, '" & today & " 10:00:00', '2019121113400705'), (4, '" & today & " 08:00:00', '9'), (0, '" & today & " 08:00:00', '2019121113400705')"}
-            Call New SQLCommand With {.ConnectionName = "考勤机数据源新", .CommandText = sql}.ExecuteNonQuery()
-        Next
+        Source("考勤机数据源新", "gate.db", "create table mj_jl_real (user_serial integer, jl_sj datetime, Gate_bh text)", "create table st_door_real (bh text)",
+               "insert into mj_jl_real values (1, '" & today & " 08:00:00', '2019121113400705'), (1, '" & today & " 08:30:00', '2019121113514431'), (2, '" & today & " 07:00:00', '2019121113400705'), " &
+               "(3, '" & today & " 10:00:00', '2019121113400705'), (4, '" & today & " 08:00:00', '9'), (0, '" & today & " 08:00:00', '2019121113400705')")
         Exec("create table 空 (x text)")
         Dim t As Table = Grid("考勤管理_门禁人数_Table1", "Select * From 空")
         f.Bind("AfterLoad", "AnL23gmhktfQLUgpf")
@@ -1746,6 +1745,7 @@ Public Class Part023Q03Tests
         Assert.Equal({Date.Today, Date.Today.AddDays(-1)}, {CDate(t.Rows(0)("日期")), CDate(t.Rows(1)("日期"))})
         Assert.Equal({2, 0}, {CInt(t.Rows(0)("人数")), CInt(t.Rows(1)("人数"))})
     End Sub
+
     <Fact>
     Public Sub DayCellOpensTheMarkerWithTheRowIdAndItsStateColumn()
         Dim f As WinForm.Form = Session("考勤管理_非销考勤历史", "")
@@ -1761,6 +1761,7 @@ Public Class Part023Q03Tests
         Assert.Equal("7|state12", Vars("窗口传递参数文本"))
         Assert.True(marker.Opened)
     End Sub
+
     <Fact>
     Public Sub RuleBuilderJoinsTheTickedTermsAndSettingsSaveNeedsTheirFields()
         Dim f As WinForm.Form = Session("点刺_规则公式", "")
@@ -1800,6 +1801,7 @@ Public Class Part023Q03Tests
         Assert.Equal("按月", getScalar("", "select 计算模式备注 from 设定"))
         Assert.False(g.Opened)
     End Sub
+
     <Fact>
     Public Sub StaffSearchLeavesOutThoseAlreadyChosenAndThirdTierListSkipsRelatedOnes()
         Dim f As WinForm.Form = Session("代表可选客户", "")
@@ -1827,6 +1829,7 @@ Public Class Part023Q03Tests
         g.Show()
         Assert.Equal({"丙", "乙"}, Texts(third, "name"))
     End Sub
+
     <Fact>
     Public Sub StatusTreeLoadsTheStatusOrTheTalentPoolAPageAtATime()
         Dim f As WinForm.Form = Session("招聘模块_简历状态", "", "Label1")
@@ -1846,6 +1849,7 @@ Public Class Part023Q03Tests
         Assert.Equal({"丙", "乙"}, Texts(t, "姓名"))
         Assert.Equal("预计到岗时间", t.Sort)
     End Sub
+
     <Fact>
     Public Sub OrderSubtotalsRewriteEachGroupAsCountAndAmount()
         Dim f As WinForm.Form = Session("医易网_订单查询", "")
@@ -1860,6 +1864,7 @@ Public Class Part023Q03Tests
         Assert.Equal("-", t.Rows(3)("province"))
         Assert.Equal(200, t.Cols("city").Width)
     End Sub
+
     <Fact>
     Public Sub NewCustomerGetsALicenceGridWithItsCategoriesAndTheCompanyBoxFiltersWhileDropped()
         Dim f As WinForm.Form = Session("商务模块_客户管理_新增客户", "")
@@ -1887,6 +1892,7 @@ Public Class Part023Q03Tests
         box.Raise("TextChanged")
         Assert.Equal(2, companies.Rows.Count)
     End Sub
+
     <Fact>
     Public Sub LabelSplitsLongAddressesAndShipmentLockFollowsItsFlags()
         Dim fields As String() = {"寄件人", "寄件人1", "寄件单位", "寄件地址", "寄件人联系电话", "收件人", "收件单位", "收件人联系电话", "Label11", "Label02"}
@@ -1912,6 +1918,7 @@ Public Class Part023Q03Tests
         Assert.True(g.Controls("logistics").Enabled AndAlso g.Controls("remark").Enabled AndAlso g.Controls("保存").Visible)
         Assert.False(g.Controls("trackingNo").Enabled OrElse g.Controls("cSOCode").Enabled)
     End Sub
+
     <Fact>
     Public Sub InventoryRowRefreshCopiesTheStorageAndItsItemFromTheDataSource()
         Dim f As WinForm.Form = Session("物料管理_库存", "")
@@ -1939,6 +1946,7 @@ Public Class Part023Q03Tests
         a.Raise("TextChanged")
         Assert.Equal("1=1", assets.Filter)
     End Sub
+
     <Fact>
     Public Sub SelectionReportNeedsItsTitleFieldsAndEverySupplierName()
         Dim f As WinForm.Form = Session("设备选型", "", "deviceName", "basicRequirement", "type")
@@ -1952,6 +1960,7 @@ Public Class Part023Q03Tests
         f.Controls("type").Text = "台式"
         Assert.Equal({"供货厂商名称不能为空"}, MessageBoxes.Answer(Sub() export.PerformClick()))
     End Sub
+
     <Fact>
     Public Sub OnboardingTextNeedsAMailboxAndTheLeaveMailFillsItsPlaceholders()
         Dim f As WinForm.Form = Session("劳资模块_人员档案_员工管理", "", "邮件标题", "离职邮件模版", "TextBox1")
