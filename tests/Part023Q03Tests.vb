@@ -31,6 +31,20 @@ Public Class Part023Q03Tests
         Next
     End Sub
 
+    ''' <summary>Clicks a button bound to the handler: without the right it shows the message and the form stays closed,
+    ''' with it the form opens. Returns the button.</summary>
+    Private Shared Function RightOpens(ByVal f As WinForm.Form, ByVal handler As String, ByVal message As String, ByVal right As String, ByVal target As String) As WinForm.Button
+        Forms.Add(target)
+        Dim b As WinForm.Button = Bound(Of WinForm.Button)(f, handler, "Click", handler)
+        Assert.Equal({message}, MessageBoxes.Answer(Sub() b.PerformClick()))
+        Assert.False(Forms(target).Opened)
+        _初始加载权限 = "【" & right & "】"
+        Threading.Thread.Sleep(1000)
+        b.PerformClick()
+        Assert.True(Forms(target).Opened)
+        Return b
+    End Function
+
     Private Shared Function Texts(ByVal t As Table, ByVal col As String) As String()
         Return t.Rows.Select(Function(r) CStr(r(col) & "")).ToArray()
     End Function
@@ -38,13 +52,7 @@ Public Class Part023Q03Tests
     <Fact>
     Public Sub NewEmployeeNeedsTheEditRightAndTheCertificateIsNamedAfterTheEmployee()
         Dim f As WinForm.Form = Session("劳资模块_人员档案", "")
-        Forms.Add("劳资模块_人员档案_新增员工new")
-        Dim add As WinForm.Button = Bound(Of WinForm.Button)(f, "新增员工", "Click", "A6MplhMjxTweXQoeK")
-        Assert.Equal({"您好,您没有权限"}, MessageBoxes.Answer(Sub() add.PerformClick()))
-        Assert.False(Forms("劳资模块_人员档案_新增员工new").Opened)
-        _初始加载权限 = "【劳资_日常工作_人员档案_人员信息编辑】"
-        add.PerformClick()
-        Assert.True(Forms("劳资模块_人员档案_新增员工new").Opened)
+        RightOpens(f, "A6MplhMjxTweXQoeK", "您好,您没有权限", "劳资_日常工作_人员档案_人员信息编辑", "劳资模块_人员档案_新增员工new")
 
         Exec("create table 员工 (员工编号 text, 员工姓名 text)", "insert into 员工 values ('E1', '张三')")
         Grid("劳资模块_人员档案_员工管理_Table1", "Select * From 员工")
@@ -112,14 +120,8 @@ Public Class Part023Q03Tests
         Assert.Equal({"该员工已选取"}, MessageBoxes.Answer(Sub() pick.PerformClick()))
         Assert.Single(list.Items)
 
-        Forms.Add("通用邮件模板新")
-        Dim edit As WinForm.Button = Bound(Of WinForm.Button)(f, "编辑模板", "Click", "EditResignationMailTemplateButton_Click")
-        Assert.Equal({"你没有权限"}, MessageBoxes.Answer(Sub() edit.PerformClick()))
-        Assert.False(Forms("通用邮件模板新").Opened)
-        _初始加载权限 = "【劳资_日常工作_人员档案_非销入职通知模板编辑】"
-        edit.PerformClick()
+        RightOpens(f, "EditResignationMailTemplateButton_Click", "你没有权限", "劳资_日常工作_人员档案_非销入职通知模板编辑", "通用邮件模板新")
         Assert.Equal("销售离职通知邮件模板", Vars("窗口传递参数文本"))
-        Assert.True(Forms("通用邮件模板新").Opened)
     End Sub
 
     <Fact>
@@ -451,14 +453,7 @@ Public Class Part023Q03Tests
     <Fact>
     Public Sub NewRebateNeedsOneOfThreeRights()
         Dim f As WinForm.Form = Session("商务模块_流向管理新", "")
-        Forms.Add("商务模块_流向管理新_返利管理")
-        Dim add As WinForm.Button = Bound(Of WinForm.Button)(f, "新增返利", "Click", "AtE8PKHcpuV4wi2vp")
-        Assert.Equal({"你没有权限"}, MessageBoxes.Answer(Sub() add.PerformClick()))
-        Assert.False(Forms("商务模块_流向管理新_返利管理").Opened)
-        _初始加载权限 = "【商务_销售_商务销售管理_协调主管】"
-        Threading.Thread.Sleep(1000)
-        add.PerformClick()
-        Assert.True(Forms("商务模块_流向管理新_返利管理").Opened)
+        RightOpens(f, "AtE8PKHcpuV4wi2vp", "你没有权限", "商务_销售_商务销售管理_协调主管", "商务模块_流向管理新_返利管理")
 
         Dim nums As String = "cd1Num,cd2Num,cd3Num,cd4Num,cd5Num,moneyTotal,backMoneyTotal,moneyTotalFinal"
         Exec("create table 返利 (name text, secondSalor text, firstSalor text, province text, drugType text, " & String.Join(", ", nums.Split(","c).Select(Function(c) c & " double")) & ")",
