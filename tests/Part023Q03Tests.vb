@@ -45,6 +45,12 @@ Public Class Part023Q03Tests
         Return b
     End Function
 
+    ''' <summary>Types the text into the control and raises the event its handler is bound to.</summary>
+    Private Shared Sub Typed(ByVal c As WinForm.Control, ByVal evt As String, ByVal text As String)
+        c.Text = text
+        c.Raise(evt)
+    End Sub
+
     Private Shared Function Texts(ByVal t As Table, ByVal col As String) As String()
         Return t.Rows.Select(Function(r) CStr(r(col) & "")).ToArray()
     End Function
@@ -68,17 +74,14 @@ Public Class Part023Q03Tests
                                         "劳动合同期限类别", "试用到期日期", "试用期限")
         Dim term As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "合同期限", "TextChanged", "A76CXpoGUIR9JRv3E")
         f.Controls("合同开始日期").Text = "2024-01-31"
-        term.Text = "1"
-        term.Raise("TextChanged")
+        Typed(term, "TextChanged", "1")
         Assert.Equal(#2/29/2024#, CDate(f.Controls("合同到期日期").Text))
 
         Dim type As WinForm.ComboBox = Bound(Of WinForm.ComboBox)(f, "合同类型", "ValueChanged", "合同类型_ValueChanged")
-        type.Text = "试用合同"
-        type.Raise("ValueChanged")
+        Typed(type, "ValueChanged", "试用合同")
         Assert.False(term.Enabled)
         Assert.True(f.Controls("试用期限").Enabled)
-        type.Text = "劳动合同"
-        type.Raise("ValueChanged")
+        Typed(type, "ValueChanged", "劳动合同")
         Assert.True(term.Enabled)
         Assert.False(f.Controls("试用期限").Enabled)
     End Sub
@@ -228,12 +231,10 @@ Public Class Part023Q03Tests
     Public Sub EvaluationGuidanceFollowsTheCategoryAndGeneratingNeedsEitherRight()
         Dim f As WinForm.Form = Session("人员评估", "", "填写要求", "Label15")
         Dim category As WinForm.ComboBox = Bound(Of WinForm.ComboBox)(f, "类别", "ValueChanged", "AwzRxqg1DrJ5EYIoS")
-        category.Text = "人员基本素质"
-        category.Raise("ValueChanged")
+        Typed(category, "ValueChanged", "人员基本素质")
         Assert.StartsWith("抗压能力", f.Controls("填写要求").Text)
         Assert.True(f.Controls("Label15").Visible)
-        category.Text = "其他"
-        category.Raise("ValueChanged")
+        Typed(category, "ValueChanged", "其他")
         Assert.Equal("填写要求", f.Controls("填写要求").Text)
         Assert.False(f.Controls("Label15").Visible)
 
@@ -386,12 +387,10 @@ Public Class Part023Q03Tests
     Public Sub CardTypeFillsTheBankAndFeeBudgetComputesUsableAndSurplus()
         Dim f As WinForm.Form = Session("销售模块_银行卡管理_新增", "", "银行类型")
         Dim card As WinForm.ComboBox = Bound(Of WinForm.ComboBox)(f, "卡类型", "TextChanged", "Ar7ZVoVmTRs0j4fFg")
-        card.Text = "工行卡"
-        card.Raise("TextChanged")
+        Typed(card, "TextChanged", "工行卡")
         Assert.Equal("中国工商银行", f.Controls("银行类型").Text)
         Assert.False(f.Controls("银行类型").Enabled)
-        card.Text = "消费卡"
-        card.Raise("TextChanged")
+        Typed(card, "TextChanged", "消费卡")
         Assert.Equal("", f.Controls("银行类型").Text)
         Assert.True(f.Controls("银行类型").Enabled)
 
@@ -492,8 +491,7 @@ Public Class Part023Q03Tests
             f.Controls.Add(Of WinForm.Button)("button" & i)
         Next
         Dim status As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "status", "TextChanged", "AS4AowxCIhq7dRvft")
-        status.Text = "已提交"
-        status.Raise("TextChanged")
+        Typed(status, "TextChanged", "已提交")
         Assert.Equal({False, False, False, False, False, False, True, True, True}, Enumerable.Range(1, 9).Select(Function(i) CBool(f.Controls("button" & i).Enabled)))
         Assert.True(CBool(f.Controls("applyDate").ReadOnly))
 
@@ -791,8 +789,7 @@ Public Class Part023Q03Tests
     Public Sub MailboxGetsTheDomainOnceAndWorkOrdersToggleTheirFilter()
         Dim f As WinForm.Form = Session("系统_开通邮箱", "", "公司邮箱状态")
         Dim mail As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "公司邮箱", "LostFocus", "AfWwNJ2SzhEA8YKPC")
-        mail.Text = "zhang"
-        mail.Raise("LostFocus")
+        Typed(mail, "LostFocus", "zhang")
         Assert.Equal({"zhang@company.example", "正常"}, {mail.Text, f.Controls("公司邮箱状态").Text})
         mail.Text = "li@other.example"
         f.Controls("公司邮箱状态").Text = ""
@@ -883,14 +880,12 @@ Public Class Part023Q03Tests
              "insert into 员工 values ('E1', 'O''Brien', 'ob@corp.example', '销售', 30), ('E2', '张三', 'zs@corp.example', 'Bro', 40)")
         Dim t As Table = Grid("劳资模块_员工查询_Table1", "Select * From 员工")
         Dim box As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "查询", "TextChanged", "EmployeeSearchBox_TextChanged")
-        box.Text = "O'Brien"
-        box.Raise("TextChanged")
+        Typed(box, "TextChanged", "O'Brien")
         Assert.Equal("员工编号 like '%O''Brien%' or 员工姓名 like '%O''Brien%' or 公司邮箱 like '%O''Brien%' or 部门分组 like '%O''Brien%'", t.Filter)
         Assert.Equal({"E1"}, Texts(t, "员工编号"))
 
         Dim all As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "全文", "TextChanged", "AZX9uLNOwfiiLOAHK")
-        all.Text = "Br"
-        all.Raise("TextChanged")
+        Typed(all, "TextChanged", "Br")
         Assert.Equal(" 员工编号 like '%Br%' or 员工姓名 like '%Br%' or 公司邮箱 like '%Br%' or 部门分组 like '%Br%'", t.Filter)
         Assert.Equal({"E1", "E2"}, Texts(t, "员工编号"))
     End Sub
@@ -994,8 +989,7 @@ Public Class Part023Q03Tests
         Dim query As WinForm.Button = Bound(Of WinForm.Button)(f, "button1", "Click", "AyYfhsOyUpCFJHK92")
         query.Value = #5/20/2024#
         Dim param As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "参数", "TextChanged", "A7GDrzbnuCQEQIwps")
-        param.Text = "2024|5|E1|来源窗口|来源表"
-        param.Raise("TextChanged")
+        Typed(param, "TextChanged", "2024|5|E1|来源窗口|来源表")
         Assert.Equal({"2024", "5", "E1", "来源窗口", "来源表"}, {"y", "m", "staffId", "sourceWindow", "sourceTable"}.Select(Function(n) CStr(f.Controls(n).Text)))
         Assert.Equal(#5/1/2024#, query.Value)
     End Sub
@@ -1050,11 +1044,9 @@ Public Class Part023Q03Tests
         Exec("create table 字段 (v integer, s text)")
         Grid("字段表", "Select * From 字段")
         f.Controls("tableName").Text = "字段表"
-        field.Text = "s"
-        field.Raise("TextChanged")
+        Typed(field, "TextChanged", "s")
         Assert.Equal("等于|包含", operators.ComboList)
-        field.Text = "v"
-        field.Raise("TextChanged")
+        Typed(field, "TextChanged", "v")
         Assert.Equal("大于|大于等于|等于|小于等于|小于", operators.ComboList)
 
         Exec("create table 条件2 (condition text)", "insert into 条件2 values ('v > 2'), ('v < 9'), ('v <> 5')")
@@ -1480,11 +1472,9 @@ Public Class Part023Q03Tests
         Exec("create table 区域 (地区编码 text, 地区名称 text)", "insert into 区域 values ('86', '中国'), ('8633', '浙江'), ('863301', '杭州'), ('86330102', '上城')")
         Grid("基础档案_行政区域", "Select * From 区域")
         Dim code As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "地区编码", "TextChanged", "AudE2hu7vDmXC9Wob")
-        code.Text = "86330102"
-        code.Raise("TextChanged")
+        Typed(code, "TextChanged", "86330102")
         Assert.Equal({"中国", "浙江", "杭州", "上城"}, {"国", "省", "市", "县"}.Select(Function(n) CStr(f.Controls(n).Text)))
-        code.Text = "8633"
-        code.Raise("TextChanged")
+        Typed(code, "TextChanged", "8633")
         Assert.Equal({"中国", "浙江", "", ""}, {"国", "省", "市", "县"}.Select(Function(n) CStr(f.Controls(n).Text)))
     End Sub
 
@@ -1534,11 +1524,9 @@ Public Class Part023Q03Tests
         f.Controls("电脑账号参数").Text = "corp\*电脑用户名*"
         f.Controls("email").Text = "zs@company.example"
         Dim user As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "username", "TextChanged", "Aua9vr7nfpvAIevWC")
-        user.Text = " zs "
-        user.Raise("TextChanged")
+        Typed(user, "TextChanged", " zs ")
         Assert.Equal("账号:corp\zs 邮箱:zs@company.example", f.Controls("信息账号").Text)
-        user.Text = ""
-        user.Raise("TextChanged")
+        Typed(user, "TextChanged", "")
         Assert.Equal("账号: 邮箱:zs@company.example", f.Controls("信息账号").Text)
     End Sub
 
@@ -1808,11 +1796,9 @@ Public Class Part023Q03Tests
         Grid("代表可选客户_Table2", "Select * From 已选")
         Dim staff As Table = Grid("代表可选客户_Table3", "Select * From 员工")
         Dim search As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "搜索", "TextChanged", "AakuIbhI5KxTl44rP")
-        search.Text = "张"
-        search.Raise("TextChanged")
+        Typed(search, "TextChanged", "张")
         Assert.Equal({"E2"}, Texts(staff, "员工编号"))
-        search.Text = ""
-        search.Raise("TextChanged")
+        Typed(search, "TextChanged", "")
         Assert.Equal({"E2", "E3"}, Texts(staff, "员工编号"))
 
         Dim g As WinForm.Form = Forms.Add("商务模块_新增返利_三级分销")
@@ -1877,14 +1863,12 @@ Public Class Part023Q03Tests
         Exec("create table 商业 (单位名称 text, 区域 text, 地址 text, 联系人 text)", "insert into 商业 values ('甲医药', '华东', '', ''), ('乙公司', '华北', '', '')")
         Dim companies As Table = Grid("商业公司客户选择窗口_Table1", "Select * From 商业")
         Dim box As WinForm.DropDownBox = Bound(Of WinForm.DropDownBox)(f, "商业公司", "TextChanged", "AdXU6SpfUrdqA6xom")
-        box.Text = "华东"
-        box.Raise("TextChanged")
+        Typed(box, "TextChanged", "华东")
         Assert.Equal(2, companies.Rows.Count)
         box.OpenDropDown()
         box.Raise("TextChanged")
         Assert.Equal({"甲医药"}, Texts(companies, "单位名称"))
-        box.Text = ""
-        box.Raise("TextChanged")
+        Typed(box, "TextChanged", "")
         Assert.Equal(2, companies.Rows.Count)
     End Sub
 
