@@ -73,7 +73,7 @@ Partial Public Module UserCode
 
         Else
             OO.Tables.Item("V招聘模块_招聘人才库").Current.Item("isForeignMobile") = 0  '不是国外手机号
-            If OO.Functions.Execute("手机号码合规性校验", OO.Tables.Item("V招聘模块_招聘人才库").Current.Item("联系电话")) Then '不合规  清除手机号
+            If Not OO.Functions.Execute("手机号码合规性校验", OO.Tables.Item("V招聘模块_招聘人才库").Current.Item("联系电话")) Then '不合规  清除手机号
                 OO.Tables.Item("V招聘模块_招聘人才库").Current.Item("联系电话") = ""
             End If
         End If
