@@ -4,9 +4,11 @@ Imports Xunit
 
 ''' <summary>023_Foxtable, the jobs of shared/jobs/jobs-023-q02.md: each raised through its handler as the host binds it.</summary>
 Public Class Part023Q02Tests
+    Private Shared ReadOnly culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
 
     ''' <summary>A session with 023 loaded; with grants, the user E001 holding those permission tokens is signed in.</summary>
     Private Shared Function Begin(Optional ByVal grants As String = Nothing, Optional ByVal role As String = "专员") As String
+        Threading.Thread.CurrentThread.CurrentCulture = culture
         Dim dir As String = Start("023_Foxtable")
         If grants IsNot Nothing Then
             Connections.Add(DtSourceOne, Path.Combine(dir, "data.db"))
@@ -279,5 +281,205 @@ Public Class Part023Q02Tests
         Ctl(Of WinForm.Button)(f, "分类", "审计部_AfterRowSelect").PerformClick()
         Dim saved As DataTable = New SQLCommand With {.CommandText = "select departmentZQ from 部门 order by staffId"}.ExecuteReader()
         Assert.Equal({"财务中心", "审计部", "合规中心", ""}, saved.DataRows.Select(Function(r) CStr(r("departmentZQ") & "")))
+    End Sub
+
+    ''' <summary>The handlers join dates into SQL as the culture writes them; these tests' data sources keep
+    ''' ISO dates, so the thread's culture writes dates that way (restored by the next Begin).</summary>
+    Private Shared Sub IsoDates()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("sv-SE")
+    End Sub
+
+    ''' <summary>Waits out the one-second guard against repeated clicks (ZM禁止连击).</summary>
+    Private Shared Sub Rest()
+        Threading.Thread.Sleep(1100)
+    End Sub
+
+    ' J023.PAY.1
+    <Fact>
+    Public Sub SocialInsuranceTreeFiltersByTheNodesPath()
+        Begin()
+        Exec("create table 社保 (_Identify integer primary key, moneyBeClear integer, 社保类型 text, 职员身份 text, 所属公司 text, 员工编号 text)",
+             "insert into 社保 (moneyBeClear, 社保类型, 职员身份, 所属公司, 员工编号) values (0, null, '销售', null, 'a'), (0, '城镇', '销售', null, 'b'), (1, null, '销售', null, 'c'), (0, null, '销售', '甲', 'd')")
+        Dim f As WinForm.Form = Forms.Add("社保公积金")
+        Dim tree As WinForm.TreeView = Ctl(Of WinForm.TreeView)(f, "TreeView1", "AefZjMb0NDl1lZoh3", "NodeMouseClick")
+        Dim t As Table = Grid("社保公积金_Table1", "Select * From 社保")
+        tree.Raise("NodeMouseClick", tree.Nodes.Add("无").Nodes.Add("销售").Nodes.Add("无数据"))
+        Assert.Equal({"a"}, Col(t, "员工编号"))
+        tree.Raise("NodeMouseClick", tree.Nodes.Add("甲"))
+        Assert.Equal({"d"}, Col(t, "员工编号"))
+    End Sub
+
+    <Fact>
+    Public Sub DifferenceRowCopiesThePersonUnlessLocked()
+        Begin()
+        Exec("create table 社保 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 年 text, 月 text, 所属公司 text, 社保基数 integer, 社保类型 text, 是否计入工资 text, id integer, beLocked integer)",
+             "insert into 社保 (员工编号, 员工姓名, 年, 月, 所属公司, 社保基数, 社保类型, beLocked) values ('O''1', '张', '2024', '3', '甲', 5000, '城镇', 0), ('2', '李', '2024', '3', '甲', 4000, '城镇', 1)")
+        Dim f As WinForm.Form = Forms.Add("社保公积金")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "差额", "AGkcoOODttts7BTdX")
+        Dim t As Table = Grid("社保公积金_Table1", "Select * From 社保")
+        t.Position = 1
+        Assert.Equal({"已锁定,无法新增差额"}, Msgs(Sub() b.PerformClick()))
+        Assert.Equal(2, t.Rows.Count)
+        t.Position = 0
+        b.PerformClick()
+        Assert.Equal(2, t.Rows.Count)
+        Assert.Equal({"O'1", "张", "2024", "3", "甲", "5000", "城镇", "是"}, {"员工编号", "员工姓名", "年", "月", "所属公司", "社保基数", "社保类型", "是否计入工资"}.Select(Function(c) CStr(t.Rows(1)(c))))
+    End Sub
+
+    ' J023.PAY.2
+    <Fact>
+    Public Sub OtherWithholdingFillsFromThePassedStaffAndPeriod()
+        Dim dir As String = Begin()
+        Connections.Add("精武门最高数据源", Path.Combine(dir, "data.db"))
+        Exec("create table ralrinor_hr_paymentStaff_record_otherWithholding (staffId text, staffName text, withholdingType text, withholdingMoney real, belongedYear text, belongedMonth text)",
+             "insert into ralrinor_hr_paymentStaff_record_otherWithholding values ('1001', '张', '房租', 300, '2024', '3'), ('1001', '张', '房租', 200, '2024', '4'), ('1002', '李', '水电', 50, '2024', '3')")
+        Dim f As WinForm.Form = Forms.Add("其他代扣明细")
+        f.Bind("AfterLoad", "其他代扣明细_Load")
+        Dim t As Table = Grid("其他代扣明细_Table1", "Select 1 As x")
+        Vars("窗口传递参数文本") = "1001|2024|3"
+        f.Open()
+        Assert.Equal("", Vars("窗口传递参数文本"))
+        Assert.Equal({"300"}, Col(t, "其他代扣金额"))
+        Assert.Equal("房租", t.Rows(0)("其他代扣类型"))
+    End Sub
+
+    ' J023.PAY.3
+    <Fact>
+    Public Sub PaySlipsMailEachUnsentRowAndSaveItsResult()
+        Begin()
+        Exec("create table 工资条 (_Identify integer primary key, 工号 integer, 姓名 text, 个人邮箱 text, 发送状态 integer, 发送结果 text, 实发工资 real, " &
+             "出勤天数, 基本工资, 岗位津贴, 缺勤应扣, 病假小时, 病假工资, 考勤扣罚, 工资调整, 加班工资, 考核工资, 奖金, 其他, 工资总额, 社保, 公积金, 个调税, 其他代扣, 其他补贴)",
+             "insert into 工资条 (工号, 姓名, 个人邮箱, 发送结果, 实发工资) values (1, '甲', 'a@x.example', '发送成功', 1), (2, '乙', 'b@x.example', '', 3456.5)",
+             "create table 说明 (销售员工资条说明 text)", "insert into 说明 values ('说明')")
+        Dim t As Table = Grid("劳资人事_工资条", "Select * From 工资条")
+        Grid("劳资人事_工资说明", "Select * From 说明")
+        Dim bar As WinForm.ProgressBar = Ctl(Of WinForm.ProgressBar)(Forms.Add("进度条"), "ProgressBar1")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("工资条"), "发送", "AsF6U2Id68NzcLawf")
+        Using smtp As New Smtp.SmtpServer
+            mailHost = "127.0.0.1"
+            Assert.Equal({"销售员工资条发送完毕!"}, Msgs(Sub() b.PerformClick()))
+            Dim mail As Smtp.ReceivedMail = smtp.Messages.Take()
+            Assert.Equal({"b@x.example"}, mail.Recipients)
+            Assert.Equal(0, smtp.Messages.Count)
+        End Using
+        Assert.Equal(2, bar.Value)
+        Dim saved As DataTable = New SQLCommand With {.CommandText = "select 发送结果 from 工资条 order by 工号"}.ExecuteReader()
+        Assert.Equal({"发送成功", "发送成功"}, saved.DataRows.Select(Function(r) CStr(r("发送结果"))))
+        Assert.False(Forms("进度条").Opened)
+    End Sub
+
+    ' J023.PAY.4
+    <Fact>
+    Public Sub CardTypeSetsAndLocksTheBankOrFreesIt()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("个人工具_银行卡录入")
+        Dim kind As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "卡类型", "ACIAUpzD4qWm9CFBy", "ValueChanged")
+        Dim bank As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "银行类型")
+        kind.Text = "建行卡"
+        kind.Raise("ValueChanged")
+        Assert.Equal("中国建设银行", bank.Text)
+        Assert.False(bank.Enabled)
+        kind.Text = "消费卡"
+        kind.Raise("ValueChanged")
+        Assert.Equal("", bank.Text & "")
+        Assert.True(bank.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub RentFormLoadsTheConfirmedMonthAndHidesRowsWithThePermission()
+        Begin("【销售协调_人员_办事处_劳资不可见】")
+        Dim shifted As Date = Now.AddDays(-15)
+        Exec("create table 房租 (staffName text, status1 text, rentYear integer, rentMonth integer, lzNotSee integer, staffId, dormName, rent, deposit, moneyTotal, department, startTime, endTime, type, days, daysTotal, rentTotal, city, company, xtName, dormChief, workStatus, remark)",
+             "insert into 房租 (staffName, status1, rentYear, rentMonth, lzNotSee) values ('a', '已确认', " & shifted.Year & ", " & shifted.Month & ", null), ('b', '已确认', " & shifted.Year & ", " & shifted.Month & ", 1), ('c', '未确认', " & shifted.Year & ", " & shifted.Month & ", 0)")
+        Dim f As WinForm.Form = Forms.Add("办事处房租")
+        f.Bind("AfterLoad", "A9ceiqy1QJznsicJ8")
+        Dim month As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "rentMonth")
+        Ctl(Of WinForm.TextBox)(f, "rentYear")
+        Ctl(Of WinForm.TextBox)(f, "Label1")
+        Dim t As Table = Host.AddTable("办事处房租_Table1", "", "Select * From 房租")
+        f.Open()
+        Assert.Equal(shifted.Month, CInt(month.Value))
+        Assert.Equal({"a"}, Col(t, "staffName"))
+    End Sub
+
+    ' J023.ATT.1
+    <Fact>
+    Public Sub ClockInLoadHidesTheDaysTheMonthLacks()
+        Begin()
+        Dim cols As String = String.Join(", ", Enumerable.Range(1, 31).Select(Function(d) "day" & d & "A text, day" & d & "B text"))
+        Exec("create table 打卡 (staffId text, 部门分组 text, belongedYear text, belongedMonth text, " & cols & ")", "insert into 打卡 (staffId, 部门分组, belongedYear, belongedMonth) values ('1', 'X', '2023', '2')")
+        Dim f As WinForm.Form = Forms.Add("考勤表")
+        Dim y As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "年"), m As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "月份")
+        Ctl(Of WinForm.TextBox)(f, "y")
+        Ctl(Of WinForm.TextBox)(f, "m")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "加载", "AKm5bpm7CvjCi6F7b")
+        Dim t As Table = Host.AddTable("考勤表_Table2", "", "Select * From 打卡 a")
+        Dim shown = Function() {29, 30, 31}.Select(Function(d) t.Cols("day" & d & "A").Visible AndAlso t.Cols("day" & d & "B").Visible).ToArray()
+        y.Value = 2023
+        m.Value = 2
+        b.PerformClick()
+        Assert.Equal({False, False, False}, shown())
+        Assert.Equal(1, t.Rows.Count)
+        y.Value = 2024
+        b.PerformClick()
+        Assert.Equal({True, False, False}, shown())
+        m.Value = 4
+        b.PerformClick()
+        Assert.Equal({True, True, False}, shown())
+    End Sub
+
+    ' J023.ATT.2
+    <Fact>
+    Public Sub SignInQueryRefusesAFutureDateAndLoadsTheDay()
+        Begin()
+        IsoDates()
+        Dim d1 As String = Today.AddDays(-1).ToString("yyyy-MM-dd")
+        Exec("create table 签到 (id integer, createTime text, status integer, sType text)", "create table 员工 (id integer, 职员身份 text)",
+             "insert into 签到 values (1, '" & d1 & " 09:00:00', 0, 'signin'), (2, '" & d1 & " 10:00:00', 1, 'signin'), (3, '" & Today.AddDays(-3).ToString("yyyy-MM-dd") & " 10:00:00', 0, 'signin')",
+             "insert into 员工 values (1, '销售'), (2, '销售'), (3, '销售')")
+        Dim f As WinForm.Form = Forms.Add("代表管理_考勤签到管理")
+        Dim day As WinForm.DateTimePicker = Ctl(Of WinForm.DateTimePicker)(f, "选择日期")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "查询", "A5mGj8l4VlvZhUVGp")
+        Dim t As Table = Host.AddTable("代表管理_考勤签到管理_Table2", "", "Select a.* From 签到 a join 员工 b on a.id = b.id")
+        day.Value = Today.AddDays(1)
+        Assert.Equal({"日期错误"}, Msgs(Sub() b.PerformClick()))
+        day.Value = Today.AddDays(-1)
+        b.PerformClick()
+        Assert.Equal({"1"}, Col(t, "id"))
+    End Sub
+
+    <Fact>
+    Public Sub SpotCheckResendNeedsEndedChecksAndPassesTheIds()
+        Begin()
+        Exec("create table 抽查 (id integer, endTime text)", "insert into 抽查 values (3, '2020-01-01'), (7, '2020-01-02'), (9, '2999-01-01')")
+        Dim f As WinForm.Form = Forms.Add("考勤抽查")
+        Forms.Add("考勤抽查_重新发送")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "重新发送", "Am0KwabTiTC1Py8RH")
+        Dim t As Table = Grid("考勤抽查_Table1", "Select * From 抽查")
+        Assert.Equal({"请选择需要重新发送的条目！"}, Msgs(Sub() b.PerformClick()))
+        t.Rows(0).Checked = True
+        t.Rows(2).Checked = True
+        Assert.Equal({"当前考勤抽查还未结束，无法重新发送"}, Msgs(Sub() b.PerformClick()))
+        t.Rows(2).Checked = False
+        t.Rows(1).Checked = True
+        Msgs(Sub() b.PerformClick(), Windows.Forms.DialogResult.Yes)
+        Assert.Equal("3,7", Vars("窗口传递参数文本"))
+        Assert.True(Forms("考勤抽查_重新发送").Opened)
+    End Sub
+
+    ' J023.ATT.3
+    <Fact>
+    Public Sub SuperiorConfigurationNeedsEitherPermission()
+        Begin("【劳资_日常工作_考勤管理_考勤架构管理】")
+        Forms.Add("考勤管理_非销考勤上级配置")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("考勤管理"), "上级", "AQdoKUT7YkQJdmiuM")
+        Rest()
+        b.PerformClick()
+        Assert.True(Forms("考勤管理_非销考勤上级配置").Opened)
+        Forms("考勤管理_非销考勤上级配置").Close()
+        _初始加载权限 = "【劳资_日常工作_考勤管理】"
+        Rest()
+        Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
+        Assert.False(Forms("考勤管理_非销考勤上级配置").Opened)
     End Sub
 End Class
