@@ -482,4 +482,185 @@ Public Class Part023Q02Tests
         Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
         Assert.False(Forms("考勤管理_非销考勤上级配置").Opened)
     End Sub
+
+    ' J023.PERF.1
+    <Fact>
+    Public Sub BatchEvaluationLinksEveryPairOfCheckedStaff()
+        Dim dir As String = Begin()
+        Connections.Add(DtSourceOne, Path.Combine(dir, "data.db"))
+        Exec("create table 人员 (_Identify integer primary key, 工号 text, 姓名 text, selfEvaluateTempleteId integer, 架构 text)",
+             "insert into 人员 (工号, 姓名, selfEvaluateTempleteId, 架构) values ('a', '甲', 1, 'x'), ('b', '乙', 2, 'y'), ('c', '丙', 0, 'z')",
+             "create table lyg_hr_evaluate_relation (_Identify integer primary key, evaluateStaffId text, evaluatedStaffId text, selfEvaluateTempleteId integer, detailId integer, 架构 text)")
+        Dim f As WinForm.Form = Forms.Add("考评管理")
+        Ctl(Of WinForm.ProgressBar)(Forms.Add("进度条"), "ProgressBar1")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "批量", "AfiAAA8oqg9AIVfMO")
+        Dim t As Table = Grid("考评管理_Table1", "Select * From 人员")
+        t.Rows(0).Checked = True
+        Assert.Equal({"请至少选择两人及以上"}, Msgs(Sub() b.PerformClick()))
+        t.Rows(2).Checked = True
+        Assert.Equal({"丙尚未选择自评模板,请先选择自评模板"}, Msgs(Sub() b.PerformClick()))
+        Dim count = Function() New SQLCommand With {.CommandText = "select count(*) from lyg_hr_evaluate_relation"}.ExecuteScalar()
+        Assert.Equal(0L, CLng(count()))
+        t.Rows(2).Checked = False
+        t.Rows(1).Checked = True
+        b.PerformClick()
+        Assert.Equal(4L, CLng(count()))
+        Assert.False(Forms("进度条").Opened)
+    End Sub
+
+    ' J023.PERF.2
+    <Fact>
+    Public Sub CompetencySubmitNeedsEveryFieldThenSavesTheStage()
+        Begin()
+        Dim fields As String() = {"积极性1", "学习能力1", "沟通能力1", "执行力1", "并发能力1", "特殊关注1"}
+        Exec("create table 评估 (_Identify integer primary key, " & String.Join(", ", fields) & ")", "insert into 评估 (积极性1) values (null)",
+             "create table 员工 (_Identify integer primary key, 一阶段状态 integer)", "insert into 员工 (一阶段状态) values (1)")
+        Grid("MK006_新员工胜任度评估_Table1", "Select * From 员工")
+        Grid("MK006_新员工胜任度评估_Table2", "Select * From 评估")
+        Dim f As WinForm.Form = Forms.Add("MK006_评估")
+        For Each n As String In fields
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "提交", "A1ZzMcg2VYc4R5BlC")
+        Vars("MK006_阶段") = "一阶段"
+        f.Open()
+        Assert.Equal({"尚未填写工作积极性"}, Msgs(Sub() b.PerformClick()))
+        For Each n As String In fields
+            f.Controls(n).Text = "好"
+        Next
+        Assert.Equal({"提交成功"}, Msgs(Sub() b.PerformClick()))
+        Assert.Equal(4L, CLng(New SQLCommand With {.CommandText = "select 一阶段状态 from 员工"}.ExecuteScalar()))
+        Assert.Equal("好", New SQLCommand With {.CommandText = "select 特殊关注1 from 评估"}.ExecuteScalar())
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub ProbationAttitudeShowsTheRejectionReasonOnlyWhenRefused()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("转正评估")
+        Dim attitude As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "现有态度", "AQzwDTFDUpQNBrKwy", "ValueChanged")
+        Dim reason As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "驳回理由")
+        For Each v As String In {"同意转正", "暂缓"}
+            attitude.Value = v
+            attitude.Raise("ValueChanged")
+            Assert.Equal(v = "暂缓", reason.Visible)
+            Assert.Equal(v <> "暂缓", CBool(reason.ReadOnly))
+        Next
+    End Sub
+
+    ' J023.SC.1
+    <Fact>
+    Public Sub OfficeMovesToIdleOnlyWithTheRightAndConfirmation()
+        Begin("【销售协调_人员_办事处_编辑】")
+        Exec("create table 办事处 (_Identify integer primary key, officeId integer)", "insert into 办事处 (officeId) values (5)")
+        Dim f As WinForm.Form = Forms.Add("办事处管理")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "移入闲置区", "AJsrVCqMAsfTcspnK")
+        Dim t As Table = Grid("办事处管理_Table1", "Select * From 办事处")
+        Msgs(Sub() b.PerformClick(), Windows.Forms.DialogResult.Cancel)
+        Assert.Equal(5L, CLng(New SQLCommand With {.CommandText = "select officeId from 办事处"}.ExecuteScalar()))
+        Msgs(Sub() b.PerformClick())
+        Assert.Equal(0L, CLng(New SQLCommand With {.CommandText = "select officeId from 办事处"}.ExecuteScalar()))
+        _初始加载权限 = ""
+        Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
+    End Sub
+
+    ' J023.SC.2
+    <Fact>
+    Public Sub MarketRowIsDeletedOnlyWhenItsMarketsAreCleared()
+        Begin("【销售协调_市场_市场安排总览_行编辑】")
+        Exec("create table 安排 (_Identify integer primary key, 促销市场 text, 开发市场 text, 兼管市场 text, 待开发市场 text)",
+             "insert into 安排 (促销市场, 开发市场, 兼管市场, 待开发市场) values ('', '', '', ''), ('', 'A', '', '')")
+        Dim f As WinForm.Form = Forms.Add("市场安排总览")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "删除", "AgH6915NuoO3jpBpp")
+        Dim t As Table = Grid("市场安排总览_Table1", "Select * From 安排")
+        t.Position = 1
+        Assert.Equal({"清除前必须先清除该条目分配的市场"}, Msgs(Sub() b.PerformClick()))
+        t.Position = 0
+        b.PerformClick()
+        Assert.Equal(1L, CLng(New SQLCommand With {.CommandText = "select count(*) from 安排"}.ExecuteScalar()))
+        _初始加载权限 = ""
+        Assert.Equal({"您好,您没有权限"}, Msgs(Sub() b.PerformClick()))
+    End Sub
+
+    ' J023.SC.3
+    <Fact>
+    Public Sub PlanDeleteFollowsTheStageAndTheRole()
+        Begin("【销售协调_市场_销量计划数_直管干部】")
+        Exec("create table 计划 (_Identify integer primary key, bemarked integer)", "insert into 计划 (bemarked) values (1), (0)")
+        Dim f As WinForm.Form = Forms.Add("销量计划数")
+        Dim stage As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "整体进度")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "删除", "AO2aERWcUp1gd2Flz")
+        Dim t As Table = Grid("销量计划数_Table1", "Select * From 计划")
+        stage.Text = "起始"
+        Assert.Equal({"只有协调人员能在当前状态下删除市场"}, Msgs(Sub() b.PerformClick()))
+        stage.Text = "填写沟通中"
+        Assert.Equal({"当前市场由协调部添加,直管干部无法删除"}, Msgs(Sub() b.PerformClick()))
+        t.Position = 1
+        Assert.Equal({"是否确认?"}, Msgs(Sub() b.PerformClick()))
+        Assert.Equal(1L, CLng(New SQLCommand With {.CommandText = "select count(*) from 计划"}.ExecuteScalar()))
+        stage.Text = "已确认"
+        Assert.Equal({"当前状态不支持删除市场"}, Msgs(Sub() b.PerformClick()))
+    End Sub
+
+    <Fact>
+    Public Sub PlanSubtotalsShowTheGrowthOrDashes()
+        Begin()
+        Exec("create table 计划 (province text, formerTotalPlanSales real, formerTotalActualSales real, planTotalSales real, 同比计划增长 text, 同比预估增长 text)",
+             "insert into 计划 (province, formerTotalPlanSales, formerTotalActualSales, planTotalSales) values ('浙江', 60, 0, 70), ('浙江', 40, 0, 50), ('江苏', 0, 10, 5)")
+        Dim f As WinForm.Form = Forms.Add("销量计划数")
+        Dim t As Table = Grid("销量计划数_Table1", "Select * From 计划")
+        Ctl(Of WinForm.Button)(f, "小计", "A0oN0rAxeVwWswQmU").PerformClick()
+        Dim groups = Enumerable.Range(0, t.Rows.Count(True)).Select(Function(i) t.Rows(i, True)).Where(Function(r) r.IsGroup).ToList()
+        Dim zj As Row = groups.First(Function(r) CDbl(r("planTotalSales")) = 120)
+        Assert.Equal(0.2, CDbl(zj("同比计划增长")), 6)
+        Assert.Equal("--", zj("同比预估增长"))
+        Assert.Equal("--", groups.First(Function(r) CDbl(r("planTotalSales")) = 5)("同比计划增长"))
+    End Sub
+
+    ' J023.SC.4
+    <Fact>
+    Public Sub SixConditionFilterAddsExactGroupsOnlyWhenFilled()
+        Begin()
+        Exec("create table 人员 (是否选中 integer, 员工编号 text, 员工姓名 text, 公司邮箱 text, 省份 text, 城市 text, 劳动合同类型 text, 人员类别 text, 职员身份 text, 性别 text)",
+             "insert into 人员 values (null, '1', 'O''Neil', '', '浙江', '杭州', '', '', '销售', '男'), (0, '2', '张三', '', '浙江', '宁波', '', '', '销售', '女'), (1, '3', '张四', '', '浙江', '杭州', '', '', '销售', '男')")
+        Dim f As WinForm.Form = Forms.Add("通报管理_选择人员")
+        For Each n As String In {"条件一", "条件二", "条件三", "条件四", "条件五", "条件六", "条件汇总"}
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        Dim t As Table = Grid("通报管理_选择人员_Table2", "Select * From 人员")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "筛选", "AgJlahByG3M7W6dJz")
+        f.Controls("条件一").Text = "浙江"
+        b.PerformClick()
+        Assert.Equal({"1", "2"}, Col(t, "员工编号"))
+        Assert.StartsWith("(是否选中 is null or 是否选中 <> 1 ) and (员工编号 like '%浙江%'", f.Controls("条件汇总").Text)
+        f.Controls("条件四").Text = "女"
+        b.PerformClick()
+        Assert.Equal({"2"}, Col(t, "员工编号"))
+        f.Controls("条件四").Text = ""
+        f.Controls("条件二").Text = "O'N"
+        b.PerformClick()
+        Assert.Equal({"1"}, Col(t, "员工编号"))
+    End Sub
+
+    ' J023.SC.5
+    <Fact>
+    Public Sub ExpenseInputsRecomputeTheTotalAndApprovals()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("W费用管理_编辑")
+        Dim names As String() = {"差旅费", "上月扣款", "电话费", "培训费用", "市内交通", "其他", "维护费_办事处房租", "维护费_办事处押金", "维护费_市场维护费", "一级营销中心审核金额", "二级财务专员审核金额", "三级财务主管审核金额", "出纳实际支付金额", "非凭卡消费金额", "餐费补助", "市内交通标准", "电话费标准", "合计", "百分比"}
+        For Each n As String In names
+            Ctl(Of WinForm.NumericComboBox)(f, n, "Az9nhoFcu8vJ3Sxmj", "ValueChanged")
+        Next
+        f.Controls("差旅费").Text = "120.5"
+        f.Controls("电话费").Text = "30"
+        f.Controls("维护费_市场维护费").Text = "200"
+        f.Controls("非凭卡消费金额").Text = "50"
+        f.Controls("电话费").Raise("ValueChanged")
+        Assert.Equal("350.50", f.Controls("合计").Value)
+        Assert.All({"一级营销中心审核金额", "二级财务专员审核金额", "三级财务主管审核金额", "出纳实际支付金额"}, Sub(n) Assert.Equal("350.50", f.Controls(n).Value))
+        Assert.Equal("0.25", f.Controls("百分比").Value)
+        f.Controls("合计").Value = "1"
+        f.Controls("合计").Raise("ValueChanged")
+        Assert.Equal("350.50", f.Controls("出纳实际支付金额").Value)
+    End Sub
 End Class
