@@ -663,4 +663,188 @@ Public Class Part023Q02Tests
         f.Controls("合计").Raise("ValueChanged")
         Assert.Equal("350.50", f.Controls("出纳实际支付金额").Value)
     End Sub
+
+    ' J023.SALES.1
+    <Fact>
+    Public Sub ReportVoidNeedsUnsentRowsAndPassesTheirIds()
+        Begin()
+        Exec("create table 邮件 (id integer, status text)", "insert into 邮件 values (5, '发送失败'), (9, '未发送'), (11, '发送成功')")
+        Dim f As WinForm.Form = Forms.Add("销售模块_报量邮件")
+        Forms.Add("销售模块_报量邮件作废")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "作废", "AEhMGZHqUxvOBb2iQ")
+        Dim t As Table = Grid("销售模块_报量邮件_Table1", "Select * From 邮件")
+        t.Rows(0).Checked = True
+        t.Rows(2).Checked = True
+        Assert.Equal({"发送成功的数据无法作废!作废的数据请勿重复作废!"}, Msgs(Sub() b.PerformClick()))
+        t.Rows(2).Checked = False
+        t.Rows(1).Checked = True
+        Msgs(Sub() b.PerformClick(), Windows.Forms.DialogResult.Yes)
+        Assert.Equal("5,9", Vars("窗口传递参数文本"))
+        Assert.True(Forms("销售模块_报量邮件作废").Opened)
+    End Sub
+
+    <Fact>
+    Public Sub SalesStatisticsGroupsTheChosenColumns()
+        Begin()
+        Exec("create table 销量 (province text, city text, staffId text, staffName text, cd1Num real, cd2Num real, cd3Num real, cd4Num real, cd5Num real, moneyTotal real)",
+             "insert into 销量 values ('浙江', '杭州', '1', '甲', 1, 0, 0, 0, 0, 10), ('浙江', '宁波', '1', '甲', 2, 0, 0, 0, 0, 20), ('江苏', '南京', '2', '乙', 4, 0, 0, 0, 0, 40)")
+        Dim f As WinForm.Form = Forms.Add("销量统计")
+        Forms.Add("销量模块_销量统计_统计表")
+        Dim agg As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "aggregate")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "统计", "统计_Click")
+        Grid("销量统计_Table1", "Select * From 销量")
+        Assert.Equal({"请先选择要统计的列"}, Msgs(Sub() b.PerformClick()))
+        agg.Text = "省份,员工"
+        b.PerformClick()
+        Dim stats As DataTable = DataTables("销量统计表2")
+        Assert.Equal(2, stats.DataRows.Count)
+        Dim zj As DataRow = stats.DataRows.First(Function(r) CStr(r("province")) = "浙江")
+        Assert.Equal({"1", "甲", "3", "30"}, {CStr(zj("staffId")), CStr(zj("staffName")), CStr(zj("cd1Num")), CStr(zj("moneyTotal"))})
+        Assert.True(Forms("销量模块_销量统计_统计表").Opened)
+    End Sub
+
+    ' J023.SALES.2
+    <Fact>
+    Public Sub QuestionTreeLoadsByStatusNewestFirst()
+        Begin()
+        Exec("create table 销售模块_有问必答 (_Identify integer primary key, 处理状态 text, 提问日期 text)",
+             "insert into 销售模块_有问必答 (处理状态, 提问日期) values ('已处理', '2024-01-01'), ('待处理', '2024-02-01'), ('已处理', '2024-03-01')")
+        Dim f As WinForm.Form = Forms.Add("管理者建议")
+        Dim tree As WinForm.TreeView = Ctl(Of WinForm.TreeView)(f, "TreeView1", "AqhuUM1Xke3OMoHfr", "NodeMouseClick")
+        Dim t As Table = Host.AddTable("管理者建议_Table1", Grid("销售模块_有问必答", "Select * From 销售模块_有问必答").DataTable)
+        tree.Raise("NodeMouseClick", tree.Nodes.Add("已处理"))
+        Assert.Equal({"2024-03-01", "2024-01-01"}, Col(t, "提问日期"))
+        tree.Raise("NodeMouseClick", tree.Nodes.Add("显示全部问题"))
+        Assert.Equal(3, t.Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub MunicipalityClearsAndHidesTheDistrict()
+        Begin()
+        Exec("create table 基础档案_行政区域 (省 text, 市 text, 区 text)")
+        Dim f As WinForm.Form = Forms.Add("客户信息")
+        Dim city As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "City1", "City1_ButtonClick", "ButtonClick")
+        Dim district As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "District1")
+        city.Value = "北京市"
+        district.Value = "东城区"
+        city.Raise("ButtonClick")
+        Assert.Equal({"", ""}, {city.Value, district.Value})
+        Assert.False(district.Visible)
+    End Sub
+
+    ' J023.SALES.3
+    <Fact>
+    Public Sub ChanghaoStockOpensForAnyOfTheFourRights()
+        Begin("【商务_销售_商务销售管理_营销中心】")
+        Forms.Add("销售模块_畅皓进销存")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("商务"), "进销存", "AtHqxanMUWsX2EsVU")
+        Rest()
+        b.PerformClick()
+        Assert.True(Forms("销售模块_畅皓进销存").Opened)
+        Forms("销售模块_畅皓进销存").Close()
+        b.PerformClick()
+        Assert.False(Forms("销售模块_畅皓进销存").Opened)
+        _初始加载权限 = ""
+        Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
+    End Sub
+
+    ' J023.SALES.4
+    <Fact>
+    Public Sub CommissionSplitPassesTheRowOnYes()
+        Begin()
+        Exec("create table 提成 (id integer, staffName text, staffId text, hospital text, office text)", "insert into 提成 values (42, '甲', '1', '院', '科')")
+        Dim f As WinForm.Form = Forms.Add("销售模块_销售提成计算")
+        Forms.Add("销售模块_销售提成计算_拆分计算")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "拆分", "ABCtvWGkJZW021jO5")
+        Dim t As Table = Grid("销售模块_销售提成计算_Table1", "Select * From 提成")
+        Assert.Equal({"是否需要拆分【甲(1)】【院(科)】？"}, Msgs(Sub() b.PerformClick(), Windows.Forms.DialogResult.No))
+        Assert.False(Forms("销售模块_销售提成计算_拆分计算").Opened)
+        Msgs(Sub() b.PerformClick(), Windows.Forms.DialogResult.Yes)
+        Assert.Equal(42, CInt(Vars("窗口传递参数数字")))
+        Assert.True(Forms("销售模块_销售提成计算_拆分计算").Opened)
+        t.DataTable.DataRows(0).Delete()
+        Assert.Equal({"请先选中需要拆分的数据！"}, Msgs(Sub() b.PerformClick()))
+    End Sub
+
+    ' J023.FLOW.1
+    <Fact>
+    Public Sub FlowDetailLoadsThePassedPeriodAndDistributors()
+        Begin()
+        Exec("create table 流向 (beUsed integer, belongedYear text, belongedMonth text, firstSalor text, secondSalor text, thirdSalor text, drugNameOrigin text, cNum real, drugName text, province text, directionDate text)",
+             "insert into 流向 values (1, '2024', '3', 'A', 'B''', 'C', '', 1, '', '', '2024-03-01'), (1, '2024', '3', 'A', 'B''', 'C', '', 2, '', '', '2024-03-09'), (0, '2024', '3', 'A', 'B''', 'C', '', 3, '', '', '2024-03-05'), (1, '2024', '4', 'A', 'B''', 'C', '', 4, '', '', '2024-04-01')")
+        Dim f As WinForm.Form = Forms.Add("流向明细")
+        f.Bind("AfterLoad", "AovSR46rtmsVLRoY5")
+        Dim t As Table = Host.AddTable("流向明细_Table1", "", "Select * From 流向")
+        Vars("窗口传递参数文本") = "2024|3|A|B'|C"
+        f.Open()
+        Assert.Equal({"2", "1"}, Col(t, "cNum"))
+        Assert.Equal("配送商业", t.Cols("firstSalor").Caption)
+    End Sub
+
+    ' J023.FLOW.2
+    <Fact>
+    Public Sub ThirdLevelMatchingNeedsARightAndIgnoresARepeat()
+        Begin("【商务_销售_商务销售管理_协调主管】")
+        Forms.Add("商务模块_流向管理新_三级分销匹配")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("流向管理新"), "匹配", "AbBuso1g3Xu3XwaLA")
+        Rest()
+        b.PerformClick()
+        Assert.True(Forms("商务模块_流向管理新_三级分销匹配").Opened)
+        Forms("商务模块_流向管理新_三级分销匹配").Close()
+        b.PerformClick()
+        Assert.False(Forms("商务模块_流向管理新_三级分销匹配").Opened)
+        _初始加载权限 = "【商务_销售_商务销售管理_营销中心】"
+        Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
+    End Sub
+
+    ' J023.FLOW.3
+    <Fact>
+    Public Sub ShipmentsByCustomerFillFromU8WithTheCodeQuoted()
+        Dim dir As String = Begin()
+        Connections.Add("用友数据源", Path.Combine(dir, "data.db"))
+        Dim keys As String = "cDLCode, dDate, cCusName, cSOCode, cCusDefine1, cDepName, moneySum, changdi1, changdi2, changdi3, changdi4, changdi5, dianci, bloodPrick, discountSum, cSTName, customerType"
+        Exec("create table customer (cCusCode text, " & keys & ")", "insert into customer (cCusCode, cDLCode, moneySum) values ('O''1', 'D1', 10), ('2', 'D2', 20)")
+        Dim f As WinForm.Form = Forms.Add("按客户发货")
+        Ctl(Of WinForm.TextBox)(f, "y").Value = 2024
+        Ctl(Of WinForm.TextBox)(f, "m").Value = 3
+        Ctl(Of WinForm.TextBox)(f, "cCusCode").Text = "O'1"
+        Ctl(Of WinForm.TextBox)(f, "sql").Text = "select " & keys & " from customer where 条件"
+        Ctl(Of WinForm.TextBox)(f, "header").Text = "cDLCode|80|moneySum|60"
+        Dim t As Table = Host.AddTable("按客户发货_Table1", "", "Select 1 As x")
+        Ctl(Of WinForm.Button)(f, "查询", "AEgEpGiyYk9RwgS6Q").PerformClick()
+        Assert.Equal({"D1"}, Col(t, "cDLCode"))
+        Assert.Equal("发货单号", t.Cols("cDLCode").Caption)
+    End Sub
+
+    ' J023.BIZ.1
+    <Fact>
+    Public Sub RequisitionDosageSetsTheUseDateAndTotal()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("商务模块_畅迪领料_新增领料")
+        Ctl(Of WinForm.DateTimePicker)(f, "日期").Value = #3/1/2024#
+        Dim counts As Integer() = {1, 0, 0, 2, 1}
+        For i As Integer = 1 To 5
+            Ctl(Of WinForm.NumericComboBox)(f, "畅迪" & i & "号", "A39xbp3V4iQdiIJj7", "ValueChanged").Value = counts(i - 1)
+        Next
+        Dim useDate As WinForm.DateTimePicker = Ctl(Of WinForm.DateTimePicker)(f, "预计用药时间")
+        Dim total As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "总数量")
+        f.Controls("畅迪4号").Raise("ValueChanged")
+        Assert.Equal(#3/1/2024#.AddDays(56), useDate.Value)
+        Assert.Equal(4, CInt(total.Value))
+    End Sub
+
+    <Fact>
+    Public Sub OaRequisitionReloadClearsTheSearchAndKeepsTheForm()
+        Begin()
+        Exec("create table 领料 (OAform text, createTime text)", "insert into 领料 values ('O''A', '2024-01-01'), ('O''A', '2024-02-01'), ('B', '2024-03-01')")
+        Dim f As WinForm.Form = Forms.Add("OA领料单")
+        For Each n As String In {"st", "et", "hname", "username"}
+            Ctl(Of WinForm.TextBox)(f, n).Value = "x"
+        Next
+        Ctl(Of WinForm.TextBox)(f, "thisOAForm").Value = "O'A"
+        Dim t As Table = Host.AddTable("OA领料单_Table1", "", "Select * From 领料")
+        Ctl(Of WinForm.Button)(f, "刷新", "刷新_AfterRowSelect").PerformClick()
+        Assert.Equal({"2024-02-01", "2024-01-01"}, Col(t, "createTime"))
+        Assert.Equal("", f.Controls("hname").Value)
+    End Sub
 End Class
