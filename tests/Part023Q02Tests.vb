@@ -847,4 +847,177 @@ Public Class Part023Q02Tests
         Assert.Equal({"2024-02-01", "2024-01-01"}, Col(t, "createTime"))
         Assert.Equal("", f.Controls("hname").Value)
     End Sub
+
+    ' J023.YYW.1
+    <Fact>
+    Public Sub PointsSyncNeedsEveryRowMatchedThenSendsEachMonth()
+        Begin()
+        Exec("create table 积分 (医生id text, 年度 integer, 月份 integer, 易积分 real, 匹配结果 text, 同步结果 text)",
+             "insert into 积分 (医生id, 年度, 月份, 易积分, 匹配结果) values ('D1', 2024, 3, 12.5, '匹配成功'), ('D2', 2024, 4, 3, '未匹配')")
+        Dim t As Table = Grid("医易网易积分", "Select * From 积分")
+        Ctl(Of WinForm.ProgressBar)(Forms.Add("进度条"), "ProgressBar1")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("医易网_易积分数据"), "同步", "Ajds5tpqV51UwXAHo")
+        Using yyw As New YywApi.YywServer
+            yyw.AddClient(YYWClient, YYWSecret)
+            YYWApiHost = yyw.Url
+            Assert.Equal({"存在未匹配成功的数据,请先校验数据"}, Msgs(Sub() b.PerformClick()))
+            Assert.Equal(1, t.Position)
+            Assert.Empty(yyw.Points)
+            t.Rows(1)("匹配结果") = "匹配成功"
+            b.PerformClick()
+            Assert.Equal(12.5D, yyw.Points("D1|202403"))
+            Assert.Equal(3D, yyw.Points("D2|202404"))
+        End Using
+        Assert.Equal({"成功", "成功"}, Col(t, "同步结果"))
+    End Sub
+
+    ' J023.ASSET.1
+    <Fact>
+    Public Sub KeeperChoiceLoadsTheKeepersAssetsOrTheUnkept()
+        Begin()
+        Exec("create table 资产 (名称 text, sKeeperStaffId text, sState text, beDel integer)",
+             "insert into 资产 values ('a', '12''3', '正常', 0), ('b', '12''3', '报废', 0), ('c', null, '正常', 0), ('d', '9', '正常', 0)")
+        Dim f As WinForm.Form = Forms.Add("固定资产管理_保管人")
+        Dim keeper As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "保管人", "AtouEkowYdm1y60vM", "TextChanged")
+        Dim t As Table = Host.AddTable("固定资产管理_保管人_Table1", "", "Select * From 资产")
+        keeper.Text = "name|12'3"
+        keeper.Raise("TextChanged")
+        Assert.Equal({"a"}, Col(t, "名称"))
+        keeper.Text = "|"
+        keeper.Raise("TextChanged")
+        Assert.Equal({"c"}, Col(t, "名称"))
+    End Sub
+
+    <Fact>
+    Public Sub NewDeviceNumberOnlyWhenNoneYet()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("固定资产管理_卡片")
+        Forms.Add("固定资产管理_创建新设备编号")
+        Dim num As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "newDeviceNum")
+        Ctl(Of WinForm.TextBox)(f, "id").Value = 17
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "编号", "Ad17uuJHejXeDwnF5")
+        num.Text = "SB01"
+        Assert.Equal({"已生成编号,无法修改"}, Msgs(Sub() b.PerformClick()))
+        Assert.False(Forms("固定资产管理_创建新设备编号").Opened)
+        num.Text = ""
+        b.PerformClick()
+        Assert.Equal(17, CInt(Vars("窗口传递参数数字")))
+        Assert.True(Forms("固定资产管理_创建新设备编号").Opened)
+    End Sub
+
+    ' J023.WH.1
+    <Fact>
+    Public Sub StockSearchMatchesAnyKeyColumnAndCanDropZeroStock()
+        Begin()
+        Exec("create table 库存 (cInvName text, cInvStd text, alias text, CAS text, cInvNum real)",
+             "insert into 库存 values ('乙醇', '500ml', '', '', 0), ('甲醇', '', '乙醇替代', '', 3), ('水', '', '', '', 5)")
+        Dim f As WinForm.Form = Forms.Add("仓库管理_库存")
+        Dim zero As WinForm.CheckBox = Ctl(Of WinForm.CheckBox)(f, "不含0库存数据")
+        Dim box As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "搜索", "AF247FpT2nSpwHKZK", "TextChanged")
+        Dim t As Table = Grid("仓库管理_库存_Table2", "Select * From 库存")
+        box.Text = "乙醇"
+        box.Raise("TextChanged")
+        Assert.Equal({"乙醇", "甲醇"}, Col(t, "cInvName"))
+        zero.Checked = True
+        box.Raise("TextChanged")
+        Assert.Equal({"甲醇"}, Col(t, "cInvName"))
+    End Sub
+
+    <Fact>
+    Public Sub StockMovementsLoadThePassedWarehouseItemAndBatch()
+        Begin()
+        Exec("create table 变动 (wId integer, cInvId integer, batchNum text, logType text, fType text, cInvName text, cInvStd text, cInvNum real, cInvNumStorage real, formNum text, createTime text, cInvUnit text)",
+             "insert into 变动 (wId, cInvId, batchNum, createTime) values (3, 17, 'B01', '2024-01-01'), (3, 17, 'B01', '2024-02-01'), (3, 17, 'B02', '2024-03-01'), (4, 17, 'B01', '2024-04-01')")
+        Dim f As WinForm.Form = Forms.Add("仓库管理_库存变动")
+        f.Bind("AfterLoad", "AHsSlPMUQZlS4WwtN")
+        Dim t As Table = Grid("仓库管理_库存变动_Table1", "Select * From 变动")
+        Vars("窗口传递参数文本") = "3|17|B01"
+        f.Open()
+        Assert.Equal({"2024-02-01", "2024-01-01"}, Col(t, "createTime"))
+        Assert.Equal("余量", t.Cols("cInvNumStorage").Caption)
+    End Sub
+
+    ' J023.ADMIN.1
+    <Fact>
+    Public Sub U8ReceiptsNeedBothDatesAndLoadThePeriod()
+        Begin()
+        IsoDates()
+        Exec("create table 入库 (cCode text, cEnterTime text, cVenName text, cInvCode text, cInvName text, cInvUnit text, cInvStd text, cInvNum real, cInvCompany text)",
+             "insert into 入库 (cCode, cEnterTime) values ('R1', '2024-01-05'), ('R2', '2024-01-20'), ('R3', '2024-03-01')")
+        Dim f As WinForm.Form = Forms.Add("行政模块_采购_用友入库单")
+        Dim d1 As WinForm.DateTimePicker = Ctl(Of WinForm.DateTimePicker)(f, "dDateStart"), d2 As WinForm.DateTimePicker = Ctl(Of WinForm.DateTimePicker)(f, "dDateEnd")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "查询", "ARu17xSLj0O5yrf8J")
+        Dim t As Table = Grid("行政模块_采购_用友入库单_Table1", "Select * From 入库")
+        d1.Value = #1/1/2024#
+        Assert.Equal({"请选择起止日期"}, Msgs(Sub() b.PerformClick()))
+        d2.Value = #1/31/2024#
+        b.PerformClick()
+        Assert.Equal({"R2", "R1"}, Col(t, "cCode"))
+        Assert.Equal("入库单号", t.Cols("cCode").Caption)
+    End Sub
+
+    ' J023.ADMIN.2
+    <Fact>
+    Public Sub ArchiveKeepsArchivedRowsAndEditModeLocksTheTools()
+        Begin()
+        Exec("create table 档案 (_Identify integer primary key, 状态 text)", "insert into 档案 (状态) values ('已归档'), ('未归档')")
+        Dim f As WinForm.Form = Forms.Add("行政模块_档案管理")
+        Dim del As WinForm.Button = Ctl(Of WinForm.Button)(f, "删除", "Ae4kK42Cl6jJsdRMb")
+        Dim t As Table = Grid("行政模块_档案管理_Table1", "Select * From 档案")
+        Assert.Equal({"已归档数据无法删除,如需删除请先撤销归档"}, Msgs(Sub() del.PerformClick()))
+        t.Position = 1
+        del.PerformClick()
+        Assert.Equal({"已归档"}, New SQLCommand With {.CommandText = "select 状态 from 档案"}.ExecuteReader().DataRows.Select(Function(r) CStr(r("状态"))))
+        Dim tools As String() = {"清除未归档数据", "导入数据", "导出数据", "归档", "撤销归档", "增加", "进入编辑模式", "退出编辑模式"}
+        For Each n As String In tools
+            Ctl(Of WinForm.Button)(f, n)
+        Next
+        f.Controls("进入编辑模式").Bind("Click", "编辑_Click")
+        f.Controls("进入编辑模式").PerformClick()
+        Assert.True(t.AllowEdit)
+        Assert.Equal({"退出编辑模式"}, tools.Concat({"删除"}).Where(Function(n) f.Controls(n).Enabled))
+    End Sub
+
+    <Fact>
+    Public Sub RetentionChoiceBecomesADate()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("行政模块_档案管理_增加三类")
+        Dim keep As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "保存有效期", "AnoKC4o98LKj4nGxE", "SelectedIndexChanged")
+        keep.ComboList = "5年|15年|永久"
+        keep.SelectedIndex = 1
+        keep.Raise("SelectedIndexChanged")
+        Assert.Equal(Today.AddYears(15), keep.Value)
+        keep.SelectedIndex = 2
+        keep.Raise("SelectedIndexChanged")
+        Assert.Null(keep.Value)
+    End Sub
+
+    ' J023.ADMIN.3
+    <Fact>
+    Public Sub AccountMailTemplateFillsTheStaffsNameNumberAndPassword()
+        Begin()
+        Exec("create table 模版 (标题 text, 内容 text)", "insert into 模版 values ('*员工姓名*的账号', '工号*员工工号*,密码*员工密码*')",
+             "create table 开通 (员工姓名 text, 员工编号 text, 员工密码 text)", "insert into 开通 values ('张三', 'E1', '" & EncryptText("pw'1", "YOUR_KEY1", "YOUR_KEY2") & "')")
+        Grid("ZM_基础档案_邮件模版", "Select * From 模版")
+        Grid("协作系统开通_Table2", "Select * From 开通")
+        Dim f As WinForm.Form = Forms.Add("协作系统开通_邮件")
+        f.Bind("AfterLoad", "AB6hWxOLOO9qxy3Mt")
+        Ctl(Of WinForm.WebBrowser)(f, "WebBrowser1")
+        Dim title As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "邮件标题"), body As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "textbox1")
+        Assert.Equal({"错误的参数传递!"}, Msgs(Sub() f.Open()))
+        f.Close()
+        Vars("r") = 0
+        f.Open()
+        Assert.Equal({"张三的账号", "工号E1,密码pw'1"}, {title.Text, body.Text})
+        Assert.True(f.TimerEnabled)
+    End Sub
+
+    <Fact>
+    Public Sub InStockPhonesAreLoadedAndCounted()
+        Begin()
+        Exec("create table 手机 (手机状态 text)", "insert into 手机 values ('在库'), ('在库'), ('借出')")
+        Host.AddTable("内勤模块_手机及卡号管理_Table1", "", "Select * From 手机")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("手机管理"), "在库", "AZice6Z1FxSyHR55F")
+        Assert.Equal({"当前共有在库手机2部"}, Msgs(Sub() b.PerformClick()))
+    End Sub
 End Class
