@@ -1020,4 +1020,172 @@ Public Class Part023Q02Tests
         Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("手机管理"), "在库", "AZice6Z1FxSyHR55F")
         Assert.Equal({"当前共有在库手机2部"}, Msgs(Sub() b.PerformClick()))
     End Sub
+
+    ' J023.EXPRESS.1
+    <Fact>
+    Public Sub RecipientLookupFillsTheAddressAndSplitsIt()
+        Begin()
+        Exec("create table 通讯录 (姓名 text, 在职状态 text, 地址 text, 公司电话 text, 个人电话 text, 省份 text)",
+             "insert into 通讯录 values ('O''Neil', '在职', '广东省深圳市南山区科技园', '0755', '138', '广东'), ('李四', '离职', '浙江省杭州市西湖区', '', '', '浙江')",
+             "create table 快递 (收件人 text, 收件地址 text, 收件人联系电话 text, 区域 text, 收件省 text, 收件市 text, 收件区 text, 快递公司 text)",
+             "insert into 快递 (收件人, 快递公司) values ('O''Neil', 'shunfeng')")
+        Grid("直销系统_销售通讯录", "Select * From 通讯录")
+        Dim t As Table = Grid("直销系统_快递管理", "Select * From 快递")
+        Dim f As WinForm.Form = Forms.Add("直销系统_快递管理_编辑")
+        Ctl(Of WinForm.Button)(f, "查找", "Ag1um0Hz0PsyWPvaC").PerformClick()
+        Assert.Equal({"广东", "深圳", "南山", "0755/138"}, {t.Current("收件省"), t.Current("收件市"), t.Current("收件区"), t.Current("收件人联系电话")})
+        t.Current("收件人") = "李四"
+        Assert.Equal({"不存在该员工,或该员工已离职"}, Msgs(Sub() f.Controls("查找").PerformClick()))
+        Forms.Add("顺风快递单")
+        Dim print As WinForm.Button = Ctl(Of WinForm.Button)(f, "打印", "ApFA8n6LudlNv9dzk")
+        print.PerformClick()
+        Assert.True(Forms("顺风快递单").Opened)
+        t.Current("快递公司") = "ems"
+        Assert.Equal({"开发中,尚未支持该家快递单模板!"}, Msgs(Sub() print.PerformClick()))
+    End Sub
+
+    ' J023.FIN.1
+    <Fact>
+    Public Sub StatementImportReadsTheAccountSheetUntilTheFirstNonDate()
+        Begin()
+        Dim file As String = Path.Combine(ProjectPath, "statement.xls")
+        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim sheet As NPOI.SS.UserModel.ISheet = book.CreateSheet("明细")
+        Dim rows As String()() = {New String() {"查询账号:", "6222", "户名:", "O'Hara公司"}, New String() {"交易日期", "金额(元)", "摘要"},
+                                  New String() {"2024-03-01", "100", "a"}, New String() {"2024-03-02", "200", "b"}, New String() {"合计", "300", ""}, New String() {"2024-03-03", "1", "c"}}
+        For r As Integer = 0 To rows.Length - 1
+            For c As Integer = 0 To rows(r).Length - 1
+                sheet.CreateRow(r)
+            Next
+            For c As Integer = 0 To rows(r).Length - 1
+                sheet.GetRow(r).CreateCell(c).SetCellValue(rows(r)(c))
+            Next
+        Next
+        Using s As New FileStream(file, FileMode.Create)
+            book.Write(s)
+        End Using
+        Dim f As WinForm.Form = Forms.Add("银行流水")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "导入", "AGGgNZTk9S4UpGs0E")
+        Dim t As Table = Grid("银行流水_Table1", "Select 1 As x")
+        BaseMainForm.Hide()
+        Part025Tests.ChoosingFile(Nothing, Sub() b.PerformClick())
+        Assert.Equal(0, t.DataTable.DataCols.Count)
+        Part025Tests.ChoosingFile(file, Sub() b.PerformClick())
+        Assert.Equal({"100", "200"}, Col(t, "金额"))
+        Assert.Equal({"O'Hara公司", "6222"}, {t.Rows(1)("companyName"), t.Rows(1)("bankNum")})
+    End Sub
+
+    ' J023.SYS.1
+    <Fact>
+    Public Sub DeletingAPermissionStripsItsTokenEverywhere()
+        Begin()
+        Exec("create table 权限目录 (_Identify integer primary key, 分组 text, 模块 text, 窗口 text, 权限 text)",
+             "insert into 权限目录 (分组, 模块, 窗口, 权限) values ('劳资', '日常', '档案', '打开'), ('劳资', '日常', '档案', '')",
+             "create table 权限集 (_Identify integer primary key, 权限集 text)", "insert into 权限集 (权限集) values ('【劳资_日常_档案_打开】【x】'), ('【y】')")
+        Dim f As WinForm.Form = Forms.Add("权限管理")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "删除", "A6vo1TprCmUpHqT6h")
+        Dim t As Table = Grid("权限管理_Table1", "Select * From 权限目录")
+        Dim grants As Table = Grid("权限管理_Table2", "Select * From 权限集")
+        Assert.Equal({"成功删除权限!"}, Msgs(Sub() b.PerformClick()))
+        Dim sets = Function() New SQLCommand With {.CommandText = "select 权限集 from 权限集 order by _Identify"}.ExecuteReader().DataRows.Select(Function(r) CStr(r("权限集"))).ToArray()
+        Assert.Equal({"【x】", "【y】"}, sets())
+        Assert.Equal(1L, CLng(New SQLCommand With {.CommandText = "select count(*) from 权限目录"}.ExecuteScalar()))
+        Assert.Equal(0, grants.Rows.Count)
+        grants.DataTable.LoadFilter = ""
+        grants.DataTable.Load()
+        Assert.Equal({"成功删除权限!"}, Msgs(Sub() b.PerformClick()))
+        Assert.Equal({"【x】", "【y】"}, sets())
+        Assert.Equal({"没有选择的数据!"}, Msgs(Sub() b.PerformClick()))
+    End Sub
+
+    <Fact>
+    Public Sub TicketToggleCyclesThroughTheViews()
+        Begin()
+        Exec("create table 工单 (class text, status text, createTime text)", "insert into 工单 values ('需求', '待处理', '1'), ('需求', '处理中', '2'), ('bug', '待处理', '3')")
+        Dim f As WinForm.Form = Forms.Add("工单")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "切换", "AuHmcWwG29ROcVABZ")
+        Dim t As Table = Grid("工单_Table1", "Select * From 工单")
+        b.Text = "显示所有"
+        Dim views As New List(Of String)
+        For i As Integer = 1 To 3
+            b.PerformClick()
+            views.Add(b.Text & ":" & String.Join(",", Col(t, "createTime")))
+        Next
+        Assert.Equal({"显示待处理:2,1", "显示处理中:1", "显示所有:2"}, views)
+    End Sub
+
+    ' J023.MAIL.1
+    <Fact>
+    Public Sub ClosingTheComposerReportsSuccessAndBlanksTheMailVars()
+        Begin()
+        Dim caller As WinForm.Form = Forms.Add("发邮件的窗口")
+        Dim result As WinForm.TextBox = Ctl(Of WinForm.TextBox)(caller, "邮件发送结果")
+        Dim f As WinForm.Form = Forms.Add("通用邮件")
+        f.Bind("AfterClose", "A0jh3NeXBDo25GoEH")
+        Vars("邮件发送传递窗口名") = "发邮件的窗口"
+        Vars("邮件发送结果") = "成功"
+        Vars("收件人") = "a@x.example"
+        f.Open()
+        f.Close()
+        Assert.Equal("1", result.Text)
+        Assert.All({"收件人", "邮件发送传递窗口名", "邮件发送结果"}, Sub(n) Assert.Equal("", Vars(n)))
+    End Sub
+
+    <Fact>
+    Public Sub RecipientTypingSuggestsStaffForTheLastEntry()
+        Begin()
+        Exec("create table 员工 (员工姓名 text, 公司邮箱 text)", "insert into 员工 values ('zhang', 'z@x'), ('li', 'li@x')")
+        Dim f As WinForm.Form = Forms.Add("通用邮件")
+        Dim panel As WinForm.GroupBox = Ctl(Of WinForm.GroupBox)(f, "Panel1")
+        Dim box As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "收件人", "ATXNlxMyddcw0snZ6", "TextChanged")
+        Dim t As Table = Grid("通用邮件_Table1", "Select * From 员工")
+        box.Text = "a@x.com, zh"
+        box.Raise("TextChanged")
+        Assert.True(panel.Visible)
+        Assert.Equal({"zhang"}, Col(t, "员工姓名"))
+        box.Text = "a@x.com, zh@x"
+        box.Raise("TextChanged")
+        Assert.False(panel.Visible)
+    End Sub
+
+    ' J023.PROD.1
+    <Fact>
+    Public Sub ConfluenceOutsideZeroToTwentyIsRefusedElseSaved()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("分组优化")
+        Dim box As WinForm.NumericComboBox = Ctl(Of WinForm.NumericComboBox)(f, "汇合度", "AgezxHv5ZssDBouNk", "Validating")
+        Dim saves As Integer = 0
+        Ctl(Of WinForm.Button)(f, "保存", "A5DmEST9kt5r6sDU9")
+        For Each v As Double In {-1, 21}
+            box.Value = v
+            Dim e As ControlEventArgs = Nothing
+            Assert.Equal({"汇合度应当在0~20之间(注,汇合度8表示 80%,精度为10%)"}, Msgs(Sub() e = box.Raise("Validating")))
+            Assert.True(e.Cancel)
+        Next
+        f.Open()
+        box.Value = 0
+        Assert.False(CType(box.Raise("Validating"), ControlEventArgs).Cancel)
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub DeviceDetailTakesTheDeviceAndAMonthsRange()
+        Connections.Add(DtSourceOne, Path.Combine(Begin(), "data.db"))
+        Exec("create table 设备 (device_id text, status text)", "create table lyg_table_caption (tableName text, fieldName text, caption text)",
+             "insert into lyg_table_caption values ('生产_电力监控_基础数据_Table1', 'device_id', '设备编号')")
+        Dim f As WinForm.Form = Forms.Add("生产_电力监控_明细")
+        f.Bind("AfterLoad", "AjkrLwNH2pVt4G3uG")
+        For Each n As String In {"device_id", "startDate", "endDate"}
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        Grid("生产_电力监控_明细_Table1", "Select * From 设备")
+        Grid("生产_电力监控_明细_Table2", "Select * From 设备")
+        Vars("窗口传递参数文本") = "D7"
+        f.Open()
+        Assert.Equal("D7", f.Controls("device_id").Value)
+        Assert.Equal(60000, f.TimerInterval)
+        Assert.True(f.TimerEnabled)
+        Assert.Equal(Today.AddMonths(-1), CDate(f.Controls("startDate").Value).Date)
+        Assert.Equal("设备编号", Tables("生产_电力监控_明细_Table1").Cols("device_id").Caption)
+    End Sub
 End Class

@@ -504,7 +504,7 @@ Public Class Part025Tests
 
     ''' <summary>Runs an action that shows the file dialog, answering it with the file (Nothing: Cancel), and
     ''' returns the texts of the message boxes it shows.</summary>
-    Private Shared Function ChoosingFile(ByVal file As String, ByVal action As Action) As List(Of String)
+    Friend Shared Function ChoosingFile(ByVal file As String, ByVal action As Action) As List(Of String)
         ' Mono keeps the dialog's last folder in ~/.mono/mwf_config, and a dialog that starts in a folder
         ' deleted since never shows: each run starts without that state.
         IO.File.Delete(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ".mono", "mwf_config"))

@@ -228,8 +228,8 @@ Partial Public Module UserCode
 
     Sub AgezxHv5ZssDBouNk(ByVal e As Foxtable.ControlEventArgs)
         Dim objValue As Double = e.Sender.value
-        ' Values from -1 through 20 pass. Per the message, 8 means 80% in steps of 10%.
-        If objValue < -1 Or objValue > 20 Then
+        ' Values from 0 through 20 pass. Per the message, 8 means 80% in steps of 10%.
+        If objValue < 0 Or objValue > 20 Then
             MsgBox("汇合度应当在0~20之间(注,汇合度8表示 80%,精度为10%)")
             e.Cancel = True
         Else

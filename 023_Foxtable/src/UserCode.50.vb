@@ -149,13 +149,13 @@ Partial Public Module UserCode
 
       If Group <> "" And ClassValue <> "" And windows <> "" And Permission <> "" Then
         ' This builds the token as it appears in 权限集, e.g. "【A_B_C_D】". If any of the four parts
-        ' is empty, oldstr stays unset.
+        ' is empty, oldstr stays unset and no 权限集 is changed.
         oldstr = "【" & Group & "_" & ClassValue & "_" & windows & "_" & Permission & "】"
       End If
 
       For Each r As Foxtable.Row In Tables(e.Form.Name & "_Table2").Rows
 
-        r("权限集") = r("权限集").replace(oldstr, "")
+        If oldstr <> "" Then r("权限集") = r("权限集").replace(oldstr, "")
 
 
       Next
