@@ -1188,4 +1188,138 @@ Public Class Part023Q02Tests
         Assert.Equal(Today.AddMonths(-1), CDate(f.Controls("startDate").Value).Date)
         Assert.Equal("设备编号", Tables("生产_电力监控_明细_Table1").Cols("device_id").Caption)
     End Sub
+
+    ' J023.GEN.1
+    <Fact>
+    Public Sub CloseAndDelegateButtons()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("通用窗口")
+        Ctl(Of WinForm.Button)(f, "筛选", "A5DmEST9kt5r6sDU9")
+        Dim delegator As WinForm.Button = Ctl(Of WinForm.Button)(f, "查询", "ABbJyQa5dRNRSyitC")
+        f.Open()
+        delegator.PerformClick()
+        Assert.False(f.Opened)
+    End Sub
+
+    ' J023.GEN.2
+    <Fact>
+    Public Sub KeywordBoxesFilterAnyFieldWithQuotesEscaped()
+        Begin()
+        Exec("create table 员工 (员工姓名 text, 员工编号 text, storageName text, hName text, staffName text, staffId text)",
+             "insert into 员工 values ('王五', 'E1', '', 'O''Hara', '', ''), ('李四', 'W王', '', '', '', ''), ('赵六', 'E3', null, null, null, null)")
+        Dim f As WinForm.Form = Forms.Add("员工搜索")
+        Dim box As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "搜索", "AKzxfunHemIzuGAaq", "TextChanged")
+        Dim t As Table = Grid("员工搜索_Table1", "Select * From 员工")
+        box.Text = "王"
+        box.Raise("TextChanged")
+        Assert.Equal({"王五", "李四"}, Col(t, "员工姓名"))
+        box.Bind("TextChanged", "搜索_TextChanged")
+        box.Text = "O'H"
+        box.Raise("TextChanged")
+        Assert.Equal({"王五"}, Col(t, "员工姓名"))
+        box.Text = ""
+        box.Raise("TextChanged")
+        Assert.Equal({"王五", "李四"}, Col(t, "员工姓名"))
+    End Sub
+
+    ' J023.GEN.3
+    <Fact>
+    Public Sub GridExportWritesTheVisibleRowsAndOpensTheFile()
+        Begin()
+        Exec("create table 员工 (姓名 text, 部门 text)", "insert into 员工 values ('甲', 'a'), ('乙', 'b')")
+        Dim f As WinForm.Form = Forms.Add("员工导出")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "导出", "ABu0gzjXOmzcKAe6Y")
+        Dim t As Table = Grid("员工导出_Table1", "Select * From 员工")
+        t.Filter = "部门 = 'b'"
+        Dim file As String = Path.Combine(ProjectPath, "out.xls")
+        BaseMainForm.Hide()
+        Part025Tests.ChoosingFile(Nothing, Sub() b.PerformClick())
+        Assert.False(IO.File.Exists(file))
+        Part025Tests.ChoosingFile(file, Sub() b.PerformClick())
+        Dim sheet As XLS.Sheet = New XLS.Book(file).Sheets("Sheet1")
+        Assert.Equal("乙", sheet(1, 1).Text)
+        Assert.Equal("", sheet(2, 1).Text)
+        Assert.Contains("Process.Start(" & file & ")", Host.Ran)
+    End Sub
+
+    ' J023.GEN.4
+    <Fact>
+    Public Sub YearDropDownListsTheNextFourThenBackTo2000()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("年份")
+        Dim box As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "年", "A1yDqlg7aZg3iA9Nd", "DropDown")
+        box.Raise("DropDown")
+        Dim y As Integer = Now.Year
+        Dim years As String() = box.ComboList.Split("|"c)
+        Assert.Equal({y, y + 1, y + 2, y + 3, y + 4, y - 1}.Select(Function(n) CStr(n)), years.Take(6))
+        Assert.Equal("2000", years.Last())
+        Assert.Equal(5 + y - 2000, years.Length)
+    End Sub
+
+    ' J023.GEN.5
+    <Fact>
+    Public Sub ColumnMoveUpRespectsTheLockedColumns()
+        Begin()
+        Exec("create table 列 (名称 text)", "insert into 列 values ('a'), ('b'), ('c'), ('d')")
+        Dim f As WinForm.Form = Forms.Add("通用窗口_自定义表头_新")
+        Ctl(Of WinForm.TextBox)(f, "lockNum").Value = 1
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "上移", "AZGLLf51qElvlyga0")
+        Dim t As Table = Grid("通用窗口_自定义表头_新_Table1", "Select * From 列")
+        t.Position = 1
+        Assert.Equal({"上面为锁定列,当前列无法上移"}, Msgs(Sub() b.PerformClick()))
+        t.Position = 3
+        b.PerformClick()
+        Assert.Equal({"a", "b", "d", "c"}, Col(t, "名称"))
+        t.DataTable.DataRows.Clear()
+        Assert.Equal({"请选中要上移的列"}, Msgs(Sub() b.PerformClick()))
+    End Sub
+
+    ' J023.GEN.6
+    <Fact>
+    Public Sub FormOpeningTakesItsParameterOrClosesWithoutOne()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("客通")
+        f.Bind("AfterLoad", "ATmdQdXkWqahHhBLA")
+        Vars("窗口传递参数文本") = ""
+        Assert.Equal({"参数错误！"}, Msgs(Sub() f.Open()))
+        Assert.False(f.Opened)
+        Dim g As WinForm.Form = Forms.Add("固定参数")
+        g.Bind("AfterLoad", "Aa2mEmdz0z5orNKm0")
+        Ctl(Of WinForm.TextBox)(g, "id")
+        Vars("窗口传递参数数字") = 9
+        g.Open()
+        Assert.Equal(6, CInt(g.Controls("id").Value))
+    End Sub
+
+    ' J023.GEN.7
+    <Fact>
+    Public Sub RowDeleteNeedsConfirmationAndMoveUpSaves()
+        Begin()
+        Exec("create table 行 (_Identify integer primary key, 名称 text)", "insert into 行 (名称) values ('a'), ('b')")
+        Dim f As WinForm.Form = Forms.Add("行操作")
+        Dim del As WinForm.Button = Ctl(Of WinForm.Button)(f, "删除", "AGz1iG1qefZ8tJYCJ")
+        Dim up As WinForm.Button = Ctl(Of WinForm.Button)(f, "上移", "ArPrg8glISEtc8iU5")
+        Dim t As Table = Grid("行操作_Table1", "Select * From 行")
+        t.Position = 1
+        up.PerformClick()
+        Assert.Equal({"b", "a"}, Col(t, "名称"))
+        Assert.Equal(0, t.Position)
+        Msgs(Sub() del.PerformClick(), Windows.Forms.DialogResult.Cancel)
+        Assert.Equal(2L, CLng(New SQLCommand With {.CommandText = "select count(*) from 行"}.ExecuteScalar()))
+        Msgs(Sub() del.PerformClick())
+        Assert.Equal({"a"}, New SQLCommand With {.CommandText = "select 名称 from 行"}.ExecuteReader().DataRows.Select(Function(r) CStr(r("名称"))))
+    End Sub
+
+    <Fact>
+    Public Sub YearLoadKeepsRecordsOverlappingTheYear()
+        Begin()
+        IsoDates()
+        Exec("create table 期间 (名称 text, beDel integer, startDate text, endDate text)",
+             "insert into 期间 values ('跨年', 0, '2023-06-01', '2024-02-01'), ('年内', 0, '2024-03-01', '2024-04-01'), ('去年', 0, '2023-01-01', '2023-12-01'), ('删', 1, '2024-03-01', '2024-04-01')")
+        Dim f As WinForm.Form = Forms.Add("年度记录")
+        Ctl(Of WinForm.TextBox)(f, "y").Value = "2024"
+        Dim t As Table = Host.AddTable("年度记录_Table1", "", "Select * From 期间")
+        Ctl(Of WinForm.Button)(f, "加载", "AHrAO0gvVSe50xTwd").PerformClick()
+        Assert.Equal({"跨年", "年内"}, Col(t, "名称"))
+    End Sub
 End Class

@@ -134,7 +134,7 @@ Partial Public Module UserCode
     Public Sub AZGLLf51qElvlyga0(ByVal e As Foxtable.ControlEventArgs)
         Dim Tb As Table = Tables(e.Form.Name & "_Table1")
         If Tb.Current Is Nothing Then
-            MsgBox("请选中要删除的列")
+            MsgBox("请选中要上移的列")
             Exit Sub
         End If
         '如果是第一行，则不能再上移了

@@ -28,7 +28,7 @@ Namespace Foxtable
             Dim rows As List(Of Row)
             If flags.VisibleOnly Then
                 columns = If(ColWidths.Count > 0, ColWidths.Keys.ToList(), (From c As Col In Cols Where c.Visible AndAlso Not c.Name.StartsWith("_") Select c.Name).ToList())
-                rows = If(gridRows, Rows)
+                rows = If(gridRows, Me.Rows)
             Else
                 columns = (From c As Col In Cols Select c.Name).ToList()
                 rows = (From r In DataTable.DataRows Select New Row(r.BaseRow)).ToList()
