@@ -1322,4 +1322,60 @@ Public Class Part023Q02Tests
         Ctl(Of WinForm.Button)(f, "加载", "AHrAO0gvVSe50xTwd").PerformClick()
         Assert.Equal({"跨年", "年内"}, Col(t, "名称"))
     End Sub
+
+    <Fact>
+    Public Sub HeadCountSubtotalsSumThePeoplePerDepartment()
+        Dim dir As String = Begin()
+        Connections.Add("精武门最高数据源", Path.Combine(dir, "data.db"))
+        Exec("create table 人员 (belongedYear integer, belongedMonth integer, belongedCompany text, 部门大类 text, 合同类型 text)",
+             "insert into 人员 values (2019, 4, '示例科技有限公司', '销售', '劳动'), (2019, 4, '示例科技有限公司', '销售', '劳动'), (2019, 4, '示例科技有限公司', '销售', '实习'), (2019, 5, '示例科技有限公司', '销售', '劳动')")
+        Dim f As WinForm.Form = Forms.Add("薪资模块_统计")
+        Ctl(Of WinForm.TextBox)(f, "sqlBasic").Text = "select * from 人员 a"
+        Dim t As Table = Grid("薪资模块_统计_Table1", "Select 1 As x")
+        Ctl(Of WinForm.Button)(f, "统计", "Al5P3S2rsizv3nE1k").PerformClick()
+        Dim group As Row = Enumerable.Range(0, t.Rows.Count(True)).Select(Function(i) t.Rows(i, True)).First(Function(r) r.IsGroup)
+        Assert.Equal(3, CInt(group("人数")))
+    End Sub
+
+    <Fact>
+    Public Sub ClearingTheStaffSearchUnfiltersAllThreeTables()
+        Begin()
+        Exec("create table 员工 (staffName text, staffId text, 部门分组 text, 部门名称 text)", "insert into 员工 values ('O''Neil', '1', '', ''), ('李四', '2', '', '')")
+        Dim f As WinForm.Form = Forms.Add("考勤员工")
+        Dim box As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "筛选")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "查询", "AJ1USNSmRBW9ThgTP")
+        Dim grids As Table() = Enumerable.Range(1, 3).Select(Function(n) Grid("考勤员工_Table" & n, "Select * From 员工")).ToArray()
+        box.Text = "O'N"
+        b.PerformClick()
+        Assert.All(grids, Sub(g) Assert.Equal({"1"}, Col(g, "staffId")))
+        box.Text = ""
+        b.PerformClick()
+        Assert.All(grids, Sub(g) Assert.Equal(2, g.Rows.Count))
+    End Sub
+
+    <Fact>
+    Public Sub MyRecordsLoadTheSignedInUsersRows()
+        Begin("")
+        Exec("create table 记录 (工号 text)", "insert into 记录 values ('E001'), ('E002'), ('_userid ')")
+        Dim f As WinForm.Form = Forms.Add("我的记录")
+        Dim t As Table = Host.AddTable("我的记录_table1", "", "Select * From 记录")
+        Ctl(Of WinForm.Button)(f, "我的", "Button12_Click").PerformClick()
+        Assert.Equal({"E001"}, Col(t, "工号"))
+    End Sub
+
+    <Fact>
+    Public Sub ActivityRejectionPassesTheCheckedIds()
+        Begin()
+        Exec("create table 活动 (id integer)", "insert into 活动 values (5), (7), (9)")
+        Dim f As WinForm.Form = Forms.Add("公司活动")
+        Forms.Add("公司活动_拒绝原因")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "拒绝", "APZl7N9PBnUQwmxI2")
+        Dim t As Table = Grid("公司活动_Table1", "Select * From 活动")
+        Assert.Equal({"请先选择需要批量拒绝的数据!"}, Msgs(Sub() b.PerformClick()))
+        t.Rows(0).Checked = True
+        t.Rows(2).Checked = True
+        b.PerformClick()
+        Assert.Equal("5,9", Vars("窗口传递参数文本"))
+        Assert.True(Forms("公司活动_拒绝原因").Opened)
+    End Sub
 End Class

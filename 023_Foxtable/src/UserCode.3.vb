@@ -139,7 +139,7 @@ Partial Module UserCode
     End Sub
 
     Public Sub Button12_Click(e As Foxtable.ControlEventArgs)
-        Foxtable.OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadFilter = "工号 = '_userid ' "
+        Foxtable.OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadFilter = "工号 = '" & Replace(_UserID, "'", "''") & "' "
         Foxtable.OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadOrder = " 工号 desc "
         Foxtable.OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.Load(True)
     End Sub

@@ -37,7 +37,7 @@ Partial Public Module UserCode
         '分组
         Dim group = New SubtotalGroup()
 
-        group.Aggregate = AggregateEnum.CountValue
+        group.Aggregate = AggregateEnum.Sum
         group.GroupOn = "部门大类"
         group.TotalOn = "人数"
         group.Caption = "{0} 小计"

@@ -271,7 +271,7 @@ Partial Public Module UserCode
     Public Sub APZl7N9PBnUQwmxI2(ByVal e As Foxtable.ControlEventArgs)
         Dim Checkedrows As List(Of Row) = Tables(e.Form.Name & "_Table1").GetCheckedRows
         If Checkedrows.Count = 0 Then
-            MessageBox.Show("请先选择需要批量通过的数据!")
+            MessageBox.Show("请先选择需要批量拒绝的数据!")
             Exit Sub
         End If
 

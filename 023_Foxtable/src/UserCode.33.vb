@@ -37,7 +37,7 @@ Partial Public Module UserCode
         Dim table As New C1.C1Preview.RenderTable
         Dim faTable As Foxtable.Table = Tables(e.Form.Name & "_Table1")
         ' The order of these names fixes the column positions: the subtotal and total rows below
-        ' put sums in columns 3 and 4, which must stay 合计 and 出纳实际支付.
+        ' put sums in columns 3 and 4, which must stay 合计 and 出纳实际支付金额.
         Dim mergeFields() As String = New String() {"实际报销年份", "实际报销月份", "负责人姓名", "合计", "出纳实际支付金额"}
         '设置所有单元格的边框颜色
         table.Style.GridLines.All = New C1.C1Preview.LineDef(Color.Gray)
@@ -77,10 +77,10 @@ Partial Public Module UserCode
         bodyGroup.DataBinding.Grouping.Expressions.Add("Fields!实际报销年份.Value")
         ' RunningEnum.Group restarts the sum for each year group, which gives the subtotals.
         Preview.DataSchema.Aggregates.Add(New C1.C1Preview.DataBinding.Aggregate("合计金额小计", "Fields!合计.Value", bodyGroup.DataBinding, C1.C1Preview.DataBinding.RunningEnum.Group, C1.C1Preview.DataBinding.AggregateFuncEnum.Sum))
-        Preview.DataSchema.Aggregates.Add(New C1.C1Preview.DataBinding.Aggregate("出纳实际支付小计", "Fields!出纳实际支付.Value", bodyGroup.DataBinding, C1.C1Preview.DataBinding.RunningEnum.Group, C1.C1Preview.DataBinding.AggregateFuncEnum.Sum))
+        Preview.DataSchema.Aggregates.Add(New C1.C1Preview.DataBinding.Aggregate("出纳实际支付小计", "Fields!出纳实际支付金额.Value", bodyGroup.DataBinding, C1.C1Preview.DataBinding.RunningEnum.Group, C1.C1Preview.DataBinding.AggregateFuncEnum.Sum))
         ' RunningEnum.None sums across all bound rows, which gives the grand total in row 3.
         Preview.DataSchema.Aggregates.Add(New C1.C1Preview.DataBinding.Aggregate("合计金额总计", "Fields!合计.Value", bodyGroup.DataBinding, C1.C1Preview.DataBinding.RunningEnum.None, C1.C1Preview.DataBinding.AggregateFuncEnum.Sum))
-        Preview.DataSchema.Aggregates.Add(New C1.C1Preview.DataBinding.Aggregate("出纳实际支付总计", "Fields!出纳实际支付.Value", bodyGroup.DataBinding, C1.C1Preview.DataBinding.RunningEnum.None, C1.C1Preview.DataBinding.AggregateFuncEnum.Sum))
+        Preview.DataSchema.Aggregates.Add(New C1.C1Preview.DataBinding.Aggregate("出纳实际支付总计", "Fields!出纳实际支付金额.Value", bodyGroup.DataBinding, C1.C1Preview.DataBinding.RunningEnum.None, C1.C1Preview.DataBinding.AggregateFuncEnum.Sum))
 
         bodyGroup = Nothing
         '绑定数据源

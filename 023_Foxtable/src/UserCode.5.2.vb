@@ -24,6 +24,8 @@ Partial Public Module UserCode
         Else
             '取消筛选
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
+            Tables(e.Form.Name & "_Table2").Filter = "1=1"
+            Tables(e.Form.Name & "_Table3").Filter = "1=1"
             Exit Sub
         End If
     End Sub
