@@ -294,6 +294,24 @@ Public Class Part023Q02Tests
         Threading.Thread.Sleep(1100)
     End Sub
 
+    ''' <summary>A button that opens a form behind a permission and the repeat-click guard: with the right it opens, a
+    ''' second click at once opens nothing, and without the right it says 你没有权限 and opens nothing.</summary>
+    Private Shared Sub OpensOnceWithTheRight(ByVal grant As String, ByVal target As String, ByVal handler As String)
+        Begin(grant)
+        Forms.Add(target)
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("入口"), "打开", handler)
+        Rest()
+        b.PerformClick()
+        Assert.True(Forms(target).Opened)
+        Forms(target).Close()
+        b.PerformClick()
+        Assert.False(Forms(target).Opened)
+        _初始加载权限 = "【其他】"
+        Rest()
+        Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
+        Assert.False(Forms(target).Opened)
+    End Sub
+
     ' J023.PAY.1
     <Fact>
     Public Sub SocialInsuranceTreeFiltersByTheNodesPath()
@@ -470,17 +488,7 @@ Public Class Part023Q02Tests
     ' J023.ATT.3
     <Fact>
     Public Sub SuperiorConfigurationNeedsEitherPermission()
-        Begin("【劳资_日常工作_考勤管理_考勤架构管理】")
-        Forms.Add("考勤管理_非销考勤上级配置")
-        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("考勤管理"), "上级", "AQdoKUT7YkQJdmiuM")
-        Rest()
-        b.PerformClick()
-        Assert.True(Forms("考勤管理_非销考勤上级配置").Opened)
-        Forms("考勤管理_非销考勤上级配置").Close()
-        _初始加载权限 = "【劳资_日常工作_考勤管理】"
-        Rest()
-        Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
-        Assert.False(Forms("考勤管理_非销考勤上级配置").Opened)
+        OpensOnceWithTheRight("【劳资_日常工作_考勤管理_考勤架构管理】", "考勤管理_非销考勤上级配置", "AQdoKUT7YkQJdmiuM")
     End Sub
 
     ' J023.PERF.1
@@ -735,17 +743,7 @@ Public Class Part023Q02Tests
     ' J023.SALES.3
     <Fact>
     Public Sub ChanghaoStockOpensForAnyOfTheFourRights()
-        Begin("【商务_销售_商务销售管理_营销中心】")
-        Forms.Add("销售模块_畅皓进销存")
-        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("商务"), "进销存", "AtHqxanMUWsX2EsVU")
-        Rest()
-        b.PerformClick()
-        Assert.True(Forms("销售模块_畅皓进销存").Opened)
-        Forms("销售模块_畅皓进销存").Close()
-        b.PerformClick()
-        Assert.False(Forms("销售模块_畅皓进销存").Opened)
-        _初始加载权限 = ""
-        Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
+        OpensOnceWithTheRight("【商务_销售_商务销售管理_营销中心】", "销售模块_畅皓进销存", "AtHqxanMUWsX2EsVU")
     End Sub
 
     ' J023.SALES.4
@@ -784,17 +782,7 @@ Public Class Part023Q02Tests
     ' J023.FLOW.2
     <Fact>
     Public Sub ThirdLevelMatchingNeedsARightAndIgnoresARepeat()
-        Begin("【商务_销售_商务销售管理_协调主管】")
-        Forms.Add("商务模块_流向管理新_三级分销匹配")
-        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("流向管理新"), "匹配", "AbBuso1g3Xu3XwaLA")
-        Rest()
-        b.PerformClick()
-        Assert.True(Forms("商务模块_流向管理新_三级分销匹配").Opened)
-        Forms("商务模块_流向管理新_三级分销匹配").Close()
-        b.PerformClick()
-        Assert.False(Forms("商务模块_流向管理新_三级分销匹配").Opened)
-        _初始加载权限 = "【商务_销售_商务销售管理_营销中心】"
-        Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
+        OpensOnceWithTheRight("【商务_销售_商务销售管理_协调主管】", "商务模块_流向管理新_三级分销匹配", "AbBuso1g3Xu3XwaLA")
     End Sub
 
     ' J023.FLOW.3
