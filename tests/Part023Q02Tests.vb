@@ -1366,4 +1366,50 @@ Public Class Part023Q02Tests
         Assert.Equal("5,9", Vars("窗口传递参数文本"))
         Assert.True(Forms("公司活动_拒绝原因").Opened)
     End Sub
+
+    <Fact>
+    Public Sub PostingEditorLoadsAndSavesTheWebsitesRow()
+        Dim dir As String = Begin()
+        Connections.Add("官网数据源", Path.Combine(dir, "data.db"))
+        Exec("create table 招聘岗位 (_Identify integer primary key, 岗位介绍 text, 启用 integer, 部门 text, 职位 text, 发布时间 text)",
+             "insert into 招聘岗位 (岗位介绍, 启用) values ('<p>旧</p>', 0)")
+        Dim f As WinForm.Form = Forms.Add("官网招聘编辑")
+        f.Bind("AfterLoad", "ABMb5yDJmAJprccVP")
+        For Each n As String In {"Label1", "Label2", "TextBox1", "部门", "职位", "发布时间"}
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        Ctl(Of WinForm.WebBrowser)(f, "WebBrowser1")
+        Dim enabled As WinForm.CheckBox = Ctl(Of WinForm.CheckBox)(f, "启用")
+        Forms.Add("官网招聘模块")
+        Dim posts As Table = Grid("官网招聘模块_Table2", "Select * From 招聘岗位")
+        Grid("官网招聘模块_Table3", "Select * From 招聘岗位")
+        Vars("官网招聘编辑传递ID") = 1
+        Vars("官网招聘编辑传递表名") = "招聘岗位 where 1=1 --"
+        f.Open()
+        Assert.Equal("", f.Controls("TextBox1").Text)
+        f.Close()
+        Vars("官网招聘编辑传递表名") = "招聘岗位"
+        f.Open()
+        Assert.Equal("<p>旧</p>", f.Controls("TextBox1").Text)
+        f.Controls("TextBox1").Text = "<p>新</p>"
+        enabled.Checked = True
+        f.Controls("职位").Text = "O'Neil"
+        f.Controls("发布时间").Value = "2024-03-01"
+        Assert.Equal({"保存成功!"}, Msgs(Sub() Ctl(Of WinForm.Button)(f, "保存", "AxLacpm6OUckpc0fZ").PerformClick()))
+        Assert.Equal({"<p>新</p>", "O'Neil"}, {posts.Rows(0)("岗位介绍"), posts.Rows(0)("职位")})
+        Assert.True(CBool(posts.Rows(0)("启用")))
+        Assert.Equal("", Vars("官网招聘编辑传递表名"))
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub TenureCountsYearsToTheLeavingDayOrNow()
+        Begin()
+        Exec("create table 员工 (姓名 text, 雇佣状态 text, 入职日期 text, 离职日期 text)",
+             "insert into 员工 values ('a', '离职', '2020-01-01', '2021-01-01'), ('b', '离职', '2019-01-01', '1900-01-01'), ('c', '在职', '" & Today.AddDays(-730).ToString("yyyy-MM-dd") & "', '1900-01-01')")
+        Dim f As WinForm.Form = Forms.Add("人员档案")
+        Dim t As Table = Grid("人员档案_Table1", "Select * From 员工")
+        Ctl(Of WinForm.Button)(f, "在职时长", "AlPDGis7x5PcfEGyn").PerformClick()
+        Assert.Equal({366 / 365, 0, 730 / 365}, t.Rows.Select(Function(r) CDbl(r("在职时长"))))
+    End Sub
 End Class
