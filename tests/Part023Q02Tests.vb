@@ -1032,26 +1032,29 @@ Public Class Part023Q02Tests
         Assert.Equal({"开发中,尚未支持该家快递单模板!"}, Msgs(Sub() print.PerformClick()))
     End Sub
 
+    ''' <summary>An .xls file in the session's folder whose first sheet holds the rows of text given.</summary>
+    Private Shared Function Workbook(ByVal name As String, ByVal rows As String()()) As String
+        Dim file As String = Path.Combine(ProjectPath, name)
+        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim sheet As NPOI.SS.UserModel.ISheet = book.CreateSheet("Sheet1")
+        For r As Integer = 0 To rows.Length - 1
+            Dim line As NPOI.SS.UserModel.IRow = sheet.CreateRow(r)
+            For c As Integer = 0 To rows(r).Length - 1
+                line.CreateCell(c).SetCellValue(rows(r)(c))
+            Next
+        Next
+        Using stream As New FileStream(file, FileMode.Create)
+            book.Write(stream)
+        End Using
+        Return file
+    End Function
+
     ' J023.FIN.1
     <Fact>
     Public Sub StatementImportReadsTheAccountSheetUntilTheFirstNonDate()
         Begin()
-        Dim file As String = Path.Combine(ProjectPath, "statement.xls")
-        Dim book As New NPOI.HSSF.UserModel.HSSFWorkbook()
-        Dim sheet As NPOI.SS.UserModel.ISheet = book.CreateSheet("明细")
-        Dim rows As String()() = {New String() {"查询账号:", "6222", "户名:", "O'Hara公司"}, New String() {"交易日期", "金额(元)", "摘要"},
-                                  New String() {"2024-03-01", "100", "a"}, New String() {"2024-03-02", "200", "b"}, New String() {"合计", "300", ""}, New String() {"2024-03-03", "1", "c"}}
-        For r As Integer = 0 To rows.Length - 1
-            For c As Integer = 0 To rows(r).Length - 1
-                sheet.CreateRow(r)
-            Next
-            For c As Integer = 0 To rows(r).Length - 1
-                sheet.GetRow(r).CreateCell(c).SetCellValue(rows(r)(c))
-            Next
-        Next
-        Using s As New FileStream(file, FileMode.Create)
-            book.Write(s)
-        End Using
+        Dim file As String = Workbook("statement.xls", {New String() {"查询账号:", "6222", "户名:", "O'Hara公司"}, New String() {"交易日期", "金额(元)", "摘要"},
+                                  New String() {"2024-03-01", "100", "a"}, New String() {"2024-03-02", "200", "b"}, New String() {"合计", "300", ""}, New String() {"2024-03-03", "1", "c"}})
         Dim f As WinForm.Form = Forms.Add("银行流水")
         Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "导入", "AGGgNZTk9S4UpGs0E")
         Dim t As Table = Grid("银行流水_Table1", "Select 1 As x")
@@ -1411,5 +1414,39 @@ Public Class Part023Q02Tests
         Dim t As Table = Grid("人员档案_Table1", "Select * From 员工")
         Ctl(Of WinForm.Button)(f, "在职时长", "AlPDGis7x5PcfEGyn").PerformClick()
         Assert.Equal({366 / 365, 0, 730 / 365}, t.Rows.Select(Function(r) CDbl(r("在职时长"))))
+    End Sub
+
+    <Fact>
+    Public Sub ExcelImportMakesColumnsFromTheHeaderAndRowsBelow()
+        Begin()
+        Dim file As String = Workbook("import.xls", {New String() {"Staff Name", "工号"}, New String() {"O'Neil", "1"}, New String() {"李四", "2"}, New String() {"王五", "3"}})
+        Dim f As WinForm.Form = Forms.Add("通用模块_数据导入")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "导入", "AF6KIZyzsbDA9m4LI")
+        Dim t As Table = Grid("通用模块_数据导入_Table1", "Select 1 As x")
+        BaseMainForm.Hide()
+        Part025Tests.ChoosingFile(Nothing, Sub() b.PerformClick())
+        Assert.Equal(0, t.DataTable.DataCols.Count)
+        Part025Tests.ChoosingFile(file, Sub() b.PerformClick())
+        Assert.Equal({"O'Neil", "李四", "王五"}, Col(t, "StaffName"))
+    End Sub
+
+    <Fact>
+    Public Sub AppointmentLetterFillsTheTemplate()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("任命通知")
+        Dim list As WinForm.ListBox = Ctl(Of WinForm.ListBox)(f, "协调下属列表")
+        list.Items.AddRange({"A", "B", "C"})
+        list.SelectedIndex = 2
+        For Each n As String In {"操作类型", "基础模板", "上级编号", "生效日期", "职务", "上级姓名", "TextBox1"}
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        f.Controls("基础模板").Text = "[上级姓名]([上级编号])任[职务],管[下属姓名列表],[生效日期]起"
+        f.Controls("上级编号").Value = "E9"
+        f.Controls("职务").Value = "经理"
+        f.Controls("上级姓名").Value = ""
+        f.Controls("生效日期").Value = #3/5/2024#
+        Ctl(Of WinForm.Button)(f, "生成", "AKtuExUqPE0mgUA1i").PerformClick()
+        Assert.Equal("营销中心(E9)任经理,管|A|B,2024年03月05日起", f.Controls("TextBox1").Text)
+        Assert.Equal(0, CInt(Vars("编辑器校验")))
     End Sub
 End Class
