@@ -1449,4 +1449,35 @@ Public Class Part023Q02Tests
         Assert.Equal("营销中心(E9)任经理,管|A|B,2024年03月05日起", f.Controls("TextBox1").Text)
         Assert.Equal(0, CInt(Vars("编辑器校验")))
     End Sub
+
+    <Fact>
+    Public Sub OfficePagesSortOrListTheDueOffices()
+        Begin()
+        IsoDates()
+        Dim d = Function(n As Integer) Today.AddDays(n).ToString("yyyy-MM-dd")
+        Exec("create table 办事处 (名称 text, 状态 text, 下次支付日期 text, 合同结束时间 text)",
+             "insert into 办事处 values ('付款', '正常', '" & d(7) & "', '" & d(100) & "'), ('到期', '正常', '" & d(100) & "', '" & d(15) & "'), ('不急', '正常', '" & d(8) & "', '" & d(16) & "'), ('停用', '关闭', '" & d(1) & "', '" & d(1) & "')")
+        Dim f As WinForm.Form = Forms.Add("办事处管理")
+        Dim nav As WinForm.NavBar = Ctl(Of WinForm.NavBar)(f, "NavBar1", "AKdHt6FyCWE1otFTt", "SelectedPageChanged")
+        Dim t As Table = Grid("直销系统_办事处管理", "Select * From 办事处")
+        nav.SelectedPage = New WinForm.NavPage With {.ButtonText = "办事处管理 近期待办"}
+        nav.Raise("SelectedPageChanged")
+        Assert.Equal({"付款", "到期"}, Col(t, "名称"))
+        nav.SelectedPage = New WinForm.NavPage With {.ButtonText = "办事处管理 按提醒时间"}
+        nav.Raise("SelectedPageChanged")
+        Assert.Equal({"到期", "不急", "付款", "停用"}, Col(t, "名称"))
+    End Sub
+
+    <Fact>
+    Public Sub NewStaffEvaluationNeedsThePayrollRight()
+        Begin("【劳资_评估_考评管理_劳资生成考评】")
+        Forms.Add("生成新员工考评")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("考评管理"), "生成", "APUwP6HItemhq7Ckf")
+        b.PerformClick()
+        Assert.True(Forms("生成新员工考评").Opened)
+        Forms("生成新员工考评").Close()
+        _初始加载权限 = ""
+        Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
+        Assert.False(Forms("生成新员工考评").Opened)
+    End Sub
 End Class

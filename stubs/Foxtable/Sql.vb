@@ -67,9 +67,10 @@ Namespace Foxtable
             End Using
         End Function
 
-        ''' <summary>Gives the T-SQL forms {table}, TOP n, GetDate(), IsNull and @@IDENTITY their SQLite meaning.</summary>
+        ''' <summary>Gives the T-SQL forms {table}, TOP n, GetDate(), IsNull, DateAdd("d", n, x) and @@IDENTITY their SQLite meaning.</summary>
         Friend Shared Function Translate(ByVal sql As String) As String
             sql = Regex.Replace(sql, "\{([^{}]+)\}", "[$1]")
+            sql = Regex.Replace(sql, "\bdateadd\s*\(\s*""d""\s*,\s*([-+]?\d+)\s*,\s*([^()]+?)\s*\)", "date($2, '$1 day')", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bgetdate\s*\(\s*\)", "datetime('now','localtime')", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bisnull\s*\(", "ifnull(", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "@@identity", "last_insert_rowid()", RegexOptions.IgnoreCase)
