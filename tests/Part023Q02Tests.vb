@@ -1480,4 +1480,49 @@ Public Class Part023Q02Tests
         Assert.Equal({"你没有权限"}, Msgs(Sub() b.PerformClick()))
         Assert.False(Forms("生成新员工考评").Opened)
     End Sub
+
+    <Fact>
+    Public Sub DocumentListsLoadEachKindIntoItsTable()
+        Begin()
+        Exec("create table 单据 (fType text, formNum text, cInvName text, cInvStd text, cInvNum real, cInvUnit text, inStaffName text, outStaffName text, cVenName text, cInvCompany text, source text, remarks text, createTime text, createStaffName text, cInvId integer, wName text, wKeeperNameIn text)",
+             "insert into 单据 (fType, formNum, createTime) values ('入库单', 'R1', '1'), ('入库单', 'R2', '2'), ('出库单', 'C1', '1'), ('移料单', 'Y1', '1'), ('退库单', 'T1', '1')")
+        Dim f As WinForm.Form = Forms.Add("仓库管理_单据")
+        f.Bind("AfterLoad", "AQJcDtv5nWTAPBolM")
+        Dim grids As Table() = Enumerable.Range(1, 4).Select(Function(n) Grid("仓库管理_单据_Table" & n, "Select * From 单据 a")).ToArray()
+        f.Open()
+        Assert.Equal({"R2,R1", "C1", "Y1", "T1"}, grids.Select(Function(g) String.Join(",", Col(g, "formNum"))))
+        Assert.Equal("各单据列表", f.Text)
+    End Sub
+
+    <Fact>
+    Public Sub AssetChangeFormNeedsTheAssetWindowOpen()
+        Begin()
+        Exec("create table 资产 (sAssetName text, sProductNum text)", "insert into 资产 values ('车床', 'P1')")
+        Forms.Add("固定资产管理")
+        Grid("固定资产管理_Table1", "Select * From 资产")
+        Dim f As WinForm.Form = Forms.Add("固定资产管理_出厂编号变更")
+        f.Bind("AfterLoad", "AFujcwf8eCdbHUuSp")
+        Dim old As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "sProductNumOld")
+        Ctl(Of WinForm.TextBox)(f, "sProductNum")
+        Assert.Equal({"参数错误"}, Msgs(Sub() f.Open()))
+        Assert.False(f.Opened)
+        Forms("固定资产管理").Open()
+        f.Open()
+        Assert.Equal({"车床出厂编号变更", "P1"}, {f.Text, old.Text})
+    End Sub
+
+    <Fact>
+    Public Sub CourierSlipSplitsALongAddressOverTwoLabels()
+        Begin()
+        Dim fields As String() = {"寄件人", "寄件单位", "寄件省", "寄件市", "寄件区", "寄件地址", "寄件人联系电话", "收件人", "收件单位", "收件省", "收件市", "收件区", "收件人联系电话"}
+        Exec("create table 快递 (收件地址 text, " & String.Join(", ", fields) & ")", "insert into 快递 (收件地址, 收件人) values ('" & New String("甲"c, 25) & "乙乙乙乙乙', '张')")
+        Grid("基础工具快递管理_Table1", "Select * From 快递")
+        Dim f As WinForm.Form = Forms.Add("顺风快递单")
+        f.Bind("AfterLoad", "AgpLpi8a6zCez7ZHH")
+        For Each n As String In fields.Concat({"Label11", "Label02"})
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        f.Open()
+        Assert.Equal({New String("甲"c, 25), "乙乙乙乙乙", "张"}, {f.Controls("Label11").Text, f.Controls("Label02").Text, f.Controls("收件人").Text})
+    End Sub
 End Class
