@@ -1525,4 +1525,41 @@ Public Class Part023Q02Tests
         f.Open()
         Assert.Equal({New String("甲"c, 25), "乙乙乙乙乙", "张"}, {f.Controls("Label11").Text, f.Controls("Label02").Text, f.Controls("收件人").Text})
     End Sub
+
+    <Fact>
+    Public Sub ExamStatisticsNeedAWholeYearAndMonth()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("表A")
+        Dim y As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "年份"), m As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "月份")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "统计", "表单A_归属年_ControlClicked")
+        y.Text = "2024"
+        Assert.Equal({"尚未设置年月,请设置统计年月"}, Msgs(Sub() b.PerformClick()))
+        m.Text = "3'"
+        Assert.Equal({"统计年月格式不正确,请重新设置"}, Msgs(Sub() b.PerformClick()))
+        Assert.False(DataTables.Contains("考试统计表"))
+    End Sub
+
+    <Fact>
+    Public Sub ScanQueryJoinsOnlyTheChosenConditions()
+        Begin()
+        IsoDates()
+        Exec("create table 扫码 (id integer, scanning_time text, can_board integer, be_duplicate integer)",
+             "insert into 扫码 values (1, '2024-03-01 10:00:00', 1, 0), (2, '2024-03-02 23:00:00', 0, 0), (3, '2024-03-03 10:00:00', 1, 1), (4, '2024-02-01 10:00:00', 1, 0)")
+        Dim f As WinForm.Form = Forms.Add("扫码记录")
+        Dim start As WinForm.DateTimePicker = Ctl(Of WinForm.DateTimePicker)(f, "startTime"), ends As WinForm.DateTimePicker = Ctl(Of WinForm.DateTimePicker)(f, "endTime")
+        Dim board As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "can_board"), dup As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "be_duplicate")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "查询", "ADPre3nClGWjByp9Q")
+        Dim t As Table = Host.AddTable("扫码记录_Table1", "", "Select * From 扫码")
+        b.PerformClick()
+        Assert.Equal(4, t.Rows.Count)
+        start.Value = #3/1/2024#
+        ends.Value = #3/2/2024#
+        b.PerformClick()
+        Assert.Equal({"1", "2"}, Col(t, "id"))
+        ends.Value = Nothing
+        board.Text = "是"
+        dup.Text = "是"
+        b.PerformClick()
+        Assert.Equal({"1"}, Col(t, "id"))
+    End Sub
 End Class
