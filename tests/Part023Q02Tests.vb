@@ -1562,4 +1562,44 @@ Public Class Part023Q02Tests
         b.PerformClick()
         Assert.Equal({"1"}, Col(t, "id"))
     End Sub
+
+    <Fact>
+    Public Sub ResumeDetailAsksBeforeClosingUnsavedAndPassesItsRow()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("V招聘模块_简历查看new")
+        f.Bind("BeforeClose", "AM2m6Pepnppg7DltY")
+        Ctl(Of WinForm.Button)(f, "保存")
+        Ctl(Of WinForm.TextBox)(f, "_Identify").Value = 42
+        f.Open()
+        Assert.Equal({"是否确认不保存数据关闭?"}, Msgs(Sub() f.Close(), Windows.Forms.DialogResult.Cancel))
+        Assert.True(f.Opened)
+        Msgs(Sub() f.Close())
+        Assert.False(f.Opened)
+        Assert.Equal(42, CInt(Vars("窗口传递参数数字")))
+    End Sub
+
+    <Fact>
+    Public Sub ResignationFormTogglesItsFieldsOncePerFlag()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("特殊销售再离职")
+        f.Bind("TimerTick", "A5jCZc4hmAmyEO5mo")
+        For Each n As String In {"离职类别", "label8", "发起部门", "离职原因类别判断", "label12", "离职原因类别判断详细", "离职原因", "节点1是否需要收回第三方社保凭证", "节点9是否收回第三方社保凭证", "button92", "Label25"}
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        f.Controls("离职类别").Text = "劝退"
+        f.Controls("离职原因类别判断").Text = "个人原因"
+        f.Controls("节点1是否需要收回第三方社保凭证").Text = "否"
+        f.Controls("发起部门").Visible = False
+        f.Raise("TimerTick")
+        Assert.False(f.Controls("发起部门").Visible)
+        Vars("编辑器校验") = 1
+        f.Raise("TimerTick")
+        Assert.True(f.Controls("发起部门").Visible)
+        Assert.Equal("个人原因", f.Controls("离职原因").Text)
+        Assert.False(f.Controls("节点9是否收回第三方社保凭证").Visible)
+        Assert.Equal(0, CInt(Vars("编辑器校验")))
+        f.Controls("离职类别").Text = "辞职"
+        f.Raise("TimerTick")
+        Assert.True(f.Controls("发起部门").Visible)
+    End Sub
 End Class
