@@ -1602,4 +1602,55 @@ Public Class Part023Q02Tests
         f.Raise("TimerTick")
         Assert.True(f.Controls("发起部门").Visible)
     End Sub
+
+    <Fact>
+    Public Sub TreeSearchResumesAfterTheLastHitAndWraps()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("组织选择")
+        Dim tree As WinForm.TreeView = Ctl(Of WinForm.TreeView)(f, "treeview1")
+        tree.Nodes.Add("1", "甲部").Nodes.Add("11", "乙组")
+        tree.Nodes.Add("2", "甲组")
+        Dim key As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "a"), start As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "startNum")
+        start.Value = 0
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "查找", "AWl9d7IeHP5WDYpIB")
+        key.Text = "甲"
+        Dim hits As New List(Of String)
+        For i As Integer = 1 To 3
+            b.PerformClick()
+            hits.Add(tree.SelectedNode.Text & start.Value)
+        Next
+        Assert.Equal({"甲部1", "甲组3", "甲部1"}, hits)
+        start.Value = 3
+        key.Text = "丙"
+        Assert.Equal({"未找到"}, Msgs(Sub() b.PerformClick()))
+    End Sub
+
+    <Fact>
+    Public Sub NegativeStockShowsTheWholeHistoryOfUnitsThatWentBelowZero()
+        Begin()
+        Exec("create table 进出存 (购货单位 text, 年 integer, 月 integer, 库存1号 real, 库存2号 real, 库存3号 real, 库存4号 real, 库存5号 real)",
+             "insert into 进出存 values ('B', 2024, 2, 0, -1, 0, 0, 0), ('A', 2024, 3, 1, 0, 0, 0, 0), ('B', 2024, 1, 5, 0, 0, 0, 0), ('C', 2024, 1, 5, 0, 0, 0, 0), ('A', 2024, 1, -2, 0, 0, 0, 0)")
+        Dim dt As Table = Grid("商务模块_商业公司进出存", "Select * From 进出存")
+        Dim t As Table = Host.AddTable("商务模块_流向管理_商业公司历史进出存_Table1", dt.DataTable)
+        Ctl(Of WinForm.Button)(Forms.Add("商务模块_流向管理_商业公司历史进出存"), "负库存", "ArEQwm78opy64Ak8A").PerformClick()
+        Assert.Equal({"A1", "A3", "B1", "B2"}, t.Rows.Select(Function(r) CStr(r("购货单位")) & CStr(r("月"))))
+    End Sub
+
+    <Fact>
+    Public Sub PayrollFormOpensOnThePayPeriodAndLoads()
+        Begin()
+        Exec("create table 工资 (belongedYear integer, belongedMonth integer)")
+        Dim f As WinForm.Form = Forms.Add("薪资模块_工资")
+        f.Bind("AfterLoad", "ATLhELR8A6nclR23R")
+        Ctl(Of WinForm.TextBox)(f, "belongedYear")
+        Ctl(Of WinForm.TextBox)(f, "belongedMonth")
+        Ctl(Of WinForm.Button)(f, "button1", "A5DmEST9kt5r6sDU9")
+        Connections.Add(DtSourceOne, Path.Combine(ProjectPath, "data.db"))
+        Exec("create table lyg_table_caption (tableName text, fieldName text, caption text)", "insert into lyg_table_caption values ('薪资模块_工资_Table1', 'belongedYear', '年')")
+        Dim t As Table = Grid("薪资模块_工资_Table1", "Select * From 工资")
+        f.Open()
+        Assert.Equal({Today.Year, Today.Month}, {CInt(f.Controls("belongedYear").Value), CInt(f.Controls("belongedMonth").Value)})
+        Assert.False(f.Opened)
+        Assert.Equal("年", t.Cols("belongedYear").Caption)
+    End Sub
 End Class

@@ -426,8 +426,8 @@ Partial Public Module UserCode
         Next
 
         If nowIndex = -1 Then
-            ' If nothing is found from startNum on, the search wraps to the first node.
-            For iii = 0 To mNum
+            ' If nothing is found from startNum on, the search wraps to the nodes before it.
+            For iii = 0 To mNum - 1
                 tNode = treeView1.AllNodes(iii)
                 If tNode.Text.Contains(mCode) Then
                     treeView1.SelectedNode = tNode
