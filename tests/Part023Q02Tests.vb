@@ -1653,4 +1653,56 @@ Public Class Part023Q02Tests
         Assert.False(f.Opened)
         Assert.Equal("年", t.Cols("belongedYear").Caption)
     End Sub
+
+    <Fact>
+    Public Sub AcademicFileDeleteNeedsTheRightAndAYes()
+        Begin("【销售专用_文档_学术资料_删除】")
+        Exec("create table 资料 (_Identify integer primary key, 文件名 text)", "insert into 资料 (文件名) values ('O''Neil.pdf'), ('b.pdf')")
+        Dim f As WinForm.Form = Forms.Add("销售模块_学术资料")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "删除", "At7R0XlW4UJxRWKWh")
+        Dim t As Table = Grid("销售模块_学术资料_table1", "Select * From 资料")
+        Dim count = Function() CLng(New SQLCommand With {.CommandText = "select count(*) from 资料"}.ExecuteScalar())
+        Assert.Equal({"确认删除O'Neil.pdf吗?"}, Msgs(Sub() b.PerformClick(), Windows.Forms.DialogResult.No))
+        Assert.Equal(2L, count())
+        Msgs(Sub() b.PerformClick(), Windows.Forms.DialogResult.Yes)
+        Assert.Equal({"b.pdf"}, Col(t, "文件名"))
+        Assert.Equal(1L, count())
+        _初始加载权限 = ""
+        Assert.Equal({"您好,您没有权限"}, Msgs(Sub() b.PerformClick()))
+    End Sub
+
+    <Fact>
+    Public Sub RegionCodeNamesItsLevelsAndClearsTheLower()
+        Begin()
+        Exec("create table 基础档案_行政区域 (地区编码 text, 地区名称 text)", "insert into 基础档案_行政区域 values ('33', '浙江省'), ('3301', '杭州市'), ('330106', '西湖区')")
+        Grid("基础档案_行政区域", "Select * From 基础档案_行政区域")
+        Dim f As WinForm.Form = Forms.Add("区域编码")
+        Dim code As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "编码", "AP2kOOQxMsHP7vfTp", "TextChanged")
+        For i As Integer = 1 To 4
+            Ctl(Of WinForm.TextBox)(f, "TextBox" & i)
+        Next
+        code.Text = "330106"
+        code.Raise("TextChanged")
+        code.Text = "3301"
+        code.Raise("TextChanged")
+        Assert.Equal({"浙江省", "杭州市", "", ""}, Enumerable.Range(1, 4).Select(Function(i) f.Controls("TextBox" & i).Text))
+    End Sub
+
+    <Fact>
+    Public Sub StaffingRequestSaveWritesTheFormsFields()
+        Begin()
+        Dim fields As String() = {"岗位职责", "人事部经理意见", "期望到岗日期", "任职要求_工作地点", "任职要求_工作经验及年限", "任职要求_户籍要求", "任职要求_年龄范围", "任职要求_其他", "任职要求_全职or兼职", "任职要求_性别", "任职要求_学历",
+                                  "任职要求_专业", "任职要求_专业资格", "总经理意见", "招聘人数", "招聘原因", "招聘岗位", "用人部门", "用人部门总监or副总意见", "申请人", "申请时间"}
+        Exec("create table 申请 (_Identify integer primary key, " & String.Join(", ", fields) & ")", "insert into 申请 (岗位职责) values ('旧')")
+        Dim t As Table = Grid("个人模块_用人申请_table1", "Select * From 申请")
+        Dim f As WinForm.Form = Forms.Add("用人申请_编辑")
+        For Each n As String In fields
+            Ctl(Of WinForm.TextBox)(f, n).Text = n & "'"
+        Next
+        f.Open()
+        Assert.Equal({"保存成功"}, Msgs(Sub() Ctl(Of WinForm.Button)(f, "保存", "AWxBr3xvdYOfUeIwi").PerformClick()))
+        Assert.Equal("岗位职责'", New SQLCommand With {.CommandText = "select 岗位职责 from 申请"}.ExecuteScalar())
+        Assert.All(fields, Sub(n) Assert.Equal(n & "'", t.Current(n)))
+        Assert.False(f.Opened)
+    End Sub
 End Class
