@@ -1705,4 +1705,38 @@ Public Class Part023Q02Tests
         Assert.All(fields, Sub(n) Assert.Equal(n & "'", t.Current(n)))
         Assert.False(f.Opened)
     End Sub
+
+    <Fact>
+    Public Sub LoginFormFillsTheSavedUserAndTicksRemember()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("登录")
+        f.Bind("AfterLoad", "ALQIisUt8gyQmtLY6")
+        Dim id As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "UserID"), pw As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "Userpassword")
+        Dim remember As WinForm.CheckBox = Ctl(Of WinForm.CheckBox)(f, "CheckBox1")
+        ProjectConfig.Values.Remove("UserID")
+        f.Open()
+        Assert.False(remember.Checked)
+        f.Close()
+        ProjectConfig.Values("UserID") = "E001"
+        ProjectConfig.Values("Userpassword") = "p'w"
+        f.Open()
+        ProjectConfig.Values.Remove("UserID")
+        Assert.Equal({"E001", "p'w"}, {id.Value, pw.Value})
+        Assert.True(remember.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub TrainingReportExportNamesItsSheetByTheTerms()
+        Begin()
+        Exec("create table 培训 (姓名 text)", "insert into 培训 values ('甲')")
+        Dim f As WinForm.Form = Forms.Add("培训报表")
+        Ctl(Of WinForm.TextBox)(f, "startNum").Value = 1
+        Ctl(Of WinForm.TextBox)(f, "endNum").Value = 3
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "导出", "AbvirUtmiTAdWSIgm")
+        Grid("培训报表_Table1", "Select * From 培训")
+        Dim file As String = Path.Combine(ProjectPath, "train.xls")
+        BaseMainForm.Hide()
+        Part025Tests.ChoosingFile(file, Sub() b.PerformClick())
+        Assert.Equal("甲", New XLS.Book(file).Sheets("培训报表1-3期")(1, 0).Text)
+    End Sub
 End Class
