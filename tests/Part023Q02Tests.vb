@@ -15,6 +15,8 @@ Public Class Part023Q02Tests
             Exec("create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 角色 text, 授权 text)",
                  "insert into 基础档案_员工 (员工编号, 员工姓名, 角色, 授权) values ('E001', '张三', '" & role & "', '" & grants & "')")
             Host.OpenApplication("E001")
+            ' The main window the sign-in shows is not wanted open beside the tests' dialogs.
+            BaseMainForm.Hide()
         End If
         Return dir
     End Function
@@ -1058,7 +1060,6 @@ Public Class Part023Q02Tests
         Dim f As WinForm.Form = Forms.Add("银行流水")
         Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "导入", "AGGgNZTk9S4UpGs0E")
         Dim t As Table = Grid("银行流水_Table1", "Select 1 As x")
-        BaseMainForm.Hide()
         Part025Tests.ChoosingFile(Nothing, Sub() b.PerformClick())
         Assert.Equal(0, t.DataTable.DataCols.Count)
         Part025Tests.ChoosingFile(file, Sub() b.PerformClick())
@@ -1223,7 +1224,6 @@ Public Class Part023Q02Tests
         Dim t As Table = Grid("员工导出_Table1", "Select * From 员工")
         t.Filter = "部门 = 'b'"
         Dim file As String = Path.Combine(ProjectPath, "out.xls")
-        BaseMainForm.Hide()
         Part025Tests.ChoosingFile(Nothing, Sub() b.PerformClick())
         Assert.False(IO.File.Exists(file))
         Part025Tests.ChoosingFile(file, Sub() b.PerformClick())
@@ -1423,7 +1423,6 @@ Public Class Part023Q02Tests
         Dim f As WinForm.Form = Forms.Add("通用模块_数据导入")
         Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "导入", "AF6KIZyzsbDA9m4LI")
         Dim t As Table = Grid("通用模块_数据导入_Table1", "Select 1 As x")
-        BaseMainForm.Hide()
         Part025Tests.ChoosingFile(Nothing, Sub() b.PerformClick())
         Assert.Equal(0, t.DataTable.DataCols.Count)
         Part025Tests.ChoosingFile(file, Sub() b.PerformClick())
@@ -1735,7 +1734,6 @@ Public Class Part023Q02Tests
         Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "导出", "AbvirUtmiTAdWSIgm")
         Grid("培训报表_Table1", "Select * From 培训")
         Dim file As String = Path.Combine(ProjectPath, "train.xls")
-        BaseMainForm.Hide()
         Part025Tests.ChoosingFile(file, Sub() b.PerformClick())
         Assert.Equal("甲", New XLS.Book(file).Sheets("培训报表1-3期")(1, 0).Text)
     End Sub
