@@ -1737,4 +1737,50 @@ Public Class Part023Q02Tests
         Part025Tests.ChoosingFile(file, Sub() b.PerformClick())
         Assert.Equal("甲", New XLS.Book(file).Sheets("培训报表1-3期")(1, 0).Text)
     End Sub
+
+    <Fact>
+    Public Sub TerminalFlowFilterJoinsTheFilledConditions()
+        Begin()
+        Exec("create table 终端 (年 integer, 月 integer, 省市 text, 配送商业公司 text, 二级分销 text, 三级分销 text, 终端医院 text, 状态 text)",
+             "insert into 终端 values (2024, 3, '浙江杭州', 'O''Neil', '', '', '甲院', '有效'), (2024, 4, '浙江杭州', 'O''Neil', '', '', '甲院', '有效'), (2024, 3, '江苏', 'B', '', '', '乙院', '有效')")
+        Dim f As WinForm.Form = Forms.Add("商务模块_流向管理_终端流向")
+        For Each n As String In {"年", "月", "省市", "配送商业公司", "二级分销", "三级分销", "终端医院", "状态"}
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        Dim t As Table = Grid("商务模块_流向管理_终端流向_Table1", "Select * From 终端")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "查询", "AIioiUelvcVK3x43w")
+        f.Controls("配送商业公司").Value = "O'N"
+        b.PerformClick()
+        Assert.Equal(2, t.Rows.Count)
+        f.Controls("月").Value = 3
+        b.PerformClick()
+        Assert.Equal({"甲院"}, Col(t, "终端医院"))
+    End Sub
+
+    <Fact>
+    Public Sub OfficeRecordTabShowsTheResourceLog()
+        Connections.Add(DtSourceOne, Path.Combine(Begin(), "data.db"))
+        Exec("create table lyg_resourceRecord (id integer, resourceId integer, staffId text, content text, modifyTime datetime)",
+             "insert into lyg_resourceRecord values (1, 8, 'E1', '新建', '2024-03-01 09:00:00'), (2, 9, 'E2', '别的', '2024-03-02 09:00:00')")
+        Dim f As WinForm.Form = Forms.Add("办事处_信息编辑")
+        Dim tabs As WinForm.TabControl = Ctl(Of WinForm.TabControl)(f, "TabControl1", "ARAUn2YhflN1jizuU", "SelectedIndexChanging")
+        Dim resource As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "resourceId"), log As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "操作记录")
+        resource.Value = 8
+        tabs.Raise("SelectedIndexChanging", 6)
+        Assert.Equal("", log.Text)
+        tabs.Raise("SelectedIndexChanging", 7)
+        Assert.Equal("2024-03-01 09:00 E1 新建", log.Text)
+    End Sub
+
+    <Fact>
+    Public Sub SalesAmountShowsItsHintWhileThePointerIsOver()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("销量表")
+        Dim box As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "月销量总金额", "AjwclgrGZgfaY2jUS", "MouseEnter")
+        box.Bind("MouseLeave", "AU7dDDtL5cLX7WOYm")
+        box.Raise("MouseEnter")
+        Assert.Equal("此处填写上月销量总金额,单位万!不清楚销量的,可填估计值或0", box.ToolTip)
+        box.Raise("MouseLeave")
+        Assert.Null(box.ToolTip)
+    End Sub
 End Class
