@@ -1783,4 +1783,35 @@ Public Class Part023Q02Tests
         box.Raise("MouseLeave")
         Assert.Null(box.ToolTip)
     End Sub
+
+    <Fact>
+    Public Sub DateRangeFormDefaultsToThreeMonthsAndRefreshes()
+        Connections.Add(DtSourceOne, Path.Combine(Begin(), "data.db"))
+        Exec("create table 流水 (transTime datetime, createTime datetime)", "create table lyg_table_caption (tableName text, fieldName text, caption text)")
+        Dim f As WinForm.Form = Forms.Add("财务流水")
+        f.Bind("AfterLoad", "APIrpQ7UZeB6CSV8W")
+        Ctl(Of WinForm.TextBox)(f, "beginDate")
+        Ctl(Of WinForm.TextBox)(f, "endDate")
+        Ctl(Of WinForm.Button)(f, "刷新", "A5DmEST9kt5r6sDU9")
+        Grid("财务流水_Table1", "Select * From 流水")
+        f.Open()
+        Assert.Equal({Date.Now.AddMonths(-3).ToString("yyyy-MM-dd"), Date.Now.ToString("yyyy-MM-dd")}, {f.Controls("beginDate").Value, f.Controls("endDate").Value})
+        Assert.False(f.Opened)
+    End Sub
+
+    <Fact>
+    Public Sub OnlyAPositivePassedNumberBecomesTheId()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("宿舍")
+        f.Bind("AfterLoad", "Ax5QnTmCiOE1uZhi2")
+        Dim id As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "id")
+        id.Value = 3
+        Vars("窗口传递参数数字") = 0
+        f.Open()
+        Assert.Equal(3, CInt(id.Value))
+        f.Close()
+        Vars("窗口传递参数数字") = 12
+        f.Open()
+        Assert.Equal(12, CInt(id.Value))
+    End Sub
 End Class
