@@ -1814,4 +1814,26 @@ Public Class Part023Q02Tests
         f.Open()
         Assert.Equal(12, CInt(id.Value))
     End Sub
+
+    <Fact>
+    Public Sub DeletingAMarketMatchUpdatesTheStockPointsCount()
+        Begin()
+        Exec("create table 匹配 (id integer, storageId integer, 医院 text)", "insert into 匹配 values (10, 1, '一院'), (11, 1, '二院')")
+        Dim f As WinForm.Form = Forms.Add("进销存_库存点")
+        Dim kind As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "storageType")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "删除匹配", "AJ22Hffb1uW8ERIFT")
+        Dim t As Table = Grid("进销存_库存点_Table2", "Select * From 匹配")
+        Using jxc As New JxcApi.JxcServer
+            jxcApiHost = jxc.Url
+            jxc.Storages(1) = "甲药房"
+            jxc.Markets(10) = New KeyValuePair(Of Integer, String)(1, "一院")
+            jxc.Markets(11) = New KeyValuePair(Of Integer, String)(1, "二院")
+            Msgs(Sub() b.PerformClick(), Windows.Forms.DialogResult.Cancel)
+            Assert.Equal(2, jxc.Markets.Count)
+            Msgs(Sub() b.PerformClick())
+            Assert.Equal({11}, jxc.Markets.Keys)
+        End Using
+        Assert.Equal("关联医院数:1", kind.Text)
+        Assert.Equal({"二院"}, Col(t, "医院"))
+    End Sub
 End Class
