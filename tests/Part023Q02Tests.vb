@@ -1836,4 +1836,34 @@ Public Class Part023Q02Tests
         Assert.Equal("关联医院数:1", kind.Text)
         Assert.Equal({"二院"}, Col(t, "医院"))
     End Sub
+
+    <Fact>
+    Public Sub AreaManagerChangeRelabelsTheNodeOrShowsTheError()
+        Begin()
+        Exec("create table 区域 (id integer, areaName text, parentId integer)", "insert into 区域 values (5, '浙江', 0), (6, '杭州', 5)")
+        Dim areas As Table = Grid("区域表", "Select * From 区域")
+        Dim f As WinForm.Form = Forms.Add("进销存_省市管理")
+        Dim tree As WinForm.TreeView = Ctl(Of WinForm.TreeView)(f, "treeView1")
+        Dim province As WinForm.TreeNode = tree.Nodes.Add("5", "浙江(旧)")
+        province.DataRow = areas.DataTable.DataRows(0)
+        Dim city As WinForm.TreeNode = province.Nodes.Add("6", "杭州(旧)")
+        city.DataRow = areas.DataTable.DataRows(1)
+        tree.SelectedNode = province
+        Dim manager As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "managerName"), id As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "id")
+        Ctl(Of WinForm.TextBox)(f, "currentManagerName")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "变更", "AdQkezT13tEjuupne")
+        manager.Text = "张三/1001"
+        Using jxc As New JxcApi.JxcServer
+            jxcApiHost = jxc.Url
+            jxc.Areas(5) = "E1"
+            id.Value = 0
+            Assert.Equal({"请先选择节点"}, Msgs(Sub() b.PerformClick()))
+            id.Value = 5
+            Msgs(Sub() b.PerformClick())
+            Assert.Equal("1001", jxc.Areas(5))
+            Assert.Equal({"浙江(张三)", "杭州"}, {province.Text, city.Text})
+            id.Value = 99
+            Assert.Equal({"是否确认变更?", "节点不存在"}, Msgs(Sub() b.PerformClick()))
+        End Using
+    End Sub
 End Class
