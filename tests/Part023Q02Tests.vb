@@ -1866,4 +1866,22 @@ Public Class Part023Q02Tests
             Assert.Equal({"是否确认变更?", "节点不存在"}, Msgs(Sub() b.PerformClick()))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub DepartmentTreeRootsAreTheTwoCharacterCodes()
+        Begin()
+        Exec("create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 雇佣状态 text)", "insert into 基础档案_员工 (员工编号, 雇佣状态) values ('1', '在职'), ('2', '离职')",
+             "create table 组织 (部门代码 text, 部门名称 text, 负责人 text)", "insert into 组织 values ('02', '生产', ''), ('01', '营销', ''), ('0101', '华东', ''), ('1', '错', '')")
+        Grid("基础档案_员工", "Select * From 基础档案_员工")
+        Grid("基础档案_组织架构", "Select * From 组织")
+        Dim people As Table = Host.AddTable("基础档案_组织架构_负责人选择_table1", DataTables("基础档案_员工"))
+        Dim f As WinForm.Form = Forms.Add("基础档案_组织架构_负责人选择")
+        f.Bind("AfterLoad", "ARLZGHJUAlqh99Fvj")
+        Dim tree As WinForm.TreeView = Ctl(Of WinForm.TreeView)(f, "TreeView1")
+        f.Open()
+        Assert.Equal({"01 营销", "02 生产"}, tree.Nodes.Select(Function(n) n.Text))
+        Assert.Equal({"0101"}, tree.Nodes(0).Nodes.Select(Function(n) n.Name))
+        Assert.True(tree.Nodes(0).Expanded)
+        Assert.Equal({"1"}, Col(people, "员工编号"))
+    End Sub
 End Class
