@@ -7,13 +7,13 @@ Public Class Part023Q02Tests
     Private Shared ReadOnly culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
 
     ''' <summary>A session with 023 loaded; with grants, the user E001 holding those permission tokens is signed in.</summary>
-    Private Shared Function Begin(Optional ByVal grants As String = Nothing, Optional ByVal role As String = "专员") As String
+    Private Shared Function Begin(Optional ByVal grants As String = Nothing) As String
         Threading.Thread.CurrentThread.CurrentCulture = culture
         Dim dir As String = Start("023_Foxtable")
         If grants IsNot Nothing Then
             Connections.Add(DtSourceOne, Path.Combine(dir, "data.db"))
             Exec("create table 基础档案_员工 (_Identify integer primary key, 员工编号 text, 员工姓名 text, 角色 text, 授权 text)",
-                 "insert into 基础档案_员工 (员工编号, 员工姓名, 角色, 授权) values ('E001', '张三', '" & role & "', '" & grants & "')")
+                 "insert into 基础档案_员工 (员工编号, 员工姓名, 角色, 授权) values ('E001', '张三', '专员', '" & grants & "')")
             Host.OpenApplication("E001")
             ' The main window the sign-in shows is not wanted open beside the tests' dialogs.
             BaseMainForm.Hide()
@@ -32,6 +32,7 @@ Public Class Part023Q02Tests
         Return MessageBoxes.Answer(action, result)
     End Function
 
+    ''' <summary>The values of a column in the rows the grid shows, as text.</summary>
     Private Shared Function Col(ByVal t As Table, ByVal name As String) As String()
         Return t.Rows.Select(Function(r) CStr(r(name) & "")).ToArray()
     End Function
