@@ -1396,4 +1396,23 @@ Public Class Part023Q00Tests
         f.Show()
         Assert.Equal(58, CInt(f.Controls("WXDepId").Value))
     End Sub
+    ' J023.MAIL.1
+    <Fact>
+    Public Sub CollaborationNoticeIsMailedToTheStaffWithACopyToTheSender()
+        Exec("create table 开通 (公司邮箱 text)", "insert into 开通 values ('zs@company.example')")
+        Grid("协作系统开通_Table2", "Select * From 开通")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("协作系统开通_邮件", "邮件标题", "TextBox1")
+        f.Controls("邮件标题").Text = "Welcome"
+        f.Controls("TextBox1").Text = "<p>OA E1</p>"
+        f.Show()
+        Using smtp As New Smtp.SmtpServer
+            companyMailHost = "127.0.0.1"
+            Assert.Equal({"协作系统开通通知发送成功!"}, Says(f.Controls.Add(Of WinForm.Button)("发送"), "Click", "AcxE4bWjQyCE8eZ0j"))
+            Dim mail As Smtp.ReceivedMail = smtp.Messages.Take()
+            Assert.Equal({"zs@company.example", "sender@company.example"}, mail.Recipients)
+            Assert.Contains("Subject: Welcome", mail.Data)
+            Assert.Contains("<p>OA E1</p>", mail.Data)
+        End Using
+        Assert.False(f.Opened)
+    End Sub
 End Class

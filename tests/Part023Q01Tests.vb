@@ -1148,4 +1148,36 @@ Public Class Part023Q01Tests
         g.Show()
         Assert.Equal("E'9", g.Controls("staffId").Text)
     End Sub
+    <Fact>
+    Public Sub EditorHtmlIsMailedToTheReceiverUnderTheTitle()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("通用邮件模板", "TextBox2", "zs@company.example", "TextBox1", "Offer")
+        Dim browser As WinForm.WebBrowser = f.Controls.Add(Of WinForm.WebBrowser)("WebBrowser1")
+        browser.Address = "http://editor.example/default.html"
+        CType(browser.BaseControl, WinForm.BrowserPage).Document.Window.Frames(0).Document.Body.InnerHtml = "<p>Dear Li</p>"
+        Using smtp As New Smtp.SmtpServer
+            companyMailHost = "127.0.0.1"
+            Assert.Equal({"发送完毕"}, Run(f, "AmBRs3tYFBddTG5Az"))
+            Dim mail As Smtp.ReceivedMail = smtp.Messages.Take()
+            Assert.Equal({"msg@company.example", "zs@company.example"}, {mail.From, mail.Recipients.Single()})
+            Assert.Contains("Subject: Offer", mail.Data)
+            Assert.Contains("<p>Dear Li</p>", mail.Data)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CollaborationNoticeGoesToTheStaffsMailboxAndClosesTheForm()
+        Exec("create table 开通 (公司邮箱 text)", "insert into 开通 values ('ls@company.example')")
+        Grid("行政模块_协作系统开通_Table1", "Select * From 开通")
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("行政模块_协作系统开通_邮件", "邮件标题", "Account", "TextBox1", "<p>OA E2</p>")
+        f.Show()
+        Using smtp As New Smtp.SmtpServer
+            companyMailHost = "127.0.0.1"
+            Assert.Equal({"协作系统开通通知发送成功!"}, Run(f, "SendCollaborationNoticeMail"))
+            Dim mail As Smtp.ReceivedMail = smtp.Messages.Take()
+            Assert.Equal({"ls@company.example", "notice@company.example"}, mail.Recipients)
+            Assert.Contains("Subject: Account", mail.Data)
+            Assert.Contains("<p>OA E2</p>", mail.Data)
+        End Using
+        Assert.False(f.Opened)
+    End Sub
 End Class

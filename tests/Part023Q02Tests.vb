@@ -1885,4 +1885,39 @@ Public Class Part023Q02Tests
         Assert.True(tree.Nodes(0).Expanded)
         Assert.Equal({"1"}, Col(people, "员工编号"))
     End Sub
+    ' J023.ADMIN.3
+    <Fact>
+    Public Sub AccountNoticeAndTestMailsReachTheMailServer()
+        Begin()
+        Exec("create table 开通 (公司邮箱 text)", "insert into 开通 values ('zs@company.example')")
+        Grid("协作系统开通_Table1", "Select * From 开通")
+        Dim f As WinForm.Form = Forms.Add("协作系统开通_邮件")
+        Ctl(Of WinForm.TextBox)(f, "邮件标题").Text = "Welcome"
+        Ctl(Of WinForm.TextBox)(f, "TextBox1").Text = "<p>OA E1</p>"
+        ' The test mail's attachment, where the code names it (the backslash path is a folder "d:" here).
+        Directory.CreateDirectory("d:")
+        File.WriteAllText("d:\9999测试test.jpg", "jpg")
+        Using smtp As New Smtp.SmtpServer
+            companyMailHost = "127.0.0.1"
+            f.Open()
+            Assert.Equal({"协作系统开通通知发送成功!"}, Msgs(Sub() Ctl(Of WinForm.Button)(f, "发送", "ALPMke8bFiEOVcBV7").PerformClick()))
+            Dim mail As Smtp.ReceivedMail = smtp.Messages.Take()
+            Assert.Equal({"zs@company.example", "notify@company.example"}, mail.Recipients)
+            Assert.Contains("Subject: Welcome" & vbCrLf, mail.Data)
+            Assert.Contains("<p>OA E1</p>", mail.Data)
+            Assert.False(f.Opened)
+            Assert.Equal({"发送成功!"}, Msgs(Sub() Ctl(Of WinForm.Button)(f, "测试", "Au8XPiLY2tj4vFmeq").PerformClick()))
+            mail = smtp.Messages.Take()
+            Assert.Equal({"staff@company.example"}, mail.Recipients)
+            Assert.Contains("Subject: testtitle", mail.Data)
+            Assert.Contains("testcontent", mail.Data)
+            Assert.Contains("content-type: image/jpeg", mail.Data)
+            Assert.Equal({"发送成功"}, Msgs(Sub() Ctl(Of WinForm.Button)(f, "测试邮件", "AKDyPSzOeS2oH9c7B").PerformClick()))
+            mail = smtp.Messages.Take()
+            Assert.Equal({"notify.user@company.example"}, mail.Recipients)
+            Assert.Contains("发个邮件测试", Uri.UnescapeDataString(Text.RegularExpressions.Regex.Replace(mail.Data, "=([0-9A-F]{2})", "%$1")))
+            Assert.Equal("<p>测试</p>", Text.Encoding.UTF8.GetString(Convert.FromBase64String(mail.Data.Split({vbCrLf & vbCrLf}, 2, StringSplitOptions.None)(1))))
+        End Using
+        Directory.Delete("d:", True)
+    End Sub
 End Class

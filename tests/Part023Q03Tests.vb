@@ -1968,4 +1968,18 @@ Public Class Part023Q03Tests
         Assert.Equal("张三(E1)于2024-03-01在浙江杭州办理离职,张三", mail.Controls("TextBox1").Text)
         Assert.True(mail.TimerEnabled)
     End Sub
+    <Fact>
+    Public Sub TestInvitationGoesToTheCandidatesQQMailAndHr()
+        Dim f As WinForm.Form = Session("招聘模块_人才库", "")
+        Exec("create table 人才 (姓名 text, QQ号码 text)", "insert into 人才 values ('Li Lei', ' 12345 ')")
+        Grid("招聘人才库", "Select * From 人才")
+        Using smtp As New Smtp.SmtpServer
+            companyMailHost = "127.0.0.1"
+            Assert.Equal({"测试通知发送成功!"}, MessageBoxes.Answer(Sub() Bound(Of WinForm.Button)(f, "邀请", "Click", "ARuoMaRBQc1f4CARz").PerformClick()))
+            Dim mail As Smtp.ReceivedMail = smtp.Messages.Take()
+            Assert.Equal({"12345@qq.com", "hr@company.example"}, mail.Recipients)
+            Assert.Contains("Li Lei,您的我武生物在线测试邀请!", Uri.UnescapeDataString(Text.RegularExpressions.Regex.Replace(mail.Data, "=([0-9A-F]{2})", "%$1")))
+            Assert.Contains("尊敬的候选人,Li Lei:", Text.Encoding.UTF8.GetString(Convert.FromBase64String(mail.Data.Split({vbCrLf & vbCrLf}, 2, StringSplitOptions.None)(1))))
+        End Using
+    End Sub
 End Class

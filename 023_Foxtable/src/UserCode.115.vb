@@ -252,7 +252,7 @@ Partial Public Module UserCode
     Public Sub AcxE4bWjQyCE8eZ0j(ByVal e As Foxtable.ControlEventArgs)
         Foxtable.OO_00oOO.Vars("编辑器校验") = 0
         Dim email As String = Foxtable.OO_00oOO.Tables("协作系统开通_Table2").Current("公司邮箱")
-        Dim mailinstance As New SmtpClient("mail.company.example")
+        Dim mailinstance As New SmtpClient(companyMailHost)
         Dim maildetail As New MailMessage("sender@company.example", email)
         maildetail.From = New MailAddress("sender@company.example", "系统开通通知")
         maildetail.Subject = e.Form.Controls("邮件标题").text

@@ -17,7 +17,7 @@ Partial Public Module UserCode
 		Dim strMailto As String
 		strMailto = Tables("行政模块_协作系统开通_Table1").Current("公司邮箱")
 		'先实例化 smtp
-		smtp = New SmtpClient("mail.company.example")
+		smtp = New SmtpClient(companyMailHost)
 		'实例化邮箱 邮箱（收件人的邮箱）
 		msg = New MailMessage("notice@company.example", strMailto)
 		msg.From = New MailAddress("notice@company.example", "系统开通通知")

@@ -288,7 +288,7 @@ Partial Public Module UserCode
 
         Dim strReceiver As String = e.Form.Controls("TextBox2").Text
 
-        Dim Client As New SmtpClient("mail.company.example")
+        Dim Client As New SmtpClient(companyMailHost)
         Dim Message As New MailMessage("msg@company.example", strReceiver)
         Message.From = New MailAddress("msg@company.example", "通知")
         Message.Subject = e.Form.Controls("TextBox1").Text

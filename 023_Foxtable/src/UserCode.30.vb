@@ -136,7 +136,7 @@ Partial Public Module UserCode
     End Sub
 
     Sub AKDyPSzOeS2oH9c7B(e As Foxtable.ControlEventArgs)
-        Dim smtpClass = New SmtpClient("mail.company.example")
+        Dim smtpClass = New SmtpClient(companyMailHost)
         Dim webMail As New MailMessage("notify.user@company.example", "notify.user@company.example")
         webMail.From = New MailAddress("notify.user@company.example", "通知")
         webMail.Subject = "发个邮件测试"

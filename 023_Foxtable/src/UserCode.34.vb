@@ -87,7 +87,7 @@ Partial Public Module UserCode
 		Dim mailFrom As String = "staff@company.example"
 
 		REM 实例化邮件对象并设置收件人地址和发件人用户名
-		Dim Email As New SmtpClient("mail.company.example")
+		Dim Email As New SmtpClient(companyMailHost)
 		Dim MailObj As New System.Net.Mail.MailMessage(mailFrom, mailTo)
 
 		REM 常规方式发送纯文本邮件    

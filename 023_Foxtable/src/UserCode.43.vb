@@ -51,7 +51,7 @@ Partial Public Module UserCode
         Vars("编辑器校验") = 0
         Dim email As String = Tables("协作系统开通_Table1").Current("公司邮箱")
 
-        Dim smtpserver As New System.Net.Mail.SmtpClient("mail.company.example")
+        Dim smtpserver As New System.Net.Mail.SmtpClient(companyMailHost)
         Dim newMail As New System.Net.Mail.MailMessage("notify@company.example", email)
 
         newMail.From = New System.Net.Mail.MailAddress("notify@company.example", "系统开通通知")

@@ -131,7 +131,7 @@ Partial Public Module UserCode
         If OO_00oOO.Tables("招聘人才库").Current("QQ号码") <> "" Then
             Dim Mailtext As String = OO_00oOO.Tables("招聘人才库").Current("QQ号码").trim() & "@qq.com,hr@company.example"
 
-            Dim client As New SmtpClient("mail.company.example")
+            Dim client As New SmtpClient(companyMailHost)
 
             Dim message As New System.Net.Mail.MailMessage("msg@company.example", Mailtext)
 

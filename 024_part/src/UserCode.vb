@@ -74,6 +74,7 @@ Public Module UserCode
     Public mailAccount As String = "notice@corp.example"
     Public mailPassword As String = "YOUR_MAIL_PASSWORD"
     Public mailHost As String = "mail.corp.example"
+    Public companyMailHost As String = "mail.company.example"
 
     '电子印章签章的加密密匙
 
