@@ -1885,4 +1885,49 @@ Public Class Part023Q02Tests
         Assert.True(tree.Nodes(0).Expanded)
         Assert.Equal({"1"}, Col(people, "员工编号"))
     End Sub
+
+    ' J023.FLOW.3
+    <Fact>
+    Public Sub DashboardLoadSumsThisMonthAndComparesLastYearsMonthAndQuarter()
+        Dim dir As String = Begin()
+        Connections.Add("用友数据源", Path.Combine(dir, "data.db"))
+        Dim keys As String = "dDate, cCusName, cSOCode, cCusDefine1, cDepName, moneySum, changdi1, changdi2, changdi3, changdi4, changdi5, dianci, bloodPrick, discountSum, cSTName, customerType, changhao1, changhao2, changhao3, changhao4, changhao5"
+        Dim d As Date = Today, q As Integer = (d.Month - 1) \ 3 + 1
+        Exec("create table DispatchList (" & keys & ")",
+             "insert into DispatchList (dDate, cSTName, moneySum, discountSum) values ('" & d.ToString("yyyy-MM-dd") & "', '畅迪销售', 100, 10), ('" & d.ToString("yyyy-MM-dd") & "', '畅皓销售', 50, 0), ('" &
+             d.AddYears(-1).ToString("yyyy-MM-dd") & "', '畅迪销售', 70, 5), ('" & New Date(d.Year - 1, 1, 1).ToString("yyyy-MM-dd") & "', '畅迪销售', 30, 0)")
+        Ctl(Of WinForm.ProgressBar)(Forms.Add("进度条"), "ProgressBar1")
+        Dim f As WinForm.Form = Forms.Add("内勤数据源")
+        For Each n As String In {"y", "m", "畅迪合计", "畅皓合计", "点刺合计", "采血针合计", "销售合计", "返利合计", "去年销量", "今年合计", "上年同期", "月度对比", "季度对比", "去年当前季度销量", "今年当前季度销量"}
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        Ctl(Of WinForm.TextBox)(f, "sql").Text = "select " & keys & " from DispatchList where 条件"
+        Ctl(Of WinForm.TextBox)(f, "header").Text = "dDate|80|moneySum|60"
+        Dim t As Table = Host.AddTable("内勤数据源_Table1", "", "Select 1 As x")
+        f.Bind("AfterLoad", "AFyGVajMtUNeFZ6v4")
+        f.Open()
+        Assert.Equal(2, t.Rows.Count)
+        Assert.Equal({100.0, 50.0, 150.0, 10.0}, {"畅迪合计", "畅皓合计", "销售合计", "返利合计"}.Select(Function(n) CDbl(f.Controls(n).Value)))
+        Dim lastQuarter As Double = If(q = 1, 95.0, 65.0)
+        Assert.Equal({65.0, 140.0, 95.0, lastQuarter, 140.0}, {"去年销量", "今年合计", "上年同期", "去年当前季度销量", "今年当前季度销量"}.Select(Function(n) CDbl(f.Controls(n).Value)))
+        Assert.Equal(q & "季度对比", f.Controls("季度对比").Text)
+    End Sub
+
+    ' J023.SC.4
+    <Fact>
+    Public Sub ExamStatisticsKeepTheBestScoreOfTheMonthsExams()
+        Dim dir As String = Begin()
+        Connections.Add("考试系统数据源", Path.Combine(dir, "data.db"))
+        Exec("create table jc_testLog (UserIdCard text, libraryno text, TotalScore real, TestTime datetime, subjectNO text)",
+             "create table jc_user (UserIDCard text, trueName text)", "insert into jc_user values ('1', '张三'), ('2', '李四')",
+             "insert into jc_testLog values ('1', 'A', 60, '2024-03-05', 'S1'), ('1', 'A', 80, '2024-03-05', 'S1'), ('2', 'A', 70, '2024-03-09', 'S1'), ('2', 'A', 90, '2024-04-01', 'S1')")
+        Host.AddTable("表A", "", "Select 1 As x")
+        Forms.Add("销售协调销售考试显示")
+        Dim shown As Table = Host.AddTable("销售协调销售考试显示_Table1", "", "Select 1 As x")
+        Dim f As WinForm.Form = Forms.Add("表A")
+        Ctl(Of WinForm.TextBox)(f, "年份").Text = "2024"
+        Ctl(Of WinForm.TextBox)(f, "月份").Text = "3"
+        Ctl(Of WinForm.Button)(f, "统计", "表单A_归属年_ControlClicked").PerformClick()
+        Assert.Equal({"1|80", "2|70"}, shown.Rows.Select(Function(r) r("工号") & "|" & r("总分")))
+    End Sub
 End Class

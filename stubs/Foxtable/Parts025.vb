@@ -30,14 +30,14 @@ Namespace Foxtable
         Count
         Sum
         Average
-        Average1 = Average
-        CountValue = Count
         Max
         Min
         Std
         StdPop
         Var
         VarPop
+        Average1 = Average
+        CountValue = Count
     End Enum
 
     Partial Public Class Table
