@@ -1930,4 +1930,30 @@ Public Class Part023Q02Tests
         Ctl(Of WinForm.Button)(f, "统计", "表单A_归属年_ControlClicked").PerformClick()
         Assert.Equal({"1|80", "2|70"}, shown.Rows.Select(Function(r) r("工号") & "|" & r("总分")))
     End Sub
+
+    ' J023.MAIL.1
+    <Fact>
+    Public Sub EditorTimerLoadsTheSavedContentOnceThenCopiesTheEditorBack()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("通用邮件")
+        For Each n As String In {"发件人", "收件人", "抄送", "密抄", "邮件标题", "内容暂存", "邮件概述", "附件路径"}
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        Dim wb As WinForm.WebBrowser = Ctl(Of WinForm.WebBrowser)(f, "WebBrowser1")
+        f.Bind("AfterLoad", "AH0xN0c00ReTrWHQC")
+        f.Bind("TimerTick", "AER7UE1dxxgFk9S19")
+        Vars("编辑器校验") = 1
+        f.Open()
+        Assert.Equal(0, CInt(Vars("编辑器校验")))
+        ' The load puts the draft into 内容暂存's Value; the stand-in keeps a text box's Value and Text apart, and the tick reads Text.
+        f.Controls("内容暂存").Text = "<p>草稿</p>"
+        f.Raise("TimerTick")
+        Dim page As Object = wb.BaseControl, editor As Object = page.Document.Window.Frames(0).Document.Body
+        Assert.Equal("<p>草稿</p>", editor.InnerHtml)
+        Assert.Equal(1, CInt(Vars("编辑器校验")))
+        editor.InnerHtml = "<p>改过</p>"
+        f.Raise("TimerTick")
+        Assert.Equal("<p>改过</p>", f.Controls("内容暂存").Text)
+        Assert.Equal("<p>改过</p>", page.Document.Window.Frames(0).Document.Body.InnerHtml)
+    End Sub
 End Class

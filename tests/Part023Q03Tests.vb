@@ -1968,4 +1968,73 @@ Public Class Part023Q03Tests
         Assert.Equal("张三(E1)于2024-03-01在浙江杭州办理离职,张三", mail.Controls("TextBox1").Text)
         Assert.True(mail.TimerEnabled)
     End Sub
+
+    ' J023.XS.6
+    <Fact>
+    Public Sub ChanghaoMatchingWritesEachRowsSpecialFeeAfterTheConfirmation()
+        Dim f As WinForm.Form = Session("内勤模块_畅皓特殊费用", "")
+        Exec("create table lyg_sales_special_fee_changhao (matchType text, matchId text, matchName text, province text, city text, rule text, status text, beDel integer)",
+             "insert into lyg_sales_special_fee_changhao (matchType, matchId, rule, status, beDel) values ('医院匹配', 'H1', 'salesNum*price*0.5', '生效中', 0), ('科室匹配', 'K1', 'salesNum', '生效中', 0), ('医院匹配', 'H1', '100', '已停用', 0)",
+             "create table 销售 (hospitalId text, officeId text, storageId text, salesNum real, price real, tsFee real)",
+             "insert into 销售 values ('H1', 'K1', 'S1', 10, 2, 1), ('H2', 'K2', 'S2', 5, 3, 7)")
+        Forms.Add("进度条").Controls.Add(Of WinForm.ProgressBar)("ProgressBar1")
+        Dim t As Table = Grid("内勤模块_畅皓特殊费用_Table1", "Select * From 销售")
+        Dim match As WinForm.Button = Bound(Of WinForm.Button)(f, "匹配", "Click", "AVH7C3z70CsthoHKl")
+        MessageBoxes.Answer(Sub() match.PerformClick(), Windows.Forms.DialogResult.Cancel)
+        Assert.Equal({"1", "7"}, Texts(t, "tsFee"))
+        Assert.Equal({"该功能将匹配下方表格中的特殊费用数据,耗时较久,是否确认继续"}, MessageBoxes.Answer(Sub() match.PerformClick()))
+        Assert.Equal({"20", "0"}, Texts(t, "tsFee"))
+        Assert.False(Forms("进度条").Opened)
+    End Sub
+    ' J023.PAY.2
+    <Fact>
+    Public Sub TaxImportReplacesTheTableWithTheChosenWorkbooksSheet1()
+        Dim f As WinForm.Form = Session("个税导入", "")
+        Exec("create table 个税 (_Identify integer primary key, staffId text, tax real)", "insert into 个税 (staffId, tax) values ('old', 1)")
+        Dim t As Table = Grid("个税导入内部表", "Select * From 个税")
+        Dim file As String = Workbook("tax.xls", New KeyValuePair(Of String, String()())("Sheet1", {New String() {"staffId", "tax"}, New String() {"E1", "30"}}),
+                                      New KeyValuePair(Of String, String()())("Sheet2", {New String() {"staffId"}, New String() {"E2"}}))
+        Dim import As WinForm.Button = Bound(Of WinForm.Button)(f, "导入", "Click", "AxzW8TLdu8WrWdfar")
+        Part025Tests.ChoosingFile(file, Sub() import.PerformClick())
+        Assert.Equal({"E1"}, Texts(t, "staffId"))
+        Dim saved As Foxtable.DataTable = New SQLCommand With {.CommandText = "Select staffId, tax From 个税"}.ExecuteReader()
+        Assert.Equal({"E1|30"}, saved.DataRows.Select(Function(r) r("staffId") & "|" & r("tax")))
+    End Sub
+    ''' <summary>A 用友 account (its data-source name is the form's 数据源) holding receipts P00001 (普通采购, 2024-03-05,
+    ''' maker O'Hara, vendor 甲供应), P00002 (委外), P3 (a short code) and P00004 (2024-02-01, already received).</summary>
+    Private Shared Sub U8Receipts(ByVal f As WinForm.Form, ByVal where As String)
+        Source("UFDATA_001", "u8.db", "create table PurBillVouch (cPBVCode text, dPBVDate text, cPBVMaker text, cVenCode text, rdId integer)",
+               "create table rdrecord01 (id integer, dDate text, cbustype text, cDefine10 text, cDefine11 text)", "create table rdrecords01 (id integer, autoId integer)",
+               "create table vendor (cVenCode text, cVenName text)", "insert into vendor values ('V1', '甲供应'), ('V2', '乙供应')",
+               "insert into PurBillVouch values ('P00001', '2024-03-05', 'O''Hara', 'V1', 1), ('P00002', '2024-03-06', 'O''Hara', 'V1', 2), ('P3', '2024-03-07', 'O''Hara', 'V1', 3), ('P00004', '2024-02-01', 'O''Hara', 'V2', 4)",
+               "insert into rdrecord01 values (1, '2024-03-05', '普通采购', 'K1', 'I1'), (2, '2024-03-06', '委外', 'K2', 'I2'), (3, '2024-03-07', '普通采购', 'K3', 'I3'), (4, '2024-02-01', '普通采购', 'K4', 'I4')",
+               "insert into rdrecords01 values (4, 40)")
+        f.Controls("数据源").Text = "UFDATA_001"
+        f.Controls("sql").Text = "Select PurBillVouch.cPBVCode As cPBVCode, vendor.cVenName As cVenName, *验收人保管人* From PurBillVouch Inner Join rdrecord01 On rdrecord01.id = PurBillVouch.rdId " &
+            "Inner Join vendor On vendor.cVenCode = PurBillVouch.cVenCode Left Join rdrecords01 On rdrecords01.id = rdrecord01.id Where " & where
+        Exec("create table 入库 (cPBVCode text)")
+    End Sub
+
+    ' J023.XZ.6
+    <Fact>
+    Public Sub U8ReceiptsFillWithTheFilledConditionsAndTheKeeperColumns()
+        Dim f As WinForm.Form = Session("行政模块_采购_用友入库单", "", "cPBVstart", "cPBVend", "cPBVMaker", "dDateStart", "dDateEnd", "cVenName", "数据源", "sql")
+        U8Receipts(f, "*条件*")
+        Dim t As Table = Grid("行政模块_采购_用友入库单_Table1", "Select * From 入库")
+        f.Controls("cPBVstart").Value = "2024-03-01"
+        f.Controls("cPBVMaker").Value = "O'Hara"
+        f.Controls("cVenName").Value = "甲"
+        Bound(Of WinForm.Button)(f, "查询", "Click", "ARaUox42YRmyWtWLc").PerformClick()
+        Assert.Equal({"P00001|甲供应|K1|I1", "P3|甲供应|K3|I3"}, t.Rows.Select(Function(r) r("cPBVCode") & "|" & r("cVenName") & "|" & r("cDefine10") & "|" & r("cDefine11")))
+    End Sub
+
+    <Fact>
+    Public Sub MonthsReceiptsKeepTheUnreceivedOrdinaryPurchasesWithFullCodes()
+        Dim f As WinForm.Form = Session("行政模块_采购_本月入库", "", "dPBVstart", "dPBVend", "cPBVMaker", "数据源", "sql")
+        U8Receipts(f, "*条件*")
+        Dim t As Table = Grid("行政模块_采购_本月入库_Table1", "Select * From 入库")
+        f.Controls("cPBVMaker").Value = "O'Hara"
+        Bound(Of WinForm.Button)(f, "查询", "Click", "AoSTleveTu0Hcj2UM").PerformClick()
+        Assert.Equal({"P00001"}, Texts(t, "cPBVCode"))
+    End Sub
 End Class

@@ -78,6 +78,7 @@ Namespace Foxtable
             sql = Regex.Replace(sql, "\bnewid\s*\(\s*\)", "random()", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\b(year|month)\s*\(([^()]*)\)", Function(m) "cast(strftime('%" & If(m.Groups(1).Value.ToLower() = "year", "Y", "m") & "', " & m.Groups(2).Value & ") as integer)", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bisnull\s*\(", "ifnull(", RegexOptions.IgnoreCase)
+            sql = Regex.Replace(sql, "\blen\s*\(", "length(", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "@@identity", "last_insert_rowid()", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\b(\w+\.)?dbo\.", "", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bdatepart\s*\(\s*quarter\s*,\s*([^()]*)\)", "((cast(strftime('%m', $1) as integer) + 2) / 3)", RegexOptions.IgnoreCase)
