@@ -2037,4 +2037,26 @@ Public Class Part023Q03Tests
         Bound(Of WinForm.Button)(f, "查询", "Click", "AoSTleveTu0Hcj2UM").PerformClick()
         Assert.Equal({"P00001"}, Texts(t, "cPBVCode"))
     End Sub
+    ' J023.XZ.1
+    <Fact>
+    Public Sub SelectionReportLaysTheExportOutUnderItsTitleAndFooter()
+        Dim f As WinForm.Form = Session("设备选型", "", "deviceName", "basicRequirement", "type", "FormNum", "parameters", "verifiedPerson")
+        Exec("create table 供应商 (supplierName text, price text)", "insert into 供应商 values ('甲厂', '100')")
+        Grid("设备选型_Table1", "Select * From 供应商")
+        For Each p In {"deviceName|离心机", "basicRequirement|" & New String("高"c, 80), "type|上海研发", "FormNum|XF-1", "parameters|1万转", "verifiedPerson|张三"}
+            f.Controls(p.Split("|"c)(0)).Text = p.Split("|"c)(1)
+            f.Controls(p.Split("|"c)(0)).Value = p.Split("|"c)(1)
+        Next
+        Dim file As String = Path.Combine(ProjectPath, "选型.xls")
+        Part025Tests.ChoosingFile(file, Sub() Bound(Of WinForm.Button)(f, "导出报告", "Click", "ExportSelectionReport").PerformClick())
+        Using book As New NPOI.HSSF.UserModel.HSSFWorkbook(IO.File.OpenRead(file))
+            Dim sheet = book.GetSheet("选型报告")
+            Dim text = Function(cell As String) sheet.GetRow(New NPOI.SS.Util.CellReference(cell).Row)?.GetCell(New NPOI.SS.Util.CellReference(cell).Col)?.ToString()
+            Assert.Equal({"设   备   选   型   报   告", "单号:XF-1", "设备名称:", "离心机", "基本要求规格:", "技术参数:", "1万转", "1", "设备使用小组意见:", "采购主管对供应商选择的倾向意见和依据:", "总经理决定"},
+                         {"B1", "B2", "B3", "D3", "F3", "L3", "M3", "B6", "B7", "K7", "B13"}.Select(text))
+            Assert.Contains("B1:O1", Enumerable.Range(0, sheet.NumMergedRegions).Select(Function(k) sheet.GetMergedRegion(k).FormatAsString()))
+            Assert.StartsWith("*说明", text("B16"))
+            Assert.Equal({40.0F, 60.0F}, {sheet.GetRow(0).HeightInPoints, sheet.GetRow(2).HeightInPoints})
+        End Using
+    End Sub
 End Class

@@ -118,18 +118,15 @@ Namespace Foxtable
             Return (From r In BaseTable.Select(filter, sort) Select New DataRow(r)).ToList()
         End Function
 
-        ''' <summary>Deletes the rows that the filter keeps (all rows without one), the loaded ones each as DeleteFor(row)
-        ''' does; the data source loses them at once, those not loaded too, with no Save (its callers Load next).</summary>
+        ''' <summary>Deletes the loaded rows that the filter keeps (all rows without one), each as DeleteFor(row) does; a
+        ''' table of the application's (keyed by _Identify) loses them in its data source at once, with no Save (callers Load next).</summary>
         Public Sub DeleteFor(Optional ByVal filter As String = "")
             Dim rows As List(Of DataRow) = [Select](filter)
             For Each r As DataRow In rows
                 DeleteFor(r)
             Next
-            If Name = "" OrElse SourceTable = "" Then Return
-            Using conn = Open(dataSource), cmd As New SqliteCommand(SQLCommand.Translate("Delete From [" & SourceTable & "]" & If(filter.Trim() = "", "", " Where " & filter)), conn)
-                cmd.ExecuteNonQuery()
-            End Using
-            rows.Where(Function(r) r.BaseRow.RowState = System.Data.DataRowState.Deleted).ToList().ForEach(Sub(r) r.BaseRow.AcceptChanges())
+            If Name = "" OrElse SourceTable = "" OrElse Not BaseTable.Columns.Contains("_Identify") Then Return
+            Save((From r In rows Where r.BaseRow.RowState = System.Data.DataRowState.Deleted Select r.BaseRow).ToArray())
         End Sub
 
         ''' <summary>Adds (or replaces) a style that DrawCell can give a cell by its name.</summary>
