@@ -2052,8 +2052,8 @@ Public Class Part023Q03Tests
         Using book As New NPOI.HSSF.UserModel.HSSFWorkbook(IO.File.OpenRead(file))
             Dim sheet = book.GetSheet("选型报告")
             Dim text = Function(cell As String) sheet.GetRow(New NPOI.SS.Util.CellReference(cell).Row)?.GetCell(New NPOI.SS.Util.CellReference(cell).Col)?.ToString()
-            Assert.Equal({"设   备   选   型   报   告", "单号:XF-1", "设备名称:", "离心机", "基本要求规格:", "技术参数:", "1万转", "1", "设备使用小组意见:", "采购主管对供应商选择的倾向意见和依据:", "总经理决定"},
-                         {"B1", "B2", "B3", "D3", "F3", "L3", "M3", "B6", "B7", "K7", "B13"}.Select(text))
+            Assert.Equal({"设   备   选   型   报   告", "单号:XF-1", "设备名称:", "离心机", "基本要求规格:", New String("高"c, 80), "1万转", "技术质量标准确认人:", "张三", "supplierName", "甲厂", "100", "设备使用小组意见:", "采购主管对供应商选择的倾向意见和依据:", "总经理决定"},
+                         {"B1", "B2", "B3", "D3", "F3", "G3", "M3", "B4", "E4", "C5", "C6", "F6", "B7", "K7", "B13"}.Select(text))
             Assert.Contains("B1:O1", Enumerable.Range(0, sheet.NumMergedRegions).Select(Function(k) sheet.GetMergedRegion(k).FormatAsString()))
             Assert.StartsWith("*说明", text("B16"))
             Assert.Equal({40.0F, 60.0F}, {sheet.GetRow(0).HeightInPoints, sheet.GetRow(2).HeightInPoints})

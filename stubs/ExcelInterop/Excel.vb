@@ -184,7 +184,9 @@ Namespace Microsoft.Office.Interop.Excel
                 If count > 0 Then moving = moving.Reverse()
                 For Each cell As ICell In moving
                     last = Math.Max(last, cell.ColumnIndex)
-                    row.MoveCell(cell, cell.ColumnIndex + count)
+                    ' A copy, not MoveCell: .xls's MoveCell leaves the cell's record in its old slot, where the next cell lands.
+                    row.CopyCell(cell.ColumnIndex, cell.ColumnIndex + count)
+                    row.RemoveCell(cell)
                 Next
             Next
             Dim widths As Dictionary(Of Integer, Double) = Enumerable.Range(from, last - from + 1).ToDictionary(Function(c) c, Function(c) Sheet.GetColumnWidth(c))
