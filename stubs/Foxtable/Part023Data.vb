@@ -118,11 +118,15 @@ Namespace Foxtable
             Return (From r In BaseTable.Select(filter, sort) Select New DataRow(r)).ToList()
         End Function
 
-        ''' <summary>Deletes the loaded rows that the filter keeps (all rows without one), each as DeleteFor(row) does.</summary>
+        ''' <summary>Deletes the loaded rows that the filter keeps (all rows without one), each as DeleteFor(row) does; a
+        ''' table of the application's (keyed by _Identify) loses them in its data source at once, with no Save (callers Load next).</summary>
         Public Sub DeleteFor(Optional ByVal filter As String = "")
-            For Each r As DataRow In [Select](filter)
+            Dim rows As List(Of DataRow) = [Select](filter)
+            For Each r As DataRow In rows
                 DeleteFor(r)
             Next
+            If Name = "" OrElse SourceTable = "" OrElse Not BaseTable.Columns.Contains("_Identify") Then Return
+            Save((From r In rows Where r.BaseRow.RowState = System.Data.DataRowState.Deleted Select r.BaseRow).ToArray())
         End Sub
 
         ''' <summary>Adds (or replaces) a style that DrawCell can give a cell by its name.</summary>
