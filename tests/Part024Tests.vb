@@ -25,11 +25,14 @@ Public Class Part024Tests
     Public Sub PinyinOverridesReplaceTheDefaultReadingAndTheSurnameOneOnlyFirst()
         Exec("create table lyg_pinyin (id integer primary key, chs text, eng text, appliedScope text)",
              "insert into lyg_pinyin (chs, eng, appliedScope) values ('单', 'shan', 'surname'), ('单', 'dan', 'common'), ('乐', 'yue', 'all')")
-        Assert.Equal("shandan乐", getpinyinnamenew("单单乐").Replace("yue", "乐"))
-        Assert.Equal("shanyue", getpinyinnamenew("单乐"))
-        Assert.Equal("dan张yue", getpinyinnew("单张乐"))
-        Assert.Equal("d张y", getpinyinnew("单张乐", 1))
-        Assert.Equal("张 三a", GetPY("张三a"))
+        Assert.Equal("zhang san", GetPY("张三"))
+        Assert.Equal({"shandanyue", "zhangdan"}, {getpinyinnamenew("单单乐"), getpinyinnamenew("张单")})
+        Assert.Equal({"danzhangyue", "dzy"}, {getpinyinnew("单张乐"), getpinyinnew("单张乐", 1)})
+    End Sub
+
+    <Fact>
+    Public Sub TextTurnsTraditionalAndBackToSimplified()
+        Assert.Equal({"國語", "国语"}, {StrToTraditional("国语"), StrToSimplified("國語")})
     End Sub
 
     <Fact>
