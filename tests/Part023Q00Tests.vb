@@ -129,6 +129,14 @@ Public Class Part023Q00Tests
         Assert.Equal(Now.AddMonths(-1).Month, CInt(f.Controls("belongedMonth").Value))
     End Sub
 
+    ' J023.GEN.7
+    <Fact>
+    Public Sub YearDropDownListsTheYearsFrom2019()
+        Dim f As WinForm.Form = Form(Of WinForm.ComboBox)("统计", "年份")
+        Fire(f.Controls("年份"), "Load", "AQgOcaZ4V8lWsrSot")
+        Assert.Equal(String.Join("|", Enumerable.Range(2019, Now.Year - 2018)), f.Controls("年份").ComboList)
+    End Sub
+
     ' J023.GEN.8
     <Fact>
     Public Sub MailFormLoadsItsMailOrClosesWithoutOne()
@@ -1169,6 +1177,20 @@ Public Class Part023Q00Tests
         f.Controls("状态").Value = "借出"
         f.Controls("查询").Raise("Click")
         Assert.Equal({"柜2"}, t.Rows.Select(Function(r) CStr(r("存放处"))))
+    End Sub
+
+    ' J023.ARCH.1
+    <Fact>
+    Public Sub ArchiveSearchHoldsTheStatusOverEveryKeywordField()
+        Exec("create table 档案 (no text, responsibleStaffName text, recipientStaffName text, remarks text, content text, status text, orderno integer, createTime text)",
+             "insert into 档案 (no, remarks, status) values ('A1', '合同续签', '借出'), ('A2', '劳动合同', '在档')")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("档案查询", "para", "status", "archiveName", "company")
+        f.Controls.Add(Of WinForm.CheckBox)("责任人异常")
+        Dim t As Table = Grid("档案查询_Table1", "Select * From 档案")
+        f.Controls("para").Value = "合同"
+        f.Controls("status").Value = "在档"
+        Fire(f.Controls("status"), "TextChanged", "AVAfFLMCRixVUfdm2")
+        Assert.Equal({"A2"}, t.Rows.Select(Function(r) CStr(r("no"))))
     End Sub
 
     ' J023.MISC.1

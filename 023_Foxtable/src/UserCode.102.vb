@@ -121,7 +121,7 @@ Partial Public Module UserCode
 
     Public Sub AQgOcaZ4V8lWsrSot(ByVal e As Foxtable.ControlEventArgs)  'Control: Load
 
-        e.Sender.ComboList = New Object() {Functions.Execute("获取下拉有效年", 2019)}
+        e.Sender.ComboList = Functions.Execute("获取下拉有效年", 2019)
 
     End Sub
 

@@ -80,7 +80,7 @@ Partial Public Module UserCode
                 filterList.Add(key & " Like '%" & para & "%'")
             Next
 
-            filter.Add(String.Join(" OR ", filterList.ToArray()))
+            filter.Add("(" & String.Join(" OR ", filterList.ToArray()) & ")")
         End If
         If status <> "" Then
             filter.Add("status='" & status & "'")
