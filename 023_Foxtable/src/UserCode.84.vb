@@ -201,8 +201,8 @@ Public Sub AhrstceUS3BqVYFS4(ByVal e As Foxtable.ControlEventArgs)
         exp.Filter = ""
         exp.FilePath = sf.FileName
         exp.Export()
+        MessageBox.Show("导出成功")
     End If
-    MessageBox.Show("导出成功")
 End Sub
 #End Region
 '行政模块_档案管理_操作登记 Close Click
