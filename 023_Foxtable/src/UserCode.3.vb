@@ -132,7 +132,7 @@ Partial Module UserCode
         MsgBox(sql)
 
         dtTable1.Fill(sql, dataSource, True)
-        dtTable1.DataTable.LoadFilter = loadFilter & " and rdrecord01.cbustype = '普通采购'"
+        dtTable1.DataTable.LoadFilter = IIf(loadFilter <> "", loadFilter & " and ", "") & "rdrecord01.cbustype = '普通采购'"
         dtTable1.DataTable.Load(True)
         dtTable1.DataTable.DataCols.Add("是否已导入", GetType(String))
 

@@ -56,7 +56,7 @@ Partial Public Module UserCode
         ''''''''''''''''''''''
         '设置载入过滤器，载入
         ''''''''''''''''''''''
-        Foxtable.Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = WhereString & " and rdrecord01.cbustype = '普通采购' And len(PurBillVouch.cPBVCode) >5"
+        Foxtable.Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = IIf(WhereString <> "", WhereString & " and ", "") & "rdrecord01.cbustype = '普通采购' And len(PurBillVouch.cPBVCode) >5"
         '不可见行也适用载入过滤器，载入数据
         Foxtable.Tables(e.Form.Name & "_Table1").DataTable.Load(True, Nothing)
 

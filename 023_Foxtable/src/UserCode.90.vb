@@ -169,7 +169,7 @@ Partial Public Module UserCode
         r = Functions.Execute("用友入库单验收人保管人", paramname)
 
         '执行查询
-        newsql = Forms("行政模块_采购_用友入库单").Controls("sql").text.replace("*条件*", condition & " And rdrecord01.cbustype = '普通采购'").replace("*验收人保管人*", r)
+        newsql = Forms("行政模块_采购_用友入库单").Controls("sql").text.replace("*条件*", IIf(condition > "", condition & " And ", "") & "rdrecord01.cbustype = '普通采购'").replace("*验收人保管人*", r)
 
         sql = newsql
 
