@@ -439,9 +439,9 @@ Public Class Part023Q03Tests
         Host.AddTable("外部_商务流向_流向匹配", "", "Select * From 匹配")
         Dim export As WinForm.Button = Bound(Of WinForm.Button)(f, "导出", "Click", "AhrstceUS3BqVYFS4")
         Dim file As String = Path.Combine(ProjectPath, "match.xls")
-        Assert.Equal({"导出成功"}, Part025Tests.ChoosingFile(Nothing, Sub() export.PerformClick()))
+        Assert.Empty(Part025Tests.ChoosingFile(Nothing, Sub() export.PerformClick()))
         Assert.False(IO.File.Exists(file))
-        Part025Tests.ChoosingFile(file, Sub() export.PerformClick())
+        Assert.Equal({"导出成功"}, Part025Tests.ChoosingFile(file, Sub() export.PerformClick()))
         Using book As New NPOI.HSSF.UserModel.HSSFWorkbook(IO.File.OpenRead(file))
             Dim sheet = book.GetSheetAt(0)
             Assert.Equal(25, sheet.GetRow(0).LastCellNum)
@@ -2035,10 +2035,13 @@ Public Class Part023Q03Tests
         Dim f As WinForm.Form = Session("行政模块_采购_用友入库单", "", "cPBVstart", "cPBVend", "cPBVMaker", "dDateStart", "dDateEnd", "cVenName", "数据源", "sql")
         U8Receipts(f, "*条件*")
         Dim t As Table = Grid("行政模块_采购_用友入库单_Table1", "Select * From 入库")
+        Dim query As WinForm.Button = Bound(Of WinForm.Button)(f, "查询", "Click", "ARaUox42YRmyWtWLc")
+        query.PerformClick()
+        Assert.Equal({"P00001", "P3", "P00004"}, Texts(t, "cPBVCode"))
         f.Controls("cPBVstart").Value = "2024-03-01"
         f.Controls("cPBVMaker").Value = "O'Hara"
         f.Controls("cVenName").Value = "甲"
-        Bound(Of WinForm.Button)(f, "查询", "Click", "ARaUox42YRmyWtWLc").PerformClick()
+        query.PerformClick()
         Assert.Equal({"P00001|甲供应|K1|I1", "P3|甲供应|K3|I3"}, t.Rows.Select(Function(r) r("cPBVCode") & "|" & r("cVenName") & "|" & r("cDefine10") & "|" & r("cDefine11")))
     End Sub
 
@@ -2047,8 +2050,11 @@ Public Class Part023Q03Tests
         Dim f As WinForm.Form = Session("行政模块_采购_本月入库", "", "dPBVstart", "dPBVend", "cPBVMaker", "数据源", "sql")
         U8Receipts(f, "*条件*")
         Dim t As Table = Grid("行政模块_采购_本月入库_Table1", "Select * From 入库")
+        Dim query As WinForm.Button = Bound(Of WinForm.Button)(f, "查询", "Click", "AoSTleveTu0Hcj2UM")
+        query.PerformClick()
+        Assert.Equal({"P00001"}, Texts(t, "cPBVCode"))
         f.Controls("cPBVMaker").Value = "O'Hara"
-        Bound(Of WinForm.Button)(f, "查询", "Click", "AoSTleveTu0Hcj2UM").PerformClick()
+        query.PerformClick()
         Assert.Equal({"P00001"}, Texts(t, "cPBVCode"))
     End Sub
     ' J023.XZ.1
