@@ -164,6 +164,17 @@ Public Class Part023Q01Tests
     End Sub
 
     <Fact>
+    Public Sub DepartmentTreeBracketsOnlyALeaderThereIs()
+        Exec("create table 组织 (部门代码 text, 部门名称 text, 负责人 text)", "insert into 组织 values ('01', '销售中心', '王总'), ('02', '人事部', null)")
+        Grid("基础档案_组织架构", "Select * From 组织")
+        Dim f As WinForm.Form = Forms.Add("组织架构管理")
+        Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("TreeView1")
+        f.Bind("AfterLoad", "AZGtJ1iSfT64mT3kd")
+        f.Show()
+        Assert.Equal({"01 销售中心(王总)", "02 人事部"}, tree.Nodes.Select(Function(n) n.Text))
+    End Sub
+
+    <Fact>
     Public Sub SalaryChangesCountActiveChangesPerStaffAndSumTheBasicPay()
         Exec("create table lyg_hr_salary_change (staffId text, status text, company text, formerCompany text, beDel integer, belongedYear integer, belongedMonth integer)",
              "insert into lyg_hr_salary_change values ('S1', '已审核', 'A', 'B', 0, 2024, 5), ('S1', '待审', 'A', 'B', 0, 2024, 5), ('S1', '已作废', 'A', 'B', 0, 2024, 5), ('S2', '待审', 'C', 'B', 0, 2024, 5), ('S3', '待审', 'C', 'B', 1, 2024, 5)")

@@ -176,7 +176,7 @@ Partial Public Module UserCode
                 ' child levels are added by the tree function below.
                 If dr("部门代码").Length = 2 Then
                     Dim n As Foxtable.WinForm.TreeNode
-                    If dr("负责人") IsNot Nothing Then
+                    If dr("负责人") > "" Then
 
                         n = tv.Nodes.Add(dr("部门代码"), dr("部门代码").Substring(dr("部门代码").length - 2, 2) & " " & dr("部门名称") & "(" & dr("负责人") & ")")
                     Else
