@@ -947,6 +947,27 @@ Public Class Part023Q02Tests
         Assert.Equal("入库单号", t.Cols("cCode").Caption)
     End Sub
 
+    ' J023.ADMIN.1
+    <Fact>
+    Public Sub LinkedU8QueryLoadsTheOrdinaryPurchasesWithOrWithoutAFilter()
+        Connections.Add("UFDATA_001", Path.Combine(Begin(), "data.db"))
+        Exec("create table rdrecord01 (id integer, cbustype text)", "create table rdrecords01 (id integer, autoId integer, cInvCode text)", "create table 入库 (id integer)",
+             "insert into rdrecord01 values (1, '普通采购'), (2, '委外'), (3, '普通采购')", "insert into rdrecords01 (id, cInvCode) values (1, 'I1'), (2, 'I2'), (3, 'I3')")
+        Dim f As WinForm.Form = Forms.Add("行政模块_采购_用友入库单")
+        For Each n As String In {"dDateStart", "dDateEnd", "cInvCode", "数据源", "sql"}
+            Ctl(Of WinForm.TextBox)(f, n)
+        Next
+        f.Controls("数据源").Text = "UFDATA_001"
+        f.Controls("sql").Text = "Select rdrecords01.cInvCode As cInvCode From rdrecord01 Inner Join rdrecords01 On rdrecords01.id = rdrecord01.id Where *条件*"
+        Dim t As Table = Grid("行政模块_采购_用友入库单_Table1", "Select * From 入库")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "联动查询", "联动查询_Click")
+        Msgs(Sub() b.PerformClick())
+        Assert.Equal({"I1", "I3"}, Col(t, "cInvCode"))
+        f.Controls("cInvCode").Value = "I3"
+        Msgs(Sub() b.PerformClick())
+        Assert.Equal({"I3"}, Col(t, "cInvCode"))
+    End Sub
+
     ' J023.ADMIN.2
     <Fact>
     Public Sub ArchiveKeepsArchivedRowsAndEditModeLocksTheTools()
@@ -1601,6 +1622,23 @@ Public Class Part023Q02Tests
         f.Controls("离职类别").Text = "辞职"
         f.Raise("TimerTick")
         Assert.True(f.Controls("发起部门").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub DropDownTreeSearchStartsAtTheFirstNodeWithNoneSelected()
+        Begin()
+        Dim picker As WinForm.Form = Forms.Add("城市下拉")
+        ' The box's text change reaches the drop form's handler, its e.Form the drop form.
+        Dim tree As WinForm.TreeView = Ctl(Of WinForm.TreeView)(picker, "TreeView1", "Afapzfgw3Mfaf8R5h", "TextChanged")
+        For Each city As String In {"南京", "苏州", "南通"}
+            tree.Nodes.Add(city)
+        Next
+        Dim box As WinForm.DropDownBox = Ctl(Of WinForm.DropDownBox)(Forms.Add("客户"), "城市")
+        box.DropForm = "城市下拉"
+        box.OpenDropDown()
+        box.Text = "南"
+        tree.Raise("TextChanged")
+        Assert.Equal("南京", tree.SelectedNode.Text)
     End Sub
 
     <Fact>

@@ -269,7 +269,7 @@ Partial Public Module UserCode
         Dim tvTable As Foxtable.WinForm.TreeView = e.Form.Controls("TreeView1")
 
         Dim nowIndex = -1
-        Dim mNowIndex As Integer
+        Dim mNowIndex As Integer = -1
 
         If tvTable.SelectedNode IsNot Nothing Then
 
