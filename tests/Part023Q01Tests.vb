@@ -1180,4 +1180,50 @@ Public Class Part023Q01Tests
         End Using
         Assert.False(f.Opened)
     End Sub
+
+    <Fact>
+    Public Sub NewRecipientIsInsertedAtTheCurrentRowWithTheNextRowsArea()
+        Exec("create table 收件人 (_Identify integer primary key, 单位名称 text, 经理 text, 省份 text, 区域 text)",
+             "insert into 收件人 (单位名称, 经理, 省份, 区域) values ('甲', 'M1', '浙江', '华东'), ('乙', 'M2', '广东', '华南'), ('丙', 'M3', '四川', '西南')")
+        Dim t As Table = Grid("选择商务收件人_Table1", "Select * From 收件人")
+        t.Position = 1
+        Dim f As WinForm.Form = Forms.Add("选择商务收件人")
+        Assert.Equal({"您好,您没有权限"}, Run(f, "选择商务收件人_Button4_Click"))
+        Grant("销售协调_市场_市场安排总览_行编辑")
+        Run(f, "选择商务收件人_Button4_Click")
+        Assert.Equal({"甲|M1|浙江", "|M2|广东", "乙|M2|广东", "丙|M3|四川"}, t.Rows.Select(Function(r) r("单位名称") & "|" & r("经理") & "|" & r("省份")))
+    End Sub
+
+    ' J023.sys.6
+    <Fact>
+    Public Sub BlackBoxImportFillsTheFirstTenColumnsOfEachLine()
+        Exec("create table 拆单 (order_no text, a text, b text, c text, d text, e text, f text, g text, h text, is_charge text)")
+        Dim t As Table = Grid("黑匣子_Table1", "Select * From 拆单")
+        Dim zip As String = Path.Combine(ProjectPath, "hf.zip")
+        Using archive As New IO.Compression.ZipArchive(File.Create(zip), IO.Compression.ZipArchiveMode.Create), w As New StreamWriter(archive.CreateEntry("Div_1.txt").Open())
+            w.Write("订单号,手续费金额" & vbLf & "O1,1,2,3,4,5,6,7,8,Y" & vbLf & "O2,1,2,3,4,5,6,7,8,N" & vbLf & "#---合计")
+        End Using
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("黑匣子", "table_name", "yyw_mb_hf_split_order")
+        Part025Tests.ChoosingFile(zip, Sub() Run(f, "AFppQ4pQ2fvrlCsXC"))
+        Assert.Equal({"O1|8|是", "O2|8|否"}, t.Rows.Select(Function(r) r("order_no") & "|" & r("h") & "|" & r("is_charge")))
+    End Sub
+
+    <Fact>
+    Public Sub HeaderMatchingImportWritesEachSheetColumnToTheColumnOfItsName()
+        Exec("create table 导入 (_Identify integer primary key, 工号 text, 姓名 text)")
+        Grid("导入", "Select * From 导入")
+        Vars("通用模块_数据导入_表名") = "导入"
+        Dim book As New XLS.Book()
+        For Each c In {"0|0|姓名", "0|1|无关", "0|2|工号", "1|0|张三", "1|1|x", "1|2|E1"}
+            book.Sheets(0)(CInt(c.Split("|"c)(0)), CInt(c.Split("|"c)(1))).Value = c.Split("|"c)(2)
+        Next
+        book.Save(Path.Combine(ProjectPath, "导入.xls"))
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("数据导入", "TextBox1", Path.Combine(ProjectPath, "导入.xls"), "ComboBox1", "Sheet1")
+        f.Controls.Add(Of WinForm.ProgressBar)("ProgressBar1")
+        f.Controls.Add(Of WinForm.CheckBox)("CheckBox1").Checked = True
+        f.Controls.Add(Of WinForm.TableControl)("Table1")
+        Grid("数据导入_Table1", "Select 1 As x")
+        Assert.Equal({"是否只导入匹配字段?", "数据导入完毕!"}, Run(f, "A3SFu0d9cbfBpRhEG", answer:=Windows.Forms.DialogResult.Yes))
+        Assert.Equal("E1|张三", New SQLCommand With {.CommandText = "Select 工号 || '|' || 姓名 From 导入"}.ExecuteScalar())
+    End Sub
 End Class

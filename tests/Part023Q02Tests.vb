@@ -1991,4 +1991,23 @@ Public Class Part023Q02Tests
         Assert.Equal("<p>改过</p>", f.Controls("内容暂存").Text)
         Assert.Equal("<p>改过</p>", page.Document.Window.Frames(0).Document.Body.InnerHtml)
     End Sub
+
+    ' J023.PROD.1
+    <Fact>
+    Public Sub GroupingOptimiserKeepsTheGroupingOfTheLowestScoreShown()
+        Begin()
+        Exec("create table 分组 (第一列 real, 第二列 real, 第三列 integer, 结果 integer)")
+        For i As Integer = 1 To 40
+            Exec("insert into 分组 (第一列, 第二列) values (" & i Mod 7 & " * 0.15, " & i Mod 5 & " * 0.12)")
+        Next
+        Dim f As WinForm.Form = Forms.Add("分组优化")
+        Dim t As Table = Grid("分组优化_Table1", "Select * From 分组")
+        For Each n As String In {"n1", "n2", "n3", "n4", "m1", "m2", "m3", "m4", "a", "amin"}
+            Ctl(Of WinForm.TextBox)(f, n).Value = 1000000.0
+        Next
+        Ctl(Of WinForm.Button)(f, "优化", "AXX1h9YICXzhS6JkS").PerformClick()
+        Dim a As Double() = {5.81754, 7.87635, 4.15466, 3.34659}, b As Double() = {4.74998, 5.44296, 2.43367, 2.21646}
+        Dim score As Double = Enumerable.Range(1, 4).Sum(Function(k) CDbl((a(k - 1) - t.Compute("sum(第一列)", "结果 = " & k)) ^ 2 + (b(k - 1) - t.Compute("sum(第二列)", "结果 = " & k)) ^ 2))
+        Assert.Equal(CDbl(f.Controls("amin").Value), score, 9)
+    End Sub
 End Class

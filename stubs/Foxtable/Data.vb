@@ -59,8 +59,10 @@ Namespace Foxtable
             Return If(index >= 0 AndAlso index < found.Length, New DataRow(found(index)), Nothing)
         End Function
 
+        ''' <summary>An aggregate over the rows the filter keeps; over no rows Nothing, as a null cell reads.</summary>
         Public Function Compute(ByVal expression As String, Optional ByVal filter As String = "") As Object
-            Return BaseTable.Compute(expression, filter)
+            Dim v As Object = BaseTable.Compute(expression, filter)
+            Return If(IsDBNull(v), Nothing, v)
         End Function
 
         ''' <summary>Rebuilds the grid headers from the column captions.</summary>
@@ -265,6 +267,16 @@ Namespace Foxtable
             End Get
             Set(ByVal value As Object)
                 BaseRow(column) = ToColumnType(value, BaseRow.Table.Columns(column))
+            End Set
+        End Property
+
+        ''' <summary>The cell of the column at the index (0 is the first column).</summary>
+        Default Public Property Item(ByVal index As Integer) As Object
+            Get
+                Return Item(BaseRow.Table.Columns(index).ColumnName)
+            End Get
+            Set(ByVal value As Object)
+                Item(BaseRow.Table.Columns(index).ColumnName) = value
             End Set
         End Property
 

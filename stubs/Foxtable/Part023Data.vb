@@ -287,8 +287,12 @@ Namespace Foxtable
             End Set
         End Property
 
-        ''' <summary>Fills the grid's table with the columns and rows of a SELECT on a data source.</summary>
+        ''' <summary>Fills the grid's table with the columns and rows of a SELECT on a data source; the grids over it
+        ''' lose their sort, whose columns the fill replaces.</summary>
         Public Sub Fill(ByVal sql As String, Optional ByVal dataSource As String = "", Optional ByVal editable As Boolean = False)
+            For Each t As Table In Tables
+                If t.DataTable Is DataTable Then t.view.Sort = ""
+            Next
             DataTable.Fill(sql, dataSource)
             For Each t As Table In Tables
                 If t.DataTable Is DataTable Then t.MoveFirst()
@@ -366,9 +370,11 @@ Namespace Foxtable
             Host.Raise(Part, "CurrentChanged", New TableEventArgs(Me))
         End Sub
 
-        ''' <summary>Adds a row and makes it the current row.</summary>
+        ''' <summary>Adds a row at the current row (at the end when there is none, or under a sort) and makes it current.</summary>
         Public Function InsertNew() As Row
+            Dim at As Integer = Position
             Dim r As Row = AddNew()
+            If at >= 0 Then MoveRow(r, at)
             Position = FindRow(r)
             Return r
         End Function
@@ -641,6 +647,13 @@ Namespace Foxtable
     End Class
 
     Partial Public Class Col
+        ''' <summary>The column's position in the table (0 is the first column), as Cols(index) and Row(index) take it.</summary>
+        Public ReadOnly Property Index As Integer
+            Get
+                Return Column.Ordinal
+            End Get
+        End Property
+
         Public Property Visible As Boolean
             Get
                 Return GetSetting("Visible", True)
