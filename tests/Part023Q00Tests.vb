@@ -1431,4 +1431,29 @@ Public Class Part023Q00Tests
         Fire(f.Controls.Add(Of WinForm.Button)("年龄"), "Click", "At24798ThY4a5Wqwq")
         Assert.Equal({"A|30-40|2", "B|20-30|1"}, t.Rows.Select(Function(r) r("部门大类") & "|" & r("年龄统计") & "|" & r("人数")))
     End Sub
+
+    <Fact>
+    Public Sub MoveUpMovesTheCurrentRowOnePlaceWithTheRight()
+        Exec("create table 安排 (_Identify integer primary key, 名称 text)", "insert into 安排 (名称) values ('a'), ('b'), ('c')")
+        CurrentTable = Grid("市场安排_Table1", "Select * From 安排")
+        CurrentTable.Position = 1
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("市场安排", "上移")
+        Assert.Equal({"您好,您没有权限"}, Says(f.Controls("上移"), "Click", "AO3y3k7gLz183me4C"))
+        Part025Tests.Grant("销售协调_市场_市场安排总览_行编辑")
+        f.Controls("上移").Raise("Click")
+        Assert.Equal({"b", "a", "c"}, CurrentTable.Rows.Select(Function(r) CStr(r("名称"))))
+        Assert.Equal("b", CurrentTable.Current("名称"))
+    End Sub
+
+    <Fact>
+    Public Sub SalesExportWritesBothGridsAsSheetsOfOneWorkbook()
+        Exec("create table 纯销 (名称 text)", "insert into 纯销 values ('a')", "create table 汇总 (合计 integer)", "insert into 汇总 values (7)")
+        Grid("纯销明细_Table1", "Select * From 纯销")
+        Grid("纯销明细_Table2", "Select * From 汇总")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("纯销明细", "导出")
+        Dim target As String = Path.Combine(ProjectPath, "纯销.xls")
+        Part025Tests.ChoosingFile(target, Sub() Fire(f.Controls("导出"), "Click", "AZI66BMuNny0d9SPr"))
+        Dim book As New XLS.Book(target)
+        Assert.Equal({"a", "7"}, {book.Sheets("Sheet1")(1, 1).Text, book.Sheets("Sheet2")(1, 1).Text})
+    End Sub
 End Class

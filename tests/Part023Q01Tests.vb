@@ -1226,4 +1226,15 @@ Public Class Part023Q01Tests
         Assert.Equal({"是否只导入匹配字段?", "数据导入完毕!"}, Run(f, "A3SFu0d9cbfBpRhEG", answer:=Windows.Forms.DialogResult.Yes))
         Assert.Equal("E1|张三", New SQLCommand With {.CommandText = "Select 工号 || '|' || 姓名 From 导入"}.ExecuteScalar())
     End Sub
+
+    <Fact>
+    Public Sub RecruitmentReportIsSavedUnderASheetNamedAfterItsDates()
+        Exec("create table 招聘 (渠道 text)", "insert into 招聘 values ('网络')")
+        Grid("网络招聘_Table1", "Select * From 招聘")
+        Dim f As WinForm.Form = FormWith(Of WinForm.DateTimePicker)("网络招聘", "startDate", #3/1/2024#, "endDate", #3/31/2024#)
+        Dim file As String = Path.Combine(ProjectPath, "招聘.xls")
+        Part025Tests.ChoosingFile(file, Sub() Run(f, "AXxBztbLLJ1xrSdkI"))
+        Dim sheet As XLS.Sheet = New XLS.Book(file).Sheets(0)
+        Assert.Equal("网络", sheet(1, 1).Text)
+    End Sub
 End Class

@@ -1955,7 +1955,7 @@ Public Class Part023Q02Tests
         Connections.Add("考试系统数据源", Path.Combine(dir, "data.db"))
         Exec("create table jc_testLog (UserIdCard text, libraryno text, TotalScore real, TestTime datetime, subjectNO text)",
              "create table jc_user (UserIDCard text, trueName text)", "insert into jc_user values ('1', '张三'), ('2', '李四')",
-             "insert into jc_testLog values ('1', 'A', 60, '2024-03-05', 'S1'), ('1', 'A', 80, '2024-03-05', 'S1'), ('2', 'A', 70, '2024-03-09', 'S1'), ('2', 'A', 90, '2024-04-01', 'S1')")
+             "insert into jc_testLog values ('1', 'A', 60, '2024-03-05', 'S1'), ('1', 'A', 80, '2024-03-20', 'S1'), ('2', 'A', 70, '2024-03-09', 'S1'), ('2', 'A', 90, '2024-04-01', 'S1')")
         Host.AddTable("表A", "", "Select 1 As x")
         Forms.Add("销售协调销售考试显示")
         Dim shown As Table = Host.AddTable("销售协调销售考试显示_Table1", "", "Select 1 As x")
@@ -2009,5 +2009,16 @@ Public Class Part023Q02Tests
         Dim a As Double() = {5.81754, 7.87635, 4.15466, 3.34659}, b As Double() = {4.74998, 5.44296, 2.43367, 2.21646}
         Dim score As Double = Enumerable.Range(1, 4).Sum(Function(k) CDbl((a(k - 1) - t.Compute("sum(第一列)", "结果 = " & k)) ^ 2 + (b(k - 1) - t.Compute("sum(第二列)", "结果 = " & k)) ^ 2))
         Assert.Equal(CDbl(f.Controls("amin").Value), score, 9)
+    End Sub
+
+    <Fact>
+    Public Sub PickingListExportLeavesTheKeyColumnOut()
+        Begin()
+        Exec("create table 领料 (_Identify integer primary key, 物料 text, 数量 integer)", "insert into 领料 (物料, 数量) values ('针', 3)")
+        Grid("点刺_Table1", "Select * From 领料")
+        Dim file As String = Path.Combine(ProjectPath, "领料.xls")
+        Part025Tests.ChoosingFile(file, Sub() Ctl(Of WinForm.Button)(Forms.Add("点刺"), "导出", "A7soXBFsGZnT7wkUV").PerformClick())
+        Dim sheet As XLS.Sheet = New XLS.Book(file).Sheets("点刺领料单")
+        Assert.Equal({"物料", "数量", "针", "3"}, {sheet(0, 0).Text, sheet(0, 1).Text, sheet(1, 0).Text, sheet(1, 1).Text})
     End Sub
 End Class

@@ -20,6 +20,7 @@ Namespace Foxtable
         [None]
         Year
         Day
+        Month
         Years = Year
     End Enum
 
@@ -827,8 +828,9 @@ Namespace Foxtable
         Public Class GroupDefs
             Inherits List(Of Def)
 
+            ''' <summary>Groups by the column's values; by a date column's month when the name is "月", as 023's callers use it.</summary>
             Public Overloads Sub AddDef(ByVal column As String, Optional ByVal name As String = Nothing)
-                Add(New Def With {.Column = column, .Name = If(name, column)})
+                Add(New Def With {.Column = column, .Name = If(name, column), .DateGroup = If(name = "月", DateGroupEnum.Month, DateGroupEnum.None)})
             End Sub
 
             Public Overloads Sub AddDef(ByVal column As String, ByVal dateGroup As DateGroupEnum, ByVal name As String)
@@ -844,6 +846,7 @@ Namespace Foxtable
                     Dim v As Object = r(Column)
                     If TypeOf v Is Date AndAlso DateGroup = DateGroupEnum.Year Then Return CDate(v).Year
                     If TypeOf v Is Date AndAlso DateGroup = DateGroupEnum.Day Then Return CDate(v).Day
+                    If TypeOf v Is Date AndAlso DateGroup = DateGroupEnum.Month Then Return CDate(v).Month
                     Return v
                 End Function
             End Class

@@ -19,9 +19,10 @@ Namespace Foxtable
     End Class
 
     Partial Public Class Table
-        ''' <summary>Saves the grid as a sheet of a new workbook (.xlsx or .xls by the file's extension): a header row of
-        ''' captions, then the rows; with VisibleOnly the rows the grid shows (group rows too) and its shown columns, else
-        ''' all loaded rows and columns.</summary>
+        ''' <summary>Saves the grid as a sheet of the workbook (.xlsx or .xls by the file's extension; a sheet of that name in
+        ''' a workbook there is replaced, the others kept): a header row of captions, then the rows; with VisibleOnly the rows
+        ''' the grid shows (group rows too) and its shown columns, else all loaded rows and columns. The system columns
+        ''' ("_Identify" ...) are left out.</summary>
         Public Sub SaveExcel(ByVal file As String, Optional ByVal sheetName As String = "", Optional ByVal flags As SaveExcelFlags = Nothing)
             flags = If(flags, New SaveExcelFlags)
             Dim columns As List(Of String)
@@ -30,11 +31,11 @@ Namespace Foxtable
                 columns = If(ColWidths.Count > 0, ColWidths.Keys.ToList(), (From c As Col In Cols Where c.Visible AndAlso Not c.Name.StartsWith("_") Select c.Name).ToList())
                 rows = If(gridRows, Me.Rows)
             Else
-                columns = (From c As Col In Cols Select c.Name).ToList()
+                columns = (From c As Col In Cols Where Not c.Name.StartsWith("_") Select c.Name).ToList()
                 rows = (From r In DataTable.DataRows Select New Row(r.BaseRow)).ToList()
             End If
             Dim merged As List(Of String) = If(flags.MergedRanges AndAlso AllowMerge, MergeCols, New List(Of String))
-            ExcelFile.Write(file, sheetName, DataTable.BaseTable, columns, rows, flags, merged)
+            ExcelFile.Write(file, sheetName, DataTable.BaseTable, columns, rows, flags, merged, IO.File.Exists(file))
         End Sub
     End Class
 
@@ -44,11 +45,22 @@ Namespace Foxtable
             Return New HSSFWorkbook()
         End Function
 
-        ''' <summary>Writes the rows' cells of the columns into a sheet of a new workbook. With CellStyle the header is
-        ''' bold and numbers and dates take their column's format; without it dates are written as their text.</summary>
-        Friend Shared Sub Write(ByVal file As String, ByVal sheetName As String, ByVal table As System.Data.DataTable, ByVal columns As List(Of String), ByVal rows As List(Of Row), ByVal flags As SaveExcelFlags, ByVal merged As List(Of String))
-            Dim book As IWorkbook = NewBook(file)
-            Dim sheet As ISheet = book.CreateSheet(If(sheetName > "", sheetName, "Sheet1"))
+        Friend Shared Function OpenBook(ByVal file As String) As IWorkbook
+            Using stream As New FileStream(file, FileMode.Open, FileAccess.Read)
+                Return WorkbookFactory.Create(stream)
+            End Using
+        End Function
+
+        ''' <summary>Writes the rows' cells of the columns into a sheet of a new workbook, or of the workbook there (keep),
+        ''' in place of its sheet of that name; the characters a sheet name can't hold are replaced. With CellStyle the
+        ''' header is bold and numbers and dates take their column's format; without it dates are written as their text.</summary>
+        Friend Shared Sub Write(ByVal file As String, ByVal sheetName As String, ByVal table As System.Data.DataTable, ByVal columns As List(Of String), ByVal rows As List(Of Row), ByVal flags As SaveExcelFlags, ByVal merged As List(Of String), Optional ByVal keep As Boolean = False)
+            Dim book As IWorkbook = If(keep, OpenBook(file), NewBook(file))
+            sheetName = WorkbookUtil.CreateSafeSheetName(If(sheetName > "", sheetName, "Sheet1"))
+            Dim at As Integer = If(keep, book.GetSheetIndex(sheetName), -1)
+            If at >= 0 Then book.RemoveSheetAt(at)
+            Dim sheet As ISheet = book.CreateSheet(sheetName)
+            If at >= 0 Then book.SetSheetOrder(sheetName, at)
             Dim first As Integer = If(flags.RowNumber, 1, 0)
             Dim header As IRow = sheet.CreateRow(0)
             Dim bold As ICellStyle = book.CreateCellStyle()
@@ -139,11 +151,7 @@ Namespace Foxtable
 
         Public Sub Merge()
             Dim target As DataTable = DataTables(DataTableName)
-            Dim book As IWorkbook
-            Using stream As New FileStream(SourcePath, FileMode.Open, FileAccess.Read)
-                book = WorkbookFactory.Create(stream)
-            End Using
-            Dim sheet As ISheet = book.GetSheet(SourceTableName.TrimEnd("$"c))
+            Dim sheet As ISheet = ExcelFile.OpenBook(SourcePath).GetSheet(SourceTableName.TrimEnd("$"c))
             Dim header As IRow = sheet.GetRow(sheet.FirstRowNum)
             Dim names As New Dictionary(Of Integer, String)
             For Each cell As ICell In header.Cells

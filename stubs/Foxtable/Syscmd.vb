@@ -2,7 +2,7 @@
 ' designers, managers, printing, import and export are the host's own work and are not rebuilt here;
 ' each command keeps in Host.Ran which one ran with what arguments, e.g. "Syscmd.Filter.Equal(True)".
 ' With them: the shell opener (Process), the table's print and tree commands, and the other host
-' commands the ribbon calls, kept the same way.
+' commands the ribbon calls, kept the same way. The row moves (Row.MoveUp/MoveDown) also move the row.
 Namespace Foxtable
 
     Public Enum StateFilterEnum
@@ -434,11 +434,14 @@ Namespace Foxtable
             Public Sub Lock()
                 Host.Keep("Syscmd.Row.Lock")
             End Sub
+            ''' <summary>Moves the current row of the table in front one place down (MoveUp: up), as Row.Move does.</summary>
             Public Sub MoveDown()
                 Host.Keep("Syscmd.Row.MoveDown")
+                CurrentTable.MoveRow(CurrentTable.Current, CurrentTable.Position + 1)
             End Sub
             Public Sub MoveUp()
                 Host.Keep("Syscmd.Row.MoveUp")
+                CurrentTable.MoveRow(CurrentTable.Current, CurrentTable.Position - 1)
             End Sub
             Public Sub Refresh()
                 Host.Keep("Syscmd.Row.Refresh")

@@ -18,9 +18,7 @@ Namespace Foxtable.XLS
                 workbook.CreateSheet("Sheet1")
                 Exit Sub
             End If
-            Using stream As New FileStream(file, FileMode.Open, FileAccess.Read)
-                workbook = WorkbookFactory.Create(stream)
-            End Using
+            workbook = ExcelFile.OpenBook(file)
         End Sub
 
         Public ReadOnly Property Sheets As New SheetCollection(Me)
