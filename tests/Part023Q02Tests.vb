@@ -410,8 +410,8 @@ Public Class Part023Q02Tests
     Public Sub RentFormLoadsTheConfirmedMonthAndHidesRowsWithThePermission()
         Begin("【销售协调_人员_办事处_劳资不可见】")
         Dim shifted As Date = Now.AddDays(-15)
-        Exec("create table 房租 (staffName text, status1 text, rentYear integer, rentMonth integer, lzNotSee integer, staffId, dormName, rent, deposit, moneyTotal, department, startTime, endTime, type, days, daysTotal, rentTotal, city, company, xtName, dormChief, workStatus, remark)",
-             "insert into 房租 (staffName, status1, rentYear, rentMonth, lzNotSee) values ('a', '已确认', " & shifted.Year & ", " & shifted.Month & ", null), ('b', '已确认', " & shifted.Year & ", " & shifted.Month & ", 1), ('c', '未确认', " & shifted.Year & ", " & shifted.Month & ", 0)")
+        Exec("create table 房租 (staffName text, status1 text, rentYear integer, rentMonth integer, lzNotSee integer, staffId, dormName, rent, deposit, moneyTotal, department, startTime, endTime datetime, type, days, daysTotal, rentTotal, city, company, xtName, dormChief, workStatus, remark)",
+             "insert into 房租 (staffName, status1, rentYear, rentMonth, lzNotSee, endTime) values ('a', '已确认', " & shifted.Year & ", " & shifted.Month & ", null, '2024-03-05'), ('b', '已确认', " & shifted.Year & ", " & shifted.Month & ", 1, null), ('c', '未确认', " & shifted.Year & ", " & shifted.Month & ", 0, null)")
         Dim f As WinForm.Form = Forms.Add("办事处房租")
         f.Bind("AfterLoad", "A9ceiqy1QJznsicJ8")
         Dim month As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "rentMonth")
@@ -421,6 +421,8 @@ Public Class Part023Q02Tests
         f.Open()
         Assert.Equal(shifted.Month, CInt(month.Value))
         Assert.Equal({"a"}, Col(t, "staffName"))
+        t.Select(0, t.Cols("endTime").Index, 0, t.Cols("endTime").Index)
+        Assert.Equal("2024-03", t.Text)
     End Sub
 
     ' J023.ATT.1

@@ -2010,6 +2010,7 @@ Public Class Part023Q03Tests
                                       New KeyValuePair(Of String, String()())("Sheet2", {New String() {"staffId"}, New String() {"E2"}}))
         Dim import As WinForm.Button = Bound(Of WinForm.Button)(f, "导入", "Click", "AxzW8TLdu8WrWdfar")
         Part025Tests.ChoosingFile(file, Sub() import.PerformClick())
+        Part025Tests.ChoosingFile(file, Sub() import.PerformClick())
         Assert.Equal({"E1"}, Texts(t, "staffId"))
         Dim saved As Foxtable.DataTable = New SQLCommand With {.CommandText = "Select staffId, tax From 个税"}.ExecuteReader()
         Assert.Equal({"E1|30"}, saved.DataRows.Select(Function(r) r("staffId") & "|" & r("tax")))
@@ -2072,5 +2073,16 @@ Public Class Part023Q03Tests
             Assert.StartsWith("*说明", text("B16"))
             Assert.Equal({40.0F, 60.0F}, {sheet.GetRow(0).HeightInPoints, sheet.GetRow(2).HeightInPoints})
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub CategoryGridMergesAllCellsOfACategory()
+        Dim f As WinForm.Form = Session("分类", "")
+        Exec("create table 分类 (分类 text)")
+        Dim t As Table = Grid("分类_Table1", "Select * From 分类")
+        f.Bind("AfterLoad", "ADxTIES1iukI3I0R1")
+        f.Open()
+        Assert.Equal("All", t.MergeMode.ToString())
+        Assert.Equal({"分类"}, t.MergeCols)
     End Sub
 End Class

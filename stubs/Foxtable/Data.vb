@@ -77,8 +77,11 @@ Namespace Foxtable
             Save(BaseTable.Select("", "", System.Data.DataViewRowState.Added Or System.Data.DataViewRowState.ModifiedCurrent Or System.Data.DataViewRowState.Deleted))
         End Sub
 
+        ''' <summary>A new row written takes the _Identify its data source gives it.</summary>
         Friend Sub Save(ByVal rows() As System.Data.DataRow)
-            Using conn = Open(dataSource), da As New SqliteDataAdapter("Select * From [" & SourceTable & "]", conn), cb As New SqliteCommandBuilder(da) With {.ConflictOption = System.Data.ConflictOption.OverwriteChanges}
+            Using conn = Open(dataSource), da As New SqliteDataAdapter("Select * From [" & SourceTable & "]", conn), cb As New SqliteCommandBuilder(da) With {.ConflictOption = System.Data.ConflictOption.OverwriteChanges},
+                  identify As New SqliteCommand("Select [_Identify] From [" & SourceTable & "] Where rowid = last_insert_rowid()", conn)
+                AddHandler da.RowUpdated, Sub(s, e) If e.StatementType = System.Data.StatementType.Insert AndAlso e.Row.Table.Columns.Contains("_Identify") AndAlso e.Row.IsNull("_Identify") Then e.Row("_Identify") = identify.ExecuteScalar()
                 da.Update(rows)
             End Using
         End Sub

@@ -10,17 +10,17 @@ Namespace Foxtable
         [Date]
         DateTime
         DateAndShortTime
-        DateOnly = [Date]
         DateYmdHms
         FullDate
         General
         LongDateTime
         LongTime
-        ShortDateTime = DateAndShortTime
         Time
+        YearMonth
+        DateOnly = [Date]
+        ShortDateTime = DateAndShortTime
         TimeWithSeconds = LongTime
         WithDate = DateTime
-        YearMonth
         YearMonthDayHourMinuteSecond = DateYmdHms
         yyyyMMddHHmmss = DateYmdHms
         年月日时分 = DateAndShortTime

@@ -37,17 +37,17 @@ Namespace Foxtable
         All
         Always
         Auto
-        Columns = Cols
         Compact
         CrossTable
         Free
+        MergeRow
+        Overlap
+        Table
+        Columns = Cols
         MergeByCols = Cols
         MergeCol = Cols
         MergeOnCols = Cols
-        MergeRow
         Normal = [None]
-        Overlap
-        Table
         byColumn = Cols
     End Enum
 
