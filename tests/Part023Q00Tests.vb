@@ -1456,4 +1456,15 @@ Public Class Part023Q00Tests
         Dim book As New XLS.Book(target)
         Assert.Equal({"a", "7"}, {book.Sheets("Sheet1")(1, 1).Text, book.Sheets("Sheet2")(1, 1).Text})
     End Sub
+
+    <Fact>
+    Public Sub RecruitsQueryKeepsThoseWhoStartedFromTheStartDate()
+        Exec("create table 招聘 (_Identify integer primary key, 姓名 text, 入职日期 datetime, behr integer)",
+             "insert into 招聘 (姓名, 入职日期) values ('早', '2024-02-01'), ('晚', '2024-03-05')")
+        Dim t As Table = Grid("招聘查询_Table1", "Select a.* From 招聘 a")
+        Dim f As WinForm.Form = Form(Of WinForm.DateTimePicker)("招聘查询", "enterDateStart", "enterDateEnd", "behr")
+        f.Controls("enterDateStart").Value = #3/1/2024#
+        Fire(f.Controls.Add(Of WinForm.Button)("查询"), "Click", "AEeJDUGjKtLvnE8Vh")
+        Assert.Equal({"晚"}, t.Rows.Select(Function(r) CStr(r("姓名"))))
+    End Sub
 End Class

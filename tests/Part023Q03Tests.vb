@@ -2085,4 +2085,29 @@ Public Class Part023Q03Tests
         Assert.Equal("All", t.MergeMode.ToString())
         Assert.Equal({"分类"}, t.MergeCols)
     End Sub
+
+    <Fact>
+    Public Sub LeaversOfTheMonthAreTheNonSalesStaffWhoLeftThen()
+        Dim f As WinForm.Form = Session("离职", "", "y", "m")
+        Exec("create table 离职 (姓名 text, 职员身份 text, 离职日期 datetime)",
+             "insert into 离职 values ('甲', '非销售', '2020-06-15'), ('乙', '销售', '2020-06-15'), ('丙', '非销售', '2020-07-01'), ('丁', '非销售', '2019-06-10')")
+        Dim t As Table = Grid("离职_Table1", "Select * From 离职")
+        f.Controls("y").Value = "2020"
+        f.Controls("m").Value = "6"
+        Bound(Of WinForm.Button)(f, "查询", "Click", "A3zZASI1wmWHZO0JU").PerformClick()
+        Assert.Equal({"甲"}, Texts(t, "姓名"))
+    End Sub
+
+    ' J023.XZ.6
+    <Fact>
+    Public Sub DepartmentTreeShowsEachDepartmentWithItsCodeUnderItsParent()
+        Dim f As WinForm.Form = Session("用友部门", "")
+        Source("UFDATA_002", "u8.db", "create table fa_Departments (sName text, sNum text, sNum1 text, sNum2 text, sNum3 text, sNum4 text, sNum5 text, iLevel integer)",
+               "insert into fa_Departments (sName, sNum, sNum1, sNum2, iLevel) values ('公司', '0', '0', null, 0), ('总部', '01', '01', null, 1), ('销售部', '0101', '01', '0101', 2), ('生产部', '0102', '01', '0102', 2), ('分公司', '02', '02', null, 1)")
+        Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("TreeView1")
+        Dim b As WinForm.Button = Bound(Of WinForm.Button)(f, "部门", "Click", "Ad2dj5ExkG4Egbod0")
+        b.Text = "UFDATA_002"
+        b.PerformClick()
+        Assert.Equal({"总部(01)", "总部(01)\销售部(0101)", "总部(01)\生产部(0102)", "分公司(02)"}, tree.AllNodes.Select(Function(n) n.FullPath))
+    End Sub
 End Class

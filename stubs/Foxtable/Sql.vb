@@ -67,15 +67,19 @@ Namespace Foxtable
             End Using
         End Function
 
-        ''' <summary>Gives the T-SQL forms {table}, TOP n, GetDate(), NewId(), Year(), Month(), DatePart(quarter, ...),
-        ''' DateAdd("d", n, x), IsNull, @@IDENTITY, names qualified by database and dbo, and the date literals of the
-        ''' culture's dates ('3/1/2025 0:00:00', as SQL Server reads them) their SQLite meaning.</summary>
+        ''' <summary>Gives the T-SQL forms {table}, TOP n, GetDate(), NewId(), Year(), Month(), DatePart(year|month|quarter, ...),
+        ''' DateAdd("d", n, x), IsNull, @@IDENTITY, names qualified by database and dbo, the date literals of the
+        ''' culture's dates ('3/1/2025 0:00:00', as SQL Server reads them), a comparison written with a blank ("> ="),
+        ''' and + beside a quoted text (which joins text) their SQLite meaning.</summary>
         Friend Shared Function Translate(ByVal sql As String) As String
             sql = Regex.Replace(sql, "'(\d{1,4}/\d{1,2}/\d{1,4})( \d{1,2}:\d{2}(:\d{2})?( ?[AP]M)?)?'", Function(m) If(IsDate(m.Value.Trim("'"c)), "'" & CDate(m.Value.Trim("'"c)).ToString("yyyy-MM-dd HH:mm:ss") & "'", m.Value))
             sql = Regex.Replace(sql, "\{([^{}]+)\}", "[$1]")
+            sql = Regex.Replace(sql, "(\+\s*)?('(?:[^']|'')*')(\s*\+)?", Function(m) If(m.Groups(1).Success, "||", "") & m.Groups(2).Value & If(m.Groups(3).Success, "||", ""))
+            sql = Regex.Replace(sql, "([<>!])\s+=", "$1=")
             sql = Regex.Replace(sql, "\bdateadd\s*\(\s*""d""\s*,\s*([-+]?\d+)\s*,\s*([^()]+?)\s*\)", "date($2, '$1 day')", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bgetdate\s*\(\s*\)", "datetime('now','localtime')", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bnewid\s*\(\s*\)", "random()", RegexOptions.IgnoreCase)
+            sql = Regex.Replace(sql, "\bdatepart\s*\(\s*(year|month)\s*,", "$1(", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\b(year|month)\s*\(([^()]*)\)", Function(m) "cast(strftime('%" & If(m.Groups(1).Value.ToLower() = "year", "Y", "m") & "', " & m.Groups(2).Value & ") as integer)", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\bisnull\s*\(", "ifnull(", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "\blen\s*\(", "length(", RegexOptions.IgnoreCase)
