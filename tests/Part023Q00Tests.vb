@@ -1437,4 +1437,56 @@ Public Class Part023Q00Tests
         End Using
         Assert.False(f.Opened)
     End Sub
+
+    ' J023.PAY.1
+    <Fact>
+    Public Sub HeadcountThenAgeStatsFillTheSortedGridAgain()
+        Connections.Add("精武门最高数据源", Path.Combine(ProjectPath, "data.db"))
+        Exec("create table 薪资 (部门大类 text, 工资部门 text, 年龄统计 text, belongedYear integer, belongedMonth integer, belongedCompany text)",
+             "insert into 薪资 values ('B', '总部', '20-30', 2019, 4, '浙江我武生物科技股份有限公司'), ('A', '华东', '30-40', 2019, 4, '浙江我武生物科技股份有限公司'), " &
+             "('A', '华东', '30-40', 2019, 4, '示例公司甲'), ('A', '华南', '30-40', 2019, 4, '示例公司乙'), ('B', '总部', '20-30', 2019, 4, '示例公司甲')")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("薪资模块_统计", "sqlBasic")
+        f.Controls("sqlBasic").Text = "select a.部门大类, a.工资部门, a.年龄统计 from 薪资 a"
+        Dim t As Table = Grid("薪资模块_统计_Table1", "Select 1 As x")
+        Fire(f.Controls.Add(Of WinForm.Button)("人数"), "Click", "ABGPYTyXSOyr7NXM7")
+        Assert.Equal({"A|华东|1", "B|总部|1"}, t.Rows.Select(Function(r) r("部门大类") & "|" & r("工资部门") & "|" & r("人数")))
+        Fire(f.Controls.Add(Of WinForm.Button)("年龄"), "Click", "At24798ThY4a5Wqwq")
+        Assert.Equal({"A|30-40|2", "B|20-30|1"}, t.Rows.Select(Function(r) r("部门大类") & "|" & r("年龄统计") & "|" & r("人数")))
+    End Sub
+
+    <Fact>
+    Public Sub MoveUpMovesTheCurrentRowOnePlaceWithTheRight()
+        Exec("create table 安排 (_Identify integer primary key, 名称 text)", "insert into 安排 (名称) values ('a'), ('b'), ('c')")
+        CurrentTable = Grid("市场安排_Table1", "Select * From 安排")
+        CurrentTable.Position = 1
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("市场安排", "上移")
+        Assert.Equal({"您好,您没有权限"}, Says(f.Controls("上移"), "Click", "AO3y3k7gLz183me4C"))
+        Part025Tests.Grant("销售协调_市场_市场安排总览_行编辑")
+        f.Controls("上移").Raise("Click")
+        Assert.Equal({"b", "a", "c"}, CurrentTable.Rows.Select(Function(r) CStr(r("名称"))))
+        Assert.Equal("b", CurrentTable.Current("名称"))
+    End Sub
+
+    <Fact>
+    Public Sub SalesExportWritesBothGridsAsSheetsOfOneWorkbook()
+        Exec("create table 纯销 (名称 text)", "insert into 纯销 values ('a')", "create table 汇总 (合计 integer)", "insert into 汇总 values (7)")
+        Grid("纯销明细_Table1", "Select * From 纯销")
+        Grid("纯销明细_Table2", "Select * From 汇总")
+        Dim f As WinForm.Form = Form(Of WinForm.Button)("纯销明细", "导出")
+        Dim target As String = Path.Combine(ProjectPath, "纯销.xls")
+        Part025Tests.ChoosingFile(target, Sub() Fire(f.Controls("导出"), "Click", "AZI66BMuNny0d9SPr"))
+        Dim book As New XLS.Book(target)
+        Assert.Equal({"a", "7"}, {book.Sheets("Sheet1")(1, 1).Text, book.Sheets("Sheet2")(1, 1).Text})
+    End Sub
+
+    <Fact>
+    Public Sub RecruitsQueryKeepsThoseWhoStartedFromTheStartDate()
+        Exec("create table 招聘 (_Identify integer primary key, 姓名 text, 入职日期 datetime, behr integer)",
+             "insert into 招聘 (姓名, 入职日期) values ('早', '2024-02-01'), ('晚', '2024-03-05')")
+        Dim t As Table = Grid("招聘查询_Table1", "Select a.* From 招聘 a")
+        Dim f As WinForm.Form = Form(Of WinForm.DateTimePicker)("招聘查询", "enterDateStart", "enterDateEnd", "behr")
+        f.Controls("enterDateStart").Value = #3/1/2024#
+        Fire(f.Controls.Add(Of WinForm.Button)("查询"), "Click", "AEeJDUGjKtLvnE8Vh")
+        Assert.Equal({"晚"}, t.Rows.Select(Function(r) CStr(r("姓名"))))
+    End Sub
 End Class

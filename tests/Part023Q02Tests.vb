@@ -410,8 +410,8 @@ Public Class Part023Q02Tests
     Public Sub RentFormLoadsTheConfirmedMonthAndHidesRowsWithThePermission()
         Begin("【销售协调_人员_办事处_劳资不可见】")
         Dim shifted As Date = Now.AddDays(-15)
-        Exec("create table 房租 (staffName text, status1 text, rentYear integer, rentMonth integer, lzNotSee integer, staffId, dormName, rent, deposit, moneyTotal, department, startTime, endTime, type, days, daysTotal, rentTotal, city, company, xtName, dormChief, workStatus, remark)",
-             "insert into 房租 (staffName, status1, rentYear, rentMonth, lzNotSee) values ('a', '已确认', " & shifted.Year & ", " & shifted.Month & ", null), ('b', '已确认', " & shifted.Year & ", " & shifted.Month & ", 1), ('c', '未确认', " & shifted.Year & ", " & shifted.Month & ", 0)")
+        Exec("create table 房租 (staffName text, status1 text, rentYear integer, rentMonth integer, lzNotSee integer, staffId, dormName, rent, deposit, moneyTotal, department, startTime, endTime datetime, type, days, daysTotal, rentTotal, city, company, xtName, dormChief, workStatus, remark)",
+             "insert into 房租 (staffName, status1, rentYear, rentMonth, lzNotSee, endTime) values ('a', '已确认', " & shifted.Year & ", " & shifted.Month & ", null, '2024-03-05'), ('b', '已确认', " & shifted.Year & ", " & shifted.Month & ", 1, null), ('c', '未确认', " & shifted.Year & ", " & shifted.Month & ", 0, null)")
         Dim f As WinForm.Form = Forms.Add("办事处房租")
         f.Bind("AfterLoad", "A9ceiqy1QJznsicJ8")
         Dim month As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "rentMonth")
@@ -421,6 +421,8 @@ Public Class Part023Q02Tests
         f.Open()
         Assert.Equal(shifted.Month, CInt(month.Value))
         Assert.Equal({"a"}, Col(t, "staffName"))
+        t.Select(0, t.Cols("endTime").Index, 0, t.Cols("endTime").Index)
+        Assert.Equal("2024-03", t.Text)
     End Sub
 
     ' J023.ATT.1
@@ -1993,7 +1995,7 @@ Public Class Part023Q02Tests
         Connections.Add("考试系统数据源", Path.Combine(dir, "data.db"))
         Exec("create table jc_testLog (UserIdCard text, libraryno text, TotalScore real, TestTime datetime, subjectNO text)",
              "create table jc_user (UserIDCard text, trueName text)", "insert into jc_user values ('1', '张三'), ('2', '李四')",
-             "insert into jc_testLog values ('1', 'A', 60, '2024-03-05', 'S1'), ('1', 'A', 80, '2024-03-05', 'S1'), ('2', 'A', 70, '2024-03-09', 'S1'), ('2', 'A', 90, '2024-04-01', 'S1')")
+             "insert into jc_testLog values ('1', 'A', 60, '2024-03-05', 'S1'), ('1', 'A', 80, '2024-03-20', 'S1'), ('2', 'A', 70, '2024-03-09', 'S1'), ('2', 'A', 90, '2024-04-01', 'S1')")
         Host.AddTable("表A", "", "Select 1 As x")
         Forms.Add("销售协调销售考试显示")
         Dim shown As Table = Host.AddTable("销售协调销售考试显示_Table1", "", "Select 1 As x")
@@ -2028,5 +2030,35 @@ Public Class Part023Q02Tests
         f.Raise("TimerTick")
         Assert.Equal("<p>改过</p>", f.Controls("内容暂存").Text)
         Assert.Equal("<p>改过</p>", page.Document.Window.Frames(0).Document.Body.InnerHtml)
+    End Sub
+
+    ' J023.PROD.1
+    <Fact>
+    Public Sub GroupingOptimiserKeepsTheGroupingOfTheLowestScoreShown()
+        Begin()
+        Exec("create table 分组 (第一列 real, 第二列 real, 第三列 integer, 结果 integer)")
+        For i As Integer = 1 To 40
+            Exec("insert into 分组 (第一列, 第二列) values (" & i Mod 7 & " * 0.15, " & i Mod 5 & " * 0.12)")
+        Next
+        Dim f As WinForm.Form = Forms.Add("分组优化")
+        Dim t As Table = Grid("分组优化_Table1", "Select * From 分组")
+        For Each n As String In {"n1", "n2", "n3", "n4", "m1", "m2", "m3", "m4", "a", "amin"}
+            Ctl(Of WinForm.TextBox)(f, n).Value = 1000000.0
+        Next
+        Ctl(Of WinForm.Button)(f, "优化", "AXX1h9YICXzhS6JkS").PerformClick()
+        Dim a As Double() = {5.81754, 7.87635, 4.15466, 3.34659}, b As Double() = {4.74998, 5.44296, 2.43367, 2.21646}
+        Dim score As Double = Enumerable.Range(1, 4).Sum(Function(k) CDbl((a(k - 1) - t.Compute("sum(第一列)", "结果 = " & k)) ^ 2 + (b(k - 1) - t.Compute("sum(第二列)", "结果 = " & k)) ^ 2))
+        Assert.Equal(CDbl(f.Controls("amin").Value), score, 9)
+    End Sub
+
+    <Fact>
+    Public Sub PickingListExportLeavesTheKeyColumnOut()
+        Begin()
+        Exec("create table 领料 (_Identify integer primary key, 物料 text, 数量 integer)", "insert into 领料 (物料, 数量) values ('针', 3)")
+        Grid("点刺_Table1", "Select * From 领料")
+        Dim file As String = Path.Combine(ProjectPath, "领料.xls")
+        Part025Tests.ChoosingFile(file, Sub() Ctl(Of WinForm.Button)(Forms.Add("点刺"), "导出", "A7soXBFsGZnT7wkUV").PerformClick())
+        Dim sheet As XLS.Sheet = New XLS.Book(file).Sheets("点刺领料单")
+        Assert.Equal({"物料", "数量", "针", "3"}, {sheet(0, 0).Text, sheet(0, 1).Text, sheet(1, 0).Text, sheet(1, 1).Text})
     End Sub
 End Class

@@ -59,8 +59,10 @@ Namespace Foxtable
             Return If(index >= 0 AndAlso index < found.Length, New DataRow(found(index)), Nothing)
         End Function
 
+        ''' <summary>An aggregate over the rows the filter keeps; over no rows Nothing, as a null cell reads.</summary>
         Public Function Compute(ByVal expression As String, Optional ByVal filter As String = "") As Object
-            Return BaseTable.Compute(expression, filter)
+            Dim v As Object = BaseTable.Compute(expression, filter)
+            Return If(IsDBNull(v), Nothing, v)
         End Function
 
         ''' <summary>Rebuilds the grid headers from the column captions.</summary>
@@ -75,8 +77,11 @@ Namespace Foxtable
             Save(BaseTable.Select("", "", System.Data.DataViewRowState.Added Or System.Data.DataViewRowState.ModifiedCurrent Or System.Data.DataViewRowState.Deleted))
         End Sub
 
+        ''' <summary>A new row written takes the _Identify its data source gives it.</summary>
         Friend Sub Save(ByVal rows() As System.Data.DataRow)
-            Using conn = Open(dataSource), da As New SqliteDataAdapter("Select * From [" & SourceTable & "]", conn), cb As New SqliteCommandBuilder(da) With {.ConflictOption = System.Data.ConflictOption.OverwriteChanges}
+            Using conn = Open(dataSource), da As New SqliteDataAdapter("Select * From [" & SourceTable & "]", conn), cb As New SqliteCommandBuilder(da) With {.ConflictOption = System.Data.ConflictOption.OverwriteChanges},
+                  identify As New SqliteCommand("Select [_Identify] From [" & SourceTable & "] Where rowid = last_insert_rowid()", conn)
+                AddHandler da.RowUpdated, Sub(s, e) If e.StatementType = System.Data.StatementType.Insert AndAlso e.Row.Table.Columns.Contains("_Identify") AndAlso e.Row.IsNull("_Identify") Then e.Row("_Identify") = identify.ExecuteScalar()
                 da.Update(rows)
             End Using
         End Sub
@@ -265,6 +270,16 @@ Namespace Foxtable
             End Get
             Set(ByVal value As Object)
                 BaseRow(column) = ToColumnType(value, BaseRow.Table.Columns(column))
+            End Set
+        End Property
+
+        ''' <summary>The cell of the column at the index (0 is the first column).</summary>
+        Default Public Property Item(ByVal index As Integer) As Object
+            Get
+                Return Item(BaseRow.Table.Columns(index).ColumnName)
+            End Get
+            Set(ByVal value As Object)
+                Item(BaseRow.Table.Columns(index).ColumnName) = value
             End Set
         End Property
 
