@@ -106,6 +106,24 @@ Public Class Part023Q01Tests
     End Sub
 
     <Fact>
+    Public Sub ExpenseEditSavesTheTypedValues()
+        Dim boxes() As String = ("区域 城市 编号 当月上班天数 当月工作日天数 实际报销年份 实际报销月份 办事处名称 维护费_办事处房租 维护费_办事处押金 维护费_办事处其他费用 维护费_特殊 培训费用 差旅费 " &
+            "市内交通 电话费 市内交通标准 电话费标准 餐费补助 维护费_市场维护费 非凭卡消费金额 百分比 其他 合计 上月扣款 原报销金额 原始凭据张数 销售协调专员备注 XX费 一级营销中心审核金额 " &
+            "营销中心备注 审核专员备注 财务专员扣款 二级财务专员审核金额 财务专员备注 财务主管扣款 三级财务主管审核金额 财务主管备注 出纳实际支付金额").Split(" "c)
+        Exec("create table 费用 (_Identify integer primary key, 来源 text, " & String.Join(", ", boxes) & ")", "insert into 费用 (编号) values ('F1')")
+        Grid("G销售协调_W费用管理_Table1", "Select * From 费用")
+        Grid("G销售协调_W费用管理_编辑_Table1", "Select * From 费用")
+        Dim f As WinForm.Form = Forms.Add("G销售协调_W费用管理_编辑")
+        For Each b As String In boxes
+            f.Controls.Add(Of WinForm.TextBox)(b)
+        Next
+        f.Controls("实际报销年份").Text = "2024"
+        f.Controls("市内交通标准").Text = "100"
+        Assert.Equal({"成功提交修改!"}, Run(f, "AH7AGJgUXXwlfZjKR"))
+        Assert.Equal("2024", New SQLCommand With {.CommandText = "select 实际报销年份 from 费用"}.ExecuteScalar() & "")
+    End Sub
+
+    <Fact>
     Public Sub ResignationReasonsFollowTheKindAndTenureIsInMonths()
         Dim f As WinForm.Form = FormWith(Of WinForm.ComboBox)("离职", "离职类别", "被动", "离职原因", "")
         Run(f, "AZeIYkueoyiclEIw7", "SelectedIndexChanged", sender:="离职类别")
@@ -173,7 +191,7 @@ Public Class Part023Q01Tests
         Assert.Equal({"以下员工本月有重复薪资变更:S1"}, Run(f, "APHL0PkHOimR3IXMB"))
         Assert.Equal({2, 2, 2, 1}, t.Rows.Select(Function(r) CInt(r("数量"))))
         Assert.Equal("全部|A|C", f.Controls("company").ComboList)
-        Dim g As WinForm.Form = FormWith(Of WinForm.TextBox)("薪资编辑", "paymentBasicContract", 3000, "paymentBasicAllowance", 500, "paymentBasic", 0)
+        Dim g As WinForm.Form = FormWith(Of WinForm.NumericComboBox)("薪资编辑", "paymentBasicContract", 3000, "paymentBasicAllowance", 500, "paymentBasic", 0)
         Run(g, "AlHrJfQ3x0znlSJ8H", "ValueChanged")
         Assert.Equal(3500, CInt(g.Controls("paymentBasic").Value))
     End Sub
@@ -367,7 +385,9 @@ Public Class Part023Q01Tests
 
     <Fact>
     Public Sub PatientMedicationDateAddsTheWeeksOfEachPack()
-        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("患者档案", "畅迪1号", 2, "畅迪2号", 0, "畅迪3号", 0, "畅迪4号", 1, "畅迪5号", 1, "日期", #1/1/2024#, "预计用药时间", Nothing, "总数量", 0)
+        Dim f As WinForm.Form = FormWith(Of WinForm.NumericComboBox)("患者档案", "畅迪1号", 2, "畅迪2号", 0, "畅迪3号", 0, "畅迪4号", 1, "畅迪5号", 1, "总数量", 0)
+        f.Controls.Add(Of WinForm.DateTimePicker)("日期").Value = #1/1/2024#
+        f.Controls.Add(Of WinForm.DateTimePicker)("预计用药时间")
         Run(f, "AnEvJVL5xjMRsu6i6")
         Assert.Equal(#2/19/2024#, f.Controls("预计用药时间").Value)
         Assert.Equal(4, CInt(f.Controls("总数量").Value))

@@ -421,6 +421,24 @@ Public Class Part023Q02Tests
         f.Open()
         Assert.Equal(shifted.Month, CInt(month.Value))
         Assert.Equal({"a"}, Col(t, "staffName"))
+        Ctl(Of WinForm.Button)(f, "查询", "查询销售员房租情况").PerformClick()
+        Assert.Equal({"a"}, Col(t, "staffName"))
+    End Sub
+
+    <Fact>
+    Public Sub MonthlyReportOpensOnLastMonth()
+        Begin()
+        Dim last As Date = Now.AddMonths(-1)
+        Exec("create table 月报 (belongedYear integer, belongedMonth integer, 名称 text)",
+             "insert into 月报 values (" & last.Year & ", " & last.Month & ", 'a'), (" & Now.Year & ", " & Now.Month & ", 'b')")
+        Dim f As WinForm.Form = Forms.Add("月报")
+        f.Bind("AfterLoad", "A4f2TD6EjiIKdoqdl")
+        Ctl(Of WinForm.TextBox)(f, "y")
+        Ctl(Of WinForm.ComboBox)(f, "m")
+        Ctl(Of WinForm.Button)(f, "Button1", "AMgjK6pE13nql8wlp")
+        Dim t As Table = Host.AddTable("月报_Table1", "", "Select * From 月报")
+        f.Open()
+        Assert.Equal({"a"}, Col(t, "名称"))
     End Sub
 
     ' J023.ATT.1
@@ -667,12 +685,12 @@ Public Class Part023Q02Tests
         f.Controls("维护费_市场维护费").Text = "200"
         f.Controls("非凭卡消费金额").Text = "50"
         f.Controls("电话费").Raise("ValueChanged")
-        Assert.Equal("350.50", f.Controls("合计").Value)
-        Assert.All({"一级营销中心审核金额", "二级财务专员审核金额", "三级财务主管审核金额", "出纳实际支付金额"}, Sub(n) Assert.Equal("350.50", f.Controls(n).Value))
-        Assert.Equal("0.25", f.Controls("百分比").Value)
+        Assert.Equal(350.5, f.Controls("合计").Value)
+        Assert.All({"一级营销中心审核金额", "二级财务专员审核金额", "三级财务主管审核金额", "出纳实际支付金额"}, Sub(n) Assert.Equal(350.5, f.Controls(n).Value))
+        Assert.Equal(0.25, f.Controls("百分比").Value)
         f.Controls("合计").Value = "1"
         f.Controls("合计").Raise("ValueChanged")
-        Assert.Equal("350.50", f.Controls("出纳实际支付金额").Value)
+        Assert.Equal(350.5, f.Controls("出纳实际支付金额").Value)
     End Sub
 
     ' J023.SALES.1
@@ -977,7 +995,7 @@ Public Class Part023Q02Tests
         keep.ComboList = "5年|15年|永久"
         keep.SelectedIndex = 1
         keep.Raise("SelectedIndexChanged")
-        Assert.Equal(Today.AddYears(15), keep.Value)
+        Assert.Equal(Today.AddYears(15), CDate(keep.Value))
         keep.SelectedIndex = 2
         keep.Raise("SelectedIndexChanged")
         Assert.Null(keep.Value)
@@ -1437,9 +1455,10 @@ Public Class Part023Q02Tests
         Dim list As WinForm.ListBox = Ctl(Of WinForm.ListBox)(f, "协调下属列表")
         list.Items.AddRange({"A", "B", "C"})
         list.SelectedIndex = 2
-        For Each n As String In {"操作类型", "基础模板", "上级编号", "生效日期", "职务", "上级姓名", "TextBox1"}
+        For Each n As String In {"操作类型", "基础模板", "上级编号", "职务", "上级姓名", "TextBox1"}
             Ctl(Of WinForm.TextBox)(f, n)
         Next
+        Ctl(Of WinForm.DateTimePicker)(f, "生效日期")
         f.Controls("基础模板").Text = "[上级姓名]([上级编号])任[职务],管[下属姓名列表],[生效日期]起"
         f.Controls("上级编号").Value = "E9"
         f.Controls("职务").Value = "经理"
@@ -1978,10 +1997,9 @@ Public Class Part023Q02Tests
         f.Bind("AfterLoad", "AH0xN0c00ReTrWHQC")
         f.Bind("TimerTick", "AER7UE1dxxgFk9S19")
         Vars("编辑器校验") = 1
+        Vars("邮件内容") = "<p>草稿</p>"
         f.Open()
         Assert.Equal(0, CInt(Vars("编辑器校验")))
-        ' The load puts the draft into 内容暂存's Value; the stand-in keeps a text box's Value and Text apart, and the tick reads Text.
-        f.Controls("内容暂存").Text = "<p>草稿</p>"
         f.Raise("TimerTick")
         Dim page As Object = wb.BaseControl, editor As Object = page.Document.Window.Frames(0).Document.Body
         Assert.Equal("<p>草稿</p>", editor.InnerHtml)

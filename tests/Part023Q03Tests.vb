@@ -108,13 +108,13 @@ Public Class Part023Q03Tests
 
     <Fact>
     Public Sub AppointmentNoticeFillsThePlaceholdersAndTemplatesNeedTheRight()
-        Dim f As WinForm.Form = Session("劳资模块_任命通知", "", "操作类型", "基础模板", "上级编号", "生效日期", "职务", "上级姓名", "TextBox1")
+        Dim f As WinForm.Form = Session("劳资模块_任命通知", "", "操作类型", "基础模板", "上级编号", "职务", "上级姓名", "TextBox1")
         Exec("create table 员工 (员工编号 text, 员工姓名 text)", "insert into 员工 values ('7', '李四')")
         Grid("劳资模块_任命通知_Table1", "Select * From 员工")
         Dim list As WinForm.ListBox = f.Controls.Add(Of WinForm.ListBox)("协调下属列表")
         f.Controls("基础模板").Text = "[上级姓名]任命[下属姓名列表]为[职务],[生效日期]起"
         f.Controls("职务").Value = "组长"
-        f.Controls("生效日期").Value = #3/1/2024#
+        f.Controls.Add(Of WinForm.DateTimePicker)("生效日期").Value = #3/1/2024#
         f.Controls("上级编号").Value = "M1"
         Dim pick As WinForm.Button = Bound(Of WinForm.Button)(f, "添加", "Click", "AEIk0O4LZmzRRoSTt")
         pick.PerformClick()
@@ -478,7 +478,7 @@ Public Class Part023Q03Tests
         term.ComboList = "5年|15年|永久"
         term.Value = "5年"
         term.Raise("ValueChanged")
-        Assert.Equal(Date.Today.AddYears(5), term.Value)
+        Assert.Equal(Date.Today.AddYears(5), CDate(term.Value))
         term.Value = "永久"
         term.Raise("ValueChanged")
         Assert.Null(term.Value)
@@ -698,7 +698,9 @@ Public Class Part023Q03Tests
 
     <Fact>
     Public Sub DispatchChartLabelsTheMonthOnlyWhenItChanges()
-        Dim f As WinForm.Form = Session("用友_发货统计", "", "startDate", "endDate", "sql")
+        Dim f As WinForm.Form = Session("用友_发货统计", "", "sql")
+        f.Controls.Add(Of WinForm.DateTimePicker)("startDate")
+        f.Controls.Add(Of WinForm.DateTimePicker)("endDate")
         Dim chart As WinForm.Chart = f.Controls.Add(Of WinForm.Chart)("Chart1")
         Source("用友数据源", "u8.db", "create table DispatchList (dDate datetime, dailyTotalMoney double)", "insert into DispatchList values ('2024-01-30', 10), ('2024-01-31', 20), ('2024-02-01', 30)")
         f.Controls("sql").Text = "Select dDate, dailyTotalMoney From DispatchList Order By dDate"
@@ -713,8 +715,10 @@ Public Class Part023Q03Tests
 
     <Fact>
     Public Sub DeviceDataNeedsAtMostSixDevicesAndAStartAfterMay2025()
-        Dim f As WinForm.Form = Session("PLC_设备数据", "", "device_id", "startDate", "endDate", "sql")
+        Dim f As WinForm.Form = Session("PLC_设备数据", "", "device_id", "sql")
         f.Controls.Add(Of WinForm.Button)("button1")
+        f.Controls.Add(Of WinForm.DateTimePicker)("startDate")
+        f.Controls.Add(Of WinForm.DateTimePicker)("endDate")
         Dim query As WinForm.Button = Bound(Of WinForm.Button)(f, "查询", "Click", "APvHHurUviUYcO5x7")
         Exec("create table lyg_table_caption (tableName text, fieldName text, caption text)", "create table 数据 (device_id text, v double)")
         Dim t As Table = Grid("PLC_设备数据_Table1", "Select * From 数据")
@@ -1480,13 +1484,13 @@ Public Class Part023Q03Tests
 
     <Fact>
     Public Sub DeviceLogLoadsTheWholeEndDayNewestFirst()
-        Dim f As WinForm.Form = Session("PLC_扣电日志", "", "device_id", "startDate", "endDate")
+        Dim f As WinForm.Form = Session("PLC_扣电日志", "", "device_id")
         Exec("create table 日志 (id integer, device_id text, time datetime)",
              "insert into 日志 values (1, 'D''1', '2025-02-28 23:00:00'), (2, 'D''1', '2025-03-01 10:00:00'), (3, 'D''1', '2025-03-02 08:00:00'), (4, 'D''1', '2025-03-03 00:00:01'), (5, 'D2', '2025-03-01 11:00:00')")
         Dim t As Table = Grid("PLC_扣电日志_Table1", "Select * From 日志")
         f.Controls("device_id").Text = "D'1"
-        f.Controls("startDate").Value = #3/1/2025#
-        f.Controls("endDate").Value = #3/2/2025#
+        f.Controls.Add(Of WinForm.DateTimePicker)("startDate").Value = #3/1/2025#
+        f.Controls.Add(Of WinForm.DateTimePicker)("endDate").Value = #3/2/2025#
         Bound(Of WinForm.Button)(f, "查询", "Click", "AmrHohvdqLrcCSKfz").PerformClick()
         Assert.Equal({"3", "2"}, Texts(t, "id"))
         Assert.Equal(5000, t.DataTable.LoadTop)

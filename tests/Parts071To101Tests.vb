@@ -324,7 +324,7 @@ Public Class Part078To083Tests
         picker.Show()
         Vars("窗口传递参数数字") = 0
         Assert.Empty(pick())
-        Assert.Equal({9L, 5L, "甲院", "内科"}, {"hid", "officeId", "hName", "officeName"}.Select(Function(c) rule.Controls(c).Value))
+        Assert.Equal({"9", "5", "甲院", "内科"}, {"hid", "officeId", "hName", "officeName"}.Select(Function(c) rule.Controls(c).Text))
         Assert.False(picker.Opened)
         picker.Show()
         rule.Controls("rule").Value = "x"
@@ -441,9 +441,11 @@ Public Class Part085To089Tests
              "insert into 库存 values (3, 'B''1', 10, 2, 'cas', '厂', '架A', '层2', '2030-05-01', '合格', '否'), (4, '', 5, 1, '', '', '', '', '1999-01-01', '待验', '是')",
              "create table 出库 (物料编号 integer, 批号 text)")
         Dim f As WinForm.Form = Forms.Add("出库")
-        For Each c As String In {"cInvId", "主单位最大值", "第二单位最大值", "物料编号", "批号", "CAS", "生产厂家", "存放位置", "有效日期", "质检状态"}
+        For Each c As String In {"cInvId", "主单位最大值", "第二单位最大值", "批号", "CAS", "生产厂家", "存放位置", "质检状态"}
             f.Controls.Add(Of WinForm.TextBox)(c)
         Next
+        f.Controls.Add(Of WinForm.NumericComboBox)("物料编号")
+        f.Controls.Add(Of WinForm.DateTimePicker)("有效日期")
         f.Controls.Add(Of WinForm.TabControl)("tabControl1")
         Grid("物料管理子表", "Select * From 出库")
         Return Grid("出库_Table1", "Select * From 库存", "087_My")

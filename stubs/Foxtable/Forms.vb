@@ -139,8 +139,43 @@ Namespace Foxtable.WinForm
     Public Class Control
         Public Property Name As String
         Public Property Form As Form
-        Public Overridable Property Text As String = ""
+        Private _value As Object
+
+        ''' <summary>What the control shows: its Value as text. Setting it sets the Value that the text reads as.</summary>
+        Public Overridable Property Text As String
+            Get
+                Return CStr(_value & "")
+            End Get
+            Set(ByVal value As String)
+                Me.Value = value
+            End Set
+        End Property
+
+        ''' <summary>The control's value, one with its Text: each kind of control keeps it as it reads it (ValueOf).</summary>
         Public Property Value As Object
+            Get
+                Return _value
+            End Get
+            Set(ByVal value As Object)
+                _value = ValueOf(value)
+            End Set
+        End Property
+
+        ''' <summary>A value as the control keeps it.</summary>
+        Protected Overridable Function ValueOf(ByVal value As Object) As Object
+            Return value
+        End Function
+
+        ''' <summary>A value as a text or combo box keeps it: as its text (no value stays none).</summary>
+        Protected Shared Function TextOf(ByVal value As Object) As String
+            Return If(value Is Nothing OrElse IsDBNull(value), Nothing, CStr(value))
+        End Function
+
+        ''' <summary>A value as a date or number box keeps it: a text read through convert; an empty text is no value.</summary>
+        Protected Shared Function Read(ByVal value As Object, ByVal convert As Func(Of String, Object)) As Object
+            Return If(TextOf(value) = "", Nothing, If(TypeOf value Is String, convert(CStr(value)), value))
+        End Function
+
         Private ReadOnly handlers As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
 
         ''' <summary>Binds one of the control's events to a handler name of the application (the designer's work).</summary>
@@ -160,11 +195,16 @@ Namespace Foxtable.WinForm
         End Function
     End Class
 
+    ''' <summary>A text box holds text, whatever it is given.</summary>
     Public Class TextBox
         Inherits Control
 
         Protected Overrides Function CreateBaseControl() As System.Windows.Forms.Control
             Return New System.Windows.Forms.TextBox
+        End Function
+
+        Protected Overrides Function ValueOf(ByVal value As Object) As Object
+            Return TextOf(value)
         End Function
     End Class
 

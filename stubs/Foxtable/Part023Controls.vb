@@ -327,6 +327,10 @@ Namespace Foxtable.WinForm
 
     Public Class NumericComboBox
         Inherits Control
+
+        Protected Overrides Function ValueOf(ByVal value As Object) As Object
+            Return Read(value, Function(t) CDbl(t))
+        End Function
     End Class
 
     Public Class WebBrowser
@@ -492,6 +496,10 @@ Namespace Foxtable.WinForm
 
     Public Class DateTimePicker
         Inherits Control
+
+        Protected Overrides Function ValueOf(ByVal value As Object) As Object
+            Return Read(value, Function(t) CDate(t))
+        End Function
     End Class
 
     Public Class CheckedComboBox

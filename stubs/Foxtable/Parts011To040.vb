@@ -99,6 +99,10 @@ Namespace Foxtable.WinForm
     Public Class ComboBox
         Inherits Control
         Public ReadOnly Property Items As New List(Of Object)
+
+        Protected Overrides Function ValueOf(ByVal value As Object) As Object
+            Return TextOf(value)
+        End Function
     End Class
 
 End Namespace
