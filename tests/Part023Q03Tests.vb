@@ -56,6 +56,17 @@ Public Class Part023Q03Tests
     End Function
 
     <Fact>
+    Public Sub StatusFilterShowsTheTickedStatuses()
+        Dim f As WinForm.Form = Session("流向", "")
+        Exec("create table 流向 (status text)", "insert into 流向 values ('A'), ('B'), ('C')")
+        Dim t As Table = Grid("流向_Table1", "Select * From 流向")
+        Dim status As WinForm.CheckedComboBox = Bound(Of WinForm.CheckedComboBox)(f, "status", "SelectedIndexChanged", "status_SelectedIndexChanged")
+        status.Value = "A,C"
+        status.Raise("SelectedIndexChanged")
+        Assert.Equal({"A", "C"}, Texts(t, "status"))
+    End Sub
+
+    <Fact>
     Public Sub NewEmployeeNeedsTheEditRightAndTheCertificateIsNamedAfterTheEmployee()
         Dim f As WinForm.Form = Session("劳资模块_人员档案", "")
         RightOpens(f, "A6MplhMjxTweXQoeK", "您好,您没有权限", "劳资_日常工作_人员档案_人员信息编辑", "劳资模块_人员档案_新增员工new")

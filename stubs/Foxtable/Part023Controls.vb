@@ -504,6 +504,16 @@ Namespace Foxtable.WinForm
 
     Public Class CheckedComboBox
         Inherits Control
+
+        ''' <summary>The ticked items' text, comma-separated ("A,C").</summary>
+        Public Shadows Property Value As String
+            Get
+                Return CStr(MyBase.Value)
+            End Get
+            Set(ByVal value As String)
+                MyBase.Value = value
+            End Set
+        End Property
     End Class
 
     ''' <summary>A chart on a form: it keeps its type, axes and series (it is not drawn here).</summary>
