@@ -99,6 +99,9 @@ Public Class Part023Q01Tests
         Run(f, "AvSrIURPbnNxuHokn", "ValueChanged", sender:="startDate")
         Assert.Equal(#8/31/2024#, f.Controls("trialEndDate").Value)
         Assert.Equal(#2/28/2027#, f.Controls("endDate").Value)
+        f.Controls("laborContractType").Value = "续签无固定期限"
+        Run(f, "AvSrIURPbnNxuHokn", "ValueChanged", sender:="startDate")
+        Assert.Equal(BooleanEnum.True, f.Controls("endDate").ReadOnly)
         f.Controls("contractType").Value = "实习协议"
         f.Controls("startDate").Value = #7/1/2024#
         Run(f, "AvSrIURPbnNxuHokn", "ValueChanged", sender:="startDate")

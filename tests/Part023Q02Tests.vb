@@ -441,6 +441,20 @@ Public Class Part023Q02Tests
         Assert.Equal({"a"}, Col(t, "名称"))
     End Sub
 
+    <Fact>
+    Public Sub EvaluationEditUnlocksBothFields()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("评估")
+        Dim total As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "totalEvaluation")
+        total.ReadOnly = BooleanEnum.True
+        Ctl(Of WinForm.TextBox)(f, "evaluationDetail").ReadOnly = BooleanEnum.True
+        Ctl(Of WinForm.Button)(f, "提交评估意见").Enabled = False
+        Ctl(Of WinForm.Button)(f, "修改", "AjALU8lWQSBRIbWKS").PerformClick()
+        Assert.Equal(BooleanEnum.False, total.ReadOnly)
+        Assert.Equal(BooleanEnum.False, f.Controls("evaluationDetail").ReadOnly)
+        Assert.True(f.Controls("提交评估意见").Enabled)
+    End Sub
+
     ' J023.ATT.1
     <Fact>
     Public Sub ClockInLoadHidesTheDaysTheMonthLacks()

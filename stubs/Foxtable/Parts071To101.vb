@@ -104,7 +104,17 @@ Namespace Foxtable.WinForm
     End Class
 
     Partial Public Class Control
+        Private _readOnly As BooleanEnum
+
+        ''' <summary>1 or True locks the control; 0, 2 or False leaves it editable.</summary>
         Public Property [ReadOnly] As BooleanEnum
+            Get
+                Return _readOnly
+            End Get
+            Set(ByVal value As BooleanEnum)
+                _readOnly = If(Math.Abs(value) = 1, BooleanEnum.True, BooleanEnum.False)
+            End Set
+        End Property
     End Class
 
     Public Class CheckedListBox
