@@ -916,6 +916,12 @@ Public Class Part023Q00Tests
         Fire(f.Controls("RadioButton2"), "CheckedChanged", "AraSXbuRzAa58daZr")
         Assert.Equal("B#", f.Controls("newDeviceNumType").Text)
         Assert.Equal("B#" & Today.Year & "005", f.Controls("newDeviceNum").Text)
+        f.Controls.Add(Of WinForm.GroupBox)("GroupBox1").Children.AddRange({f.Controls("RadioButton1"), f.Controls("RadioButton2"), f.Controls("RadioButton3")})
+        f.Controls.Add(Of WinForm.GroupBox)("GroupBox2").Children.AddRange({f.Controls("RadioButton4"), f.Controls("RadioButton5"), f.Controls("RadioButton6")})
+        f.Controls("RadioButton1").Checked = True
+        f.Controls("RadioButton6").Checked = True
+        Fire(f.Controls("RadioButton6"), "CheckedChanged", "AraSXbuRzAa58daZr")
+        Assert.Equal("AC", f.Controls("newDeviceNumType").Text)
     End Sub
 
     ' J023.MAT.1

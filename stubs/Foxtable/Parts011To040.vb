@@ -72,7 +72,8 @@ Namespace Foxtable.WinForm
         Public Overridable Property Checked As Boolean
     End Class
 
-    ''' <summary>Checking a radio button unchecks the other radio buttons of its form.</summary>
+    ''' <summary>Checking a radio button unchecks the other radio buttons of its container: the group box that holds
+    ''' it (GroupBox.Children), else the form.</summary>
     Public Class RadioButton
         Inherits Control
 
@@ -84,9 +85,15 @@ Namespace Foxtable.WinForm
                 MyBase.Checked = value
                 If Not value Then Exit Property
                 For Each c As RadioButton In Form.Controls.OfType(Of RadioButton)()
-                    If c IsNot Me Then c.Checked = False
+                    If c IsNot Me AndAlso c.Container Is Container Then c.Checked = False
                 Next
             End Set
+        End Property
+
+        Private ReadOnly Property Container As GroupBox
+            Get
+                Return Form.Controls.OfType(Of GroupBox)().FirstOrDefault(Function(g) g.Children.Contains(Me))
+            End Get
         End Property
     End Class
 
