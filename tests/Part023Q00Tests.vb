@@ -486,7 +486,7 @@ Public Class Part023Q00Tests
         Dim f As WinForm.Form = Form(Of WinForm.TextBox)("考勤管理", "考勤专员德清", "考勤专员上海")
         Dim t As Table = Host.AddTable("考勤管理_Table1", "", "Select * From 考勤 a")
         Host.AddTable("考勤管理_Table2", "", "Select * From 人员")
-        Grid("考勤管理_Table3", "Select * From 人员")
+        Host.AddTable("考勤管理_Table3", "", "Select * From 人员")
         f.Bind("AfterLoad", "AWfJtQrIEUgkejM7p")
         Part025Tests.Grant("劳资_日常工作_考勤管理_考勤专员上海")
         f.Show()

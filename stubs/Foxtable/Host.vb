@@ -28,9 +28,12 @@ Namespace Foxtable
 
 
         ''' <summary>Adds a table as the designer would: a DataTable over a SELECT on a data source and a Table over it.
-        ''' A table whose name starts with a form's name and "_" belongs to that form.</summary>
+        ''' A table whose name starts with a form's name and "_" belongs to that form. It has the SELECT's columns at once,
+        ''' and no rows until it is loaded.</summary>
         Public Shared Function AddTable(ByVal name As String, ByVal dataSource As String, ByVal selectSql As String, Optional ByVal part As String = Nothing) As Table
             Dim dt As New DataTable(name, dataSource, selectSql)
+            dt.Fill(selectSql)
+            dt.BaseTable.Clear()
             DataTables.Add(dt)
             Dim t As Table = AddTable(name, dt, part)
             dt.Part = t.Part
