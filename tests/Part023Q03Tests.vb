@@ -56,6 +56,19 @@ Public Class Part023Q03Tests
     End Function
 
     <Fact>
+    Public Sub CustomerAttachmentOpensTheSelectedFile()
+        Dim f As WinForm.Form = Session("商务模块_客户管理", "")
+        Exec("create table 客户 (客户编号 text)", "insert into 客户 values ('C1')")
+        Grid("商务模块_客户档案", "Select * From 客户")
+        Dim list As WinForm.ListBox = Bound(Of WinForm.ListBox)(f, "ListBox1", "DoubleClick", "A5zMINhLevI2A97qa")
+        list.ComboList = "a.pdf|b.jpg"
+        list.SelectedIndex = 1
+        Host.Ran.Clear()
+        list.Raise("DoubleClick")
+        Assert.Equal({"Process.Start(http://files.example/WEB2015/sysfile/客户档案/C1/b.jpg)"}, Host.Ran)
+    End Sub
+
+    <Fact>
     Public Sub StatusFilterShowsTheTickedStatuses()
         Dim f As WinForm.Form = Session("流向", "")
         Exec("create table 流向 (status text)", "insert into 流向 values ('A'), ('B'), ('C')")

@@ -73,6 +73,11 @@ Namespace Foxtable.WinForm
             Return New System.Windows.Forms.Control
         End Function
 
+        ''' <summary>The entries of a list or drop-down: its Items, else those of its ComboList.</summary>
+        Protected Function ChoicesOf(ByVal items As List(Of Object)) As List(Of Object)
+            Return If(items.Count > 0, items, ComboList.Split("|"c).Cast(Of Object)().ToList())
+        End Function
+
         Public Sub ShowToolTip(ByVal text As String, Optional ByVal duration As Integer = 0)
             _ToolTip = text
             _ToolTipDuration = duration
@@ -364,7 +369,7 @@ Namespace Foxtable.WinForm
         End Sub
     End Class
 
-    ''' <summary>A list of items; the selected one is SelectedIndex (-1 for none).</summary>
+    ''' <summary>A list of items (its Items, else its ComboList's entries); the selected one is SelectedIndex (-1 for none).</summary>
     Public Class ListBox
         Inherits Control
         Public ReadOnly Property Items As New List(Of Object)
@@ -372,7 +377,8 @@ Namespace Foxtable.WinForm
 
         Public ReadOnly Property SelectedItem As Object
             Get
-                Return If(SelectedIndex >= 0 AndAlso SelectedIndex < Items.Count, Items(SelectedIndex), Nothing)
+                Dim choices As List(Of Object) = ChoicesOf(Items)
+                Return If(SelectedIndex >= 0 AndAlso SelectedIndex < choices.Count, choices(SelectedIndex), Nothing)
             End Get
         End Property
 
@@ -390,7 +396,7 @@ Namespace Foxtable.WinForm
 
         Private ReadOnly Property Choices As List(Of Object)
             Get
-                Return If(Items.Count > 0, Items, ComboList.Split("|"c).Cast(Of Object)().ToList())
+                Return ChoicesOf(Items)
             End Get
         End Property
 
