@@ -924,6 +924,16 @@ Public Class Part023Q00Tests
         Assert.Equal("AC", f.Controls("newDeviceNumType").Text)
     End Sub
 
+    <Fact>
+    Public Sub DepartmentPickerShowsItsSeventeenColumnsOnly()
+        Dim shown() As String = "一级 二级 三级 四级 五级 六级 七级 员工姓名 员工编号 部门名称 岗位 职位 上级姓名 学历 入职日期 学校 所学专业".Split(" "c)
+        Exec("create table 人员 (" & String.Join(", ", shown) & ", 通讯电话, 授权, 职员身份)", "insert into 人员 (员工姓名, 职员身份) values ('a', '销售'), ('b', '非销售')")
+        Dim t As Table = Grid("选择部门_Table1", "Select * From 人员")
+        Fire(Form(Of WinForm.Button)("选择部门", "载入").Controls("载入"), "Click", "APCQXIDwMoWQvCKtF")
+        Assert.Equal(shown, From c As Col In t.Cols Where c.Visible Select c.Name)
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("员工姓名"))))
+    End Sub
+
     ' J023.MAT.1
     <Fact>
     Public Sub MaterialRowIsDeletedOnlyWhenOneIsSelected()

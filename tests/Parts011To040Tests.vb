@@ -95,7 +95,7 @@ Public Class Part012And032Tests
         Assert.Equal("2箱1盒", t.Rows(0)("数量解析"))
         Assert.Equal("3.5袋", t.Rows(1)("数量解析"))
         Assert.Equal(300, t.ColWidths("cInvName"))
-        Assert.False(t.ColWidths.ContainsKey("wKeeperName"))
+        Assert.True(t.Cols("batchNum").Visible)
         t.DataTable.Load()
         Assert.Equal("2箱1盒", t.Rows(0)("数量解析"))
     End Sub
@@ -120,7 +120,7 @@ Public Class Part012And032Tests
         Assert.Equal("待验未放行", StyleOf(t, 0, "inspectionStatus"))
         Assert.Equal("合格已放行", StyleOf(t, 1, "inspectionStatus"))
         Assert.Equal(100, t.ColWidths("inspectionStatus"))
-        Assert.False(t.ColWidths.ContainsKey("物料图片"))
+        Assert.True(t.Cols("物料图片").Visible)
         Assert.Equal({"暂无图片！"}, MessageBoxes.Answer(Sub() Host.Raise(t, "DoubleClick", Cell(t, 0, "物料图片"))))
         Assert.False(Forms("通用窗口_图片查看").Opened)
         Host.Raise(t, "DoubleClick", Cell(t, 1, "物料图片"))

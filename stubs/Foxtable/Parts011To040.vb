@@ -26,12 +26,16 @@ Namespace Foxtable
         ''' <summary>The columns the grid shows, in order, with their widths (SetColVisibleWidth).</summary>
         Public ReadOnly Property ColWidths As New Dictionary(Of String, Integer)
 
-        ''' <summary>Shows just the columns named in "name|width|name|width...", in that order; a negative width hides one.</summary>
+        ''' <summary>Shows just the columns named in "name|width|name|width...", in that order, and hides the others;
+        ''' a width of -1 is the column's default width.</summary>
         Public Sub SetColVisibleWidth(ByVal list As String)
             Dim parts() As String = list.Split("|"c)
             ColWidths.Clear()
             For i As Integer = 0 To parts.Length - 2 Step 2
-                If CInt(parts(i + 1)) >= 0 Then ColWidths(parts(i)) = CInt(parts(i + 1))
+                ColWidths(parts(i)) = CInt(parts(i + 1))
+            Next
+            For Each c As Col In Cols
+                c.Visible = ColWidths.ContainsKey(c.Name)
             Next
         End Sub
 
