@@ -455,6 +455,17 @@ Public Class Part023Q02Tests
         Assert.True(f.Controls("提交评估意见").Enabled)
     End Sub
 
+    <Fact>
+    Public Sub KeyCustomerPrintRepeatsItsHeaderRow()
+        Begin()
+        Exec("create table 员工 (员工编号 text, 员工姓名 text, 部门代码 text, 性别 text, 雇佣状态 text, 人员类别 text)", "insert into 员工 values ('E1', '张三', '01', '男', '在职', 'a')")
+        Grid("基础档案_员工", "Select * From 员工")
+        PrintDoc.Output.Clear()
+        Ctl(Of WinForm.Button)(Forms.Add("重点访问客户库"), "打印", "重点访问客户库_打印_Click_1").PerformClick()
+        Dim rt As C1.C1Preview.RenderTable = PrintDoc.Output.Single().Value.Body.Children.Cast(Of C1.C1Preview.RenderTable)().Single()
+        Assert.Equal(C1.C1Preview.TableHeaderEnum.All, rt.RowGroups(0, 1).Header)
+    End Sub
+
     ' J023.ATT.1
     <Fact>
     Public Sub ClockInLoadHidesTheDaysTheMonthLacks()

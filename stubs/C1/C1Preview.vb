@@ -21,7 +21,7 @@ Namespace C1.C1Preview
 
     ''' <summary>Which pages repeat a row group: All, every page.</summary>
     Public Enum TableHeaderEnum
-        All
+        All = 3
     End Enum
 
     Public Enum SplitBehaviorEnum
