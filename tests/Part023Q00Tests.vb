@@ -494,7 +494,7 @@ Public Class Part023Q00Tests
         Dim f As WinForm.Form = Form(Of WinForm.TextBox)("考勤管理", "考勤专员德清", "考勤专员上海")
         Dim t As Table = Host.AddTable("考勤管理_Table1", "", "Select * From 考勤 a")
         Host.AddTable("考勤管理_Table2", "", "Select * From 人员")
-        Grid("考勤管理_Table3", "Select * From 人员")
+        Host.AddTable("考勤管理_Table3", "", "Select * From 人员")
         f.Bind("AfterLoad", "AWfJtQrIEUgkejM7p")
         Part025Tests.Grant("劳资_日常工作_考勤管理_考勤专员上海")
         f.Show()
@@ -924,6 +924,22 @@ Public Class Part023Q00Tests
         Fire(f.Controls("RadioButton2"), "CheckedChanged", "AraSXbuRzAa58daZr")
         Assert.Equal("B#", f.Controls("newDeviceNumType").Text)
         Assert.Equal("B#" & Today.Year & "005", f.Controls("newDeviceNum").Text)
+        f.Controls.Add(Of WinForm.GroupBox)("GroupBox1").Children.AddRange({f.Controls("RadioButton1"), f.Controls("RadioButton2"), f.Controls("RadioButton3")})
+        f.Controls.Add(Of WinForm.GroupBox)("GroupBox2").Children.AddRange({f.Controls("RadioButton4"), f.Controls("RadioButton5"), f.Controls("RadioButton6")})
+        f.Controls("RadioButton1").Checked = True
+        f.Controls("RadioButton6").Checked = True
+        Fire(f.Controls("RadioButton6"), "CheckedChanged", "AraSXbuRzAa58daZr")
+        Assert.Equal("AC", f.Controls("newDeviceNumType").Text)
+    End Sub
+
+    <Fact>
+    Public Sub DepartmentPickerShowsItsSeventeenColumnsOnly()
+        Dim shown() As String = "一级 二级 三级 四级 五级 六级 七级 员工姓名 员工编号 部门名称 岗位 职位 上级姓名 学历 入职日期 学校 所学专业".Split(" "c)
+        Exec("create table 人员 (" & String.Join(", ", shown) & ", 通讯电话, 授权, 职员身份)", "insert into 人员 (员工姓名, 职员身份) values ('a', '销售'), ('b', '非销售')")
+        Dim t As Table = Grid("选择部门_Table1", "Select * From 人员")
+        Fire(Form(Of WinForm.Button)("选择部门", "载入").Controls("载入"), "Click", "APCQXIDwMoWQvCKtF")
+        Assert.Equal(shown, From c As Col In t.Cols Where c.Visible Select c.Name)
+        Assert.Equal({"a"}, t.Rows.Select(Function(r) CStr(r("员工姓名"))))
     End Sub
 
     ' J023.MAT.1

@@ -423,6 +423,49 @@ Public Class Part023Q02Tests
         Assert.Equal({"a"}, Col(t, "staffName"))
         t.Select(0, t.Cols("endTime").Index, 0, t.Cols("endTime").Index)
         Assert.Equal("2024-03", t.Text)
+        Ctl(Of WinForm.Button)(f, "查询", "查询销售员房租情况").PerformClick()
+        Assert.Equal({"a"}, Col(t, "staffName"))
+    End Sub
+
+    <Fact>
+    Public Sub MonthlyReportOpensOnLastMonth()
+        Begin()
+        Dim last As Date = Now.AddMonths(-1)
+        Exec("create table 月报 (belongedYear integer, belongedMonth integer, 名称 text)",
+             "insert into 月报 values (" & last.Year & ", " & last.Month & ", 'a'), (" & Now.Year & ", " & Now.Month & ", 'b')")
+        Dim f As WinForm.Form = Forms.Add("月报")
+        f.Bind("AfterLoad", "A4f2TD6EjiIKdoqdl")
+        Ctl(Of WinForm.TextBox)(f, "y")
+        Ctl(Of WinForm.ComboBox)(f, "m")
+        Ctl(Of WinForm.Button)(f, "Button1", "AMgjK6pE13nql8wlp")
+        Dim t As Table = Host.AddTable("月报_Table1", "", "Select * From 月报")
+        f.Open()
+        Assert.Equal({"a"}, Col(t, "名称"))
+    End Sub
+
+    <Fact>
+    Public Sub EvaluationEditUnlocksBothFields()
+        Begin()
+        Dim f As WinForm.Form = Forms.Add("评估")
+        Dim total As WinForm.TextBox = Ctl(Of WinForm.TextBox)(f, "totalEvaluation")
+        total.ReadOnly = BooleanEnum.True
+        Ctl(Of WinForm.TextBox)(f, "evaluationDetail").ReadOnly = BooleanEnum.True
+        Ctl(Of WinForm.Button)(f, "提交评估意见").Enabled = False
+        Ctl(Of WinForm.Button)(f, "修改", "AjALU8lWQSBRIbWKS").PerformClick()
+        Assert.Equal(BooleanEnum.False, total.ReadOnly)
+        Assert.Equal(BooleanEnum.False, f.Controls("evaluationDetail").ReadOnly)
+        Assert.True(f.Controls("提交评估意见").Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub KeyCustomerPrintRepeatsItsHeaderRow()
+        Begin()
+        Exec("create table 员工 (员工编号 text, 员工姓名 text, 部门代码 text, 性别 text, 雇佣状态 text, 人员类别 text)", "insert into 员工 values ('E1', '张三', '01', '男', '在职', 'a')")
+        Grid("基础档案_员工", "Select * From 员工")
+        PrintDoc.Output.Clear()
+        Ctl(Of WinForm.Button)(Forms.Add("重点访问客户库"), "打印", "重点访问客户库_打印_Click_1").PerformClick()
+        Dim rt As C1.C1Preview.RenderTable = PrintDoc.Output.Single().Value.Body.Children.Cast(Of C1.C1Preview.RenderTable)().Single()
+        Assert.Equal(C1.C1Preview.TableHeaderEnum.All, rt.RowGroups(0, 1).Header)
     End Sub
 
     ' J023.ATT.1
@@ -669,12 +712,12 @@ Public Class Part023Q02Tests
         f.Controls("维护费_市场维护费").Text = "200"
         f.Controls("非凭卡消费金额").Text = "50"
         f.Controls("电话费").Raise("ValueChanged")
-        Assert.Equal("350.50", f.Controls("合计").Value)
-        Assert.All({"一级营销中心审核金额", "二级财务专员审核金额", "三级财务主管审核金额", "出纳实际支付金额"}, Sub(n) Assert.Equal("350.50", f.Controls(n).Value))
-        Assert.Equal("0.25", f.Controls("百分比").Value)
+        Assert.Equal(350.5, f.Controls("合计").Value)
+        Assert.All({"一级营销中心审核金额", "二级财务专员审核金额", "三级财务主管审核金额", "出纳实际支付金额"}, Sub(n) Assert.Equal(350.5, f.Controls(n).Value))
+        Assert.Equal(0.25, f.Controls("百分比").Value)
         f.Controls("合计").Value = "1"
         f.Controls("合计").Raise("ValueChanged")
-        Assert.Equal("350.50", f.Controls("出纳实际支付金额").Value)
+        Assert.Equal(350.5, f.Controls("出纳实际支付金额").Value)
     End Sub
 
     ' J023.SALES.1
@@ -1000,7 +1043,7 @@ Public Class Part023Q02Tests
         keep.ComboList = "5年|15年|永久"
         keep.SelectedIndex = 1
         keep.Raise("SelectedIndexChanged")
-        Assert.Equal(Today.AddYears(15), keep.Value)
+        Assert.Equal(Today.AddYears(15), CDate(keep.Value))
         keep.SelectedIndex = 2
         keep.Raise("SelectedIndexChanged")
         Assert.Null(keep.Value)
@@ -1460,9 +1503,10 @@ Public Class Part023Q02Tests
         Dim list As WinForm.ListBox = Ctl(Of WinForm.ListBox)(f, "协调下属列表")
         list.Items.AddRange({"A", "B", "C"})
         list.SelectedIndex = 2
-        For Each n As String In {"操作类型", "基础模板", "上级编号", "生效日期", "职务", "上级姓名", "TextBox1"}
+        For Each n As String In {"操作类型", "基础模板", "上级编号", "职务", "上级姓名", "TextBox1"}
             Ctl(Of WinForm.TextBox)(f, n)
         Next
+        Ctl(Of WinForm.DateTimePicker)(f, "生效日期")
         f.Controls("基础模板").Text = "[上级姓名]([上级编号])任[职务],管[下属姓名列表],[生效日期]起"
         f.Controls("上级编号").Value = "E9"
         f.Controls("职务").Value = "经理"
@@ -2018,10 +2062,9 @@ Public Class Part023Q02Tests
         f.Bind("AfterLoad", "AH0xN0c00ReTrWHQC")
         f.Bind("TimerTick", "AER7UE1dxxgFk9S19")
         Vars("编辑器校验") = 1
+        Vars("邮件内容") = "<p>草稿</p>"
         f.Open()
         Assert.Equal(0, CInt(Vars("编辑器校验")))
-        ' The load puts the draft into 内容暂存's Value; the stand-in keeps a text box's Value and Text apart, and the tick reads Text.
-        f.Controls("内容暂存").Text = "<p>草稿</p>"
         f.Raise("TimerTick")
         Dim page As Object = wb.BaseControl, editor As Object = page.Document.Window.Frames(0).Document.Body
         Assert.Equal("<p>草稿</p>", editor.InnerHtml)

@@ -73,6 +73,11 @@ Namespace Foxtable.WinForm
             Return New System.Windows.Forms.Control
         End Function
 
+        ''' <summary>The entries of a list or drop-down: its Items, else those of its ComboList.</summary>
+        Protected Function ChoicesOf(ByVal items As List(Of Object)) As List(Of Object)
+            Return If(items.Count > 0, items, ComboList.Split("|"c).Cast(Of Object)().ToList())
+        End Function
+
         Public Sub ShowToolTip(ByVal text As String, Optional ByVal duration As Integer = 0)
             _ToolTip = text
             _ToolTipDuration = duration
@@ -327,6 +332,10 @@ Namespace Foxtable.WinForm
 
     Public Class NumericComboBox
         Inherits Control
+
+        Protected Overrides Function ValueOf(ByVal value As Object) As Object
+            Return Read(value, Function(t) CDbl(t))
+        End Function
     End Class
 
     Public Class WebBrowser
@@ -360,7 +369,7 @@ Namespace Foxtable.WinForm
         End Sub
     End Class
 
-    ''' <summary>A list of items; the selected one is SelectedIndex (-1 for none).</summary>
+    ''' <summary>A list of items (its Items, else its ComboList's entries); the selected one is SelectedIndex (-1 for none).</summary>
     Public Class ListBox
         Inherits Control
         Public ReadOnly Property Items As New List(Of Object)
@@ -368,7 +377,8 @@ Namespace Foxtable.WinForm
 
         Public ReadOnly Property SelectedItem As Object
             Get
-                Return If(SelectedIndex >= 0 AndAlso SelectedIndex < Items.Count, Items(SelectedIndex), Nothing)
+                Dim choices As List(Of Object) = ChoicesOf(Items)
+                Return If(SelectedIndex >= 0 AndAlso SelectedIndex < choices.Count, choices(SelectedIndex), Nothing)
             End Get
         End Property
 
@@ -386,7 +396,7 @@ Namespace Foxtable.WinForm
 
         Private ReadOnly Property Choices As List(Of Object)
             Get
-                Return If(Items.Count > 0, Items, ComboList.Split("|"c).Cast(Of Object)().ToList())
+                Return ChoicesOf(Items)
             End Get
         End Property
 
@@ -492,10 +502,24 @@ Namespace Foxtable.WinForm
 
     Public Class DateTimePicker
         Inherits Control
+
+        Protected Overrides Function ValueOf(ByVal value As Object) As Object
+            Return Read(value, Function(t) CDate(t))
+        End Function
     End Class
 
     Public Class CheckedComboBox
         Inherits Control
+
+        ''' <summary>The ticked items' text, comma-separated ("A,C").</summary>
+        Public Shadows Property Value As String
+            Get
+                Return CStr(MyBase.Value)
+            End Get
+            Set(ByVal value As String)
+                MyBase.Value = value
+            End Set
+        End Property
     End Class
 
     ''' <summary>A chart on a form: it keeps its type, axes and series (it is not drawn here).</summary>

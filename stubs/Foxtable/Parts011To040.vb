@@ -26,12 +26,16 @@ Namespace Foxtable
         ''' <summary>The columns the grid shows, in order, with their widths (SetColVisibleWidth).</summary>
         Public ReadOnly Property ColWidths As New Dictionary(Of String, Integer)
 
-        ''' <summary>Shows just the columns named in "name|width|name|width...", in that order; a negative width hides one.</summary>
+        ''' <summary>Shows just the columns named in "name|width|name|width...", in that order, and hides the others;
+        ''' a width of -1 is the column's default width.</summary>
         Public Sub SetColVisibleWidth(ByVal list As String)
             Dim parts() As String = list.Split("|"c)
             ColWidths.Clear()
             For i As Integer = 0 To parts.Length - 2 Step 2
-                If CInt(parts(i + 1)) >= 0 Then ColWidths(parts(i)) = CInt(parts(i + 1))
+                ColWidths(parts(i)) = CInt(parts(i + 1))
+            Next
+            For Each c As Col In Cols
+                c.Visible = ColWidths.ContainsKey(c.Name)
             Next
         End Sub
 
@@ -72,7 +76,8 @@ Namespace Foxtable.WinForm
         Public Overridable Property Checked As Boolean
     End Class
 
-    ''' <summary>Checking a radio button unchecks the other radio buttons of its form.</summary>
+    ''' <summary>Checking a radio button unchecks the other radio buttons of its container: the group box that holds
+    ''' it (GroupBox.Children), else the form.</summary>
     Public Class RadioButton
         Inherits Control
 
@@ -84,9 +89,15 @@ Namespace Foxtable.WinForm
                 MyBase.Checked = value
                 If Not value Then Exit Property
                 For Each c As RadioButton In Form.Controls.OfType(Of RadioButton)()
-                    If c IsNot Me Then c.Checked = False
+                    If c IsNot Me AndAlso c.Container Is Container Then c.Checked = False
                 Next
             End Set
+        End Property
+
+        Private ReadOnly Property Container As GroupBox
+            Get
+                Return Form.Controls.OfType(Of GroupBox)().FirstOrDefault(Function(g) g.Children.Contains(Me))
+            End Get
         End Property
     End Class
 
@@ -99,6 +110,10 @@ Namespace Foxtable.WinForm
     Public Class ComboBox
         Inherits Control
         Public ReadOnly Property Items As New List(Of Object)
+
+        Protected Overrides Function ValueOf(ByVal value As Object) As Object
+            Return TextOf(value)
+        End Function
     End Class
 
 End Namespace
