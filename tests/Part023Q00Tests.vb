@@ -933,6 +933,19 @@ Public Class Part023Q00Tests
     End Sub
 
     <Fact>
+    Public Sub ArchiveApplicantPickerGetsItsFieldsAndWritesBack()
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("行政模块_档案管理_操作登记", "申请人工号", "申请人姓名")
+        Dim picker As WinForm.Form = Forms.Add("通用模块_人员信息_查询")
+        Fire(f.Controls.Add(Of WinForm.Button)("申请人"), "Click", "Arb0J9LidqMwbYDfO")
+        Assert.True(picker.Opened)
+        Exec("create table 架构 (id integer)", "insert into 架构 values (7)")
+        Dim node As WinForm.TreeNode = picker.Controls.Add(Of WinForm.TreeView)("TreeView1").Nodes.Add("财务")
+        node.DataRow = Grid("通用模块_组织架构", "Select * From 架构").DataTable.DataRows(0)
+        Fire(picker.Controls("TreeView1"), "NodeClick", "AP5XGzMGmCgCxJJxZ", node)
+        Assert.Equal({"7", "7"}, {f.Controls("申请人工号").Text, f.Controls("申请人姓名").Text})
+    End Sub
+
+    <Fact>
     Public Sub DepartmentPickerShowsItsSeventeenColumnsOnly()
         Dim shown() As String = "一级 二级 三级 四级 五级 六级 七级 员工姓名 员工编号 部门名称 岗位 职位 上级姓名 学历 入职日期 学校 所学专业".Split(" "c)
         Exec("create table 人员 (" & String.Join(", ", shown) & ", 通讯电话, 授权, 职员身份)", "insert into 人员 (员工姓名, 职员身份) values ('a', '销售'), ('b', '非销售')")

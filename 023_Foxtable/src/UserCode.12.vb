@@ -81,12 +81,12 @@ Partial Public Module UserCode
 
     Public Sub ADfRh1QQQPvEXPUA5(ByVal e As Foxtable.ControlEventArgs)
 
-        Vars("通用模块_传递窗口名称").Value = "销售协调销售架构管理编辑节点"
+        Vars("通用模块_传递窗口名称") = "销售协调销售架构管理编辑节点"
 
         ' Source fields and target fields are paired by position in these "|" lists.
-        Vars("通用模块_传递数据来源字段").Value = "员工编号|员工姓名"
+        Vars("通用模块_传递数据来源字段") = "员工编号|员工姓名"
 
-        Vars("通用模块_传递控件接收字段").Value = "负责人工号|部门负责人"
+        Vars("通用模块_传递控件接收字段") = "负责人工号|部门负责人"
         Forms("通用模块_人员信息_查询").Open()
     End Sub
 

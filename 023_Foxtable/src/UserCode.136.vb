@@ -264,7 +264,7 @@ Partial Public Module UserCode
 
     Public Sub Akwca9iJRDH3dTIph(ByVal e As Foxtable.ControlEventArgs)
         ' Passes the calling form name and the receiving field cInvId, joined by "|".
-        Vars("窗口传递参数文本").Value = e.Form.Name & "|cInvId"
+        Vars("窗口传递参数文本") = e.Form.Name & "|cInvId"
         Functions("打开窗口通用方法").Execute("物料管理_选择精武门物料", 1)
     End Sub
 #End Region
@@ -322,11 +322,11 @@ Partial Public Module UserCode
         If e.Form.Controls("员工编号").Text <> "" Then
             MessageBox.Show("无法更变,请关闭后重新打开")
         Else
-            Vars("G通用模块_窗口名称").Value = "G销售协调_W费用管理_新增"
+            Vars("G通用模块_窗口名称") = "G销售协调_W费用管理_新增"
             ' The source and receiving lists pair by position and must stay the same length. 省份 is
             ' written into 区域, and every other field keeps its name.
-            Vars("G通用模块_来源字段").Value = "劳动合同初签日期|员工编号|员工姓名|上级编号|上级姓名|省份|城市|入职日期|劳动合同类型|雇佣状态|人员类别|是否加入黑名单|是否签订租车协议|内勤特殊费用说明"
-            Vars("G通用模块_接收字段").Value = "劳动合同初签日期|员工编号|员工姓名|上级编号|上级姓名|区域|城市|入职日期|劳动合同类型|雇佣状态|人员类别|是否加入黑名单|是否签订租车协议|内勤特殊费用说明"
+            Vars("G通用模块_来源字段") = "劳动合同初签日期|员工编号|员工姓名|上级编号|上级姓名|省份|城市|入职日期|劳动合同类型|雇佣状态|人员类别|是否加入黑名单|是否签订租车协议|内勤特殊费用说明"
+            Vars("G通用模块_接收字段") = "劳动合同初签日期|员工编号|员工姓名|上级编号|上级姓名|区域|城市|入职日期|劳动合同类型|雇佣状态|人员类别|是否加入黑名单|是否签订租车协议|内勤特殊费用说明"
             Forms("G通用模块_人员选择").Open()
         End If
     End Sub
@@ -382,17 +382,17 @@ Partial Public Module UserCode
     Public Sub A28XUPJPKTStMqZww(ByVal e As Foxtable.ControlEventArgs)
         '***********************************************************************************************************************************************
         '****************************************需要修改  第一部分：****************************************************************************
-        Vars("通用模块_传递窗口名称").Value = e.Form.Name
+        Vars("通用模块_传递窗口名称") = e.Form.Name
         ' Source and receiving fields pair by position: 员工姓名 fills directChiefName and 员工编号 fills
         ' directChiefStaffId. All these Vars must be set before the query form is shown, which
         ' reads them.
-        Vars("通用模块_传递数据来源字段").Value = "员工姓名|员工编号" '原表中的
+        Vars("通用模块_传递数据来源字段") = "员工姓名|员工编号" '原表中的
 
         '****************************************需要修改  第二部分：****************************************************************************
-        Vars("窗口传递人员字段").Value = "员工姓名,员工编号,公司邮箱,职员身份,省份,城市"
-        Vars("窗口传递人员字段表头").Value = "员工编号|100|员工姓名|100|职员身份|80|省份|100|城市|100"
+        Vars("窗口传递人员字段") = "员工姓名,员工编号,公司邮箱,职员身份,省份,城市"
+        Vars("窗口传递人员字段表头") = "员工编号|100|员工姓名|100|职员身份|80|省份|100|城市|100"
         '****************************************需要修改  第三部分：****************************************************************************
-        Vars("通用模块_传递控件接收字段").Value = "directChiefName|directChiefStaffId" '接收窗口中的
+        Vars("通用模块_传递控件接收字段") = "directChiefName|directChiefStaffId" '接收窗口中的
 
         '****************************************需要修改  第四部分：****************************************************************************
         Forms("通用模块_人员信息_查询_自定义").Show()

@@ -36,7 +36,7 @@ Partial Public Module UserCode
     End Sub
 
     Sub AdiphkYysukStPeeg(e As Foxtable.ControlEventArgs)
-        Vars("窗口传递参数文本").Value = "销售"
+        Vars("窗口传递参数文本") = "销售"
         Functions.Execute("打开窗口通用方法", "假期管理_独生子女陪护假管理", 2)
     End Sub
 

@@ -137,7 +137,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AhSqHegFnGYtH8SSU(ByVal e As Foxtable.ControlEventArgs)
-        Vars("窗口传递参数文本").Value = "新增"
+        Vars("窗口传递参数文本") = "新增"
         Forms("代表管理_预上岗人员_新增").Show
     End Sub
 
@@ -156,11 +156,11 @@ Partial Public Module UserCode
 
     Public Sub A50bOmnN5cvlH9Jue(ByVal e As Foxtable.ControlEventArgs)
         '传递窗口名称，
-        Vars("通用模块_传递窗口名称").Value = "销售模块_调岗申请_新增"
+        Vars("通用模块_传递窗口名称") = "销售模块_调岗申请_新增"
         '传递参数，字段，字段名称
-        Vars("通用模块_传递数据来源字段").Value = "员工编号|员工姓名|公司电话"
+        Vars("通用模块_传递数据来源字段") = "员工编号|员工姓名|公司电话"
         '传递参数，接收字段，接收字段名称
-        Vars("通用模块_传递控件接收字段").Value = "交接人工号|交接人|交接人电话"
+        Vars("通用模块_传递控件接收字段") = "交接人工号|交接人|交接人电话"
         '打开窗口
         Forms("通用模块_人员信息_查询").Open
 
@@ -200,7 +200,7 @@ Partial Public Module UserCode
         End If
 
         ' The value is passed as "matchType|formName" for the picker to split.
-        Vars("窗口传递参数文本").Value = matchType & "|" & e.Form.Name
+        Vars("窗口传递参数文本") = matchType & "|" & e.Form.Name
         Forms("销售模块_特殊费用编辑_选择匹配关系").Show
     End Sub
 
@@ -274,14 +274,14 @@ Partial Public Module UserCode
 
     Public Sub A9n3QpO9ZT6mT1kw7(ByVal e As Foxtable.ControlEventArgs)
         '传递窗口名称，
-        Vars("通用模块_传递窗口名称").Value = e.Form.Name
+        Vars("通用模块_传递窗口名称") = e.Form.Name
         '传递参数，字段，字段名称
-        Vars("通用模块_传递数据来源字段").Value = "员工姓名|员工编号"
-        Vars("窗口传递人员字段").Value = "员工姓名,员工编号,公司邮箱,职员身份,省份,城市"
+        Vars("通用模块_传递数据来源字段") = "员工姓名|员工编号"
+        Vars("窗口传递人员字段") = "员工姓名,员工编号,公司邮箱,职员身份,省份,城市"
         ' Header settings alternate between a column name and its width.
-        Vars("窗口传递人员字段表头").Value = "员工编号|100|员工姓名|100|职员身份|80|省份|100|城市|100"
+        Vars("窗口传递人员字段表头") = "员工编号|100|员工姓名|100|职员身份|80|省份|100|城市|100"
         '传递参数，接收字段，接收字段名称
-        Vars("通用模块_传递控件接收字段").Value = "highestChiefName|highestChiefStaffId"
+        Vars("通用模块_传递控件接收字段") = "highestChiefName|highestChiefStaffId"
         '打开窗口
         Forms("通用模块_人员信息_查询_自定义").Show
     End Sub

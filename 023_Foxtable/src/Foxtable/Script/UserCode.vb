@@ -195,13 +195,13 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AfgVR97V5xU5FyCTC(ByVal e As Foxtable.ControlEventArgs)
-        Vars("通用模块_传递窗口名称").Value = e.Form.Name
-        Vars("通用模块_传递数据来源字段").Value = "员工姓名|员工编号"
-        Vars("窗口传递人员字段").Value = "员工姓名,员工编号,公司邮箱,职员身份"
-        Vars("窗口传递人员字段表头").Value = "员工编号|100|员工姓名|100|职员身份|80"
-        Vars("窗口传递人员字段条件").Value = "雇佣状态  = '在职' and  授权 like '%【招聘_人才中心_招聘管理_非销招聘责任人】%' "
+        Vars("通用模块_传递窗口名称") = e.Form.Name
+        Vars("通用模块_传递数据来源字段") = "员工姓名|员工编号"
+        Vars("窗口传递人员字段") = "员工姓名,员工编号,公司邮箱,职员身份"
+        Vars("窗口传递人员字段表头") = "员工编号|100|员工姓名|100|职员身份|80"
+        Vars("窗口传递人员字段条件") = "雇佣状态  = '在职' and  授权 like '%【招聘_人才中心_招聘管理_非销招聘责任人】%' "
         ' Receiving controls pair with the source fields by position, separated by "|".
-        Vars("通用模块_传递控件接收字段").Value = "requestChiefHr|requestChiefHrStaffId"
+        Vars("通用模块_传递控件接收字段") = "requestChiefHr|requestChiefHrStaffId"
         Forms("通用模块_人员信息_全自定义查询").Show()
     End Sub
 
@@ -224,9 +224,9 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub Arb0J9LidqMwbYDfO(ByVal e As Foxtable.ControlEventArgs)
-        Vars("通用模块_传递窗口名称").Value = "行政模块_档案管理_操作登记"
-        Vars("通用模块_传递数据来源字段").Value = "员工编号|员工姓名"
-        Vars("通用模块_传递控件接收字段").Value = "申请人工号|申请人姓名"
+        Vars("通用模块_传递窗口名称") = "行政模块_档案管理_操作登记"
+        Vars("通用模块_传递数据来源字段") = "员工编号|员工姓名"
+        Vars("通用模块_传递控件接收字段") = "申请人工号|申请人姓名"
         Forms("通用模块_人员信息_查询").Open()
     End Sub
 
@@ -253,7 +253,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AcnZz886K9Bo4NodH(ByVal e As Foxtable.ControlEventArgs)
-        Vars("窗口传递参数文本").Value = "新增|" & e.Form.Controls("员工编号").text
+        Vars("窗口传递参数文本") = "新增|" & e.Form.Controls("员工编号").text
         Forms("劳资模块_人员档案_编辑家庭成员").Open()
     End Sub
 
