@@ -301,7 +301,7 @@ Public Class Part023Q01Tests
         Run(f, "ResetAttendanceFilter")
         Dim days As Integer = Date.DaysInMonth(Today.Year, Today.Month)
         Assert.Equal(0, t.Rows.Count)
-        Assert.Equal("", f.Controls("userNo").Value)
+        Assert.Null(f.Controls("userNo").Value)
         Assert.Equal(5 + 2 * days, t.Cols.Cast(Of Col)().Count(Function(c) c.Visible))
         Assert.Equal("日期_" & days & "_签退", t.Cols("day" & days & "B").Caption)
         Assert.Equal(7, t.Cols.Frozen)
@@ -1240,6 +1240,30 @@ Public Class Part023Q01Tests
         Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("黑匣子", "table_name", "yyw_mb_hf_split_order")
         Part025Tests.ChoosingFile(zip, Sub() Run(f, "AFppQ4pQ2fvrlCsXC"))
         Assert.Equal({"O1|8|是", "O2|8|否"}, t.Rows.Select(Function(r) r("order_no") & "|" & r("h") & "|" & r("is_charge")))
+    End Sub
+
+    <Fact>
+    Public Sub SalesFlowFormsPassTheirValuesThroughVars()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("商务模块_流向数据新", "belongedYear", "2024", "belongedMonth", "5")
+        Dim detail As WinForm.Form = FormWith(Of WinForm.TextBox)("商务模块_流向数据新_导入流向明细", "saleYear", "", "saleMonth", "")
+        detail.Bind("AfterLoad", "AhBhcVMGEtlDEJJxu")
+        Grid(detail.Name & "_Table1", "Select 1 As x")
+        Grid(detail.Name & "_Table2", "Select 1 As x")
+        Run(f, "Au6l0Rhp10OlAfAiO")
+        Assert.Equal({"2024", "5"}, {detail.Controls("saleYear").Text, detail.Controls("saleMonth").Text})
+        Forms.Add("通用模块_数据导入")
+        Run(f, "APKn8JQRWvnahM2kI")
+        Assert.Equal("内部_商务流向_原始流向", Vars("通用模块_数据导入_表名"))
+        Assert.True(Forms("通用模块_数据导入").Opened)
+        Forms.Add("通用模块_人员信息_快速查询")
+        Run(f, "AzTTKg5FEkWcTZsGh")
+        Assert.Equal({f.Name, "员工姓名|员工编号", "outStaffName|outStaffId"}, {Vars("通用模块_传递窗口名称"), Vars("通用模块_传递数据来源字段"), Vars("通用模块_传递控件接收字段")})
+        Dim tree As WinForm.TreeView = f.Controls.Add(Of WinForm.TreeView)("treeview1")
+        tree.SelectedNode = tree.Nodes.Add("3", "仓库")
+        Forms.Add("固定资产管理_存放位置管理_编辑")
+        Run(f, "AtpFDsRMIhef4RyMd")
+        Assert.Equal({"1", f.Name}, {Vars("窗口传递参数文本"), Vars("传递窗口名称")})
+        Assert.True(Forms("固定资产管理_存放位置管理_编辑").Opened)
     End Sub
 
     <Fact>

@@ -155,8 +155,8 @@ Partial Public Module UserCode
     End Sub
 
     Sub AhBhcVMGEtlDEJJxu(e As Foxtable.FormEventArgs)
-        e.Form.Controls("saleYear").value = Vars("窗口传递参数文本").value.split("|")(0)
-        e.Form.Controls("saleMonth").value = Vars("窗口传递参数文本").value.split("|")(1)
+        e.Form.Controls("saleYear").value = Vars("窗口传递参数文本").split("|")(0)
+        e.Form.Controls("saleMonth").value = Vars("窗口传递参数文本").split("|")(1)
 
         Functions.Execute("表头中文化函数", Tables((e.form.name & "_Table1")).Name)
         Dim t As Table = Tables((e.form.name & "_Table2"))
@@ -319,7 +319,7 @@ Partial Public Module UserCode
     End Sub
 
     Sub APKn8JQRWvnahM2kI(e As Foxtable.ControlEventArgs)
-        Vars("通用模块_数据导入_表名").value = "内部_商务流向_原始流向"
+        Vars("通用模块_数据导入_表名") = "内部_商务流向_原始流向"
         Forms("通用模块_数据导入").Open
     End Sub
 
@@ -365,8 +365,8 @@ Partial Public Module UserCode
             typeid = CType(tv.SelectedNode, CustomTreeNodeProperty).Name
         End If
 
-        Vars("窗口传递参数文本").value = "1"
-        Vars("传递窗口名称").value = e.Form.Name
+        Vars("窗口传递参数文本") = "1"
+        Vars("传递窗口名称") = e.Form.Name
 
         Forms("固定资产管理_存放位置管理_编辑").Show()
     End Sub
@@ -383,9 +383,9 @@ Partial Public Module UserCode
     End Sub
 
     Sub AzTTKg5FEkWcTZsGh(e As Foxtable.ControlEventArgs)
-        Vars("通用模块_传递窗口名称").value = e.form.name
-        Vars("通用模块_传递数据来源字段").value = "员工姓名|员工编号"
-        Vars("通用模块_传递控件接收字段").value = "outStaffName|outStaffId"
+        Vars("通用模块_传递窗口名称") = e.form.name
+        Vars("通用模块_传递数据来源字段") = "员工姓名|员工编号"
+        Vars("通用模块_传递控件接收字段") = "outStaffName|outStaffId"
 
         Forms("通用模块_人员信息_快速查询").Show()
 
