@@ -784,7 +784,8 @@ Public Class Part023Q02Tests
         city.Value = "北京市"
         district.Value = "东城区"
         city.Raise("ButtonClick")
-        Assert.Equal({"", ""}, {city.Value, district.Value})
+        Assert.Null(city.Value)
+        Assert.Null(district.Value)
         Assert.False(district.Visible)
     End Sub
 
@@ -881,7 +882,7 @@ Public Class Part023Q02Tests
         Dim t As Table = Host.AddTable("OA领料单_Table1", "", "Select * From 领料")
         Ctl(Of WinForm.Button)(f, "刷新", "刷新_AfterRowSelect").PerformClick()
         Assert.Equal({"2024-02-01", "2024-01-01"}, Col(t, "createTime"))
-        Assert.Equal("", f.Controls("hname").Value)
+        Assert.Null(f.Controls("hname").Value)
     End Sub
 
     ' J023.YYW.1

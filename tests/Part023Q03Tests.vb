@@ -1303,9 +1303,14 @@ Public Class Part023Q03Tests
         Dim t As Table = Grid("销售模块_销售工作台_Table3", "Select * From 计划")
         f.Controls("年度").Value = 2024
         f.Controls("医院").Value = "甲"
-        Bound(Of WinForm.Button)(f, "查询", "Click", "A6mt1Wm34AMcMzuSy").PerformClick()
+        Dim query As WinForm.Button = Bound(Of WinForm.Button)(f, "查询", "Click", "A6mt1Wm34AMcMzuSy")
+        query.PerformClick()
         Assert.Equal(" 年度 = 2024  And  医院 like '%甲%'", t.Filter)
         Assert.Equal(2, t.Rows.Count)
+        f.Controls("年度").Text = ""
+        f.Controls("医院").Text = ""
+        query.PerformClick()
+        Assert.Equal(3, t.Rows.Count)
 
         Dim plans As Table = Grid("销售模块_销售工作台_下属管理计划", "Select * From 计划")
         Dim coach As WinForm.Button = Bound(Of WinForm.Button)(f, "下属辅导", "Click", "AHqI6shlZMkcOU92i")

@@ -559,8 +559,8 @@ Public Class Part031To036Tests
         check(0, False)
         Assert.Equal("c", f.Controls("names").Value)
         check(2, False)
-        Assert.Equal("", f.Controls("names").Value)
-        Assert.Equal("", f.Controls("ids").Value)
+        Assert.Null(f.Controls("names").Value)
+        Assert.Null(f.Controls("ids").Value)
     End Sub
 
     <Fact>

@@ -40,9 +40,9 @@ Partial Public Module UserCode
         e.Form.Controls("District").value = ""
 
         Dim municipalities As String = "北京市天津市上海市重庆市"
-        ' String.Contains returns True for an empty value, so District is also hidden when no
+        ' String.Contains returns True for an empty text, so District is also hidden when no
         ' province is chosen.
-        If municipalities.Contains(e.Sender.value)
+        If municipalities.Contains(e.Sender.text)
             e.Form.Controls("District").visible = false
         Else
             e.Form.Controls("District").visible = true

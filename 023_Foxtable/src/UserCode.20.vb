@@ -148,8 +148,8 @@ Partial Public Module UserCode
         e.Form.Controls("District1").value = ""
         Dim municipalities As String = "北京市天津市上海市重庆市"
         ' Direct-administered cities have no district level, so District1 is hidden. An empty
-        ' value also matches, because Contains("") is true.
-        If municipalities.Contains(e.Sender.value) Then
+        ' text also matches, because Contains("") is true.
+        If municipalities.Contains(e.Sender.text) Then
             e.Form.Controls("District1").visible = False
         Else
             e.Form.Controls("District1").visible = True

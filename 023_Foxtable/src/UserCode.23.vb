@@ -445,8 +445,8 @@ Partial Public Module UserCode
         ss = "北京市天津市上海市重庆市"
 
         ' The four municipalities have no district level, so District is hidden for them.
-        ' String.Contains also returns True for an empty value, which hides District too.
-        If ss.Contains(e.Sender.value) Then
+        ' String.Contains also returns True for an empty text, which hides District too.
+        If ss.Contains(e.Sender.text) Then
             e.Form.Controls("District").visible = False
         Else
             e.Form.Controls("District").visible = True

@@ -166,9 +166,9 @@ Namespace Foxtable.WinForm
             Return value
         End Function
 
-        ''' <summary>A value as a text or combo box keeps it: as its text (no value stays none).</summary>
+        ''' <summary>A value as a text or combo box keeps it: as its text (no value and an empty text are none).</summary>
         Protected Shared Function TextOf(ByVal value As Object) As String
-            Return If(value Is Nothing OrElse IsDBNull(value), Nothing, CStr(value))
+            Return If(value Is Nothing OrElse IsDBNull(value) OrElse CStr(value) = "", Nothing, CStr(value))
         End Function
 
         ''' <summary>A value as a date or number box keeps it: a text read through convert; an empty text is no value.</summary>
