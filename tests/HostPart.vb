@@ -9,6 +9,7 @@ Public Module HostPart
 
     ''' <summary>Starts a session with 024_part and the given parts loaded and an empty SQLite file as the data source.</summary>
     Public Function Start(ByVal ParamArray parts() As String) As String
+        FinalizerGate.HoldFinalizers()
         Host.Reset()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "fx" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
@@ -20,6 +21,34 @@ Public Module HostPart
         Next
         Return dir
     End Function
+
+    ''' <summary>Mono frees what handlers leave undisposed (fonts, graphics) on its finalizer thread, and a native free there while
+    ''' the test thread draws can meet memory already freed: glibc aborts, and Mono's crash handler hangs on the heap lock it holds.
+    ''' So the finalizers run between tests, while the test thread waits for them, and a gate holds them while a test runs.</summary>
+    Private Class FinalizerGate
+        Private Shared held As New Threading.ManualResetEvent(True)
+        Private Shared ReadOnly parked As New Threading.AutoResetEvent(False)
+        Private ReadOnly gate As Threading.ManualResetEvent = held
+
+        Shared Sub New()
+            AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() held.Set()
+        End Sub
+
+        Public Shared Sub HoldFinalizers()
+            held.Set()
+            GC.Collect() : GC.WaitForPendingFinalizers()
+            held = New Threading.ManualResetEvent(False)
+            ' The gate is made on a thread that ends, so that no stale slot of this stack keeps it from the collections.
+            Dim dropper As New Threading.Thread(Sub() Call New FinalizerGate().ToString())
+            dropper.Start() : dropper.Join()
+            Do : GC.Collect() : Loop Until parked.WaitOne(100)
+        End Sub
+
+        Protected Overrides Sub Finalize()
+            parked.Set()
+            gate.WaitOne()
+        End Sub
+    End Class
 
     ''' <summary>Runs SQL on the session's data source (creating and filling the tables a test needs).</summary>
     Public Sub Exec(ByVal ParamArray statements() As String)
