@@ -26,9 +26,8 @@ Public Module HostPart
     ''' the test thread draws can meet memory already freed: glibc aborts, and Mono's crash handler hangs on the heap lock it holds.
     ''' So the finalizers run between tests, while the test thread waits for them, and a gate holds them while a test runs.</summary>
     Private Class FinalizerGate
-        Private Shared held As New Threading.ManualResetEvent(True)
+        Private Shared ReadOnly held As New Threading.ManualResetEvent(True)
         Private Shared ReadOnly parked As New Threading.AutoResetEvent(False)
-        Private ReadOnly gate As Threading.ManualResetEvent = held
 
         Shared Sub New()
             AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() held.Set()
@@ -37,7 +36,7 @@ Public Module HostPart
         Public Shared Sub HoldFinalizers()
             held.Set()
             GC.Collect() : GC.WaitForPendingFinalizers()
-            held = New Threading.ManualResetEvent(False)
+            held.Reset()
             ' The gate is made on a thread that ends, so that no stale slot of this stack keeps it from the collections.
             Dim dropper As New Threading.Thread(Sub() Call New FinalizerGate().ToString())
             dropper.Start() : dropper.Join()
@@ -46,7 +45,7 @@ Public Module HostPart
 
         Protected Overrides Sub Finalize()
             parked.Set()
-            gate.WaitOne()
+            held.WaitOne()
         End Sub
     End Class
 
