@@ -26,17 +26,17 @@ Public Module HostPart
     ''' the test thread draws can meet memory already freed: glibc aborts, and Mono's crash handler hangs on the heap lock it holds.
     ''' So the finalizers run between tests, while the test thread waits for them, and a gate holds them while a test runs.</summary>
     Private Class FinalizerGate
-        Private Shared ReadOnly held As New Threading.ManualResetEvent(True)
+        Private Shared ReadOnly opened As New Threading.ManualResetEvent(True)
         Private Shared ReadOnly parked As New Threading.AutoResetEvent(False)
 
         Shared Sub New()
-            AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() held.Set()
+            AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() opened.Set()
         End Sub
 
         Public Shared Sub HoldFinalizers()
-            held.Set()
+            opened.Set()
             GC.Collect() : GC.WaitForPendingFinalizers()
-            held.Reset()
+            opened.Reset()
             ' The gate is made on a thread that ends, so that no stale slot of this stack keeps it from the collections.
             Dim dropper As New Threading.Thread(Sub() Call New FinalizerGate().ToString())
             dropper.Start() : dropper.Join()
@@ -45,7 +45,7 @@ Public Module HostPart
 
         Protected Overrides Sub Finalize()
             parked.Set()
-            held.WaitOne()
+            opened.WaitOne()
         End Sub
     End Class
 
