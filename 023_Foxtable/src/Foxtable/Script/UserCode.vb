@@ -30,9 +30,9 @@ Partial Public Module UserCode
             Dim table As Table
             table = Tables(e.Form.Name & "_Table2")
             Dim connect As String = e.Form.Controls("connectCondition").text
-            ' And binds tighter than Or, so one remaining row is used alone and several rows need
-            ' a connector. Otherwise conditionTotal keeps its previous text.
-            If table.Rows.Count = 1 Or table.Rows.Count > 1 And connect <> "" Then
+            ' And binds tighter than Or, so one remaining row is used alone, no remaining row clears
+            ' conditionTotal, and several rows need a connector. Otherwise conditionTotal keeps its previous text.
+            If table.Rows.Count <= 1 Or table.Rows.Count > 1 And connect <> "" Then
                 Dim total As New List(Of String)
                 For Each A As Foxtable.Row In table.Rows
                     total.Add(A.Item("condition"))
