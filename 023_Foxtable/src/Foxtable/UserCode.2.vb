@@ -4,7 +4,7 @@ Partial Public Module UserCode
     Public Sub AgVAodiHoTRiErS58(ByVal e As Foxtable.ControlEventArgs)
         ' An empty selection shows every row, because "1=1" matches all of them.
         If e.Sender.Value <> "" Then
-            Tables(e.Form.Name & "_Table1").Filter = "logistics = '" & e.Sender.Value & "'"
+            Tables(e.Form.Name & "_Table1").Filter = "logistics = '" & CStr(e.Sender.Value).Replace("'", "''") & "'"
         Else
             Tables(e.Form.Name & "_Table1").Filter = "1=1 "
         End If
@@ -30,7 +30,7 @@ Partial Public Module UserCode
         Else
             Dim table As Table = Tables(e.Form.Name & "_Table1")
             ' The text matches either column as a substring.
-            table.Filter = "员工编号 like '%" & name & "%' or 员工姓名 like '%" & name & "%'"
+            table.Filter = "员工编号 like '%" & name.Replace("'", "''") & "%' or 员工姓名 like '%" & name.Replace("'", "''") & "%'"
         End If
     End Sub
 
@@ -131,7 +131,7 @@ Partial Public Module UserCode
         If e.Sender.Text = "" Then
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
         Else
-            Tables(e.Form.Name & "_Table1").Filter = "staffId like '%" & e.Sender.Text & "%' or staffName like '%" & e.Sender.Text & "%' "
+            Tables(e.Form.Name & "_Table1").Filter = "staffId like '%" & e.Sender.Text.Replace("'", "''") & "%' or staffName like '%" & e.Sender.Text.Replace("'", "''") & "%' "
         End If
     End Sub
 
