@@ -107,8 +107,8 @@ Partial Public Module UserCode
         dt.SpillNode = True
 
         Dim grid2 As New Foxtable.SubtotalGroup
-        ' Count counts the rows under each category rather than adding up their 人数 values.
-        grid2.Aggregate = AggregateEnum.Count
+        ' Sum adds up the 人数 values under each category.
+        grid2.Aggregate = AggregateEnum.Sum
         grid2.GroupOn = "部门大类"
         grid2.TotalOn = "人数"
         grid2.Caption = "{0} 小计"
