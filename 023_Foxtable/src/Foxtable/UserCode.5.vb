@@ -47,7 +47,7 @@ Partial Public Module UserCode
             example = example + "and createTime>='" + start + "' "
         End If
         If [end] <> #12:00:00 AM# Then
-            example = example + "and createTime<='" + [end] + "' "
+            example = example + "and createTime<'" + [end].Date.AddDays(1) + "' "
         End If
 
         OO_00oOO.Tables(e.Form.Name + "_Table1").Filter = example
@@ -98,16 +98,16 @@ Partial Public Module UserCode
         Else
             OO_00oOO.DataTables.Load("医生")
         End If
-        ' This runs before the file dialog, so the rows are cleared even if no file is chosen.
-        OO_00oOO.DataTables("医生").DataRows.Clear(True)
         Dim ofd As New OpenFileDialog
         ofd.Filter = "Excel文件|*.xls|Excel2007|*.xlsx"
 
         If ofd.ShowDialog() = DialogResult.OK Then
+            ' This runs after a file is chosen, so cancelling the dialog keeps the rows.
+            OO_00oOO.DataTables("医生").DataRows.Clear(True)
             Dim sPath As String = ofd.FileName
             Dim m As New Foxtable.Merger
             m.SourcePath = sPath
-            If sPath.Contains(".xlsx") Then
+            If sPath.ToLower().Contains(".xlsx") Then
                 m.Format = "Excel2007"
             Else
                 m.Format = "Excel"
