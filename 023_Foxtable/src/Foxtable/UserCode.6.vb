@@ -213,8 +213,8 @@ Partial Public Module UserCode
             '修改导出文件的路径
             a.FilePath = f.FileName
             a.Export()
+            MessageBox.Show("导出完成!")
         End If
-        MessageBox.Show("导出完成!")
     End Sub
 
     Public Sub ANPn1zdy21mzd23h8(ByVal e As Foxtable.FormEventArgs)
