@@ -186,19 +186,27 @@ Partial Public Module UserCode
                     shet(r + 1, 8).value = row.Item("inAddress")
                     Dim imagePath As String = row.Item("inImgPath")
 
-                    Dim localPath As String = GetRemoteFilePath(imagePath)
-                    ShareLibriay.Network.DownloadFile(imagePath, localPath, "",
+                    Try
+                        Dim localPath As String = GetRemoteFilePath(imagePath)
+                        ShareLibriay.Network.DownloadFile(imagePath, localPath, "",
                                               "", False, 100000, True)
-                    shet(r + 1, 9).value = New XLS.Picture(OO_00oOO.GetImage(localPath), 0, 0, 100, 100)
+                        shet(r + 1, 9).value = New XLS.Picture(OO_00oOO.GetImage(localPath), 0, 0, 100, 100)
+                    Catch ex As Exception
+
+                    End Try
                     Application.DoEvents()
                     shet(r + 1, 10).Value = row.Item("inRemark")
                 End If
                 If Not (row.Item("outImgPath") Is Nothing) And row.Item("outImgPath") <> "" Then
                     Dim imagePath As String = row.Item("outImgPath")
-                    Dim localPath As String = GetRemoteFilePath(imagePath)
-                    ShareLibriay.Network.DownloadFile(imagePath, localPath, "",
+                    Try
+                        Dim localPath As String = GetRemoteFilePath(imagePath)
+                        ShareLibriay.Network.DownloadFile(imagePath, localPath, "",
                                               "", False, 100000, True)
-                    shet(r + 1, 11).value = New XLS.Picture(OO_00oOO.GetImage(localPath), 0, 0, 100, 100)
+                        shet(r + 1, 11).value = New XLS.Picture(OO_00oOO.GetImage(localPath), 0, 0, 100, 100)
+                    Catch ex As Exception
+
+                    End Try
                     shet(r + 1, 6).value = Format(row.Item("outCreateTime"), "HH:mm")
                     shet(r + 1, 12).Value = row.Item("outRemark")
                 End If
