@@ -38,6 +38,7 @@ Partial Public Module UserCode
 	Public Sub ASXVNDRf9F8YoH94Y(ByVal e As Foxtable.ControlEventArgs)'删除按钮-生产_电力监控_扭矩系数_分批次输入_Form1
 		' Only rows whose 状态 is not "已归档" can be deleted. Save runs right after, so the deletion
 		' is stored at once.
+		If Tables(e.Form.Name &"_Table1").Current Is Nothing Then Exit Sub
 		If  Tables(e.Form.Name &"_Table1").Current("状态") <> "已归档" Then 
 			Tables(e.Form.Name &"_Table1").Current.Delete()
 			Tables(e.Form.Name &"_Table1").Save()
@@ -143,7 +144,7 @@ Partial Public Module UserCode
 	End Sub
 	
 	Public Sub A3Ldhd5S6EnEJXsPh(ByVal e As Foxtable.ControlEventArgs)'押金金额-输入框_Form1
-		Dim deposit As Integer = e.Sender.value 
+		Dim deposit As Double = e.Sender.value 
 		' Only zero or negative deposits are accepted. A positive value cancels the change.
 		If deposit > 0 Then 
 			Msgbox("该处押金不能为正值") 
@@ -356,6 +357,7 @@ Partial Public Module UserCode
         vars("编辑器校验") = 0
         vars("发件人") = ""
         vars("收件人") = ""
+        vars("抄送人") = ""
         vars("密抄") = ""
         vars("邮件标题") = ""
         vars("邮件内容") = ""
