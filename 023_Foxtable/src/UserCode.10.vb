@@ -181,6 +181,7 @@ Partial Public Module UserCode
         ' The row is changed only after the permission function returns true. It is saved straight
         ' away.
         If OO_00oOO.Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑") Then
+            If OO_00oOO.Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
             OO_00oOO.Tables(e.Form.Name & "_Table1").Current.Item("人员类别") = ""
             OO_00oOO.Tables(e.Form.Name & "_Table1").Current.Save
         Else
@@ -315,7 +316,8 @@ Partial Public Module UserCode
 
     Sub AUgGEFjTSn4WJqjr6(ByVal e As Foxtable.ControlEventArgs)
         ' The search text is matched as a substring of the name, company email or staff ID.
-        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & e.Form.Controls("查询").text & "%'  or  公司邮箱  Like '%" & e.Form.Controls("查询").text & "%' or  员工编号  Like '%" & e.Form.Controls("查询").text & "%'    "
+        Dim q As String = EscapeLikeFilterText(e.Form.Controls("查询").text)
+        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & q & "%'  or  公司邮箱  Like '%" & q & "%' or  员工编号  Like '%" & q & "%'    "
     End Sub
 
     Sub ArvmUrYrD14UTJjOY(ByVal e As Foxtable.ControlEventArgs)
@@ -381,7 +383,7 @@ Partial Public Module UserCode
     End Sub
 
     Sub AbRikV21m8jLWDssH(ByVal e As Foxtable.ControlEventArgs)
-        Dim str As String = e.Sender.text
+        Dim str As String = EscapeLikeFilterText(e.Sender.text)
         OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "存货编码 like '%" & str & "%' or 存货名称 like '%" & str & "%'"
     End Sub
 
@@ -390,5 +392,21 @@ Partial Public Module UserCode
         OO_00oOO.Tables(e.Form.Name & "_Table1").DataTable.Load
         OO_00oOO.Functions.Execute("表头中文化函数", e.Form.Name & "_Table1")
     End Sub
+
+    Private Function EscapeLikeFilterText(ByVal s As String) As String
+        If s Is Nothing Then Return ""
+        Dim sb As New System.Text.StringBuilder()
+        For Each c As Char In s
+            Select Case c
+                Case "'"c
+                    sb.Append("''")
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
 End Module
