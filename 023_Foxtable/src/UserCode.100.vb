@@ -141,7 +141,7 @@ Partial Public Module UserCode
         Dim str As String() = {"收件单位", "收件地址", "寄件人"}
         Dim s As String '循环变量使用的是str内的字段名称
         For Each s In str
-            filt0 += " or " + s + " like '%" + Value + "%'"
+            filt0 += " or " + s + " like '%" + Value.Replace("'", "''") + "%'"
         Next
 
         ' filt0 starts with " or ", so trimming spaces and then leading "o" and "r" leaves "收件单位
@@ -175,7 +175,7 @@ Partial Public Module UserCode
             ' A blank filter shows all rows.
             Tables(e.Form.Name & "_Table33").Filter = "  "
         Else
-            Tables(e.Form.Name & "_Table33").Filter = "  通讯电话  like '%" & e.Form.Controls("TextBox1").text & "%' or  公司电话  like '%" & e.Form.Controls("TextBox1").text & "%' or  城市  like '%" & e.Form.Controls("TextBox1").text & "%' or 省份  like '%" & e.Form.Controls("TextBox1").text & "%' or  员工编号  like '%" & e.Form.Controls("TextBox1").text & "%' or 员工姓名  like '%" & e.Form.Controls("TextBox1").text & "%' or 公司邮箱 like '%" & e.Form.Controls("TextBox1").text & "%'  or 协调人员 like '%" & e.Form.Controls("TextBox1").text & "%'   "
+            Tables(e.Form.Name & "_Table33").Filter = "  通讯电话  like '%" & EscapeLikeFilterText(e.Form.Controls("TextBox1").text) & "%' or  公司电话  like '%" & EscapeLikeFilterText(e.Form.Controls("TextBox1").text) & "%' or  城市  like '%" & EscapeLikeFilterText(e.Form.Controls("TextBox1").text) & "%' or 省份  like '%" & EscapeLikeFilterText(e.Form.Controls("TextBox1").text) & "%' or  员工编号  like '%" & EscapeLikeFilterText(e.Form.Controls("TextBox1").text) & "%' or 员工姓名  like '%" & EscapeLikeFilterText(e.Form.Controls("TextBox1").text) & "%' or 公司邮箱 like '%" & EscapeLikeFilterText(e.Form.Controls("TextBox1").text) & "%'  or 协调人员 like '%" & EscapeLikeFilterText(e.Form.Controls("TextBox1").text) & "%'   "
 
         End If
 
@@ -216,7 +216,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AJQMnV15Dw84cVyEy(e As Foxtable.ControlEventArgs) '控件内容改变后
-        Dim Value As String = e.Sender.text
+        Dim Value As String = EscapeLikeFilterText(e.Sender.text)
 
         Dim filt0 As String
         Dim str As String() = {"cInvName", "cInvStd", "alias", "CAS"}
@@ -258,7 +258,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AiyppT9RCEtr9JCY5(e As Foxtable.ControlEventArgs) '控件内容改变后
-        Dim Value As String = e.Sender.text
+        Dim Value As String = Replace(e.Sender.text, "'", "''")
 
         Dim filt0 As String
         Dim str As String() = {"员工编号", "员工姓名"}
