@@ -75,7 +75,7 @@ Partial Public Module UserCode
 
     Public Sub A5f5uGI4ANCMESeMr(ByVal e As Foxtable.ControlEventArgs) '事件名称:TextChanged
 
-        Dim strValue As String = e.Sender.text
+        Dim strValue As String = CStr(e.Sender.text).Replace("'", "''")
         Dim strFilter As String
         Dim strFieldArray As String() = {"province", "city", "fullname", "员工姓名"}
         For Each strField As String In strFieldArray
@@ -127,7 +127,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AL4tmD6Fc0FmS3xrh(ByVal e As Foxtable.ControlEventArgs) '事件名称:TextChanged
-        Dim strText As String = e.Sender.text
+        Dim strText As String = CStr(e.Sender.text).Replace("'", "''")
 
         Tables(e.Form.Name & "_Table2").Filter = "员工编号 like '%" & strText & "%' or 员工姓名 like '%" & strText & "%' or 公司邮箱 like '%" & strText & "%' or 部门名称 like '%" & strText & "%'"
     End Sub
