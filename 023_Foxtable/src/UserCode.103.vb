@@ -4,8 +4,8 @@ Imports Foxtable
 Partial Public Module UserCode
 
     Public Sub ApQ6ZrhOzM3FxtEBU(ByVal e As Foxtable.ControlEventArgs) '员工信息筛选
-        Tables(e.Form.Name & "_Table1").Filter = "员工编号 like '%" & e.Sender.Text & "%' or 员工姓名 like '%" & e.Sender.Text & "%'  "
-        Tables(e.Form.Name & "_Table2").Filter = "staffId like '%" & e.Sender.Text & "%' or staffName like '%" & e.Sender.Text & "%'  "
+        Tables(e.Form.Name & "_Table1").Filter = "员工编号 like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' or 员工姓名 like '%" & EscapeLikeFilterText(e.Sender.Text) & "%'  "
+        Tables(e.Form.Name & "_Table2").Filter = "staffId like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' or staffName like '%" & EscapeLikeFilterText(e.Sender.Text) & "%'  "
     End Sub
 
     Public Sub AlROgZHauE2iTgSvX(ByVal e As Foxtable.ControlEventArgs) '员工信息关闭
@@ -264,7 +264,7 @@ Partial Public Module UserCode
         If s1.Split("@").Length < 2 And s1.Trim() <> "" Then
 
             e.Form.Controls("Panel1").visible = True
-            Tables(e.Form.Name & "_Table1").Filter = "员工姓名 like '%" & s1 & "%' or 公司邮箱 like '%" & s1 & "%'"
+            Tables(e.Form.Name & "_Table1").Filter = "员工姓名 like '%" & EscapeLikeFilterText(s1) & "%' or 公司邮箱 like '%" & EscapeLikeFilterText(s1) & "%'"
 
         Else
 
