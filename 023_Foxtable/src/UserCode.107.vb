@@ -73,7 +73,7 @@ Partial Public Module UserCode
 	
 	Public Sub 部门创建一级分类_V2_单元格更改(ByVal e As Foxtable.ControlEventArgs)
 		
-		Tables(e.Form.Name+"_table1").Filter ="  分类  like '%"+e.Form.Controls("TextBox1").text+"%' or 主题  like '%"+e.Form.Controls("TextBox1").text+"%' or 文件名  like '%"+e.Form.Controls("TextBox1").text+"%' "
+		Tables(e.Form.Name+"_table1").Filter ="  分类  like '%"+Replace(e.Form.Controls("TextBox1").text, "'", "''")+"%' or 主题  like '%"+Replace(e.Form.Controls("TextBox1").text, "'", "''")+"%' or 文件名  like '%"+Replace(e.Form.Controls("TextBox1").text, "'", "''")+"%' "
 	End Sub
 	
 	Public Sub 外包_客运业务员_Load(ByVal e As Foxtable.FormEventArgs)
@@ -166,7 +166,7 @@ Partial Public Module UserCode
 	End Sub
 	
 	Public Sub 销售费用_报销管理_V3_Table1_TextChanged(ByVal e As Foxtable.ControlEventArgs)
-		Dim s As String = e.Form.Controls("textbox1").text.trim
+		Dim s As String = Replace(e.Form.Controls("textbox1").text.trim, "'", "''")
 		Dim sf As New List(Of String)
 		If s<>"" Then
 			Dim t1() = {"matchName","province","city"}
@@ -206,7 +206,7 @@ Partial Public Module UserCode
 	End Sub
 	
 	Public Sub 调休时长统计_人员信息修改_筛选_TextChanged(ByVal e As Foxtable.ControlEventArgs)
-		Dim n As String = e.Sender.text
+		Dim n As String = Replace(e.Sender.text, "'", "''")
 		
 		tables(e.Form.Name+"_Table1").Filter = "员工编号 like '%"+n+"%' or 员工姓名 like '%"+n+"%' or 公司邮箱 like '%"+n+"%' or 部门分组 like '%"+n+"%'" 
 
@@ -272,9 +272,13 @@ Partial Public Module UserCode
 	
 	Public Sub 代表管理_销售月度考勤表_CheckBox1_ValueChanged(ByVal e As Foxtable.ControlEventArgs)
 		If e.Sender.value=1 then
+			e.Form.Controls("button1").Enabled = True
+			e.Form.Controls("button3").Enabled = True
 			e.Form.Controls("button2").Enabled = False 
 			e.Form.Controls("button4").Enabled = False 					
 		Else 
+			e.Form.Controls("button2").Enabled = True
+			e.Form.Controls("button4").Enabled = True
 			e.Form.Controls("button1").Enabled = False 
 			e.Form.Controls("button3").Enabled = False 				
 		End If
@@ -286,7 +290,7 @@ Partial Public Module UserCode
 	
 	Public Sub 市场安排_总览_市场分配_筛选_TextChanged(ByVal e As Foxtable.ControlEventArgs)
 		Dim s = e.Sender.text
-		Tables("劳资人事_市场分配_Table1").Filter =" 市场负责员工 like '%"+s +"%' "
+		Tables("劳资人事_市场分配_Table1").Filter =" 市场负责员工 like '%"+Replace(s, "'", "''") +"%' "
 	End Sub
 	
 	Public Sub 代表管理_销售员信息_WH_V2_重置_Click(ByVal e As Foxtable.ControlEventArgs)
