@@ -76,7 +76,7 @@ Partial Public Module UserCode
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
         Else
 
-            Tables(e.Form.Name & "_Table1").Filter = "createStaffId like '%" & e.Sender.Text & "%' or createStaffName like '%" & e.Sender.Text & "%' or recipientStaffId like '%" & e.Sender.Text & "%' or recipientStaffName like '%" & e.Sender.Text & "%' "
+            Tables(e.Form.Name & "_Table1").Filter = "createStaffId like '%" & e.Sender.Text.Replace("'", "''") & "%' or createStaffName like '%" & e.Sender.Text.Replace("'", "''") & "%' or recipientStaffId like '%" & e.Sender.Text.Replace("'", "''") & "%' or recipientStaffName like '%" & e.Sender.Text.Replace("'", "''") & "%' "
         End If
     End Sub
 
@@ -116,7 +116,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AnMTPoC39gAVOoHe5(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter = "工号 like '%" & e.Sender.Text & "%' or 姓名 like '%" & e.Sender.Text & "%' or 文件名 like '%" & e.Sender.Text & "%' "
+        Tables(e.Form.Name & "_Table1").Filter = "工号 like '%" & e.Sender.Text.Replace("'", "''") & "%' or 姓名 like '%" & e.Sender.Text.Replace("'", "''") & "%' or 文件名 like '%" & e.Sender.Text.Replace("'", "''") & "%' "
     End Sub
 
     Public Sub AM4wkgINjefZUyg9W(ByVal e As Foxtable.ControlEventArgs)
@@ -139,7 +139,7 @@ Partial Public Module UserCode
         strSQL = "select {jc_TestLog}.UserIdCard as 工号,libraryno as 试卷,TotalScore as 总分,TestTime as 考试时间,subjectNO as 试卷编号,trueName as 姓名 from jc_testLog inner join jc_user on jc_testLog.UserIDCard =jc_User.UserIDCard  where year({jc_TestLog}.testtime)=" & yearNum & " and month({jc_TestLog}.testtime)=" & monthNum & "   "
         Dim s As New GroupTableBuilder("考试统计表", strSQL, "考试系统数据源")
         s.Groups.AddDef("考试时间", DateGroupEnum.Year, "年")
-        s.Groups.AddDef("考试时间", "月")
+        s.Groups.AddDef("考试时间", DateGroupEnum.Month, "月")
         s.Groups.AddDef("试卷编号")
         s.Groups.AddDef("试卷")
         s.Groups.AddDef("工号")
@@ -237,7 +237,12 @@ Partial Public Module UserCode
 
     Public Sub AHpiCCfJtLE0jSMNU(ByVal e As Foxtable.ControlEventArgs)
         ' 工作周 is compared without quotes, so the text must be a number.
-        Tables("销售模块_周计划管理_Table1").Filter = " 工作周 = " & e.Sender.text & " "
+        Dim week As Integer
+        If e.Sender.text = "" Then
+            Tables("销售模块_周计划管理_Table1").Filter = "1=1"
+        ElseIf Integer.TryParse(e.Sender.text, week) Then
+            Tables("销售模块_周计划管理_Table1").Filter = " 工作周 = " & week & " "
+        End If
     End Sub
 
     Public Sub AsISIibhqfULDtO3b(ByVal e As Foxtable.ControlEventArgs)
@@ -282,12 +287,12 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub Ak4BsYe06C0o5ejQO(ByVal e As Foxtable.ControlEventArgs)
-        Dim s As String = e.Sender.text
+        Dim s As String = Replace(e.Sender.text, "'", "''")
         Tables(e.Form.Name & "_Table2").Filter = "员工姓名 like '%" & s & "%'"
     End Sub
 
     Public Sub A8Z6zVrxrszwoeTO4(ByVal e As Foxtable.ControlEventArgs)
-        Tables("销售协调销售架构管理_Table1").Filter = "  员工姓名  like '%" & e.Form.Controls("textbox1").text & "%' or  公司邮箱  like '%" & e.Form.Controls("textbox1").text & "%'  "
+        Tables("销售协调销售架构管理_Table1").Filter = "  员工姓名  like '%" & e.Form.Controls("textbox1").text.Replace("'", "''") & "%' or  公司邮箱  like '%" & e.Form.Controls("textbox1").text.Replace("'", "''") & "%'  "
 
     End Sub
 
