@@ -157,7 +157,7 @@ Partial Public Module UserCode
 
 
     Public Sub AvZa1LEnZuIZKG43C(ByVal e As Foxtable.ControlEventArgs)
-        If Tables("销售模块_工作台_我的市场").Current!终端医院名称 = "" Or Tables("销售模块_工作台_我的市场").Current!科室名称 = "" Then
+        If Tables("销售模块_工作台_我的市场").Current Is Nothing OrElse (Tables("销售模块_工作台_我的市场").Current!终端医院名称 = "" Or Tables("销售模块_工作台_我的市场").Current!科室名称 = "") Then
             MessageBox.Show("添加客户信息必须先选择对应的科室!")
         Else
             Forms("销售模块_工作台_新增客户信息").Open()
