@@ -57,7 +57,7 @@ Partial Public Module UserCode
         ' 天花板变动分数 - 金额 - 使用友
 
 
-        Dim Me_ As Integer = e.Sender.value
+        Dim Me_ As Decimal = e.Sender.value
 
         ' Only positive amounts are refused. Zero and negatives pass, and e.Cancel keeps the old
         ' value.
@@ -79,7 +79,7 @@ Partial Public Module UserCode
         ' needs no special case.
         Dim sqlFilter As String
         For Each filterField In {"姓名", "工号", "部门", "归属部门名称"}
-            sqlFilter += $" or {filterField} like '%{searchName}%'"
+            sqlFilter += $" or {filterField} like '%{searchName.Replace("'", "''")}%'"
         Next
         ' The loop leaves a leading " or " (" or 姓名 like '%x%' or 工号 ..."). Trim() drops the
         ' space, Trim("o") drops the "o" and Trim("r") drops the "r". The trailing "'" is never
@@ -128,7 +128,7 @@ Partial Public Module UserCode
     Public Sub AtKgb7oeYABCsyqOu(ByVal e As Foxtable.ControlEventArgs)
         'select地区 - TextBox1 - TextChanged
 
-        Tables.Item(e.Form.Name & "_Table1").Filter = " 区域  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 城市  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 负责人姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 代表姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'   "
+        Tables.Item(e.Form.Name & "_Table1").Filter = " 区域  Like '%" & Replace(e.Form.Controls("TextBox1").text & "", "'", "''") & "%'  or 城市  Like '%" & Replace(e.Form.Controls("TextBox1").text & "", "'", "''") & "%'  or 负责人姓名  Like '%" & Replace(e.Form.Controls("TextBox1").text & "", "'", "''") & "%'  or 代表姓名  Like '%" & Replace(e.Form.Controls("TextBox1").text & "", "'", "''") & "%'   "
 
 
     End Sub
@@ -438,7 +438,7 @@ Partial Public Module UserCode
         Dim searchName As String = e.Sender.text
         Dim sqlFilter As String
         For Each filterField In {"员工编号", "员工姓名", "公司邮箱"}
-            sqlFilter += $" or {filterField} like '%{searchName}%'"
+            sqlFilter += $" or {filterField} like '%{searchName.Replace("'", "''")}%'"
         Next
         ' The same trim sequence strips the leading " or " that the loop leaves in front of the
         ' first condition.
