@@ -229,7 +229,7 @@ Partial Public Module UserCode
             ' this shape.
             e.Form.Controls("显示列名").text = e.Form.Controls("显示列名").text & listBox.Items(e.Index) & "|-1|"
         Else
-            Dim startIndex As Integer = e.Form.Controls("显示列名").text.IndexOf(listBox.Items(e.Index))
+            Dim startIndex As Integer = ("|" & e.Form.Controls("显示列名").text).IndexOf("|" & listBox.Items(e.Index) & "|")
             If startIndex <> -1 Then
                 ' Each entry is the name followed by "|-1|", so the closing "|" sits three
                 ' characters past the name's end. Searching from name length + 2 finds it. For
