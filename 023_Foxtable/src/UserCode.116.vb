@@ -89,7 +89,10 @@ Public Partial Module UserCode
 	End Sub
 
 	Public Sub AvINuppFJCaktkIVg(ByVal e As Foxtable.ControlEventArgs)
-		Dim no As String = Tables(e.Form.Name & "_Table1").Current("no")
+		Dim no As String = ""
+		If Tables(e.Form.Name & "_Table1").Current IsNot Nothing Then
+			no = Tables(e.Form.Name & "_Table1").Current("no")
+		End If
 		If no = "" Then
 			MessageBox.Show("请先选择需要关联任务书的合集")
 			Return
