@@ -74,8 +74,8 @@ Partial Public Module UserCode
 _内容="您好,以下是销量快报" & vbCrLf & "今天完成销量" & Format(v日,"0.00") & "万元," & vbCrLf & "本月完成销量" & Format(v月,"0.00") & "万元," & vbCrLf & "今年完成销量" & Format(v年,"0.00") & "万元;" _
 & vbCrLf & "去年同月销量为" & Format(lastY,"0.00") & "万元," _
 & vbCrLf & "去年总销量为" & Format(totalY,"0.00") & "万元;" _
-& vbCrLf & "本月已完成去年同期的" & Format(v月/lastY,"00.0%") _
-& vbCrLf & "今年已完成去年总销量的" & Format(v年/totalY,"00.0%") 
+& vbCrLf & "本月已完成去年同期的" & Format(IIf(lastY = 0, 0, v月/lastY),"00.0%") _
+& vbCrLf & "今年已完成去年总销量的" & Format(IIf(totalY = 0, 0, v年/totalY),"00.0%") 
           Functions.Execute("企业微信琅琊阁推送消息", "00000", _内容)
     End Sub
     Public Sub ANnObjI64kSzs9pfS(ByVal e As Foxtable.FormEventArgs)
@@ -141,9 +141,9 @@ _内容="您好,以下是销量快报" & vbCrLf & "今天完成销量" & Format(
     End Sub
 
     Public Sub AyBFfZubdxSImd1PA(ByVal e As Foxtable.ControlEventArgs)
-        Foxtable.Tables(e.Form.Name & "_Table1").Filter ="  员工姓名  Like '%" & e.Form.Controls("查询").text & "%' " _
-        & " or  公司邮箱  Like '%" & e.Form.Controls("查询").text _
-        & "%' or  员工编号  Like '%" & e.Form.Controls("查询").text & "%'    " 
+        Foxtable.Tables(e.Form.Name & "_Table1").Filter ="  员工姓名  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%' " _
+        & " or  公司邮箱  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") _
+        & "%' or  员工编号  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%'    " 
     End Sub
     Public Sub AUBzYLn7h0hIQUhZw(ByVal e As Foxtable.ControlEventArgs)
         Dim partner As String
