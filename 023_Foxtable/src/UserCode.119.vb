@@ -238,7 +238,7 @@ Partial Public Module UserCode
 
     Public Sub Ajk0ky1G7k5gZCyzG(ByVal e As Foxtable.ControlEventArgs)
         '设备类型
-        e.Sender.ComboList = New Object() {Functions.Execute("查询公共列表数据值", "deviceType", "fa_cards")}
+        e.Sender.ComboList = Functions.Execute("查询公共列表数据值", "deviceType", "fa_cards")
     End Sub
 
     Public Sub AJMz0XGr58OltJAHu(ByVal e As Foxtable.ControlEventArgs)
@@ -260,7 +260,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ANYeiUigPCWziLakz(ByVal e As Foxtable.ControlEventArgs)
-        Dim yys As String = e.Form.Controls("TextBox1").text
+        Dim yys As String = Replace(e.Form.Controls("TextBox1").text, "'", "''")
         Tables("招聘培训_简历库_岗位选择_Table1").Filter = "简拼 like '%" & yys & "%'"
     End Sub
 
@@ -381,7 +381,7 @@ Partial Public Module UserCode
 
         Dim filter As String
         For Each col In cols
-            filter = filter & " or " & col & " like '%" & yys & "%'"
+            filter = filter & " or " & col & " like '%" & yys.Replace("'", "''") & "%'"
         Next
         ' filter starts as " or fullname like ... or code like ..."; Trim() drops the leading
         ' space, then Trim("o") and Trim("r") strip the leading "or". The end is never touched
@@ -393,9 +393,9 @@ Partial Public Module UserCode
 
     Public Sub A4dTO8Sc0BiQJJ8lA(ByVal e As Foxtable.ControlEventArgs)
         '输入回调后根据员工编号或者员工姓名模糊查询
-        Tables(e.Form.Name & "_Table1").Filter = "员工编号 like '%" & e.Sender.Text & "%' or 员工姓名 like '%" & e.Sender.Text & "%'  "
+        Tables(e.Form.Name & "_Table1").Filter = "员工编号 like '%" & CStr(e.Sender.Text).Replace("'", "''") & "%' or 员工姓名 like '%" & CStr(e.Sender.Text).Replace("'", "''") & "%'  "
         ' The same typed text filters both tables. Table2 uses English column names for the same
         ' staff fields.
-        Tables(e.Form.Name & "_Table2").Filter = "staffId like '%" & e.Sender.Text & "%' or staffName like '%" & e.Sender.Text & "%'  "
+        Tables(e.Form.Name & "_Table2").Filter = "staffId like '%" & CStr(e.Sender.Text).Replace("'", "''") & "%' or staffName like '%" & CStr(e.Sender.Text).Replace("'", "''") & "%'  "
     End Sub
 End Module
