@@ -12,7 +12,7 @@ Partial Public Module UserCode
         If e.Form.Controls("TextBox1").text = "" Then
             Tables(e.Form.Name & "_Table1").Filter = "  "
         Else '加载选择编码的记录
-            Tables(e.Form.Name & "_Table1").Filter = " 导入品名  = '" & e.Form.Controls("TextBox1").text & "' or 官方品名  = '" & e.Form.Controls("TextBox1").text & "'   "
+            Tables(e.Form.Name & "_Table1").Filter = " 导入品名  = '" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "' or 官方品名  = '" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "'   "
         End If
 
     End Sub
