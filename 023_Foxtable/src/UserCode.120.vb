@@ -111,7 +111,7 @@ Partial Public Module UserCode
 
     Public Sub AXxkRxqTS8pwIMR4h(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim Filter As String
+        Dim Filter As String = "1=0"
         ' 考勤专员 is checked first, so a user holding both roles gets only the 非销售 filter.
         If ZMQX("劳资_日常工作_考勤管理_考勤专员") Then Filter = "staffType = '非销售'" _
           Else If ZMQX("劳资_日常工作_考勤管理_劳资主管") Then Filter = "1=1"
@@ -137,7 +137,7 @@ Partial Public Module UserCode
     Public Sub AhwXvrzT9GbAHmsom(ByVal e As Foxtable.ControlEventArgs)
         ' This filters rows already loaded and does not reload from the database. The match is on
         ' any substring.
-        Tables("劳资人事_市场分配_Table1").Filter = " 终端医院名称 like '%" & e.Sender.text & "%' "
+        Tables("劳资人事_市场分配_Table1").Filter = " 终端医院名称 like '%" & Replace(e.Sender.text & "", "'", "''") & "%' "
     End Sub
 
     Public Sub Aiu0c9adTZwc8Zihj(ByVal e As Foxtable.ControlEventArgs)
@@ -185,7 +185,7 @@ Partial Public Module UserCode
 
     Public Sub ACr5SEEmVFxAIcjIR(ByVal e As Foxtable.ControlEventArgs)
         '常用代码示例：
-        Dim keystring As String = e.Sender.text
+        Dim keystring As String = Replace(e.Sender.text & "", "'", "''")
         Tables(e.Form.Name & "_table2").Filter = "  province  like '%" & keystring & "%'  or city  like '%" & keystring & "%' or fullname  like '%" & keystring & "%' or alias like '%" & keystring & "%'or shortname like '%" & keystring & "%'"
     End Sub
 
