@@ -296,7 +296,7 @@ Partial Public Module UserCode
 
     '文本框.值改变(e:ControlEventArgs) 事件
     Public Sub A0xtojQulzyzbbGhJ(ByVal e As Foxtable.ControlEventArgs)
-        Dim keyword As String = e.Sender.text
+        Dim keyword As String = Replace(e.Sender.text, "'", "''")
         Dim Filter As String
         For Each Item As String In {"thirdSalor", "endName", "province", "city"}
             ' Builds " or f like '%k%'" for each field. The trims below strip the leading "or".
@@ -308,7 +308,7 @@ Partial Public Module UserCode
     End Sub
     '文本框.文本改变(e:ControlEventArgs) 事件
     Public Sub Awf4FIrjA6Ata9nHb(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table2").Filter = "  收款单位 Like '%" & e.Form.Controls("查询").text & "%' or  收款帐号 Like '%" & e.Form.Controls("查询").text & "%'     "
+        Tables(e.Form.Name & "_Table2").Filter = "  收款单位 Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%' or  收款帐号 Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'     "
     End Sub
 
     '窗口.已加载(e:FormEventArgs) 事件
