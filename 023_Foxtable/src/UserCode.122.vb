@@ -33,7 +33,9 @@ Partial Public Module UserCode
         g.TranslateTransform(CSng(img1.Height * Math.Sin(hu)), 0)
         g.RotateTransform(angle)
         g.DrawImage(img1, New Rectangle(0, 0, img1.Width, img1.Height))
+        g.Dispose()
         p1.Image = bmp
+        img1.Dispose()
     End Sub
 
 #Region "临时托盘入库 - table2_保存单行前(设置商品信息)"
@@ -364,6 +366,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ARjwKEKYNdno8uEXC(ByVal e As Foxtable.ControlEventArgs)
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Delete()
     End Sub
 
@@ -382,7 +385,7 @@ Partial Public Module UserCode
                 mg.SourcePath = fileName
                 ' The format follows the file extension. Every file is read from the sheet named
                 ' Sheet1.
-                If fileName.Contains(".xlsx") Then
+                If fileName.IndexOf(".xlsx", StringComparison.OrdinalIgnoreCase) >= 0 Then
                     mg.Format = "Excel2007"
                 Else
                     mg.Format = "Excel"
