@@ -241,7 +241,8 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AHHsv0YA3ydHY9cOS(e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table2").Filter = "  (员工编号  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 部门分组  Like '%" & e.Form.Controls("TextBox1").text & "%'  or  员工姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text & "%') and 所属部门代码 is null "
+        Dim kw As String = System.Text.RegularExpressions.Regex.Replace(CStr(e.Form.Controls("TextBox1").text), "[\[\]\*%]", "[$0]").Replace("'", "''")
+        Tables(e.Form.Name & "_Table2").Filter = "  (员工编号  Like '%" & kw & "%'  or 部门分组  Like '%" & kw & "%'  or  员工姓名  Like '%" & kw & "%'  or 公司邮箱  Like '%" & kw & "%') and 所属部门代码 is null "
     End Sub
 
     Public Sub Ad1SyDF7PbaVNUhVc(e As Foxtable.ControlEventArgs)
