@@ -29,9 +29,9 @@ Public Partial Module UserCode
         pb.Minimum = 0
         pb.Value = 0
         For Each row As Row In dt.Rows
-            ' Advances once per row, skipped rows included, so the bar follows rows scanned rather
-            ' than orders confirmed.
-            pb.Value += 1
+            ' Advances once per row up to its maximum, skipped rows included, so the bar follows rows
+            ' scanned rather than orders confirmed.
+            If pb.Value < pb.Maximum Then pb.Value += 1
             If row("receive_tag") <> "待处理" Then Continue For
             If row("订单状态") = "已退款" Then Continue For
             Dim dh As String = row("订单号")
@@ -58,7 +58,8 @@ Public Partial Module UserCode
     Public Sub AG5SWaViBpSZbra2E(ByVal e As Foxtable.ControlEventArgs)
         ' An empty box resets the filter to 1=1, which shows all rows.
         If e.Sender.Text <> "" Then
-            Tables(e.Form.Name & "_Table1").Filter = "thirdSalor like '%" & e.Sender.Text & "%' or endName like '%" & e.Sender.Text & "%' "
+            Dim txt As String = Replace(e.Sender.Text & "", "'", "''")
+            Tables(e.Form.Name & "_Table1").Filter = "thirdSalor like '%" & txt & "%' or endName like '%" & txt & "%' "
         Else
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
         End If
@@ -96,28 +97,33 @@ Public Partial Module UserCode
     End Sub
 
     ''' <summary>
-    ''' Splits the delivery address into province, city and district. With "@" the first three parts
-    ''' are used, so the text needs at least two "@".
+    ''' Splits the delivery address into province, city and district. With "@" the parts are taken
+    ''' in order; missing ones leave their boxes as they were.
     ''' </summary>
     Public Sub AG2vs2qaH5WtYUwT2(ByVal e As Foxtable.ControlEventArgs)
         Dim address As String = e.Form.Controls("收件地址").text
         If address.Contains("@") Then
             Dim ads() As String = address.Split("@")
             e.Form.Controls("收件省").text = ads(0)
-            e.Form.Controls("收件市").text = ads(1)
-            e.Form.Controls("收件区").text = ads(2)
+            If ads.Length > 1 Then e.Form.Controls("收件市").text = ads(1)
+            If ads.Length > 2 Then e.Form.Controls("收件区").text = ads(2)
         Else
-            ' Cuts at the first 省, 市 and 区. For example, 广东省深圳市南山区 gives 广东, 深圳 and 南山.
-            If address.Contains("省") And address.Contains("市") And address.Contains("区") Then
-                e.Form.Controls("收件省").text = address.Substring(0, address.IndexOf("省"))
-                e.Form.Controls("收件市").text = address.Substring(address.IndexOf("省") + 1, address.IndexOf("市") - address.IndexOf("省") - 1)
-                e.Form.Controls("收件区").text = address.Substring(address.IndexOf("市") + 1, address.IndexOf("区") - address.IndexOf("市") - 1)
+            ' Cuts at the first 省, the first 市 after it and the first 区 after that. For example, 广东省深圳市南山区 gives 广东, 深圳 and 南山.
+            Dim p As Integer = address.IndexOf("省")
+            Dim c As Integer = address.IndexOf("市", p + 1)
+            Dim d As Integer = address.IndexOf("区", c + 1)
+            If p >= 0 And c > p And d > c Then
+                e.Form.Controls("收件省").text = address.Substring(0, p)
+                e.Form.Controls("收件市").text = address.Substring(p + 1, c - p - 1)
+                e.Form.Controls("收件区").text = address.Substring(c + 1, d - c - 1)
             Else
                 ' Without 省 only city and district are filled, and the province box keeps its old
                 ' text.
-                If address.Contains("市") And address.Contains("区") Then
-                    e.Form.Controls("收件市").text = address.Substring(0, address.IndexOf("市"))
-                    e.Form.Controls("收件区").text = address.Substring(address.IndexOf("市") + 1, address.IndexOf("区") - address.IndexOf("市") - 1)
+                c = address.IndexOf("市")
+                d = address.IndexOf("区", c + 1)
+                If c >= 0 And d > c Then
+                    e.Form.Controls("收件市").text = address.Substring(0, c)
+                    e.Form.Controls("收件区").text = address.Substring(c + 1, d - c - 1)
 
                 End If
 
@@ -131,7 +137,8 @@ Public Partial Module UserCode
     End Sub
 
     Public Sub AhxZU3snfMCPsK8aM(ByVal e As Foxtable.ControlEventArgs)
-        Tables("内勤模块_销售通讯录管理_table1").Filter = " 员工姓名  like '%" & e.Form.Controls("查询").text & "%' or  上级编号  like '%" & e.Form.Controls("查询").text & "%' or  上级姓名 Like '%" & e.Form.Controls("查询").text & "%' or 员工编号  like '%" & e.Form.Controls("查询").text & "%'  Or  公司邮箱 Like '%" & e.Form.Controls("查询").text & "%'  OR  部门分组 Like '%" & e.Form.Controls("查询").text & "%' OR  公司电话 Like '%" & e.Form.Controls("查询").text & "%' "
+        Dim q As String = Replace(e.Form.Controls("查询").text & "", "'", "''")
+        Tables("内勤模块_销售通讯录管理_table1").Filter = " 员工姓名  like '%" & q & "%' or  上级编号  like '%" & q & "%' or  上级姓名 Like '%" & q & "%' or 员工编号  like '%" & q & "%'  Or  公司邮箱 Like '%" & q & "%'  OR  部门分组 Like '%" & q & "%' OR  公司电话 Like '%" & q & "%' "
     End Sub
 
     ''' <summary>
@@ -162,7 +169,7 @@ Public Partial Module UserCode
                 mg.SourcePath = strfile
                 ' Paths containing .xlsx use the Excel2007 format; all other paths use the older
                 ' Excel format.
-                If strfile.Contains(".xlsx") Then
+                If strfile.ToLower().Contains(".xlsx") Then
                     mg.Format = "Excel2007"
                 Else
                     mg.Format = "Excel"
