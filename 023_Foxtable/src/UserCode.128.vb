@@ -350,6 +350,10 @@ Partial Public Module UserCode
     Public Sub AfCGIECowwtXz5beK(ByVal e As Foxtable.ControlEventArgs)
 
         If Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑") Then
+            If Tables(e.Form.Name & "_Table1").Current Is Nothing Then
+                System.Windows.Forms.MessageBox.Show("必须选中一条记录!")
+                Exit Sub
+            End If
             Tables(e.Form.Name & "_Table1").Current.Item("人员类别") = "灰色"
             Tables(e.Form.Name & "_Table1").Current.Save()
         Else
