@@ -64,12 +64,12 @@ Partial Public Module UserCode
     Public Sub AeXSJItWs1hPstAgS(ByVal e As Foxtable.ControlEventArgs)
         ' The same keyword is matched as a substring in six columns. An empty keyword gives '%%',
         ' which matches any non-null value.
-        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & e.Form.Controls("关键字").text & _
-                                                          "%'  or  员工编号  Like '%" & e.Form.Controls("关键字").text & _
-                                                           "%' or 公司邮箱  Like '%" & e.Form.Controls("关键字").text & _
-                                                           "%' or 部门名称   Like '%" & e.Form.Controls("关键字").text & _
-                                                           "%'  or  公司电话  Like '%" & e.Form.Controls("关键字").text & _
-                                                         "%'   or   通讯电话    Like '%" & e.Form.Controls("关键字").text & "%'  "
+        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & _
+                                                          "%'  or  员工编号  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & _
+                                                           "%' or 公司邮箱  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & _
+                                                           "%' or 部门名称   Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & _
+                                                           "%'  or  公司电话  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & _
+                                                         "%'   or   通讯电话    Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'  "
 
     End Sub
 
@@ -118,7 +118,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub Alz1oP315xdSuSEMn(ByVal e As Foxtable.ControlEventArgs)
-        Dim textValue As String = e.Sender.text
+        Dim textValue As String = CStr(e.Sender.text).Replace("'", "''")
         OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "问题 like '%" & textValue & "%' or 答案 like '%" & textValue & "%'"
     End Sub
 
