@@ -54,7 +54,8 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AqYB6Mz8mZEyyqGe9(ByVal e as Foxtable.ControlEventArgs)
-        For Each drTemplateDetail As Foxtable.DataRow In DataTables("V招聘模块_校招导入内部表").DataRows
+        For intRowIndex As Integer = DataTables("V招聘模块_校招导入内部表").DataRows.Count - 1 To 0 Step -1
+            Dim drTemplateDetail As Foxtable.DataRow = DataTables("V招聘模块_校招导入内部表").DataRows(intRowIndex)
             ' Only rows added in this session are discarded. Rows loaded from the database stay as
             ' they are.
             If drTemplateDetail.RowState = Foxtable.DataRowState.Added Then
@@ -202,9 +203,7 @@ Partial Public Module UserCode
         If e.Checked Then
             e.Form.Controls("显示列名").text = e.Form.Controls("显示列名").text & clb.Items(e.Index) & "|-1|"
         Else
-            ' IndexOf finds the first occurrence of the name anywhere in the text, not only at an
-            ' entry boundary.
-            Dim index As Integer = e.Form.Controls("显示列名").text.IndexOf(clb.Items(e.Index))
+            Dim index As Integer = ("|" & e.Form.Controls("显示列名").text).IndexOf("|" & clb.Items(e.Index) & "|")
             If index <> -1 Then
                 ' Each checked name was appended as name & "|-1|", so the search skips the name
                 ' plus "|-" and finds the closing "|"; for "AB|-1|" the name starts at 0, the
