@@ -42,6 +42,7 @@ Partial Public Module UserCode
     Public Sub AgiI0UhWjHpiS8YSE(ByVal e As Foxtable.ControlEventArgs) '按钮3_单击
 
         If Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑") = True Then
+            If OO_00oOO.Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
             ' The colour is saved at once, without waiting for a separate save.
             OO_00oOO.Tables(e.Form.Name & "_Table1").Current.Item("人员类别") = "粉色"
             OO_00oOO.Tables(e.Form.Name & "_Table1").Current.Save()
@@ -95,6 +96,14 @@ Partial Public Module UserCode
             Exit Sub
         End If
         Dim table = OO_00oOO.Tables(e.Form.Name & "_Table1")
+        Dim ofd As New OpenFileDialog
+        ofd.Filter = "Excel文件|*.xls;*.xlsx"
+        Dim filename As String
+        If ofd.ShowDialog = DialogResult.OK Then
+            filename = ofd.FileName
+        Else
+            Return '没有选择文件退出
+        End If
         table.Filter = "1=1"
         ' Collecting the column names first means table.Cols is never changed while it is being
         ' walked.
@@ -107,14 +116,6 @@ Partial Public Module UserCode
             table.DataTable.DataCols.Delete(n) '删除list的列
         Next
 
-        Dim ofd As New OpenFileDialog
-        ofd.Filter = "Excel文件|*.xls;*.xlsx"
-        Dim filename As String
-        If ofd.ShowDialog = DialogResult.OK Then
-            filename = ofd.FileName
-        Else
-            Return '没有选择文件退出
-        End If
         Dim rowcountmax = 1000
         Dim book As Foxtable.XLS.Book = New Foxtable.XLS.Book(filename)
         Dim sheetindex = 0
@@ -188,7 +189,7 @@ Partial Public Module UserCode
         ' An empty search keeps only the year and month terms. Otherwise the text may match the
         ' name or the 工号. nian and yue go in unquoted.
         If e.Sender.Text <> "" Then
-            fil = "年度= " & nian & " and 月份 = " & yue & " and (员工姓名 like '%" & e.Sender.Text & "%' or 工号 like '%" & e.Sender.Text & "%')"
+            fil = "年度= " & nian & " and 月份 = " & yue & " and (员工姓名 like '%" & e.Sender.Text.Replace("'", "''") & "%' or 工号 like '%" & e.Sender.Text.Replace("'", "''") & "%')"
         Else 
             fil = "年度= " & nian & " and 月份 = " & yue 
             
@@ -242,7 +243,7 @@ Partial Public Module UserCode
 
     Public Sub ApNj9HK7tNGu90mKg(ByVal e As Foxtable.ControlEventArgs) '文本框数据 _文本改变事件
 
-        Dim value = e.Sender.text
+        Dim value = EscapeLikeFilterText(e.Sender.text)
 
         Dim filterStr As String
         For Each col As String In {"cInvName", "cInvStd", "alias", "CAS"}
