@@ -58,9 +58,15 @@ Partial Public Module UserCode
             JL = JL & Chr(13) & Chr(10) & "职位由【" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("职位") & "】变更为:【" & e.Form.Controls("职位").text & "】"
         End If
 
-        JL = JL & Chr(13) & Chr(10) & "人事通知离职时间由【" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("人事通知离职时间") & "】变更为:【" & e.Form.Controls("人事通知离职时间").value & "】"
-        JL = JL & Chr(13) & Chr(10) & "离职递交财务时间由【" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("离职递交财务时间") & "】变更为:【" & e.Form.Controls("离职递交财务时间").value & "】"
-        JL = JL & Chr(13) & Chr(10) & "工资结算日期由【" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("工资结算日期") & "】变更为:【" & e.Form.Controls("工资结算日期").value & "】"
+        If ("" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("人事通知离职时间")) <> ("" & e.Form.Controls("人事通知离职时间").value) Then
+            JL = JL & Chr(13) & Chr(10) & "人事通知离职时间由【" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("人事通知离职时间") & "】变更为:【" & e.Form.Controls("人事通知离职时间").value & "】"
+        End If
+        If ("" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("离职递交财务时间")) <> ("" & e.Form.Controls("离职递交财务时间").value) Then
+            JL = JL & Chr(13) & Chr(10) & "离职递交财务时间由【" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("离职递交财务时间") & "】变更为:【" & e.Form.Controls("离职递交财务时间").value & "】"
+        End If
+        If ("" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("工资结算日期")) <> ("" & e.Form.Controls("工资结算日期").value) Then
+            JL = JL & Chr(13) & Chr(10) & "工资结算日期由【" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("工资结算日期") & "】变更为:【" & e.Form.Controls("工资结算日期").value & "】"
+        End If
 
         If OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("公司电话") <> e.Form.Controls("公司电话").text Then
             JL = JL & Chr(13) & Chr(10) & "公司电话由【" & OO_00oOO.Tables("G销售协调_销售员管理_Table1").Current.Item("公司电话") & "】变更为:【" & e.Form.Controls("公司电话").text & "】"
@@ -154,6 +160,10 @@ Partial Public Module UserCode
 
     Public Sub AN3LMGRkLwZ5XWmPC(ByVal e As Foxtable.ControlEventArgs)
         '删除/工资薪酬方案
+        If OO_00oOO.Tables(e.Form.Name + "_Table1").Current Is Nothing Then
+            MessageBox.Show("未选中数据")
+            Return
+        End If
         If OO_00oOO.Tables(e.Form.Name + "_Table1").Current.Item("状态") <> "已归档" Then
             OO_00oOO.Tables(e.Form.Name + "_Table1").Current.Delete()
             ' Saving right after the delete writes the deletion to the database at once.
