@@ -61,7 +61,9 @@ Partial Public Module UserCode
 
     Public Sub 打印快递单_Click(ByVal e As Foxtable.ControlEventArgs) '''打印快递单
         ' Option Compare Text makes these carrier code comparisons case-insensitive.
-        If Tables("直销系统_快递管理").Current("快递公司") = "shentong" Then
+        If Tables("直销系统_快递管理").Current Is Nothing Then
+            MessageBox.Show("当前没有选择任何快递单!")
+        ElseIf Tables("直销系统_快递管理").Current("快递公司") = "shentong" Then
             Forms("申通快递单").Open()
         ElseIf Tables("直销系统_快递管理").Current("快递公司") = "shunfeng" Then
             Forms("顺风快递单").Open()
