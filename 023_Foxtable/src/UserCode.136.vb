@@ -338,7 +338,8 @@ Partial Public Module UserCode
         Dim ta As Foxtable.Table = Tables(e.Form.Name & "_Table1")
         ' The search starts one row past the current position, so repeated clicks step to the next
         ' match. When nothing matches, row is negative and the position stays unchanged.
-        Dim row As Integer = ta.FindRow(" 省份  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 区域  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 人员  Like '%" & e.Form.Controls("TextBox1").text & "%' or 促销市场  Like '%" & e.Form.Controls("TextBox1").text & "%' or 兼管市场  Like '%" & e.Form.Controls("TextBox1").text & "%' or 正在开发市场  Like '%" & e.Form.Controls("TextBox1").text & "%'    or 待开发市场  Like '%" & e.Form.Controls("TextBox1").text & "%'    ", ta.Position + 1, True)
+        Dim txt As String = CStr(e.Form.Controls("TextBox1").text).Replace("'", "''")
+        Dim row As Integer = ta.FindRow(" 省份  Like '%" & txt & "%'  or 区域  Like '%" & txt & "%'  or 人员  Like '%" & txt & "%' or 促销市场  Like '%" & txt & "%' or 兼管市场  Like '%" & txt & "%' or 正在开发市场  Like '%" & txt & "%'    or 待开发市场  Like '%" & txt & "%'    ", ta.Position + 1, True)
         If row >= 0 Then
             ta.Position = row
         End If
@@ -356,7 +357,7 @@ Partial Public Module UserCode
         ' Each column adds " or col like '%text%'", so an empty search text matches every row.
         Dim cols() As String = {"storageName", "hName", "staffName", "staffId"}
         For Each col As String In cols
-            filterSum = filterSum & " or " & col & " like '%" & txt & "%'"
+            filterSum = filterSum & " or " & col & " like '%" & Replace(txt, "'", "''") & "%'"
         Next
         ' The leading " or " is removed by trimming "o" and then "r", so the first entry in cols
         ' must not start with either letter, or its name would lose characters too.
@@ -371,7 +372,7 @@ Partial Public Module UserCode
 
     Public Sub A2MiTEiGcGmxy9hz8(ByVal e As Foxtable.ControlEventArgs)
         '1,搜索省份 
-        Dim procinceFilter As String = e.Sender.text
+        Dim procinceFilter As String = Replace(e.Sender.text, "'", "''")
         ' Applied to rows already loaded; an empty text matches every row.
         Tables(e.Form.Name & "_Table1").Filter = "省份 like '%" & procinceFilter & "%'"
     End Sub
