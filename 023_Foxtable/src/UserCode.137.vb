@@ -75,7 +75,9 @@ Partial Public Module UserCode
     Public Sub AlCRnhvy3k8m4ASAb(ByVal e As Foxtable.ControlEventArgs)
         '按快递公司选择模板打印
         '申通系列（普通同城申通当日次日申通）
-        If Tables("直销系统_快递管理").Current("快递公司") = "shentong" Then
+        If Tables("直销系统_快递管理").Current Is Nothing Then
+            MsgBox("请先选择要打印的数据")
+        ElseIf Tables("直销系统_快递管理").Current("快递公司") = "shentong" Then
             Forms("申通快递单").Open(2147483647, 2147483647)
             '顺丰系列（顺丰次日顺丰隔日顺丰次晨顺丰当日）
         ElseIf Tables("直销系统_快递管理").Current("快递公司") = "shunfeng" Then
@@ -155,8 +157,8 @@ Partial Public Module UserCode
         Dim 员工编号 As String = e.Form.Controls("工号").Value
         Dim Filter As String = ""
         Dim sql As String = "select a.realYear,h.fullName,hd.officeName,Sum(a.moneyTotal) as moneyTotal,Sum(a.cd3Num) as cd3Num from dbo.ralrinor_sales_office a left join dbo.ralrinor_basic_office hd on hd.id = a.officeId left join dbo.ralrinor_basic_hospital h on h.id = hd.hospitalId where "
-        Dim DateNow As Date = Date.Now
-        Dim inDate As Date = Date.Now.AddMonths(-3)
+        Dim DateNow As Date = New Date(Date.Today.Year, Date.Today.Month, 1)
+        Dim inDate As Date = DateNow.AddMonths(-3)
         Dim lastYear As Integer
         Dim lastMonth As Integer
         Dim dt As Foxtable.DataTable
