@@ -87,32 +87,38 @@ Sub ADHH7sDT84ZVA5lKl(ByVal e As Foxtable.FormEventArgs)
 
 End Sub
 
+Private Function RegionName(ByVal code As String) As Object
+    ' Doubling single quotes keeps a quote in the code from breaking the filter expression.
+    Dim dr As Foxtable.DataRow = DataTables("基础档案_行政区域").Find("地区编码 = '" & code.Replace("'", "''") & "'")
+    If dr Is Nothing Then Return ""
+    Return dr.item("地区名称")
+End Function
+
 Sub A2jZMYD1DzCoz1k2B(ByVal e As Foxtable.ControlEventArgs)
 
     ' Region codes grow two characters per level: 2 is country, 4 is province, 6 is city and 8 is
     ' county. For example, "11010203" looks up "11", "1101", "110102" and "11010203". Any other
     ' length leaves all four boxes unchanged.
     If e.Sender.text.length = 2 Then
-        ' Doubling single quotes keeps a quote in the code from breaking the filter expression.
-        e.Form.Controls("国").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 2).Replace("'", "''") & "'").item("地区名称")
+        e.Form.Controls("国").text = RegionName(e.Sender.text.Substring(0, 2))
         e.Form.Controls("省").text = ""
         e.Form.Controls("市").text = ""
         e.Form.Controls("县").text = ""
     ElseIf e.Sender.text.length = 4 Then
-        e.Form.Controls("国").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 2).Replace("'", "''") & "'").item("地区名称")
-        e.Form.Controls("省").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 4).Replace("'", "''") & "'").item("地区名称")
+        e.Form.Controls("国").text = RegionName(e.Sender.text.Substring(0, 2))
+        e.Form.Controls("省").text = RegionName(e.Sender.text.Substring(0, 4))
         e.Form.Controls("市").text = ""
         e.Form.Controls("县").text = ""
     ElseIf e.Sender.text.length = 6 Then
-        e.Form.Controls("国").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 2).Replace("'", "''") & "'").item("地区名称")
-        e.Form.Controls("省").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 4).Replace("'", "''") & "'").item("地区名称")
-        e.Form.Controls("市").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 6).Replace("'", "''") & "'").item("地区名称")
+        e.Form.Controls("国").text = RegionName(e.Sender.text.Substring(0, 2))
+        e.Form.Controls("省").text = RegionName(e.Sender.text.Substring(0, 4))
+        e.Form.Controls("市").text = RegionName(e.Sender.text.Substring(0, 6))
         e.Form.Controls("县").text = ""
     ElseIf e.Sender.text.length = 8 Then
-        e.Form.Controls("国").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 2).Replace("'", "''") & "'").item("地区名称")
-        e.Form.Controls("省").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 4).Replace("'", "''") & "'").item("地区名称")
-        e.Form.Controls("市").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 6).Replace("'", "''") & "'").item("地区名称")
-        e.Form.Controls("县").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 8).Replace("'", "''") & "'").item("地区名称")
+        e.Form.Controls("国").text = RegionName(e.Sender.text.Substring(0, 2))
+        e.Form.Controls("省").text = RegionName(e.Sender.text.Substring(0, 4))
+        e.Form.Controls("市").text = RegionName(e.Sender.text.Substring(0, 6))
+        e.Form.Controls("县").text = RegionName(e.Sender.text.Substring(0, 8))
     End If
 
 
