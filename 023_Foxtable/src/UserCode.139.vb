@@ -160,7 +160,7 @@ Partial Public Module UserCode
     Public Sub 按关键字筛选人员(ByVal e As Foxtable.ControlEventArgs)
         ' An empty keyword gives '%%', which matches every row. The keyword is matched as a
         ' substring of either the number or the name.
-        Dim 关键字 As String = e.Sender.text
+        Dim 关键字 As String = EscapeLikeFilterText(e.Sender.text)
         Dim 表 As Table = OO_00oOO.Tables.Item(e.Form.Name & "_Table2")
         表.Filter = "员工编号 like '%" & 关键字 & "%' or 员工姓名 like '%" & 关键字 & "%'"
     End Sub
