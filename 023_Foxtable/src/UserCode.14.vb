@@ -272,7 +272,7 @@ Partial Public Module UserCode
 
         Dim dt As Table = OO_00oOO.Tables(e.Form.Name & "_table1")
 
-        ' A current row must exist before it can be deleted.
+        If dt.Current Is Nothing Then Exit Sub
         dt.Current.Delete()
 
     End Sub
@@ -324,7 +324,7 @@ Partial Public Module UserCode
     Public Sub AhYMD5mDNKKdd1uZa(ByVal e As Foxtable.FormEventArgs)
 
         ' Cancelling keeps the form open while the current row has unsaved edits.
-        If OO_00oOO.Tables("招聘人才库").Current.DataRow.RowState <> Foxtable.DataRowState.Unchanged Then
+        If OO_00oOO.Tables("招聘人才库").Current IsNot Nothing AndAlso OO_00oOO.Tables("招聘人才库").Current.DataRow.RowState <> Foxtable.DataRowState.Unchanged Then
             MessageBox.Show("当前数据尚未保存,您可以选择保存或撤销!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
             e.Cancel = True
         End If
