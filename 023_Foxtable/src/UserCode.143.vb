@@ -115,6 +115,10 @@ Partial Public Module UserCode
     '{事件代码类型:控件Click事件,触发控件:button02,事件代码标识:AdFl8vx9vPofAj9BU,事件代码说明:}
     Public Sub AdFl8vx9vPofAj9BU(ByVal e As Foxtable.ControlEventArgs) '控件的Click事件
         ' The edit form finds the resignation record through this _identify value.
+        If Tables("劳资模块_人员离职_离职管理_table1").Current Is Nothing Then
+            MsgBox("请先选择要编辑的记录")
+            Exit Sub
+        End If
         Vars("劳资模块_人员离职_传递离职编号") = Tables("劳资模块_人员离职_离职管理_table1").Current("_identify")
         Forms("劳资模块_人员离职_编辑离职").Open()
     End Sub
@@ -175,7 +179,9 @@ Partial Public Module UserCode
         For Each r As Foxtable.DataRow In dt.DataRows
             ' Derived per row so the filter below can compare it with today, e.g. an assessment on
             ' Jan 10 gives Apr 10.
-            r("上岗考核后三个月") = r("节点统计_上岗考核中").addmonths(3)
+            If Not r.IsNull("节点统计_上岗考核中") Then
+                r("上岗考核后三个月") = r("节点统计_上岗考核中").addmonths(3)
+            End If
         Next
         If dtkfpr.DataRows.Count > 0 Then
             Dim fll As Integer = 1
