@@ -191,13 +191,14 @@ Partial Public Module UserCode
     End Sub
 
     Sub 删除当前行(ByVal e As Foxtable.ControlEventArgs)
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Delete()
     End Sub
 
     Sub 筛选员工通讯录(ByVal e As Foxtable.ControlEventArgs)
         ' The keyword is matched as a substring across six columns. An empty keyword gives '%%',
         ' which matches every non-null value.
-        Tables(e.Form.Name & "_Table1").Filter = CStr("  员工姓名  Like '%" & e.Form.Controls("关键字").text & "%'  or  员工编号  Like '%" & e.Form.Controls("关键字").text & "%' or 公司邮箱  Like '%" & e.Form.Controls("关键字").text & "%' or 部门名称   Like '%" & e.Form.Controls("关键字").text & "%'  or  公司电话  Like '%" & e.Form.Controls("关键字").text & "%'   or   通讯电话    Like '%" & e.Form.Controls("关键字").text & "%'  ")
+        Tables(e.Form.Name & "_Table1").Filter = CStr("  员工姓名  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'  or  员工编号  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%' or 公司邮箱  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%' or 部门名称   Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'  or  公司电话  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'   or   通讯电话    Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'  ")
     End Sub
 
     Sub 导出表格到Excel(ByVal e As Foxtable.ControlEventArgs)
@@ -221,7 +222,7 @@ Partial Public Module UserCode
         Dim keyword As String
         Dim index As Integer
         With Tables(e.Form.Name & "_Table1")
-            keyword = CStr(e.Form.Controls("TextBox1").text)
+            keyword = CStr(e.Form.Controls("TextBox1").text).Replace("'", "''")
             ' The search starts one row past the current position, so repeated clicks move on to
             ' later matches.
             index = .FindRow(" 省份  Like '%" & keyword & "%'  or 区域  Like '%" & keyword & "%'  or 人员  Like '%" & keyword & "%' or 促销市场  Like '%" & keyword & "%' or 兼管市场  Like '%" & keyword & "%' or 开发市场  Like '%" & keyword & "%'    or 待开发市场  Like '%" & keyword & "%'    ", .Position + 1, True)
