@@ -58,13 +58,13 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub FilterByConditions(ByVal e As Foxtable.ControlEventArgs)
-        Dim a1 As String = e.Form.Controls("条件一").text
-        Dim a2 As String = e.Form.Controls("条件二").text
-        Dim a3 As String = e.Form.Controls("条件三").text
-        Dim a4 As String = e.Form.Controls("条件四").text
-        Dim a5 As String = e.Form.Controls("条件五").text
+        Dim a1 As String = CStr(e.Form.Controls("条件一").text).Replace("'", "''")
+        Dim a2 As String = CStr(e.Form.Controls("条件二").text).Replace("'", "''")
+        Dim a3 As String = CStr(e.Form.Controls("条件三").text).Replace("'", "''")
+        Dim a4 As String = CStr(e.Form.Controls("条件四").text).Replace("'", "''")
+        Dim a5 As String = CStr(e.Form.Controls("条件五").text).Replace("'", "''")
 
-        Dim a6 As String = e.Form.Controls("条件六").text
+        Dim a6 As String = CStr(e.Form.Controls("条件六").text).Replace("'", "''")
 
         Dim zd() As String = {"员工编号", "员工姓名", "公司邮箱", "省份", "城市", "劳动合同类型", "人员类别", "职员身份"}
 
@@ -230,7 +230,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub FilterByHospital(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter = "  医院  Like '%" & e.Form.Controls("医院").text & "%'  "
+        Tables(e.Form.Name & "_Table1").Filter = "  医院  Like '%" & CStr(e.Form.Controls("医院").text).Replace("'", "''") & "%'  "
 
     End Sub
 
@@ -247,7 +247,10 @@ Partial Public Module UserCode
 
     Public Sub FilterWeeklyPlanByYear(ByVal e As Foxtable.ControlEventArgs)
         ' The year is compared unquoted, as a number.
-        Tables("销售模块_周计划管理_Table1").Filter = " 年度 = " & e.Sender.text & " "
+        Dim y As Integer
+        If Integer.TryParse(CStr(e.Sender.text), y) Then
+            Tables("销售模块_周计划管理_Table1").Filter = " 年度 = " & CStr(y) & " "
+        End If
     End Sub
 
     Public Sub ShowExpenseImport(ByVal e As Foxtable.ControlEventArgs)
