@@ -55,7 +55,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub FilterStaffByKeyword_TextChanged(e As ControlEventArgs)
-        Tables(e.Form.Name & "_table1").Filter = " 员工姓名  like '%" & e.Form.Controls("textbox1").text & "%' or  省份  like '%" & e.Form.Controls("textbox1").text & "%' or  城市 Like '%" & e.Form.Controls("textbox1").text & "%' or  公司邮箱 Like '%" & e.Form.Controls("textbox1").text & "%' "
+        Tables(e.Form.Name & "_table1").Filter = " 员工姓名  like '%" & e.Form.Controls("textbox1").text.Replace("'", "''") & "%' or  省份  like '%" & e.Form.Controls("textbox1").text.Replace("'", "''") & "%' or  城市 Like '%" & e.Form.Controls("textbox1").text.Replace("'", "''") & "%' or  公司邮箱 Like '%" & e.Form.Controls("textbox1").text.Replace("'", "''") & "%' "
     End Sub
 
     Public Sub DateRangeForm_AfterLoad(e As FormEventArgs)
@@ -77,7 +77,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub FilterDistributor_TextChanged(e As ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter = " 一级配送商名称 Like '%" & e.Form.Controls("TextBox1").text & "%'   "
+        Tables(e.Form.Name & "_Table1").Filter = " 一级配送商名称 Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'   "
     End Sub
 
     Public Sub DisableContextMenu_MouseDown(e As ControlMouseEventArgs)
@@ -131,7 +131,7 @@ Partial Public Module UserCode
         Dim col As String
         cols = New String() {"员工编号", "员工姓名", "部门分组", "公司邮箱"}
         For Each col In cols
-            filter = filter & " or " & col & " like '%" & txt & "%'"
+            filter = filter & " or " & col & " like '%" & txt.Replace("'", "''") & "%'"
         Next
         ' After Trim the text starts with "or ", and trimming 'o' then 'r' strips only that
         ' leading keyword. With cols {"mobile"} and text "13", " or mobile like '%13%'" becomes "
@@ -151,6 +151,9 @@ Partial Public Module UserCode
         ' it.
         If t.Cols.Contains("余额") = False Then
             t.DataTable.DataCols.Add("余额", GetType(Decimal))
+        End If
+        If t.Rows.Count = 0 Then
+            Exit Sub
         End If
         lastRow = t.Rows(t.Rows.Count - 1)
         lastRow("余额") = lastRow("change_value")
@@ -272,7 +275,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub FilterMobile_TextChanged(e As ControlEventArgs)
-        Dim txt As String = e.Sender.text
+        Dim txt As String = Replace(e.Sender.text, "'", "''")
         Dim filter As String
         Dim cols() As String
         Dim col As String
@@ -287,7 +290,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub FilterCompany_TextChanged(e As ControlEventArgs)
-        Dim txt As String = e.Sender.text
+        Dim txt As String = Replace(e.Sender.text, "'", "''")
         Dim filter As String
         Dim cols() As String
         Dim col As String
