@@ -134,7 +134,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ATwZW9KnO0sfxGWXu(ByVal e As Foxtable.ControlEventArgs)
-        Tables("基础档案_权限管理_table1").Filter = "员工姓名  like '%" & e.Form.Controls("TextBox1").text & "%' or 部门分组  like '%" & e.Form.Controls("TextBox1").text & "%' or 公司邮箱  like '%" & e.Form.Controls("TextBox1").text & "%'"
+        Tables("基础档案_权限管理_table1").Filter = "员工姓名  like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 部门分组  like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 公司邮箱  like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'"
     End Sub
 
     Public Sub AxFSRa1n9rp2fEbCT(ByVal e As Foxtable.ControlEventArgs)
@@ -146,7 +146,7 @@ Partial Public Module UserCode
         Dim filter As String = ""
         Dim fieldArray As String() = {"province", "storageName", "city", "fullname"}
         For Each field As String In fieldArray
-            filter &= " or " & field & " like '%" & name & "%'"
+            filter &= " or " & field & " like '%" & name.Replace("'", "''") & "%'"
         Next
     
     filter = filter.Trim.Trim("o"c).Trim("r"c)
@@ -155,7 +155,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AeXHILvqOOERK7e7w (ByVal e As Foxtable.ControlEventArgs)
-        If e.Form.Controls("合计").text < 0 Then
+        If Val(e.Form.Controls("合计").text) < 0 Then
        e.Form.Controls("扣款").text = e.Form.Controls("合计").text
     Else
         e.Form.Controls("扣款").text = ""
@@ -225,7 +225,7 @@ Partial Public Module UserCode
             For Each OpenFileName As String In id.FileNames 
                 Dim merger As New Merger
                 merger.SourcePath = OpenFileName
-                If OpenFileName.Contains(".xlsx") Then
+                If OpenFileName.ToLower.Contains(".xlsx") Then
                     merger.Format = "Excel2007"
                 Else 
                     merger.Format = "Excel"
@@ -251,7 +251,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ASIcFQX9ZMX0vemqN(ByVal e As Foxtable.ControlEventArgs)
-        Dim name As String = e.Sender.text.trim
+        Dim name As String = Replace(e.Sender.text.trim, "'", "''")
         Dim filter As String
         Dim fiedA As String() = {"岗位", "需求部门分组"}
         Dim parts As List(Of String) = new List(Of String)()
