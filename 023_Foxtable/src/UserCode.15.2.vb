@@ -13,7 +13,7 @@ Partial Public Module UserCode
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
         Else
             ' This keeps rows whose fullName contains the typed text anywhere.
-            Tables(e.Form.Name & "_Table1").Filter = "fullName like '%" & e.Sender.Text & "%'"
+            Tables(e.Form.Name & "_Table1").Filter = "fullName like '%" & EscapeLikeFilterText(e.Sender.Text) & "%'"
         End If
 
     End Sub
