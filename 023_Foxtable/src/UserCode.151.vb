@@ -105,6 +105,7 @@ Partial Public Module UserCode
     Sub A0eOIkjEBZDwJhDVb(e As Foxtable.ControlEventArgs) '调入按鈕
         ' This moves the current row to one position above where it is and saves it so the new
         ' order persists.
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse Tables(e.Form.Name & "_Table1").Position <= 0 Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Move(Tables(e.Form.Name & "_Table1").Position - 1)
         Tables(e.Form.Name & "_Table1").Current.Save()
     End Sub
@@ -206,7 +207,7 @@ Partial Public Module UserCode
 
         For Each FieldName In FieldNames
 
-            filterX = filterX & " or " & FieldName & " like '" & "%" & keyWord & "%" & "'"
+            filterX = filterX & " or " & FieldName & " like '" & "%" & keyWord.Replace("'", "''") & "%" & "'"
 
         Next
         ' Trimming strips the leading " or " joiner. For example, " or hName like '%x%' or
@@ -221,7 +222,7 @@ Partial Public Module UserCode
 
         Dim provinceKeyWord As String = e.Form.Controls("province").text.trim
         If provinceKeyWord <> "" Then
-            ListFilter.Add("province like '%" & provinceKeyWord & "%'")
+            ListFilter.Add("province like '%" & provinceKeyWord.Replace("'", "''") & "%'")
         End If
 
         ' Conditions are joined with AND. With no conditions the filter is empty and every loaded
@@ -352,10 +353,10 @@ Partial Public Module UserCode
         ' The filter works on rows already loaded and matches the text box value in any of the
         ' four fields.
         Dim MyTable As Table = Tables(e.Form.Name & "_table1")
-        MyTable.Filter = " 员工姓名  like '%" & e.Form.Controls("textbox1").text & "%' or " &
-            " 省份  like '%" & e.Form.Controls("textbox1").text & "%' or " &
-            " 城市 Like '%" & e.Form.Controls("textbox1").text & "%' or " &
-            " 公司邮箱 Like '%" & e.Form.Controls("textbox1").text & "%' "
+        MyTable.Filter = " 员工姓名  like '%" & e.Form.Controls("textbox1").text.Replace("'", "''") & "%' or " &
+            " 省份  like '%" & e.Form.Controls("textbox1").text.Replace("'", "''") & "%' or " &
+            " 城市 Like '%" & e.Form.Controls("textbox1").text.Replace("'", "''") & "%' or " &
+            " 公司邮箱 Like '%" & e.Form.Controls("textbox1").text.Replace("'", "''") & "%' "
     End Sub
 
     Sub AlwdmQyPr6z6Vh0eX(e As Foxtable.ControlEventArgs) '上移按钮
