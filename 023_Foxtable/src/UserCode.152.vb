@@ -43,6 +43,10 @@ Partial Public Module UserCode
         Dim filePath As String
         Dim proc As Foxtable.Process
         Dim rmb As Row = Tables("市场安排总览_查看岗前人员_Table1").Current
+        If rmb Is Nothing Then
+            MsgBox("没有数据")
+            Return
+        End If
         Dim position As String = rmb.Item("职位")
         ' Positions classed as 非销售 may not open resumes.
         If Functions.Execute("简历库判断销售非销售", position) = "非销售" Then
