@@ -64,7 +64,7 @@ Partial Public Module UserCode
 
     Public Sub A6Tw8X8MWyw3yWxPk(ByVal e As ControlEventArgs)
         ' Empty text gives '%%', which matches every row with a value in either column.
-        Tables("劳资模块_人员离职_离职管理_table1").Filter = "  工号  Like '%" & e.Form.Controls("查询").text & "%' or 姓名  Like '%" & e.Form.Controls("查询").text & "%'   "
+        Tables("劳资模块_人员离职_离职管理_table1").Filter = "  工号  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%' or 姓名  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%'   "
     End Sub
     Public Sub ADqfAqT0fKuMt6qAJ(ByVal e As ControlEventArgs)
         Dim 开工时间 As Date
@@ -100,7 +100,7 @@ Partial Public Module UserCode
 
 
         '过滤
-        Tables(e.Form.Name & "_Table1").Filter = "员工编号 like '%" & t & "%' or 员工姓名 like '%" & t & "%'"
+        Tables(e.Form.Name & "_Table1").Filter = "员工编号 like '%" & t.Replace("'", "''") & "%' or 员工姓名 like '%" & t.Replace("'", "''") & "%'"
     End Sub
     Public Sub AhsVc2AhgC9WZHRJP(ByVal e As ControlEventArgs)
         With e.Sender
@@ -297,7 +297,7 @@ Partial Public Module UserCode
         Dim strList() as string = new string(){"storageName","hName","staffName","staffId"}
         Dim Col as string
         For Each Col In strList
-            str = str   & " or " & Col & " like '%" & t & "%'"
+            str = str   & " or " & Col & " like '%" & t.Replace("'", "''") & "%'"
         Next
         ' Every term is added with a leading " or ", so the first "or" is trimmed off. The string
         ' ends in "%'", so the end is left untouched. With text "abc" the result starts "
