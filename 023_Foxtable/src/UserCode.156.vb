@@ -54,7 +54,7 @@ Partial Module UserCode
 
             ' Every pass puts " or " in front, so the joined string starts with a spare "or". For
             ' "A1" the result is "cCusCode like '%A1%' or cCusName like '%A1%'".
-            str = str & " or " & name & " like '%" & text & "%'"
+            str = str & " or " & name & " like '%" & Replace(text, "'", "''") & "%'"
 
         Next
 
@@ -247,7 +247,7 @@ Partial Module UserCode
         Dim staffFliter As Object = e.Form.Controls("staff")
 
         If staffFliter.text.trim <> "" Then
-            filter = "(staffId like '%" & staffFliter.text.trim & "%' or staffName like '%" & staffFliter.text.trim & "%')"
+            filter = "(staffId like '%" & Replace(staffFliter.text.trim, "'", "''") & "%' or staffName like '%" & Replace(staffFliter.text.trim, "'", "''") & "%')"
             ls.Add(filter)
         End If
         staffFliter = Nothing
@@ -255,14 +255,14 @@ Partial Module UserCode
 
         Dim comFliter As Object = e.Form.Controls("company")
         If comFliter.Value IsNot Nothing And comFliter.value <> "全部" Then
-            filter = "company =  '" & comFliter.Value & "'"
+            filter = "company =  '" & Replace(CStr(comFliter.Value), "'", "''") & "'"
             ls.Add(filter)
         End If
         comFliter = Nothing
 
         Dim fcomFliter As Object = e.Form.Controls("formerCompany")
         If fcomFliter.Value IsNot Nothing And fcomFliter.value <> "全部" Then
-            filter = "formerCompany = '" & fcomFliter.Value & "'"
+            filter = "formerCompany = '" & Replace(CStr(fcomFliter.Value), "'", "''") & "'"
             ls.Add(filter)
         End If
         fcomFliter = Nothing
