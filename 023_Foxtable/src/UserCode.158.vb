@@ -15,7 +15,7 @@ Partial Module UserCode
         Dim filter As String = ""
         Dim a() As String = {"firstSalor", "secondSalor", "thirdSalor"}
         For Each item As String In a
-            filter &= " or " & item & " like '%" & s & "%'"
+            filter &= " or " & item & " like '%" & s.Replace("'", "''") & "%'"
         Next
         ' Trim drops the leading space, then the "o" and the "r" of the first " or ", leaving a
         ' valid expression. For example, " or firstSalor like '%a%' or ..." becomes " firstSalor
@@ -152,7 +152,7 @@ Partial Module UserCode
         Dim filter As String = ""
         Dim a() As String = {"postNum", "orderId", "yyNum", "goodsTitle"}
         For Each item As String In a
-            filter &= " or " & item & " like '%" & s & "%'"
+            filter &= " or " & item & " like '%" & s.Replace("'", "''") & "%'"
         Next
         ' This trims the leading " or " the same way as the salesperson filter, so the expression
         ' starts at "postNum like".
@@ -176,7 +176,7 @@ Partial Module UserCode
 
     Public Sub AYMRkZWUJOAFEK2pi(ByVal e As Foxtable.ControlEventArgs)
         ' The current row moves to the first match by hospital name and is highlighted in red.
-        Foxtable.OO_00oOO.Tables("内勤模块_终端客户管理_table1").Position = Foxtable.OO_00oOO.Tables("内勤模块_终端客户管理_table1").FindRow("  终端医院名称 like '%" & e.Form.Controls("TextBox1").text & "%' ")
+        Foxtable.OO_00oOO.Tables("内勤模块_终端客户管理_table1").Position = Foxtable.OO_00oOO.Tables("内勤模块_终端客户管理_table1").FindRow("  终端医院名称 like '%" & (e.Form.Controls("TextBox1").text & "").Replace("'", "''") & "%' ")
         Foxtable.OO_00oOO.Tables("内勤模块_终端客户管理_table1").DataTable.SysStyles("CurrentRow").BackColor = Color.Red
         Foxtable.OO_00oOO.Tables("内勤模块_终端客户管理_table1").ListMode = True
     End Sub
@@ -200,6 +200,8 @@ Partial Module UserCode
         Dim groupName, rightName, roleKey As String
         If Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table2").Current Is Nothing Then
             MessageBox.Show("尚未选中角色!")
+        ElseIf Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table1").Current Is Nothing Then
+            MessageBox.Show("尚未选中权限!")
         Else
             groupName = Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table1").Current("分组")
             Dim moduleName As String = Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table1").Current("模块")
@@ -209,12 +211,12 @@ Partial Module UserCode
                 ' The key looks like "【group_module_window_right】". It is built only when all four
                 ' parts are non-empty.
                 roleKey = "【" & groupName & "_" & moduleName & "_" & windowName & "_" & rightName & "】"
+                ' Replace removes every occurrence of the key from the permission set, and Save writes
+                ' the change at once.
+                Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table2").Current("权限集") = Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table2").Current("权限集").replace(roleKey, "")
+                Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table2").Save()
+                MessageBox.Show("成功从该权限中移除该角色!")
             End If
-            ' Replace removes every occurrence of the key from the permission set, and Save writes
-            ' the change at once.
-            Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table2").Current("权限集") = Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table2").Current("权限集").replace(roleKey, "")
-            Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table2").Save()
-            MessageBox.Show("成功从该权限中移除该角色!")
         End If
     End Sub
 
