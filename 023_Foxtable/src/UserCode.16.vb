@@ -99,7 +99,7 @@ End Sub
     End Sub
     
     Sub AzdbzkbhnUr684FgR(ByVal e As Foxtable.ControlEventArgs)
-        Foxtable.Tables(e.Form.Name & "_Table1").Filter="  员工编号  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 员工姓名  Like '%" &     e.Form.Controls("TextBox1").text &  "%'     "
+        Foxtable.Tables(e.Form.Name & "_Table1").Filter="  员工编号  Like '%" & Replace(CStr(e.Form.Controls("TextBox1").text), "'", "''") & "%'  or 员工姓名  Like '%" &     Replace(CStr(e.Form.Controls("TextBox1").text), "'", "''") &  "%'     "
         
     End Sub
     
@@ -124,6 +124,7 @@ End Sub
         Dim Sheetx As Foxtable.XLS.Sheet = Book1.Sheets(0)
         ' This is paired with ResumeRedraw after the loop.
         Foxtable.Tables(e.Form.Name & "_Table1").StopRedraw()  ' 停止绘制以提高性能
+        Try
         
     Dim implantsExcel As String()={
             "日期",
@@ -136,7 +137,7 @@ End Sub
             
      Foxtable.Forms("进度条").Show(Integer.MaxValue,Integer.MaxValue)
             Dim ProgressBar1 As Foxtable.WinForm.ProgressBar = Foxtable.Forms("进度条").Controls("ProgressBar1")
-            ProgressBar1.Maximum = Sheetx.Rows.Count-1
+            ProgressBar1.Maximum = Sheetx.Rows.Count
             ProgressBar1.Minimum = 1
             ProgressBar1.Value = 1
             
@@ -162,8 +163,10 @@ End Sub
              
         Next
         
+        Finally
         Foxtable.Tables(e.Form.Name & "_Table1").ResumeRedraw()
         Foxtable.Forms("进度条").Close()
+        End Try
         MessageBox.Show("文件已导入")
         
         Else 
@@ -179,7 +182,7 @@ End Sub
     
     Sub An8QHM9ex1KcxS2nI(ByVal e As Foxtable.ControlEventArgs)
            '全列搜索
-    Dim s As String = e.Sender.Text
+    Dim s As String = Replace(CStr(e.Sender.Text), "'", "''")
     
     Dim result = "" 
     Dim searchCols = {"hName","staffName","staffId"}
@@ -292,7 +295,7 @@ End Sub
     '保证我计算需要标准天数,也就是我提成比例和标准天数才能计算
      Dim standardDay As Integer = e.Form.Controls("standardDay").Value
          ' 检查我的文本框值是否有效
-     If standardDay > 0 And e.Sender.Text >= 0 Then 
+     If standardDay > 0 AndAlso e.Sender.Text <> "" AndAlso e.Sender.Text >= 0 Then 
      ' For example, 30 entered with 20 standard days gives 1.5.
      e.Form.Controls("commissionRatio").Value = Math.Round(e.Sender.Text / standardDay, 2)
      End If
