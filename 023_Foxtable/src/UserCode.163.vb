@@ -178,7 +178,7 @@ Public Module UserCode
             ' 允许列单元格合并
             .AllowMerge = True
         End With
-        With Tables("薪资模块_统计_Table1")
+        With Tables(e.Form.Name & "_table1")
 
             ' 清除可能存在的分类汇总组
             .SubtotalGroups.Clear()
