@@ -30,7 +30,12 @@ Partial Public Module UserCode
 		smtp.UseDefaultCredentials = False
 		smtp.Credentials = New NetworkCredential("notice@company.example", "<SMTP_PASSWORD>")
 		'发送邮件
-		smtp.Send(msg)
+		Try
+			smtp.Send(msg)
+		Finally
+			msg.Dispose()
+			smtp.Dispose()
+		End Try
 		' Send throws an exception on failure, so the message and the close only happen after a
 		' successful send.
 		MessageBox.Show("协作系统开通通知发送成功!")
@@ -343,9 +348,8 @@ Partial Public Module UserCode
 		Dim dr As Foxtable.DataRow = dt.AddNew
 		dr("分类") = "校园招聘"	
 		dt.Save		
-		' The new row is found again by its blank 职位 and its 分类 after saving. This relies on it
-		' being the only such row.
-		dim dr2 as Foxtable.DataRow = dt.SQLFind("职位 is null and 分类 = '校园招聘'", "", 0)
+		' The new row itself is used after saving, since Save fills in its _Identify.
+		dim dr2 as Foxtable.DataRow = dr
 		Vars("官网招聘编辑传递ID") = dr2("_Identify")
 		Vars("官网招聘编辑传递表名") = "CMS_JOBS"
 		Forms("官网招聘模块岗位编辑").Show(Integer.MaxValue, Integer.MaxValue)
