@@ -39,7 +39,7 @@ Partial Public Module UserCode
         Dim table As Foxtable.Table = Tables(e.Form.Name & "_Table1")
         Dim parm As String = e.Form.Controls("parm").Text
         If parm <> "" Then
-            table.Filter = "SupplyName like '%" & parm & "%' or sendPlace like '%" & parm & "%' "
+            table.Filter = "SupplyName like '%" & parm.Replace("'", "''") & "%' or sendPlace like '%" & parm.Replace("'", "''") & "%' "
         else
             ' When the search box is empty, the filter 1=1 shows all rows.
             table.Filter = "1=1 "
@@ -136,13 +136,11 @@ Partial Public Module UserCode
     Sub AhtzHSrdZ7rbxb5Zq(ByVal e As Foxtable.ControlEventArgs)
         Dim parm As String = e.Form.Controls("parm").Text
         Dim table As Foxtable.Table = Tables(e.Form.Name & "_Table1")
-        table.Filter = "storageName like '%" & parm & "%' or managerStaffName like '%" & parm & "%' or createName like '%" & parm & "%' "       
+        table.Filter = "storageName like '%" & parm.Replace("'", "''") & "%' or managerStaffName like '%" & parm.Replace("'", "''") & "%' or createName like '%" & parm.Replace("'", "''") & "%' "       
     End Sub
 
     Sub A7k6IZF9uVSYPYyHj(ByVal e As Foxtable.ControlEventArgs)
         Dim table As Foxtable.Table = Tables(Vars.Var("通用模块_数据导入_表名"))
-        DataTables(Vars.Var("通用模块_数据导入_表名")).DeleteFor("  ")
-        DataTables(Vars.Var("通用模块_数据导入_表名")).load()
         '选择导入
         Dim isDele As String
         Dim ExcelTable As Foxtable.Table = e.Form.Controls("Table1").Table        
@@ -160,6 +158,8 @@ Partial Public Module UserCode
                     Exit Sub
                 End If
             Next
+            DataTables(Vars.Var("通用模块_数据导入_表名")).DeleteFor("  ")
+            DataTables(Vars.Var("通用模块_数据导入_表名")).load()
             progresBar1.Visible = True
             progresBar1.Maximum = sheet.Rows.Count - 1
             ' Sheet row 0 holds the headers, so data starts at row 1.
@@ -193,6 +193,8 @@ Partial Public Module UserCode
             Else
                 Dim x As DialogResult = MessageBox.Show("是否只导入匹配字段?", "询问", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If x = DialogResult.Yes Then
+                    DataTables(Vars.Var("通用模块_数据导入_表名")).DeleteFor("  ")
+                    DataTables(Vars.Var("通用模块_数据导入_表名")).load()
                     progresBar1.Visible = True
                     progresBar1.Maximum = sheet.Rows.Count - 1
                     For i As Integer = 1 To sheet.Rows.Count - 1
@@ -210,12 +212,12 @@ Partial Public Module UserCode
         End If
 
         table.DataTable.Save()
-        ' This builds one condition over all columns. Columns with a default value must be null or
-        ' differ from their own column name, and all other columns must be null. Rows matching the
-        ' condition are deleted after saving.
+        ' This builds one condition over all columns. Columns with a default value must hold it or
+        ' be null, and all other columns must be null. Rows matching the condition are deleted
+        ' after saving.
         For Each col As Foxtable.Col In Tables(Vars.Var("通用模块_数据导入_表名")).Cols
             If col.DataCol.DefaultValue>"" Then
-                isDele = isDele & "and (" & col.Name & " <> '" & col.Name & "' or " & col.Name & " is null )"
+                isDele = isDele & "and (" & col.Name & " = '" & Replace(col.DataCol.DefaultValue & "", "'", "''") & "' or " & col.Name & " is null )"
             Else
                 isDele = isDele & "and " & col.Name & " is null "
             End IF
@@ -229,11 +231,11 @@ Partial Public Module UserCode
     End Sub
 
     Sub A2UWP8swlvsGtRMa3(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_table1").Filter = "公司邮箱 like '%" & e.Sender.text & "%'  or 员工编号 like '%" & e.Sender.text & "%' or 员工姓名 like '%" & e.Sender.Text & "%' " 
+        Tables(e.Form.Name & "_table1").Filter = "公司邮箱 like '%" & e.Sender.text.Replace("'", "''") & "%'  or 员工编号 like '%" & e.Sender.text.Replace("'", "''") & "%' or 员工姓名 like '%" & e.Sender.Text.Replace("'", "''") & "%' " 
     End Sub
 
     Sub AACj7MSIjnSRu2B3h(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter  = "  医院名称  Like '%" & e.Form.Controls("TextBox1").text & "%'      "        
+        Tables(e.Form.Name & "_Table1").Filter  = "  医院名称  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'      "        
     End Sub
 
     Sub AOXztukPpkeRZBTk5(ByVal e As Foxtable.ControlEventArgs)        
