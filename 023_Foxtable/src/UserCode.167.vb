@@ -146,6 +146,7 @@ end if
 	Public Sub A0BuIidticskOfUrr(ByVal e As Foxtable.ControlEventArgs) '工具栏选项单击 : 上传附件
 Dim tb = Foxtable.OO_00oOO.Tables(e.Form.Name &"_Table1")
 Dim cur=tb.current
+If cur Is Nothing Then Exit Sub
 ' A current row is required; its id becomes parentId of every uploaded file row, so the upload
 ' lands under the selected folder.
 Dim id as integer=cur("id")
@@ -249,6 +250,7 @@ End Sub
 		' message.
 		OO_00oOO.Vars("发件人")= ""
 		OO_00oOO.Vars("收件人")= ""
+		OO_00oOO.Vars("抄送人")= ""
 		OO_00oOO.Vars("密抄")= ""
 		OO_00oOO.Vars("邮件标题")= ""
 		OO_00oOO.Vars("邮件内容")= ""
