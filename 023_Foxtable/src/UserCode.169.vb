@@ -113,7 +113,7 @@ Public Module UserCode
 
         Else
 
-            Tables(e.Form.Name & "_Table1").Filter = "  通讯电话  like '%" & e.Sender.Text & "%' or  公司电话  like '%" & e.Sender.Text & "%' or  城市  like '%" & e.Sender.Text & "%' or 省份  like '%" & e.Sender.Text & "%' or  员工编号  like '%" & e.Sender.Text & "%' or 员工姓名  like '%" & e.Sender.Text & "%' or 公司邮箱 like '%" & e.Sender.Text & "%'  or 协调人员 like '%" & e.Sender.Text & "%'   "
+            Tables(e.Form.Name & "_Table1").Filter = "  通讯电话  like '%" & Replace(CStr(e.Sender.Text), "'", "''") & "%' or  公司电话  like '%" & Replace(CStr(e.Sender.Text), "'", "''") & "%' or  城市  like '%" & Replace(CStr(e.Sender.Text), "'", "''") & "%' or 省份  like '%" & Replace(CStr(e.Sender.Text), "'", "''") & "%' or  员工编号  like '%" & Replace(CStr(e.Sender.Text), "'", "''") & "%' or 员工姓名  like '%" & Replace(CStr(e.Sender.Text), "'", "''") & "%' or 公司邮箱 like '%" & Replace(CStr(e.Sender.Text), "'", "''") & "%'  or 协调人员 like '%" & Replace(CStr(e.Sender.Text), "'", "''") & "%'   "
 
         End If
     End Sub
@@ -263,7 +263,7 @@ Public Module UserCode
                     ' editor end up in 内容.
                     e.Form.Controls("WebBrowser1").basecontrol.Document.Window.Frames(0).Document.body.InnerHtml = e.Form.Controls("内容").text
 
-                    e.Form.Controls("WebBrowser1").enabled = False
+                    e.Form.Controls("WebBrowser1").enabled = True
 
                     Vars.Var("编辑器校验") = 1
 
