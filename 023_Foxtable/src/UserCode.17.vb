@@ -51,7 +51,7 @@ End Sub
 
 
 Sub AvfXmfbLsOrgBUr1w(ByVal e As Foxtable.ControlEventArgs)
-        Dim text As String = e.Form.Controls("筛选").text
+        Dim text As String = Replace(e.Form.Controls("筛选").text & "", "'", "''")
         Tables(e.Form.Name & "_Table1").Filter = "员工编号 like '%" & text & "%' or 员工姓名 like '%" & text & "%'"
 
 End Sub
