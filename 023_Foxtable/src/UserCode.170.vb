@@ -9,7 +9,7 @@ Partial Public Module UserCode
 		Dim days As Integer = e.Form.Controls("standardDay").Value
 		' The check on days prevents division by zero. With Text "300" and standardDay 22, the
 		' ratio is 300 / 22 = 13.636…, stored as 13.64.
-		If days > 0 And e.Sender.Text >= 0 Then
+		If days > 0 AndAlso e.Sender.Text <> "" AndAlso e.Sender.Text >= 0 Then
 			e.Form.Controls("commissionRatio").Value = Math.Round(e.Sender.Text / days, 2)
 		End If
 	End Sub
@@ -112,7 +112,7 @@ Partial Public Module UserCode
 		Dim days As Integer = e.Form.Controls("standardDay").Value
 		' Same rule as the commissionRatio handler, written to commissionRatio3. Example: 300 / 22
 		' gives 13.64.
-		If days > 0 And e.Sender.Text >= 0 Then
+		If days > 0 AndAlso e.Sender.Text <> "" AndAlso e.Sender.Text >= 0 Then
 			e.Form.Controls("commissionRatio3").Value = Math.Round(e.Sender.Text / days, 2)
 		End If
 	End Sub
