@@ -12,8 +12,6 @@ Partial Public Module UserCode
         Dim impTab,table As Foxtable.Table
         Dim pb As Foxtable.WinForm.ProgressBar
         impTab=Foxtable.Tables.Item(Foxtable.Vars.Var("通用模块_数据导入_表名"))  
-        Foxtable.DataTables.Item(Foxtable.Vars.Var("通用模块_数据导入_表名")).DeleteFor("  ")
-        Foxtable.DataTables.Item(Foxtable.Vars.Var("通用模块_数据导入_表名")).load
         table=e.Form.Controls("Table1").Table    '获取窗体上面的Table控件对象
         Dim xlsPath As String
         xlsPath = e.Form.Controls("TextBox1").value
@@ -38,14 +36,20 @@ Partial Public Module UserCode
                        Exit Sub
                     End If                
                     For n As Integer = 0 To sheet.Cols.Count - 1
-                        If sheet(0,n).Value = row.Item("来源字段") Then
+                        If sheet(0,n).Value = row.Item("来源字段") AndAlso Not mappingkey.ContainsKey(i2) Then
                             MsgBox(i2 & " " & n)
                             mappingkey.Add(i2,n)
-                            i2=i2+1
                         End If                
                     Next
+                    If Not mappingkey.ContainsKey(i2) Then
+                       MessageBox.Show("字段匹配未完成!")
+                       Exit Sub
+                    End If
+                    i2=i2+1
                 Next  
                            
+                 Foxtable.DataTables.Item(Foxtable.Vars.Var("通用模块_数据导入_表名")).DeleteFor("  ")
+                 Foxtable.DataTables.Item(Foxtable.Vars.Var("通用模块_数据导入_表名")).load
                  pb.Visible = True
                  pb.Maximum = sheet.Rows.Count - 1
                  ' Row 0 holds the headers used for matching, so data starts at row 1 in both
@@ -55,8 +59,7 @@ Partial Public Module UserCode
                      row2 = impTab.AddNew
                      For j As Integer = 0 To table.Rows.Count - 1
                             ' The mapping row's column at index 1 gives the target column name.
-                            ' mappingkey.Item(j) throws KeyNotFoundException when fewer headers
-                            ' matched than there are mapping rows.
+                            ' mappingkey.Item(j) holds the sheet column matched for mapping row j.
                             row2.Item(table.Rows.Item(j).Item(1))=sheet(i,mappingkey.Item(j)).Value
                      Next
                      pb.Value = i
@@ -80,6 +83,8 @@ Partial Public Module UserCode
                     Exit Sub
                 ElseIf MessageBox.Show("是否只导入匹配字段?", "询问", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = 
                         Windows.Forms.DialogResult.Yes Then 
+                    Foxtable.DataTables.Item(Foxtable.Vars.Var("通用模块_数据导入_表名")).DeleteFor("  ")
+                    Foxtable.DataTables.Item(Foxtable.Vars.Var("通用模块_数据导入_表名")).load
                     pb.Visible = True
                     pb.Maximum = sheet.Rows.Count - 1
                     For i As Integer = 1 To sheet.Rows.Count - 1
@@ -100,7 +105,7 @@ Partial Public Module UserCode
                     ' A column with a default value is not null on a new row, so it gets a
                     ' different clause from the plain is null test.
                     If col.DataCol.DefaultValue>"" Then
-                         sql = sql & "and (" & col.Name & " <> '" & col.Name & "' or " & col.Name & " is null )"
+                         sql = sql & "and (" & col.Name & " = '" & Replace(col.DataCol.DefaultValue & "", "'", "''") & "' or " & col.Name & " is null )"
                     Else
                          sql = sql & "and " & col.Name & " is null " 
                     End If
@@ -247,6 +252,10 @@ Partial Public Module UserCode
     End Sub
 
     Sub Ajlek7gFtRKzrIIvh(ByVal e As Foxtable.ControlEventArgs) '事件响应: 按钮被用户单击(按钮 yeL7phmA5iPFvDqz0;事件 删除)
+        If Tables.Item("编辑快递单_Table1").Current Is Nothing Then
+            MsgBox("请先选中行")
+            Exit Sub
+        End If
         Tables.Item("编辑快递单_Table1").Current.Delete()
     End Sub
 
@@ -324,6 +333,10 @@ Partial Public Module UserCode
     End Sub
 
     Sub AejkdIkiI53B8fvJN(ByVal e As Foxtable.ControlEventArgs) '事件响应: 按钮被用户单击(按钮 UerPGx7T3l3tJqP3X; 列 开发状态;事件 保存)
+        If Tables.Item(e.Form.Name & "_Table4").Current Is Nothing Then
+            MsgBox("请先选中行")
+            Exit Sub
+        End If
         Tables.Item(e.Form.Name & "_Table4").Current.Item("开发状态") = "开发中"
         Tables.Item(e.Form.Name & "_Table4").Current.Save
     End Sub
@@ -352,7 +365,9 @@ Partial Public Module UserCode
 
     Sub AZgNaXLOAcxthIKCX(ByVal e As Foxtable.ControlEventArgs) '事件响应: 按钮被用户单击(按钮 fSdXM4ULbmAV318zD;事件 绑定数据)
        for i as integer =1 To 12
-           Tables.Item(e.Form.Name & "_Table1").DataTable.DataCols.Add("m"&i, GetType(String ), 50)
+           If Not Tables.Item(e.Form.Name & "_Table1").DataTable.DataCols.Contains("m"&i) Then
+               Tables.Item(e.Form.Name & "_Table1").DataTable.DataCols.Add("m"&i, GetType(String ), 50)
+           End If
         Next   
         Dim table as Foxtable.Table = Tables.Item(e.Form.Name & "_Table1")
         Dim cols2 As String() = {"Jan", "Feb", "Mar", "Apr", "May", "Jun", "Jul", "Aug", "Sep", "Oct", "Nov", "Decs"}
