@@ -177,11 +177,13 @@ Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = "id is not null and month
         ' Only users who pass the ZMQX permission check can add rows.
         If Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑") Then
             Tables(e.Form.Name & "_Table1").InsertNew()
-            ' The new row's 经理, 省份 and 区域 are copied from the row right after it.
+            ' The new row's 经理, 省份 and 区域 are copied from the row right after it, when there is one.
             Dim i As Integer = Tables(e.Form.Name & "_Table1").Current.Index
+            If i + 1 < Tables(e.Form.Name & "_Table1").Rows.Count Then
             Tables(e.Form.Name & "_Table1").Current("经理") = Tables(e.Form.Name & "_Table1").Rows(i + 1)("经理")
             Tables(e.Form.Name & "_Table1").Current("省份") = Tables(e.Form.Name & "_Table1").Rows(i + 1)("省份")
             Tables(e.Form.Name & "_Table1").Current("区域") = Tables(e.Form.Name & "_Table1").Rows(i + 1)("区域")
+            End If
             Tables(e.Form.Name & "_Table1").Save()
         Else
             MessageBox.Show("您好,您没有权限")
