@@ -20,11 +20,11 @@ Partial Public Module UserCode
                 Dim 地址 As String = Tables("直销系统_快递管理").Current("收件地址")
                 ' The address splits on 省, 市 and 区. The 区 search starts at 市, so any earlier 区 is
                 ' skipped. For example, "甲省乙市丙区…" gives 甲, 乙 and 丙.
-                If 地址.Contains("省") And 地址.Contains("市") And 地址.Contains("区") Then
+                If 地址.Contains("省") And 地址.Contains("市") And 地址.Contains("区") AndAlso 地址.IndexOf("区", 地址.IndexOf("市")) >= 0 Then
                     Tables("直销系统_快递管理").Current("收件省") = 地址.Substring(0, 地址.IndexOf("省"))
                     Tables("直销系统_快递管理").Current("收件市") = 地址.Substring(地址.IndexOf("省") + 1, 地址.IndexOf("市") - 地址.IndexOf("省") - 1)
                     Tables("直销系统_快递管理").Current("收件区") = 地址.Substring(地址.IndexOf("市") + 1, 地址.IndexOf("区", 地址.IndexOf("市")) - 地址.IndexOf("市") - 1)
-                ElseIf 地址.Contains("市") And 地址.Contains("区") Then
+                ElseIf 地址.Contains("市") And 地址.Contains("区") AndAlso 地址.IndexOf("区", 地址.IndexOf("市")) >= 0 Then
                     Tables("直销系统_快递管理").Current("收件市") = 地址.Substring(0, 地址.IndexOf("市"))
                     Tables("直销系统_快递管理").Current("收件区") = 地址.Substring(地址.IndexOf("市") + 1, 地址.IndexOf("区", 地址.IndexOf("市")) - 地址.IndexOf("市") - 1)
                 End If
