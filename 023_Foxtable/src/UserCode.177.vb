@@ -46,7 +46,7 @@ Partial Public Module UserCode
         Dim flist As New List(Of String)
         If keyword <> "" Then
             For Each f1 As String In field
-                filter += " or " + f1 + " like '%" + keyword + "%'"
+                filter += " or " + f1 + " like '%" + keyword.Replace("'", "''") + "%'"
             Next
             filter = "(" + filter.Trim().Trim("o").Trim("r") + ")"
             flist.Add(filter)
@@ -127,7 +127,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ATuNJuEuKpprGd3n7(e As Foxtable.ControlEventArgs)
-        Dim keyword As String = e.Sender.text
+        Dim keyword As String = Replace(e.Sender.text, "'", "''")
         Dim filter As String
         Dim field() As String = {"省", "市"}
         For Each f1 As String In field
@@ -150,7 +150,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AVcc2Mgnc2SwuhgyP(e As Foxtable.ControlEventArgs)
-        Tables("劳资人事_市场分配_Table1").Filter = " 市场负责员工 like '%" & e.Sender.text & "%' "
+        Tables("劳资人事_市场分配_Table1").Filter = " 市场负责员工 like '%" & Replace(e.Sender.text, "'", "''") & "%' "
     End Sub
 
     Public Sub Ay3rmeGcKme6H1Mpv(e As Foxtable.ControlEventArgs)
@@ -213,7 +213,9 @@ Partial Public Module UserCode
 
     Public Sub AznvCxgcDplTqGxV0(e As Foxtable.ControlEventArgs)
         If e.Sender.Text <> "" Then
-            Tables(e.Form.Name & "_Table1").Filter = "姓名 like '%" & e.Sender.Text & "%'"
+            Tables(e.Form.Name & "_Table1").Filter = "姓名 like '%" & Replace(CStr(e.Sender.Text), "'", "''") & "%'"
+        Else
+            Tables(e.Form.Name & "_Table1").Filter = ""
         End If
     End Sub
 
@@ -236,7 +238,7 @@ Partial Public Module UserCode
         Dim filter As String
         Dim field() As String = {"applyNum", "belongedCompany", "inventor", "publishNum", "authNum", "patentName", "priorApplyNum"}
         For Each f1 As String In field
-            filter += " or " + f1 + " like '%" + keyword + "%'"
+            filter += " or " + f1 + " like '%" + keyword.Replace("'", "''") + "%'"
         Next
         filter = filter.Trim().Trim("o").Trim("r")
         Tables(e.Form.Name & "_Table1").Filter = filter
