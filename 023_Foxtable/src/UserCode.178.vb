@@ -107,7 +107,7 @@ Partial Public Module UserCode
     End Sub
 
     Sub AY6o14oexJd0tZbVB(ByVal e As Foxtable.ControlEventArgs)
-        If e.Form.Controls("合计").text<0 then
+        If e.Form.Controls("合计").text <> "" AndAlso e.Form.Controls("合计").text<0 then
             e.Form.Controls("扣款").text=e.Form.Controls("合计").text
         Else
             e.Form.Controls("扣款").text=""
