@@ -13,8 +13,6 @@ Partial Public Module UserCode
 		End If
 		dim dt as table
 		dt=Tables(e.Form.Name+"_Table1")
-		' The grid is cleared first, so each import replaces the previous one.
-		dt.DataTable.DeleteFor("")
 		Dim ofd As New OpenFileDialog
 		Dim filepaths() As String
 		ofd.Filter = "zip文件|*.zip"
@@ -37,6 +35,7 @@ Partial Public Module UserCode
 		else
 			FileSys.CreateDirectory(dirpath)
 		End If
+		Dim cleared As Boolean = False
 		For Each filepath In filepaths
 			Dim divpath As String = ""
 			Dim zip As New Foxtable.ZipFile()
@@ -54,6 +53,11 @@ Partial Public Module UserCode
 				zip.Close()
 				' A missing Div_ file stops the remaining archives, but rows already added stay.
 				Exit For
+			End If
+			' The grid is cleared once a Div_ file is found, so each import replaces the previous one.
+			If Not cleared Then
+				dt.DataTable.DeleteFor("")
+				cleared = True
 			End If
 			zip.Extract(divpath,dirpath+"\"+divpath)
 			zip.Close()
