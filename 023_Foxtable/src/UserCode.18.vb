@@ -83,7 +83,7 @@ Partial Public Module UserCode
     End Sub
     '内勤模块_办事处管理
     Public Sub AFCvmPAIT4qH4tJ5S(ByVal e As Foxtable.ControlEventArgs)
-        Tables("内勤模块_办事处管理_Table1").Filter = "  负责内勤  like '%" & e.Form.Controls("查询").text & "%'  "
+        Tables("内勤模块_办事处管理_Table1").Filter = "  负责内勤  like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%'  "
     End Sub
     '人力模块_招聘管理_V招聘3号_招聘人才库_弹窗
     Public Sub AAVB4K9sHoX9sa7NA(ByVal e As Foxtable.FormEventArgs)
@@ -148,6 +148,7 @@ Partial Public Module UserCode
     '行政模块_MAC地址绑定 行点击-岗位类别=空
     Public Sub An5vH3pqlKSzEqjop(ByVal e As Foxtable.ControlEventArgs)
         If Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑") Then
+            If Tables(e.Form.Name + "_Table1").Current Is Nothing Then Exit Sub
             ' The post category is set to an empty string and saved at once.
             Tables(e.Form.Name + "_Table1").Current("岗位类别") = ""
             Tables(e.Form.Name + "_Table1").Current.Save()
@@ -205,7 +206,7 @@ Partial Public Module UserCode
             Dim aryField = {"matchName", "province", "city"}
             Dim temp As New List(Of String)
             For Each s In aryField
-                temp.Add(s & " like '%" & content & "%'")
+                temp.Add(s & " like '%" & content.Replace("'", "''") & "%'")
             Next
             ' The parentheses keep the three Or tests together before the status clause is joined
             ' with and, e.g. (matchName like '%x%' Or province like '%x%' Or city like '%x%') and
