@@ -30,7 +30,7 @@ Partial Public Module UserCode
         For tables1 = 0 To Tables(e.Form.Name & "_Table1").Cols.Count-1
             list(tables1) = Tables(e.Form.Name & "_Table1").Cols(tables1).Name
         Next
-        s = e.Sender.text
+        s = e.Sender.text.Replace("'", "''")
         For Each cc In list
 
             ' filterstrings starts as Nothing, which concatenates as an empty string. Empty search
@@ -202,7 +202,7 @@ Partial Public Module UserCode
             exit sub
         end if
 
-        Vars.Var("窗口传递参数文本") = "非销离职邮件模板"
+        Vars.Var("窗口传递参数文本") = "非销入职邮件模板"
         forms("通用邮件模板新").show
     End Sub
     Public Sub AkLUWKwZ4ZEZ1spMQ(ByVal e As Foxtable.ControlEventArgs)
@@ -241,7 +241,7 @@ Partial Public Module UserCode
         Dim s As String
         Dim filterstrings As String
         Dim fileds As String() = {"storageName","hName","staffName","staffId"}
-        s = e.Sender.text
+        s = e.Sender.text.Replace("'", "''")
         For Each cc In fileds
 
             filterstrings += " or " & cc & " like '%" & s & "%'"
@@ -293,7 +293,7 @@ Partial Public Module UserCode
         Dim s As String
         Dim filterstrings As String
         Dim fileds As String() = {"province", "city","storageName"}
-        s = e.Sender.text
+        s = e.Sender.text.Replace("'", "''")
         For Each cc In fileds
 
             filterstrings += " or " & cc & " like '%" & s & "%'"
@@ -386,21 +386,20 @@ Partial Public Module UserCode
     End Sub
     Public Sub At74wRgHQN1ZJ7snh(ByVal e As Foxtable.ControlEventArgs)
         '导入医易通数据
-        '删除表数据
-        DataTables("医易网易积分").DeleteFor("  ")
-        DataTables("医易网易积分").Load(True)
-
         Dim openfile As New OpenFileDialog
         openfile.Filter = "Excel文件|*.xls|Excel2007|*.XLSX"
         openfile.Multiselect = True
 
 
         If openfile.ShowDialog = DialogResult.OK Then
+            '删除表数据
+            DataTables("医易网易积分").DeleteFor("  ")
+            DataTables("医易网易积分").Load(True)
             For Each file As String In openfile.FileNames
                 Dim m As New Merger
                 m.SourcePath = file
                 ' Format follows the file extension. Every file must contain a sheet named Sheet1.
-                If file.Contains(".xlsx") Then
+                If file.ToLower().Contains(".xlsx") Then
                     m.Format = "Excel2007"
                 Else
                     m.Format = "Excel"
@@ -431,6 +430,10 @@ Partial Public Module UserCode
         '添加
         Dim t As Table = Tables(e.Form.Name & "_Table1")
         Dim currentRow As Row = t.Current
+        If currentRow Is Nothing Then
+            MsgBox("请先选择一行")
+            Exit Sub
+        End If
         Dim name As String = e.Form.Controls("pathName").text
 
         ' Child path is the parent path plus "/" and the name, and parentId links it to the
@@ -467,7 +470,7 @@ Partial Public Module UserCode
         Dim s As String
         Dim filterstrings As String
         Dim fileds As String() = {"sAssetName", "sFirstDutyName","sAssetNum","sDeviceNum","sStyle","sStyleRemarks","sProductNum"}
-        s = e.Sender.text
+        s = e.Sender.text.Replace("'", "''")
         For Each cc In fileds
 
             filterstrings += " or " & cc & " like '%" & s & "%'"
