@@ -58,7 +58,8 @@ Partial Public Module UserCode
 
     Public Sub A16xoM6P6H4W1VbzK(ByVal e As Foxtable.ControlEventArgs)
 
-        Tables(e.Form.Name & "_table1").Filter = "公司邮箱 like '%" & e.Sender.text & "%'  or 员工编号 like '%" & e.Sender.text & "%' or 员工姓名 like '%" & e.Sender.text & "%' "
+        Dim kw As String = CStr(e.Sender.text).Replace("'", "''")
+        Tables(e.Form.Name & "_table1").Filter = "公司邮箱 like '%" & kw & "%'  or 员工编号 like '%" & kw & "%' or 员工姓名 like '%" & kw & "%' "
     End Sub
 
     Public Sub A5JsyloBRETGDKLb3(ByVal e As Foxtable.ControlEventArgs)
@@ -270,7 +271,7 @@ Partial Public Module UserCode
         Dim columns() As String = {"fullName"}
         '********定义列名结束********
         For Each item As String In columns
-            filter += " or " & item & " like '%" & keyword & "%'"
+            filter += " or " & item & " like '%" & keyword.Replace("'", "''") & "%'"
         Next item
 
         ' The loop prefixes every condition with " or ", so the leading "or" is cut here:
@@ -362,7 +363,7 @@ Partial Public Module UserCode
         Dim columns() As String = {"belongedCompany", "staffName", "staffId"}
         '********定义列名结束********
         For Each item As String In columns
-            filter += " or " & item & " like '%" & keyword & "%'"
+            filter += " or " & item & " like '%" & keyword.Replace("'", "''") & "%'"
         Next item
 
         ' Same as the other search box: this strips the leading "or" left by the first loop pass,
