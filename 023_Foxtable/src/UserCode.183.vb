@@ -101,7 +101,7 @@ OO_00oOO.Vars.Var("编辑权限")="是"
         if e.Form.Controls("结束日期").value IsNot nothing then
             ' Adding one day makes the upper bound the next midnight, so records timed later on
             ' the end date still match.
-            lst.Add("开始时间 <= '" & e.Form.Controls("结束日期").value.adddays(1).Date & "'")
+            lst.Add("开始时间 < '" & e.Form.Controls("结束日期").value.adddays(1).Date & "'")
         end if
         Filter = String.Join(" and ", lst.ToArray())        '使用and拼接列表
 
