@@ -31,7 +31,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AH3oLvcqiL6GJs0lP(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & e.Form.Controls("查询").text & "%'  or  公司邮箱  Like '%" & e.Form.Controls("查询").text & "%' or  员工编号  Like '%" & e.Form.Controls("查询").text & "%'    "
+        Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%'  or  公司邮箱  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%' or  员工编号  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%'    "
     End Sub
 
     Public Sub ANRTO0p472BHS7Os2(ByVal e As Foxtable.ControlEventArgs)
@@ -68,7 +68,7 @@ Partial Public Module UserCode
         If m = 0 Then m = Now.Month
         Flt = Flt & "belongedYear=" & y & " and belongedMonth=" & m
         If name <> "" Then
-            Flt = Flt & "and (staffName like '%" & name & "%' or staffId like '%" & name & "%')"
+            Flt = Flt & "and (staffName like '%" & name.Replace("'", "''") & "%' or staffId like '%" & name.Replace("'", "''") & "%')"
         End If
         tb.Filter = Flt
 
@@ -171,9 +171,8 @@ Partial Public Module UserCode
     EP.FilePath = SF.FileName
 
     EP.Export
-    End If
-
     MessageBox.Show("导出成功")
+    End If
 
     End Sub
 
@@ -197,7 +196,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AnlXwxCxSXBy3DGJi(ByVal e As Foxtable.ControlEventArgs)
-        Tables("内勤模块_手机及卡号管理_Table2").Filter = "  手机号码  like '%" & e.Form.Controls("TextBox1").text & "%'  "
+        Tables("内勤模块_手机及卡号管理_Table2").Filter = "  手机号码  like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'  "
 
 
     End Sub
@@ -219,7 +218,7 @@ Partial Public Module UserCode
             ' "1=1" shows all rows when the search box is empty.
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
         Else
-            Tables(e.Form.Name & "_Table1").Filter = "storageName like '%" & e.Sender.Text & "%' "
+            Tables(e.Form.Name & "_Table1").Filter = "storageName like '%" & e.Sender.Text.Replace("'", "''") & "%' "
         End If
 
     End Sub
@@ -247,7 +246,7 @@ Partial Public Module UserCode
 
         Dim Flu As String = ""
         For Each k As String In key
-            Flu = Flu & " or " & k & " like '%" & Str & "%'"
+            Flu = Flu & " or " & k & " like '%" & Str.Replace("'", "''") & "%'"
         Next
 
 
@@ -263,7 +262,7 @@ Partial Public Module UserCode
 
         Dim Pro As String = e.Form.Controls("province").text.trim
         If Pro <> "" Then
-            Filter.Add("province like '%" & Pro & "%'")
+            Filter.Add("province like '%" & Pro.Replace("'", "''") & "%'")
         End If
 
         ' Clauses are ANDed together; with no clauses the join gives an empty filter string.
@@ -348,7 +347,7 @@ Partial Public Module UserCode
         Dim Text As String, Fields() As String = {"sAssetName", "sAssetNum", "sDeviceNum", "sRemark", "newDeviceNum"}, Flt As New List(Of String), Fld As String
         Text = e.Sender.text
         For Each Fld In Fields
-            Flt.Add(Fld & " like '%" & Text & "%'")
+            Flt.Add(Fld & " like '%" & Text.Replace("'", "''") & "%'")
         Next
         Tables(e.Form.Name & "_Table1").Filter = String.Join(" or ", Flt.ToArray)
 
