@@ -129,6 +129,7 @@ Public Module UserCode
         ' The sheet name carries the chosen date range, so each export can be told apart by the
         ' dates it covers.
         Dim sheetName As String = "网络招聘报表" & CStr(e.Form.Controls("startDate").value) & "-" & CStr(e.Form.Controls("endDate").value)
+        sheetName = sheetName.Replace("/", ".").Replace("\", ".")
         If sd.ShowDialog = DialogResult.OK Then
             Dim flag As New SaveExcelFlags
             flag.RowNumber = True  '保存行号
@@ -305,7 +306,8 @@ Public Module UserCode
 
     Public Sub A9sqBe2OuCBWnhYN4(ByVal e As Foxtable.ControlEventArgs)
         If e.Sender.Text <> "" Then
-            Tables("" & e.Form.Name & "_Table1").Filter = "activity like '%" & e.Sender.Text & "%' or staff_info like '%" & e.Sender.text & "%' "
+            Dim searchText As String = e.Sender.Text.Replace("'", "''")
+            Tables("" & e.Form.Name & "_Table1").Filter = "activity like '%" & searchText & "%' or staff_info like '%" & searchText & "%' "
         Else
             ' "1=1" matches every row, which shows the whole table again.
             Tables("" & e.Form.Name & "_Table1").Filter = "1=1"
