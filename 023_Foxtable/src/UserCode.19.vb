@@ -123,6 +123,7 @@ Partial Public Module UserCode
                 ' When several talent pool records match, only the first one is updated.
                 If resultTable Is Nothing = False And resultTable.DataRows.Count > 0 Then
                     Dim s As String = row("结果")
+                    animal = Nothing
 
                     ' Results shorter than 36 characters leave the nine count columns and 九型结果 as
                     ' they were.
@@ -183,10 +184,11 @@ Partial Public Module UserCode
                         End Select
                     End If
 
-                    ' animal is declared outside the loop. If the result is shorter than 4
-                    ' characters or its ending matches no case, the value left by an earlier row
-                    ' is written here, or Nothing for the first one.
-                    resultTable.DataRows(0)("动物") = animal
+                    ' animal is reset for each row. If the result is shorter than 4
+                    ' characters or its ending matches no case, 动物 is left as it was.
+                    If animal IsNot Nothing Then
+                        resultTable.DataRows(0)("动物") = animal
+                    End If
                     resultTable.Save()
                 End If
 
@@ -325,8 +327,8 @@ Partial Public Module UserCode
         End If
         If e.Form.Controls("结束日期").value IsNot Nothing Then
             ' Adding one day makes the whole end day count. An end date of D gives the bound D+1
-            ' at midnight, and because the test is <=, that exact instant is included too.
-            filters.Add("开始时间 <= '" & e.Form.Controls("结束日期").value.adddays(1).Date & "'")
+            ' at midnight, and because the test is <, that exact instant is excluded.
+            filters.Add("开始时间 < '" & e.Form.Controls("结束日期").value.adddays(1).Date & "'")
         End If
 
         filter = String.Join(" and ", filters.ToArray)
