@@ -138,7 +138,7 @@ Partial Public Module UserCode
         For Each col As String In New String() {"sAssetName"}
             ' sql starts as Nothing, which &= treats as an empty string, so the first pass leaves
             ' one extra " or " at the front.
-            sql &= " or " & col & " like '%" & s & "%'"
+            sql &= " or " & col & " like '%" & s.Replace("'", "''") & "%'"
         Next
         ' Trim() drops the leading space, Trim("o") and Trim("r") then drop the rest of the
         ' leading "or". For example " or sAssetName like '%x%'" becomes " sAssetName like '%x%'".
@@ -219,6 +219,7 @@ Partial Public Module UserCode
         Dim ctn As Foxtable.WinForm.TreeNode
         t = e.Form.Controls("treeView1")
         ctn = t.SelectedNode
+        If ctn Is Nothing Then Exit Sub
 
         ctn.IconFile = "floor.png"
 
@@ -356,6 +357,7 @@ Partial Public Module UserCode
 
     Public Sub AuVH8fEndsVVgWPdJ(ByVal e As Foxtable.ControlEventArgs)
         ' Moves the current row one place down and saves it, so the new order is kept.
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse Tables(e.Form.Name & "_Table1").Position >= Tables(e.Form.Name & "_Table1").Rows.Count - 1 Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Move(Tables(e.Form.Name & "_Table1").Position + 1)
         Tables(e.Form.Name & "_Table1").Current.Save()
     End Sub
