@@ -42,7 +42,7 @@ Partial Public Module UserCode
                 Dim sMerger As New Merger      '创建Merger对象
 
                 sMerger.SourcePath = sisFilename       '设置源文件
-                If sisFilename.Contains(".xlsx") Then '判断文件类型，如果是office2007，则设置格式
+                If sisFilename.ToLower().Contains(".xlsx") Then '判断文件类型，如果是office2007，则设置格式
                     sMerger.Format = "Excel2007"
                 Else '如果不是office2007，则设置普通Excel格式
                     sMerger.Format = "Excel"
@@ -315,6 +315,7 @@ Partial Public Module UserCode
 
     Public Sub AtKa8Sj6rhm5TgtXi(ByVal e As Foxtable.ControlEventArgs)
         '按钮按下的事件
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Delete()
     End Sub
 
@@ -328,6 +329,9 @@ Partial Public Module UserCode
         ' Each customer's files are in a folder named by the current record's customer number.
         ftp.RootDir = "/files.example/web2015/sysfile/客户档案/" & Tables("商务模块_客户档案").Current.Item("客户编号") & "/"
 
+        If CType(e.Form.Controls("ListBox1"), WinForm.ListBox).SelectedIndex < 0 Then
+            Exit Sub
+        End If
         If ftp.FileExists(e.Form.Controls("ListBox1").Selecteditem) Then
             ftp.Delete(e.Form.Controls("ListBox1").Selecteditem)
         End If
