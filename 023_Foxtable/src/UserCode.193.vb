@@ -85,7 +85,7 @@ Partial Public Module UserCode
     Public Sub AaCMrTPSrfw8ock4x(ByVal e As Foxtable.ControlEventArgs)
 
         If e.Sender.Text <> "" Then
-            Tables(e.Form.Name & "_Table1").Filter = "员工姓名 like '%" & e.Sender.Text & "%'"
+            Tables(e.Form.Name & "_Table1").Filter = "员工姓名 like '%" & e.Sender.Text.Replace("'", "''") & "%'"
         Else
             ' "1=1" matches every row, so an empty box shows the whole table.
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
@@ -245,8 +245,8 @@ Partial Public Module UserCode
             ' This expects exactly the form "province@city@district".
             Dim splitStr As String() = s.Split("@")
             e.Form.Controls("收件省").text = splitStr(0)
-            e.Form.Controls("收件市").text = splitStr(1)
-            e.Form.Controls("收件区").text = splitStr(2)
+            If splitStr.Length > 1 Then e.Form.Controls("收件市").text = splitStr(1)
+            If splitStr.Length > 2 Then e.Form.Controls("收件区").text = splitStr(2)
 
         ElseIf s.Contains("省") And s.Contains("市") And s.Contains("区") Then
             ' This takes the text between the markers and leaves the markers out: "A省B市C区" gives
@@ -255,16 +255,16 @@ Partial Public Module UserCode
             e.Form.Controls("收件省").text = s.Substring(0, s.IndexOf("省"))
             e.Form.Controls("收件市").text = s.Substring(s.IndexOf("省") + 1, s.IndexOf("市") - s.IndexOf("省") - 1)
             e.Form.Controls("收件区").text = s.Substring(s.IndexOf("市") + 1, s.IndexOf("区") - s.IndexOf("市") - 1)
-        ElseIf s.Contains("市") And s.Contains("区") Then
+        ElseIf s.Contains("市") And s.IndexOf("区", s.IndexOf("市") + 1) > 0 Then
             e.Form.Controls("收件市").text = s.Substring(0, s.IndexOf("市"))
-            e.Form.Controls("收件区").text = s.Substring(s.IndexOf("市") + 1, s.IndexOf("区") - s.IndexOf("市") - 1)
+            e.Form.Controls("收件区").text = s.Substring(s.IndexOf("市") + 1, s.IndexOf("区", s.IndexOf("市") + 1) - s.IndexOf("市") - 1)
         End If
 
     End Sub
 
     Public Sub AEQAV3l1BpzXBXDUR(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim celValue As String = e.Sender.text()
+        Dim celValue As String = e.Sender.text().Replace("'", "''")
 
         Dim str, col, filterStr As String
         Dim cols As String() = {"staffId", "staffName", "公司邮箱"}
@@ -299,7 +299,12 @@ Partial Public Module UserCode
 
         Client.UseDefaultCredentials = False
         Client.Credentials = New System.Net.NetworkCredential("sender@company.example", "YOUR_PASSWORD")
-        Client.Send(Message)
+        Try
+            Client.Send(Message)
+        Finally
+            Message.Dispose()
+            Client.Dispose()
+        End Try
         MessageBox.Show("发送完毕")
     End Sub
 
@@ -354,7 +359,7 @@ Partial Public Module UserCode
 
     Public Sub AQxiThk1BC2Bu8OwI(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim s2 As String
+        Dim s2 As String = ""
         For Each r2 In Tables("商务模块_客户管理_新增客户_Table1").Rows
             If r2.Item("证照名称") <> "" Then
                 If s2 <> "" Then
@@ -364,13 +369,13 @@ Partial Public Module UserCode
                 End If
             End If
         Next
-        If Tables("商务模块_客户管理_新增客户_Table1").Current IsNot Nothing Then
+        If Tables("商务模块_客户管理_Table1").Current IsNot Nothing Then
             ' Licences are stored as "name|validity" pairs joined by commas, and rows without a
             ' licence name are skipped. The Replace removes the midnight time text that a date
             ' value carries when joined into the string.
             Tables("商务模块_客户管理_Table1").Current.Item("证照") = s2.Replace("00:00:00", "")
+            Tables("商务模块_客户管理_Table1").Current.Save()
         End If
-        Tables("商务模块_客户管理_Table1").Current.Save()
         e.Form.Close()
 
     End Sub
