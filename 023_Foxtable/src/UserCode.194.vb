@@ -60,6 +60,7 @@ Partial Public Module UserCode
 
     Public Sub A1HuJgUsTISEgXr3Y(e As Foxtable.ControlEventArgs)
         '个人模块_年终总结表填报_登记删除
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Delete()
     End Sub
 
@@ -89,6 +90,7 @@ Partial Public Module UserCode
     Public Sub A8ZoXIUIDONjtMcK1(e As Foxtable.ControlEventArgs)
         '人力资源模块_通讯录_多个条件单个输入_搜索按钮
         Dim sText1 As String = e.Form.Controls("条件一").text, sText2 As String = e.Form.Controls("条件二").text, sText3 As String = e.Form.Controls("条件三").text, sText4 As String = e.Form.Controls("条件四").text, sText5 As String = e.Form.Controls("条件五").text, sText6 As String = e.Form.Controls("条件六").text
+        sText1 = Replace(sText1, "'", "''") : sText2 = Replace(sText2, "'", "''") : sText3 = Replace(sText3, "'", "''") : sText4 = Replace(sText4, "'", "''") : sText5 = Replace(sText5, "'", "''") : sText6 = Replace(sText6, "'", "''")
         Dim sField() As String = {"员工编号", "员工姓名", "公司邮箱", "省份", "城市", "劳动合同类型", "人员类别", "职员身份"}
         Dim sFilterOne, sFilterTwo, sFilterThree, sFilterFour, sFilterFive, sFilterSix, sTemp As String
 
