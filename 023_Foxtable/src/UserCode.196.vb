@@ -111,7 +111,7 @@ Partial Public Module UserCode
         Dim t As Foxtable.Table = OO_00oOO.Tables.Item(e.Form.Name & "_Table1")
         ' The same text is matched as a substring against name, staff number and company mailbox.
         ' A row matching any one of them stays visible.
-        t.Filter = "  员工姓名  Like '%" & e.Form.Controls.Item("查询").text & "%'  or  员工编号  Like '%" & e.Form.Controls.Item("查询").text & "%' or 公司邮箱  Like '%" & e.Form.Controls.Item("查询").text & "%'   "
+        t.Filter = "  员工姓名  Like '%" & EscapeLikeFilterText(e.Form.Controls.Item("查询").text) & "%'  or  员工编号  Like '%" & EscapeLikeFilterText(e.Form.Controls.Item("查询").text) & "%' or 公司邮箱  Like '%" & EscapeLikeFilterText(e.Form.Controls.Item("查询").text) & "%'   "
     End Sub
 
     Public Sub AluSst6LkiUQmtF6m(ByVal e As Foxtable.ControlEventArgs)
@@ -303,7 +303,7 @@ Partial Public Module UserCode
 
     Public Sub AOGdEdV1Ua0G7hDHM(ByVal e As Foxtable.ControlEventArgs)
         If e.Sender.Text <> "" Then
-            OO_00oOO.Tables.Item(e.Form.Name & "_Table1").Filter = "staffId like '%" & e.Sender.Text & "%' or staffName like '%" & e.Sender.Text & "%' or province like '%" & e.Sender.Text & "%'"
+            OO_00oOO.Tables.Item(e.Form.Name & "_Table1").Filter = "staffId like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' or staffName like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' or province like '%" & EscapeLikeFilterText(e.Sender.Text) & "%'"
         Else
             ' 1=1 is always true, so an empty search box shows every row again.
             OO_00oOO.Tables.Item(e.Form.Name & "_Table1").Filter = "1=1"
