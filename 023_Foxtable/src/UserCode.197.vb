@@ -82,7 +82,8 @@ Partial Public Module UserCode
             ' A blank filter shows all rows.
             Tables(e.Form.Name & "_Table1").Filter = "  "
         Else
-            Tables(e.Form.Name & "_Table1").Filter = "  通讯电话  like " & "'%" & e.Form.Controls("TextBox1").text & "%'" & " or  公司电话  like " & "'%" & e.Form.Controls("TextBox1").text & "%'" & " or  城市  like " & "'%" & e.Form.Controls("TextBox1").text & "%'" & " or 省份  like " & "'%" & e.Form.Controls("TextBox1").text & "%'" & " or  员工编号  like " & "'%" & e.Form.Controls("TextBox1").text & "%'" & " or 员工姓名  like " & "'%" & e.Form.Controls("TextBox1").text & "%'" & " or 公司邮箱 like " & "'%" & e.Form.Controls("TextBox1").text & "%'" & "  or 协调人员 like " & "'%" & e.Form.Controls("TextBox1").text & "%'" & "   "
+            Dim kw As String = EscapeLikeFilterText(e.Form.Controls("TextBox1").text)
+            Tables(e.Form.Name & "_Table1").Filter = "  通讯电话  like " & "'%" & kw & "%'" & " or  公司电话  like " & "'%" & kw & "%'" & " or  城市  like " & "'%" & kw & "%'" & " or 省份  like " & "'%" & kw & "%'" & " or  员工编号  like " & "'%" & kw & "%'" & " or 员工姓名  like " & "'%" & kw & "%'" & " or 公司邮箱 like " & "'%" & kw & "%'" & "  or 协调人员 like " & "'%" & kw & "%'" & "   "
         End If
 
     End Sub
@@ -169,9 +170,9 @@ Partial Public Module UserCode
             For Each path In openFileDialog1.FileNames
                 merg = New Foxtable.Merger
                 merg.SourcePath = path
-                ' String.Contains is case-sensitive even under Option Compare Text, so only a
-                ' lower-case ".xlsx" path picks the Excel2007 reader.
-                If path.Contains(".xlsx") Then
+                ' String.Contains is case-sensitive even under Option Compare Text, so the path is
+                ' lower-cased before looking for ".xlsx" to pick the Excel2007 reader.
+                If path.ToLower().Contains(".xlsx") Then
                     merg.Format = "Excel2007"
                 Else
                     merg.Format = "Excel"
@@ -191,7 +192,7 @@ Partial Public Module UserCode
         Dim s() As String = {"员工编号", "员工姓名", "部门分组", "公司邮箱"}
         For Each z In s
             ' An empty search text gives like '%%', which matches every non-null value.
-            filter = filter & " or " & z & " like " & "'%" & b & "%'"
+            filter = filter & " or " & z & " like " & "'%" & Replace(b, "'", "''") & "%'"
         Next
         ' The loop leaves the text starting with " or "; Trim drops the spaces, then Trim("o") and
         ' Trim("r") strip the leading "or". Example: " or 员工编号 like '%a%' or ..." becomes "员工编号
