@@ -10,7 +10,7 @@ Partial Public Module UserCode
     Public Sub AUtzxVn84cg76Xz78(ByVal e As Foxtable.ControlEventArgs)
         ' Only normal-status, offline-settlement rows are shown; empty search text matches every
         ' name in that set.
-        Tables(e.Form.Name & "_Table2").Filter = "status='正常' and settleType='线下结算' and realname like '%" & e.Sender.Text & "%' "
+        Tables(e.Form.Name & "_Table2").Filter = "status='正常' and settleType='线下结算' and realname like '%" & e.Sender.Text.Replace("'", "''") & "%' "
     End Sub
     Public Sub AyGLTIkjSYbvsm1j4(ByVal e As Foxtable.ControlEventArgs)
         ' The filter must be set before Load so that only active sales staff with no department
@@ -64,7 +64,7 @@ Partial Public Module UserCode
         Dim fieldName As String
         temp = New String() {"sAssetName", "sFirstDutyName", "sAssetNum", "sDeviceNum", "sStyle", "sStyleRemarks", "sProductNum", "newDeviceNum"}
         For Each fieldName In temp
-            strFilter = strFilter & " or " & fieldName & " Like '%" & wd & "%'"
+            strFilter = strFilter & " or " & fieldName & " Like '%" & wd.Replace("'", "''") & "%'"
         Next
         ' Each field adds an " or " clause, so the text starts with a connector that these trims
         ' strip before the filter is applied.
