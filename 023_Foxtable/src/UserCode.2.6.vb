@@ -22,7 +22,7 @@ Partial Public Module UserCode
         ' earlier ones were added.
         Dim 筛选条件 As String = "1=1 "
         If e.Form.Controls("textBox1").Text <> "" Then
-            筛选条件 += "and (realname like '%" & e.Form.Controls("textBox1").Text & "%' or hospital like '%" & e.Form.Controls("textBox1").Text & "%' ) "
+            筛选条件 += "and (realname like '%" & e.Form.Controls("textBox1").Text.Replace("'", "''") & "%' or hospital like '%" & e.Form.Controls("textBox1").Text.Replace("'", "''") & "%' ) "
         End If
         If e.Form.Controls("comboBox1").Value <> "" Then
             筛选条件 += "and settleType='" & e.Form.Controls("comboBox1").Value & "' "
