@@ -199,7 +199,7 @@ Partial Public Module UserCode
                 m.SourcePath = FileName
 
                 '设置源数据格式
-                If FileName.Contains(".xlsx") Then
+                If FileName.ToLower().Contains(".xlsx") Then
                     m.Format = "Excel2007"
                 Else
                     m.Format = "Excel"
