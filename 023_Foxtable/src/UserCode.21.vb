@@ -107,6 +107,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub A7RX1DCMlEeRLTJVS(e As Foxtable.ControlEventArgs)
+        If Tables("销售模块_新增计划_Table2").Current Is Nothing Then Exit Sub
         Tables("销售模块_新增计划_Table2").Current.Delete()
     End Sub
 
@@ -187,7 +188,8 @@ Partial Public Module UserCode
     Public Sub ArEQwm78opy64Ak8A(e As Foxtable.ControlEventArgs)
         DataTables("商务模块_商业公司进出存").LoadFilter = ""
         DataTables("商务模块_商业公司进出存").Load()
-        ' This first filter only selects which units to collect. It is replaced at 186.
+        ' This first filter only selects which units to collect. The IN filter below replaces it
+        ' when any unit went negative.
         Tables("商务模块_流向管理_商业公司历史进出存_Table1").Filter = " 库存1号<0 or 库存2号<0 or 库存3号<0 or 库存4号<0 or 库存5号<0"
         Dim units As String
         For Each r As Row In Tables("商务模块_流向管理_商业公司历史进出存_Table1").Rows
@@ -201,9 +203,11 @@ Partial Public Module UserCode
         Next
         ' Two units A and B give "('A','B')", so every history row of any unit that ever went
         ' negative is shown, not just the negative rows. A unit appears once per negative row,
-        ' which the IN list tolerates. With no negative rows the list is "()".
-        units = "(" & units & ")"
-        Tables("商务模块_流向管理_商业公司历史进出存_Table1").Filter = " 购货单位  in  " & units & ""
+        ' which the IN list tolerates. With no negative rows the first filter is kept.
+        If units <> "" Then
+            units = "(" & units & ")"
+            Tables("商务模块_流向管理_商业公司历史进出存_Table1").Filter = " 购货单位  in  " & units & ""
+        End If
         Tables("商务模块_流向管理_商业公司历史进出存_Table1").Sort = "购货单位,年,月 asc"
     End Sub
 
@@ -225,7 +229,8 @@ Partial Public Module UserCode
             ' four columns.
             Tables(e.Form.Name & "_Table1").Filter = "  "
         Else
-            Tables(e.Form.Name & "_Table1").Filter = " 办事处编号  like '%" & e.Form.Controls("TextBox1").text & "%' or 省份  like '%" & e.Form.Controls("TextBox1").text & "%'  or 城市  like '%" & e.Form.Controls("TextBox1").text & "%' or 协调人员  like '%" & e.Form.Controls("TextBox1").text & "%'   "
+            Dim txt As String = e.Form.Controls("TextBox1").text.Replace("'", "''")
+            Tables(e.Form.Name & "_Table1").Filter = " 办事处编号  like '%" & txt & "%' or 省份  like '%" & txt & "%'  or 城市  like '%" & txt & "%' or 协调人员  like '%" & txt & "%'   "
         End If
     End Sub
 
@@ -314,6 +319,7 @@ Partial Public Module UserCode
     Public Sub AOCHKiHv8BIIJRIcO(e As Foxtable.ControlEventArgs)
         ' Moves the current row one place down and saves it at once, so the new order persists
         ' without a separate save.
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse Tables(e.Form.Name & "_Table1").Position >= Tables(e.Form.Name & "_Table1").Rows.Count - 1 Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Move(Tables(e.Form.Name & "_Table1").Position + 1)
         Tables(e.Form.Name & "_Table1").Current.Save()
     End Sub
