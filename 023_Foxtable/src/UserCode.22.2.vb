@@ -24,8 +24,8 @@ Partial Public Module UserCode
         If e.Form.Controls("TextBox1").text <> "" Then
             ' The same text is matched as a substring against ID, name or card number in both
             ' tables.
-            Tables(e.Form.Name & "_Table1").Filter = " 员工编号 like '%" & e.Form.Controls("TextBox1").text & "%' or 员工姓名 like '%" & e.Form.Controls("TextBox1").text & "%' or 卡号 like '%" & e.Form.Controls("TextBox1").text & "%'  "
-            Tables(e.Form.Name & "_Table2").Filter = " 员工编号 like '%" & e.Form.Controls("TextBox1").text & "%' or 员工姓名 like '%" & e.Form.Controls("TextBox1").text & "%' or 卡号 like '%" & e.Form.Controls("TextBox1").text & "%'  "
+            Tables(e.Form.Name & "_Table1").Filter = " 员工编号 like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 员工姓名 like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 卡号 like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  "
+            Tables(e.Form.Name & "_Table2").Filter = " 员工编号 like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 员工姓名 like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 卡号 like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  "
         Else
             Tables(e.Form.Name & "_Table1").Filter = ""
             Tables(e.Form.Name & "_Table2").Filter = ""
