@@ -248,7 +248,7 @@ Partial Public Module UserCode
         Dim filter As String
 
         For Each field As String In {"hospital"}
-            filter = filter & " or " & field & " like '%" & name & "%'" ' 构造筛选条件
+            filter = filter & " or " & field & " like '%" & Replace(name, "'", "''") & "%'" ' 构造筛选条件
         Next
 
         ' The loop leaves a leading " or". Trimming spaces, then "o", then "r" removes it from the
@@ -291,7 +291,7 @@ Partial Public Module UserCode
     End Sub
 
     Sub AdyUayHsp4Wtwyg2v(e As Foxtable.ControlEventArgs) '控件ValueChanged，事件名称：ValueChanged
-        Tables(e.Form.Name & "_Table1").Filter = "  终端医院名称  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 科室名称  Like '%" & e.Form.Controls("TextBox1").text & "%'  "
+        Tables(e.Form.Name & "_Table1").Filter = "  终端医院名称  Like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'  or 科室名称  Like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'  "
 
     End Sub
 
