@@ -122,7 +122,7 @@ Partial Public Module UserCode
 
                 Dim mer As New Merger '合并器
                 mer.SourcePath = fileName '设置源文件
-                If fileName.Contains(".xlsx") Then
+                If fileName.ToLower().Contains(".xlsx") Then
                     mer.Format = "Excel2007"
                 Else
                     mer.Format = "Excel"
@@ -153,7 +153,9 @@ Partial Public Module UserCode
         _list_box = e.Form.Controls("ListBox1")
         index = _list_box.SelectedIndex
 
-        _list_box.Items.RemoveAt(index)
+        If index >= 0 Then
+            _list_box.Items.RemoveAt(index)
+        End If
 
 
         Tables("商务模块_客户档案").Current("附件") = ""
@@ -217,7 +219,7 @@ Partial Public Module UserCode
         Dim _filter As string
         dim search_name_array As String() = {"province", "staff_id", "staff_name", "hospital", "doctor_name"}
         For Each item as string In search_name_array
-            _filter = _filter & " or " & item & " like '%" & _search_text & "%'"
+            _filter = _filter & " or " & item & " like '%" & _search_text.Replace("'", "''") & "%'"
         Next
         _filter = _filter.Trim.Trim("o"c).Trim("r"c)
 
@@ -367,7 +369,7 @@ Partial Public Module UserCode
     '非销售工号关联招聘人才库工号
     Public Sub AMDEgHvSFyNlzz6Bn(ByVal e As ControlEventArgs) '按钮事件(单击)
 
-        If Not Tables("V招聘模块_招聘人才库").Current.Item("工号") Is Nothing And Tables("V招聘模块_招聘人才库").Current.Item("工号") <> "" Then
+        If Tables("V招聘模块_招聘人才库").Current IsNot Nothing AndAlso (Not Tables("V招聘模块_招聘人才库").Current.Item("工号") Is Nothing And Tables("V招聘模块_招聘人才库").Current.Item("工号") <> "") Then
             Forms("V招聘模块_人事关联上岗信息").Open
         Else
             MessageBox.Show("查无此工号或暂无关联记录.")
@@ -378,7 +380,7 @@ Partial Public Module UserCode
 
     '高级查询
     Public Sub AAERuzRPRk24pMKlx(ByVal e As ControlEventArgs) '按钮事件(单击)
-        Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & e.Form.Controls("查询").text & "%'  " & "or  公司邮箱  Like '%" & e.Form.Controls("查询").text & "%' " & "or  员工编号  Like '%" & e.Form.Controls("查询").text & "%'    "
+        Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%'  " & "or  公司邮箱  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%' " & "or  员工编号  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%'    "
     End Sub
 
     Public Sub AAsvdeuM3BRYF8ueU(ByVal e As FormEventArgs) '窗口事件(Form_Load)
