@@ -71,7 +71,7 @@ Partial Public Module UserCode
         t.DataTable.BuildHeader()
         ' The string holds name|width pairs and ends with a pipe, so the day pairs can be appended
         ' directly.
-        colWidths = "staffId|70|部门分组|70|员工姓名|70|checkDays|40|checkDaysStandard|40|cardNum|70|belongedYear|70|belongedMonth|70|"
+        colWidths = "staffId|70|部门分组|70|staffName|70|checkDays|40|checkDaysStandard|40|cardNum|70|belongedYear|70|belongedMonth|70|"
         ' Only days of the current month go into the list. A 28-day month adds day1A through
         ' day28B, 56 columns.
         For j As Integer = 1 To dayCount
@@ -391,7 +391,7 @@ Partial Public Module UserCode
             .MergeCols.Add("officeName")
             .MergeCols.Add("staffId")
             .MergeCols.Add("staffName")
-            .MergeSort = "order 付款时间 desc"
+            .MergeSort = "付款时间 desc"
             .AllowMerge = True
         End With
         Functions.Execute("表头中文化函数", e.Form.Name & "_Table1")
