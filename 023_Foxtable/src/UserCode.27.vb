@@ -171,6 +171,7 @@ Partial Public Module UserCode
         ' Clear every mail variable so the next mail does not inherit this one's values.
         Vars("发件人") = ""
         Vars("收件人") = ""
+        Vars("抄送人") = ""
         Vars("密抄") = ""
         Vars("邮件标题") = ""
         Vars("邮件内容") = ""
@@ -247,9 +248,8 @@ Partial Public Module UserCode
             exporter.Filter = ""
             exporter.FilePath = path.FileName
             exporter.Export()
+            MessageBox.Show("导出成功")
         End If
-
-        MessageBox.Show("导出成功")
     End Sub
     Public Sub AfDIjA4izneLJYHn1(ByVal e As Foxtable.ControlEventArgs)
         For Each row As Foxtable.Row In Tables(e.Form.Name & "_Table2").Rows
