@@ -102,7 +102,7 @@ Partial Module UserCode
 
     '库存账查询_Table2编辑_物料搜索_文本_值改变事件::E:\资料::Form2820961
     Public Sub AF247FpT2nSpwHKZK(ByVal e As Foxtable.ControlEventArgs)
-        Dim cInvNumText As String = e.Sender.Text
+        Dim cInvNumText As String = EscapeLikeFilterText(CStr(e.Sender.Text))
         Dim allCol$
         Dim keyCols() As String = {"cInvName", "cInvStd", "alias", "CAS"}
         For Each keyCol As String In keyCols
@@ -148,6 +148,7 @@ Partial Module UserCode
 
     '行点击按钮编辑_删除行_按钮事件
     Public Sub Au64bNfjB3OCM2nuV(ByVal e As Foxtable.ControlEventArgs)
+        If Tables(e.Form.Name & "_table1").Current Is Nothing Then Exit Sub
         ' Saving right after the delete writes the removal to the database at once.
         Tables(e.Form.Name & "_table1").Current.Delete()
         Tables(e.Form.Name & "_table1").Save()
@@ -311,7 +312,7 @@ Partial Module UserCode
                 mg.SourcePath = path
 
                 '指定 excel 版本
-                If path.Contains(".xlsx") Then
+                If path.ToLower().Contains(".xlsx") Then
                     mg.Format = "Excel2007"
                 Else
                     mg.Format = "Excel"
@@ -337,7 +338,7 @@ Partial Module UserCode
         Dim allCol$
         Dim tab As Table = Tables(e.Form.Name & "_Table1")
         Dim submitStatus$ = e.Form.Controls("submitStatus").text
-        Dim keyWords$ = e.Form.Controls("keyWords").text
+        Dim keyWords$ = CStr(e.Form.Controls("keyWords").text).Replace("'", "''")
         Dim filter$
         Dim ldi As New System.Collections.Specialized.ListDictionary()
         ldi.Add("已提交", "submit")
@@ -398,7 +399,12 @@ Partial Module UserCode
 
         ' This holds a ratio, not a percent: 50 non-card spending over 200 market upkeep gives
         ' "0.25".
-        e.Form.Controls("百分比").value = Format(e.Form.Controls("非凭卡消费金额").value / e.Form.Controls("维护费_市场维护费").value, "0.00")
+        Dim upkeep As Object = e.Form.Controls("维护费_市场维护费").value
+        If IsNumeric(upkeep) AndAlso CDbl(upkeep) <> 0 Then
+            e.Form.Controls("百分比").value = Format(e.Form.Controls("非凭卡消费金额").value / upkeep, "0.00")
+        Else
+            e.Form.Controls("百分比").value = ""
+        End If
     End Sub
 
 End Module
