@@ -212,7 +212,7 @@ Partial Public Module UserCode
     Public Sub A3awNpdBYIvgj2ItY(e As ControlEventArgs)
 
         ' Discards unsaved edits to the current log row before the form closes.
-        Tables("行政模块_采购管理_采购工作日志_Table1").Current.Reject()
+        If Tables("行政模块_采购管理_采购工作日志_Table1").Current IsNot Nothing Then Tables("行政模块_采购管理_采购工作日志_Table1").Current.Reject()
         e.Form.Close()
 
     End Sub
