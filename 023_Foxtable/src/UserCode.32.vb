@@ -139,7 +139,7 @@ Partial Public Module UserCode
             Forms("进度条").Show(Int32.MaxValue, Int32.MaxValue)
 
             Dim progressBar1 As Foxtable.WinForm.ProgressBar = Forms("进度条").Controls("ProgressBar1")
-            progressBar1.Maximum = sheet.Rows.Count - 1
+            progressBar1.Maximum = sheet.Rows.Count
             progressBar1.Minimum = 1
             progressBar1.Value = 1
             ' Sheet row 0 is the header row, so data is read from row 1 onward.
@@ -178,7 +178,7 @@ Partial Public Module UserCode
         Tables(e.Form.Name & "_Table1").GrandTotal = True
     End Sub
     Public Sub A8X0gYBqhJxmGYICa(ByVal e As Foxtable.ControlEventArgs)
-        e.Sender.ComboList = {Functions.Execute("获取下拉有效年", 2024)}
+        e.Sender.ComboList = CStr(Functions.Execute("获取下拉有效年", 2024))
     End Sub
     Public Sub AARZaWcL5pPkPseIh(ByVal e As Foxtable.ControlEventArgs)
 
