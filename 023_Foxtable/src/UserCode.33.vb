@@ -191,9 +191,9 @@ Partial Public Module UserCode
                     Tables("直销系统_快递管理").Current("收件省") = address.Substring(0, address.IndexOf("省"))
                     Tables("直销系统_快递管理").Current("收件市") = address.Substring(address.IndexOf("省") + 1, address.IndexOf("市") - address.IndexOf("省") - 1)
                     Tables("直销系统_快递管理").Current("收件区") = address.Substring(address.IndexOf("市") + 1, address.IndexOf("区") - address.IndexOf("市") - 1)
-                ElseIf address.Contains("市") And address.Contains("区") Then
+                ElseIf address.Contains("市") AndAlso address.IndexOf("区", address.IndexOf("市")) > -1 Then
                     Tables("直销系统_快递管理").Current("收件市") = address.Substring(0, address.IndexOf("市"))
-                    Tables("直销系统_快递管理").Current("收件区") = address.Substring(address.IndexOf("市") + 1, address.IndexOf("区") - address.IndexOf("市") - 1)
+                    Tables("直销系统_快递管理").Current("收件区") = address.Substring(address.IndexOf("市") + 1, address.IndexOf("区", address.IndexOf("市")) - address.IndexOf("市") - 1)
                 End If
             Else
                 MessageBox.Show("不存在该员工,或该员工已离职")
