@@ -105,7 +105,12 @@ Partial Public Module UserCode
 		Email.Credentials = New System.Net.NetworkCredential("account@company.example", "<SMTP_PASSWORD>")
 
 		REM 发送邮件
-		Email.Send(MailObj)
+		Try
+			Email.Send(MailObj)
+		Finally
+			MailObj.Dispose()
+			Email.Dispose()
+		End Try
 
 		' Shown only if Send did not throw.
 		MessageBox.Show("发送成功!")
@@ -242,7 +247,7 @@ Partial Public Module UserCode
 	End Sub
 
 	Public Sub Ap0sYzJfdvLuq7cIn(ByVal e As Foxtable.ControlEventArgs)
-		Tables("劳资人事_市场分配_Table1").Filter = " 市场负责员工 like '%" & e.Sender.text & "%' "
+		Tables("劳资人事_市场分配_Table1").Filter = " 市场负责员工 like '%" & Replace(e.Sender.text, "'", "''") & "%' "
 	End Sub
 
 	Public Sub AROTo75cwJsXD1GsS(ByVal e As Foxtable.ControlEventArgs)
@@ -383,7 +388,7 @@ Partial Public Module UserCode
 		e.Form.Controls("button1").performClick
 	End Sub
 	Public Sub AfBV0SSnkLzPQjujt(ByVal e As Foxtable.ControlEventArgs)
-		Tables(CStr(e.Form.Name) & "_Table1").Filter = "staffId like '%" & e.Sender.Text & "%' or staffName like '%" & e.Sender.Text & "%'  "
+		Tables(CStr(e.Form.Name) & "_Table1").Filter = "staffId like '%" & Replace(e.Sender.Text, "'", "''") & "%' or staffName like '%" & Replace(e.Sender.Text, "'", "''") & "%'  "
 	End Sub
 	Public Sub AH2wBgbKHvLrVXsh2(ByVal e As Foxtable.ControlEventArgs)
 		e.Form.Controls("button2").performClick
