@@ -9,8 +9,8 @@ Partial Public Module UserCode
             Tables(e.Form.Name & "_Table33").Filter = "  "
         Else
             ' Quotes are doubled so a keyword such as O'Brien cannot end the string literal inside
-            ' the filter expression.
-            Dim kw As String = Replace(e.Form.Controls("TextBox1").text, "'", "''")
+            ' the filter expression, and [ ] * % are bracketed so they match as plain characters.
+            Dim kw As String = EscapeLikeFilterText(e.Form.Controls("TextBox1").text)
             Tables(e.Form.Name & "_Table33").Filter = "  通讯电话  like '%" & kw & "%' or  公司电话  like '%" & kw & _
       "%' or  城市  like '%" & kw & "%' or 省份  like '%" & kw & "%' or  员工编号  like '%" & kw & "%' " & _
       "or 员工姓名  like '%" & kw & "%' or 公司邮箱 like '%" & kw & "%'  or 协调人员 like '%" & kw & "%'   "
@@ -58,6 +58,8 @@ Partial Public Module UserCode
         End If
         Vars("发件人") = ""
         Vars("收件人") = ""
+        Vars("抄送人") = ""
+        Vars("紧急邮件") = 0
         Vars("密抄") = ""
         Vars("邮件标题") = ""
         Vars("邮件内容") = ""
