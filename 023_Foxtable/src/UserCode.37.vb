@@ -183,10 +183,10 @@ Partial Public Module UserCode
 
     Public Sub ALdrF8FfUlhgjGQ0D(ByVal e As Foxtable.ControlEventArgs)
         Dim str As String = e.Sender.Text
-        str = str.Replace("%", "[%]").Replace("'", "''")
+        str = str.Replace("[", "[[]").Replace("%", "[%]").Replace("*", "[*]").Replace("'", "''")
 
         Dim filter As String
-        ' Only "%" and "'" are escaped above, so the same text is matched against each of these
+        ' "[", "%", "*" and "'" are escaped above, so the same text is matched against each of these
         ' four columns.
         For Each i In {"cInvName", "cInvStd", "alias", "CAS"}
             filter &= " or " & i & " like '%" & str & "%'"
