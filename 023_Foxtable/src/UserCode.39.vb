@@ -41,8 +41,12 @@ Partial Public Module UserCode
                 CKinput9.Value = CK总合计.Value '让三级财务审核金额默认为合计数
                 CKinput10.Value = CK总合计.Value '让出纳实际支付金额默认为合计数
                 ' This is a plain ratio, not multiplied by 100. Example: 50 / 200 gives "0.25".
-                ' Val returns Double, so a zero 市场维护费 does not throw; it yields Infinity or NaN.
-                CK百分比.Value = Format(Val(CKinput14.Text) / Val(CKinput13.Text), "0.00")
+                ' A zero or blank 市场维护费 gives 0 instead of a ratio.
+                If Val(CKinput13.Text) <> 0 Then
+                    CK百分比.Value = Format(Val(CKinput14.Text) / Val(CKinput13.Text), "0.00")
+                Else
+                    CK百分比.Value = 0
+                End If
         End Select
     End Sub
 
@@ -160,9 +164,9 @@ Partial Public Module UserCode
             For Each infilepath In objopendlg.FileNames
                 Dim obj套楼精度调整 As New Merger
                 obj套楼精度调整.SourcePath = infilepath
-                ' The check is case-sensitive, so a file ending in ".XLSX" is read with the
-                ' "Excel" format.
-                If infilepath.Contains(".xlsx") Then
+                ' The check ignores case, so a file ending in ".XLSX" is read with the
+                ' "Excel2007" format.
+                If infilepath.ToLower().Contains(".xlsx") Then
                     obj套楼精度调整.Format = "Excel2007"
                 Else
                     obj套楼精度调整.Format = "Excel" '文本格式类型
@@ -276,8 +280,9 @@ Partial Public Module UserCode
             ' A blank filter shows all rows.
             Tables(e.Form.Name & "_Table33").Filter = "  "
         Else
+            Dim kw As String = EscapeLikeFilterText(e.Form.Controls("TextBox1").text)
             ' A row matches if the text appears in any of the eight columns.
-            Tables(e.Form.Name & "_Table33").Filter = "  通讯电话  like '%" & e.Form.Controls("TextBox1").text & "%' or  公司电话  like '%" & e.Form.Controls("TextBox1").text & "%' or  城市  like '%" & e.Form.Controls("TextBox1").text & "%' or 省份  like '%" & e.Form.Controls("TextBox1").text & "%' or  员工编号  like '%" & e.Form.Controls("TextBox1").text & "%' or 员工姓名  like '%" & e.Form.Controls("TextBox1").text & "%' or 公司邮箱 like '%" & e.Form.Controls("TextBox1").text & "%'  or 协调人员 like '%" & e.Form.Controls("TextBox1").text & "%'   "
+            Tables(e.Form.Name & "_Table33").Filter = "  通讯电话  like '%" & kw & "%' or  公司电话  like '%" & kw & "%' or  城市  like '%" & kw & "%' or 省份  like '%" & kw & "%' or  员工编号  like '%" & kw & "%' or 员工姓名  like '%" & kw & "%' or 公司邮箱 like '%" & kw & "%'  or 协调人员 like '%" & kw & "%'   "
         End If
 
     End Sub
