@@ -12,9 +12,9 @@ Partial Public Module UserCode
         str2 = e.Form.Controls("requestAssitHr").text
         Dim strResult as string 
         Dim strReplace as Char()
-        ' Contains is a plain substring test, not a match on comma-separated items. An empty chief
-        ' entry always counts as contained, so the assistant text is used as is.
-        if str2.Contains(str1) then 
+        ' Both sides are wrapped in commas so Contains matches a whole comma-separated item. An
+        ' empty chief entry falls to the else branch, where Trim leaves the assistant text as is.
+        if ("," & str2 & ",").Contains("," & str1 & ",") then 
             strResult = str2
         else 
             strResult = str1 & "," & str2
