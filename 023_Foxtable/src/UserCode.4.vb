@@ -14,7 +14,7 @@ Partial Public Module UserCode
     '####分段代码开始,用于定义模块####
 
     Public Sub AErQ6Zsku3PNbn2tq(e As ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter = "  工号  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 部门  Like '%" & e.Form.Controls("TextBox1").text & "%'    "
+        Tables(e.Form.Name & "_Table1").Filter = "  工号  Like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'  or 姓名  Like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'  or 部门  Like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'    "
     End Sub
 
     Public Sub AnoKC4o98LKj4nGxE(e As ControlEventArgs)
@@ -82,7 +82,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ACd95q3jJ1K2B3JUz(e As ControlEventArgs)
-        Tables(e.Form.Name & "_Table2").Filter = "员工编号 like '%" & e.Sender.Text & "%' or 员工姓名 like '%" & e.Sender.Text & "%'"
+        Tables(e.Form.Name & "_Table2").Filter = "员工编号 like '%" & Replace(e.Sender.Text, "'", "''") & "%' or 员工姓名 like '%" & Replace(e.Sender.Text, "'", "''") & "%'"
     End Sub
 
     Public Sub AzRXeLa7vZ0palVMb(e As ControlEventArgs)
@@ -141,7 +141,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AII8IdvCNNhwFgfIh(e As ControlEventArgs)
-        Dim searchText As String = e.Sender.text
+        Dim searchText As String = Replace(e.Sender.text, "'", "''")
         Dim filter As String = Nothing
         Dim cols() As String
         Dim col As String
@@ -181,7 +181,7 @@ Partial Public Module UserCode
             Next
             ' The header is built after the captions are set so it shows them.
             t.DataTable.BuildHeader()
-            t.DataTable.LoadFilter = "cEnterTime >='" & startDate.Date & "' and cEnterTime <= '" & endDate.Date & "'"
+            t.DataTable.LoadFilter = "cEnterTime >='" & startDate.Date & "' and cEnterTime < '" & endDate.Date.AddDays(1) & "'"
             t.DataTable.Load(True, Nothing)
             t.Sort = "cEnterTime desc"
         End If
