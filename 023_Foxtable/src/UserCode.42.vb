@@ -48,7 +48,7 @@ Partial Public Module UserCode
         ' These groups create the 年 and 月 columns. The sort, the merge columns and the subtotal
         ' below refer to them by these names.
         gb.Groups.AddDef("考试时间", DateGroupEnum.Year, "年")
-        gb.Groups.AddDef("考试时间", "月")
+        gb.Groups.AddDef("考试时间", DateGroupEnum.Month, "月")
         gb.Groups.AddDef("试卷编号") '添加分组依据列 
         gb.Groups.AddDef("试卷")
         gb.Groups.AddDef("工号")
