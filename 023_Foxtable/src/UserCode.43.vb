@@ -68,7 +68,12 @@ Partial Public Module UserCode
         smtpserver.Credentials = New System.Net.NetworkCredential("mailer@company.example", "<SMTP_PASSWORD>")  '邮箱密码
 
         ' If Send throws, the success message and close are skipped.
-        smtpserver.Send(newMail)
+        Try
+            smtpserver.Send(newMail)
+        Finally
+            newMail.Dispose()
+            smtpserver.Dispose()
+        End Try
 
 
         MessageBox.Show("协作系统开通通知发送成功!")
@@ -121,6 +126,8 @@ Partial Public Module UserCode
         ' Both labels are cleared first so a short address does not leave old text in Label02.
         e.Form.Controls("Label11").text = ""
         e.Form.Controls("Label02").text = ""
+        
+        If Tables("基础工具快递管理_Table1").Current Is Nothing Then Return
         
         Dim adress As String = Tables("基础工具快递管理_Table1").Current("收件地址")
         
