@@ -98,6 +98,8 @@ Partial Module UserCode
 		' Single quotes are doubled so that a name such as O'Neil stays inside the quoted like
 		' pattern and does not end the string early.
 		keyword = Replace(keyword, "'", "''")
+		' Wildcard and bracket characters are wrapped in brackets so they match literally.
+		keyword = System.Text.RegularExpressions.Regex.Replace(keyword, "[\[\]*%]", "[$0]")
 
 		Dim filterStr As String
 		' Each column added here becomes one more or-term, so a row matches if any one of these
