@@ -120,7 +120,7 @@ Partial Public Module UserCode
                 '设置数据源
                 m.SourcePath = fn
                 '指定Excel格式
-                If fn.Contains(".xlsx") Then
+                If fn.ToLower().Contains(".xlsx") Then
                     m.Format = "Excel2007"
                 Else
                     m.Format = "Excel"
@@ -143,7 +143,7 @@ Partial Public Module UserCode
         Dim 当前月 As Integer
         当前年 = e.Form.Controls("年").value
         当前月 = e.Form.Controls("月").value
-        Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " year(离职日期)  = " & 当前年 & " and  职员身份='非销售'"
+        Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " year(离职日期)  = " & 当前年 & " and month(离职日期) = " & 当前月 & " and  职员身份='非销售'"
         Tables(e.Form.Name & "_table1").DataTable.LoadOrder = " 员工编号 asc "
         Tables(e.Form.Name & "_table1").DataTable.Load()
 
@@ -185,6 +185,9 @@ Partial Public Module UserCode
         Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " 窗口 = '" & Vars("窗口") & "'"
         Tables(e.Form.Name & "_table1").DataTable.Load()
         Tables(e.Form.Name & "_Table1").AutoSizeRows(2)
+        If Tables(e.Form.Name & "_table1").Current Is Nothing Then
+            Exit Sub
+        End If
         ' This builds the key 【分组_模块_窗口_权限】 from the current row. Staff are matched by finding
         ' that text anywhere inside their 授权 value.
         Dim 当前行 As String = "【" & Tables(e.Form.Name & "_table1").Current.Item("分组") & "_" & Tables(e.Form.Name & "_table1").Current.Item("模块") & "_" & Tables(e.Form.Name & "_table1").Current.Item("窗口") & "_" & Tables(e.Form.Name & "_table1").Current.Item("权限") & "】"
