@@ -172,9 +172,9 @@ Partial Public Module UserCode
 			For Each str As String In ofd.FileNames
 				Dim dataMerger As New Merger
 				dataMerger.SourcePath = str
-				' Only names containing ".xlsx" are read as Excel2007; every other file is read
-				' with the older Excel format.
-				If  str.Contains(".xlsx")
+				' Only names containing ".xlsx", in any letter case, are read as Excel2007; every
+				' other file is read with the older Excel format.
+				If  str.ToLower().Contains(".xlsx")
 					dataMerger.Format = "Excel2007"
 				Else
 					dataMerger.Format = "Excel"
@@ -221,7 +221,7 @@ Partial Public Module UserCode
 
 		End If
 		If e.Form.Controls("e").Value IsNot Nothing Then
-			sql+="and createTime<='" & e.Form.Controls("e").Value & "' "
+			sql+="and createTime<'" & CDate(e.Form.Controls("e").Value).Date.AddDays(1) & "' "
 		End If
 		If e.Form.Controls("checkBox1").checked Then
 			sql+= " and doctor_id in (select doctor_id from yyw_doctor_check) "
