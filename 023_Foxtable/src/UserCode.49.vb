@@ -73,7 +73,7 @@ Partial Public Module UserCode
         ' column that the filter in column 5 can compare against.
         dt.DataCols.Add("上岗考核后三个月", GetType(DateTime))
         For Each Row In dt.DataRows
-            Row("上岗考核后三个月") = Row("节点统计_上岗考核中").AddMonths(3) '计算入职后三个月
+            If Not Row.IsNull("节点统计_上岗考核中") Then Row("上岗考核后三个月") = Row("节点统计_上岗考核中").AddMonths(3) '计算入职后三个月
         Next
         If dtpeople.DataRows.Count > 0 Then
             i = 1
