@@ -189,12 +189,13 @@ Partial Module UserCode
             '--- 下面的代码用来匹配搜索当前员工信息 ------------------------------------
             E.Form.Controls("Panel1").visible = True
             '筛选员工
-            OO_00oOO.Tables(E.Form.Name & "_Table1").Filter = "员工姓名 like '%" & strValues & "%' or 公司邮箱 like '%" & strValues & "%'"
+            OO_00oOO.Tables(E.Form.Name & "_Table1").Filter = "员工姓名 like '%" & EscapeLikeFilterText(strValues) & "%' or 公司邮箱 like '%" & EscapeLikeFilterText(strValues) & "%'"
         Else
             E.Form.Controls("Panel1").visible = False
         End If
 
     End Sub
+
 
 
     Public Sub Aci4By9geXESyFH0i(ByVal E As Foxtable.ControlEventArgs)
@@ -209,10 +210,11 @@ Partial Module UserCode
         Dim ss As String = "1=1 "
         If stateNames <> "" Then
             ' The trailing space keeps the next "and" apart from this clause.
-            ss += "and (no like '%" & stateNames & "%' or createStaffId like '%" & stateNames & "%' or createStaffName like '%" & stateNames & "%' or xtStaffName like '%" & stateNames & "%' or staffId like '%" & stateNames & "%' or staffName like '%" & stateNames & "%' or province like '%" & stateNames & "%' or city like '%" & stateNames & "%' ) "
+            Dim sName As String = EscapeLikeFilterText(stateNames)
+            ss += "and (no like '%" & sName & "%' or createStaffId like '%" & sName & "%' or createStaffName like '%" & sName & "%' or xtStaffName like '%" & sName & "%' or staffId like '%" & sName & "%' or staffName like '%" & sName & "%' or province like '%" & sName & "%' or city like '%" & sName & "%' ) "
         End If
         If Status <> "" Then
-            ss += "and status='" & Status & "' "
+            ss += "and status='" & Status.Replace("'", "''") & "' "
         End If
         Foxtable.OO_00oOO.Tables(E.Form.Name & "_Table1").Filter = ss
 
