@@ -124,7 +124,8 @@ Partial Module UserCode
         End If
     End Sub
     Public Sub AGfDLPRFv3c8mG9v9(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter = " MANE  Like '%" & e.Form.Controls("TextBox1").text & "%'  or MOBILE  Like '%" & e.Form.Controls("TextBox1").text & "%'  "
+        Dim kw As String = System.Text.RegularExpressions.Regex.Replace(CStr(e.Form.Controls("TextBox1").text), "[\[\]*%]", "[$0]").Replace("'", "''")
+        Tables(e.Form.Name & "_Table1").Filter = " MANE  Like '%" & kw & "%'  or MOBILE  Like '%" & kw & "%'  "
     End Sub
     Public Sub AO2aERWcUp1gd2Flz(ByVal e As Foxtable.ControlEventArgs)
         If Tables(e.Form.Name & "_Table1").Current Is Nothing Then
