@@ -162,6 +162,9 @@ Partial Public Module UserCode
 
     Public Sub Ae4kK42Cl6jJsdRMb(ByVal e As Foxtable.ControlEventArgs)
         '删除按钮
+        If Tables.Item(e.Form.Name & "_Table1").Current Is Nothing Then
+            Return
+        End If
         '如果单据状态不是已归档
         If Tables.Item(e.Form.Name & "_Table1").Current.Item("状态") <> "已归档" Then
             '删除、保存
