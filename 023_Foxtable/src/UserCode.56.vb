@@ -319,18 +319,18 @@ Next
 		elseif  e.Sender.text.length = 4 Then	 
 			Messagebox.Show("成功安排地点")
 			
-			Tables("招聘培训_简历库").Current("安排省份") = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0,4) & "'")("地区名称")
+			Tables("招聘培训_简历库").Current("安排省份") = RegionName(e.Sender.text.Substring(0,4))
 			Tables("招聘培训_简历库").Current("安排城市") = ""
 
 		elseif e.Sender.text.length = 6 Then
 			Messagebox.Show("成功安排地点")
-			Tables("招聘培训_简历库").Current("安排省份") = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0,4) & "'")("地区名称")
-			Tables("招聘培训_简历库").Current("安排城市") = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0,6) & "'")("地区名称")
+			Tables("招聘培训_简历库").Current("安排省份") = RegionName(e.Sender.text.Substring(0,4))
+			Tables("招聘培训_简历库").Current("安排城市") = RegionName(e.Sender.text.Substring(0,6))
 
 		ElseIf e.Sender.text.length = 8 Then
 			Messagebox.Show("成功安排地点")
-			Tables("招聘培训_简历库").Current("安排省份") = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0,4) & "'")("地区名称")
-			Tables("招聘培训_简历库").Current("安排城市") = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0,6) & "'")("地区名称")
+			Tables("招聘培训_简历库").Current("安排省份") = RegionName(e.Sender.text.Substring(0,4))
+			Tables("招聘培训_简历库").Current("安排城市") = RegionName(e.Sender.text.Substring(0,6))
 		End If
 
 	End Sub
