@@ -12,9 +12,9 @@ Imports prt = C1.C1Preview
 Partial Public Module UserCode
 
     Public Sub EmployeeSearchBox_TextChanged(e As Foxtable.ControlEventArgs)
-        ' Single quotes are doubled so typed text cannot end the filter literal early. For
-        ' example, O'Brien becomes O''Brien.
-        Dim searchText As String = Replace(e.Sender.text, "'", "''")
+        ' Single quotes are doubled and * % [ ] are bracketed, so typed text cannot end the filter
+        ' literal early or act as a wildcard. For example, O'Brien becomes O''Brien.
+        Dim searchText As String = EscapeLikeFilterText(e.Sender.text)
         Dim table As Table = Tables(e.Form.Name & "_Table1")
         ' Surrounding the text with % makes this a substring match on any of the four columns.
         table.Filter = "员工编号 like '%" & searchText & "%' or 员工姓名 like '%" & searchText & "%' or 公司邮箱 like '%" & searchText & "%' or 部门分组 like '%" & searchText & "%'"
@@ -24,7 +24,9 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub DeleteCurrentRowButton_Click(e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Current.Delete()
+        If Tables(e.Form.Name & "_Table1").Current IsNot Nothing Then
+            Tables(e.Form.Name & "_Table1").Current.Delete()
+        End If
     End Sub
 
     Public Sub DeletePermissionButton_Click(e As Foxtable.ControlEventArgs)
@@ -107,7 +109,7 @@ Partial Public Module UserCode
             rt.Cols(1).Width = 24
             rt.Cells(3, 0).Text = "工作积极性"
             rt.Cells(3, 0).SpanCols = 2
-            rt.Cells(3, 2).SpanCols = 4
+            rt.Cells(3, 2).SpanCols = 3
             rt.Cells(3, 2).Text = "评估结果及具体事例:" & vbCrLf & r("积极性1")
             rt.Cells(3, 5).Text = "评估结果及说明:" & vbCrLf & r("积极性2")
             rt.Cells(4, 0).Text = "工作能力"
@@ -116,23 +118,23 @@ Partial Public Module UserCode
             rt.Cells(4, 0).SpanRows = 4
             rt.Cells(4, 1).Text = "学习能力"
             rt.Cells(4, 2).Text = "评估结果及具体事例:" & vbCrLf & r("学习能力1")
-            rt.Cells(4, 2).SpanCols = 4
+            rt.Cells(4, 2).SpanCols = 3
             rt.Cells(4, 5).Text = "评估结果及说明:" & vbCrLf & r("学习能力2")
             rt.Cells(5, 1).Text = "交流沟通能力"
             rt.Cells(5, 2).Text = "评估结果及具体事例:" & vbCrLf & r("沟通能力1")
-            rt.Cells(5, 2).SpanCols = 4
+            rt.Cells(5, 2).SpanCols = 3
             rt.Cells(5, 5).Text = "评估结果及说明:" & vbCrLf & r("沟通能力2")
             rt.Cells(6, 1).Text = "执行力"
             rt.Cells(6, 2).Text = "评估结果及具体事例:" & vbCrLf & r("执行力1")
-            rt.Cells(6, 2).SpanCols = 4
+            rt.Cells(6, 2).SpanCols = 3
             rt.Cells(6, 5).Text = "评估结果及说明:" & vbCrLf & r("执行力2")
             rt.Cells(7, 1).Text = "认真仔细,同时处理多样事务能力"
             rt.Cells(7, 2).Text = "评估结果及具体事例:" & vbCrLf & r("并发能力1")
-            rt.Cells(7, 2).SpanCols = 4
+            rt.Cells(7, 2).SpanCols = 3
             rt.Cells(7, 5).Text = "评估结果及说明:" & vbCrLf & r("并发能力2")
             rt.Cells(8, 0).Text = "特殊关注事件(生活习惯,行为习惯,个人生活情况等)"
             rt.Cells(8, 0).SpanCols = 2
-            rt.Cells(8, 2).SpanCols = 4
+            rt.Cells(8, 2).SpanCols = 3
             rt.Cells(8, 2).Text = "是否有需要特殊关注的事件,如有,请指出具体事例:" & vbCrLf & r("特殊关注1")
             rt.Cells(8, 5).Text = "评估结果及说明:" & vbCrLf & r("特殊关注2")
             rt.Cells(9, 0).SpanCols = 2
