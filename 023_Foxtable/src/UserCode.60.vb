@@ -13,7 +13,7 @@ Imports System.Data.SqlClient
 Partial Public Module UserCode
 
     Public Sub AkaPb7MA4TqrzoPjS(ByVal e As Foxtable.ControlEventArgs)
-        Foxtable.Tables(e.Form.Name & "_Table1").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text & "%'    "
+        Foxtable.Tables(e.Form.Name & "_Table1").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'    "
     End Sub
 
     Public Sub Ai6irz6tS83hmYkVf(ByVal e As Foxtable.ControlEventArgs)
@@ -62,7 +62,7 @@ Partial Public Module UserCode
 
         If e.Sender.Text <> "" Then
 
-            Tables(e.Form.Name & "_Table1").Filter = "template like '%" & e.Sender.Text & "%' or staffId like '%" & e.Sender.Text & "%' or staffName like '%" & e.Sender.Text & "%' or role like '%" & e.Sender.Text & "%' "
+            Tables(e.Form.Name & "_Table1").Filter = "template like '%" & e.Sender.Text.Replace("'", "''") & "%' or staffId like '%" & e.Sender.Text.Replace("'", "''") & "%' or staffName like '%" & e.Sender.Text.Replace("'", "''") & "%' or role like '%" & e.Sender.Text.Replace("'", "''") & "%' "
         Else
             ' Empty search text shows all rows again.
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
@@ -177,7 +177,7 @@ Partial Public Module UserCode
     Public Sub AfDnzxOtv2BXpKNHg(ByVal e As Foxtable.ControlEventArgs)
         ' A negative total is copied to 扣款, and any other total clears it. 一级营销中心审核 always
         ' receives the total.
-        If e.Form.Controls("合计").text < 0 Then
+        If Val(e.Form.Controls("合计").text) < 0 Then
             e.Form.Controls("扣款").text = e.Form.Controls("合计").text
         Else
             e.Form.Controls("扣款").text = ""
@@ -203,7 +203,7 @@ Partial Public Module UserCode
 
     Public Sub AxdYfxRbvPesfKoGe(ByVal e As Foxtable.ControlEventArgs)
 
-        Foxtable.Tables("基础档案_员工").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text & "%'    "
+        Foxtable.Tables("基础档案_员工").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'    "
     End Sub
 
     Public Sub AXrAD4BWFHSinAtEp(ByVal e As Foxtable.ControlEventArgs)
@@ -272,7 +272,7 @@ Partial Public Module UserCode
         Dim filter As String
         Dim EName() As String = {"sDeviceNum", "sAssetName", "sStyle", "newDeviceNum", "sAssetNum", "sFirstDutyName", "sStyleRemarks"}
         For Each name As String In EName
-            filter &= " or " & name & " Like '%" & searchString & "%'"
+            filter &= " or " & name & " Like '%" & searchString.Replace("'", "''") & "%'"
         Next
         ' The loop leaves a leading " or ", which these trims strip, e.g. " or sDeviceNum Like
         ' '%x%' or ..." becomes " sDeviceNum Like '%x%' or ...". This only works while the first
