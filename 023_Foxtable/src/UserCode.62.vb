@@ -32,7 +32,7 @@ Partial Public Module UserCode
             End If
 
         Else
-            Dim iResult As Integer = e.Form.Controls("显示列名").text.IndexOf(oBox.Items(e.Index))
+            Dim iResult As Integer = ("|" & e.Form.Controls("显示列名").text).IndexOf("|" & oBox.Items(e.Index) & "|")
             If iResult <> -1 Then
                 ' Entries are stored as "name|-1|". Searching from name length + 2 skips the pipe
                 ' after the name and finds the closing one. For example, unchecking CD in
@@ -54,7 +54,6 @@ Partial Public Module UserCode
 
 
         Dim oActbl = Tables.Item(e.Form.Name & "_Table1")
-        oActbl.DataTable.DataRows.Clear()
 
         Dim oFileDialog As New OpenFileDialog() '打开文件弹窗
         oFileDialog.Filter = "Excel文件|*.xls;*.xlsx" '过滤器
@@ -70,6 +69,7 @@ Partial Public Module UserCode
         '打开xls文件
         Dim oBook As New Foxtable.XLS.Book(oFileName)
         Dim oSheet = oBook.Sheets(0)
+        oActbl.DataTable.DataRows.Clear()
 
         '字典B【Excel标题】
         Dim ExcelProperty As String '标题文本
