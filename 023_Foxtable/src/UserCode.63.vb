@@ -264,7 +264,7 @@ Partial Public Module UserCode
     Sub AFN3WIHfosRlDvX8x(ByVal e As Foxtable.TreeViewEventArgs) '单击checkbox事件
 
         Dim treeview1 As WinForm.TreeView = e.Form.Controls("TreeView1")
-        Dim onenode As WinForm.TreeNode = treeview1.SelectedNode
+        Dim onenode As WinForm.TreeNode = e.Node
 
         For Each node In onenode.AllNodes
             node.Checked = onenode.Checked
