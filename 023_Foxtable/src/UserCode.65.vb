@@ -30,7 +30,9 @@ Partial Public Module UserCode
         ''旋转
         grap.RotateTransform(viewangle)
         grap.DrawImage(im, New Rectangle(0, 0, im.Width, im.Height))
+        grap.Dispose()
         mypic.Image = newimage
+        im.Dispose()
     End Sub
 
     Public Sub ANgeFoZv0BHJM3XwC(ByVal e As Foxtable.ControlEventArgs)
@@ -127,7 +129,7 @@ Partial Public Module UserCode
     Public Sub ANLQFNyYmQlAKCbm6(ByVal e As Foxtable.ControlEventArgs)
         ' Filter only narrows rows already loaded and does not reload them. The text is matched as
         ' a substring in any of the four columns.
-        Tables(e.Form.Name & "_Table1").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text & "%' or 部门分组  Like '%" & e.Form.Controls("TextBox1").text & "%'   "
+        Tables(e.Form.Name & "_Table1").Filter = "  员工编号  Like '%" & Replace(CStr(e.Form.Controls("TextBox1").text), "'", "''") & "%'  or 员工姓名  Like '%" & Replace(CStr(e.Form.Controls("TextBox1").text), "'", "''") & "%'  or 公司邮箱  Like '%" & Replace(CStr(e.Form.Controls("TextBox1").text), "'", "''") & "%' or 部门分组  Like '%" & Replace(CStr(e.Form.Controls("TextBox1").text), "'", "''") & "%'   "
     End Sub
 
     Public Sub AVZ6ZeAVLMnIwRXxF(ByVal e As Foxtable.FormEventArgs)
@@ -136,9 +138,10 @@ Partial Public Module UserCode
         If Vars("窗口传递参数文本") = "" Then
             MessageBox.Show("未识别到参数！")
             e.Form.Close()
+            Return
         End If
 
-        Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = "wId=81"
+        Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = "wId=" & Vars("窗口传递参数文本")
         Tables(e.Form.Name & "_Table1").DataTable.Load()
         ''将参数显示到text
         e.Form.Controls("物资id").Value = Vars("窗口传递参数文本")
@@ -202,7 +205,8 @@ Partial Public Module UserCode
 
             If dlg.ShowDialog() = DialogResult.OK Then
                 Dim f As String = dlg.FileName
-                If mysshc.MakeDir(Tables("商务模块_客户档案").Current.Item("客户编号")) = True Then
+                mysshc.MakeDir(Tables("商务模块_客户档案").Current.Item("客户编号"))
+                If f <> "" Then
 
                     ' RootDir is pointed at the customer's folder so Upload lands inside it.
                     mysshc.RootDir = "/files.example/web2015/sysfile/客户档案/" & Tables("商务模块_客户档案").Current.Item("客户编号") & "/"
