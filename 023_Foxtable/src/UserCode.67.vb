@@ -35,11 +35,7 @@ Partial Public Module UserCode
 		Dim subitemIndex As Integer
 		Dim index As Integer = 0
 
-		tbl.DataTable.DataCols.Add("导入结果", GetType(String), 50)
-
-
 		For Each subitem In lines(0).Split(",")
-			tbl.DataTable.DataCols.Add(subitem.Trim, GetType(String), 200)
 			' Keys are header positions, so field(k) is written to the column named by header
 			' field k.
 			items.Add(index, subitem.Trim)
@@ -50,6 +46,11 @@ Partial Public Module UserCode
 			MsgBox("所导入的表非淘宝主表,请检查")
 			Exit Sub
 		End If
+
+		tbl.DataTable.DataCols.Add("导入结果", GetType(String), 50)
+		For Each subitem In items.Values
+			tbl.DataTable.DataCols.Add(subitem, GetType(String), 200)
+		Next
 		Dim currentRow As Row
 		tbl.AddNew(lines.Length - 1)
 		For line = 1 To lines.Length - 1
@@ -101,7 +102,8 @@ Partial Public Module UserCode
 
 
 			' Single quotes in 工号 are doubled to keep the SQL literal valid.
-			r.Item("邮箱") = DataTables("直销系统_销售通讯录").SQLFind("   工号 = '" & Replace(Convert.ToString(r.Item("工号")), "'", "''") & "'     ", "", 0).Item("公司邮箱")
+			Dim dr As Foxtable.DataRow = DataTables("直销系统_销售通讯录").SQLFind("   工号 = '" & Replace(Convert.ToString(r.Item("工号")), "'", "''") & "'     ", "", 0)
+			If dr IsNot Nothing Then r.Item("邮箱") = dr.Item("公司邮箱")
 
 			r.Item("邮箱") = Trim(r.Item("邮箱"))
 		Next
@@ -173,9 +175,10 @@ Partial Public Module UserCode
 		tb = Tables(e.Form.Name & "_Table2")
 
 		join = e.Form.Controls("connectCondition").text
-		' With one row the connector is ignored. With several rows and a connector such as "and",
-		' rows "a>1" and "b<2" give "a>1 and b<2". Otherwise conditionTotal is left as it was.
-		If tb.Rows.Count = 1 Or (tb.Rows.Count > 1 And join <> "") Then
+		' With one row the connector is ignored, and with no rows conditionTotal is cleared. With
+		' several rows and a connector such as "and", rows "a>1" and "b<2" give "a>1 and b<2".
+		' Otherwise conditionTotal is left as it was.
+		If tb.Rows.Count <= 1 Or (tb.Rows.Count > 1 And join <> "") Then
 			Dim r As Row
 			Dim lstRows As New List(Of String)
 			For Each r In tb.Rows
@@ -301,7 +304,7 @@ Partial Public Module UserCode
 
 	Public Sub AmpUB6Q4ItCn5WTwb(ByVal e As Foxtable.ControlEventArgs)'附件 TextChanged事件	改变文件按钮颜色
 		If e.Sender.text = "" Then
-
+			e.Form.Controls("查看附件").BackColor = Color.Empty
 		Else
 			e.Form.Controls("查看附件").BackColor = Color.Lime
 		End If
