@@ -97,13 +97,13 @@ Partial Public Module UserCode
     Public Sub AwGy0v2Tyh8tiR8JI(ByVal e As Foxtable.ControlEventArgs)
         ' Fields are checked in order and only the first gap is reported. 计算模式备注 is required only
         ' when 计算模式 is 人工计算.
-        If Tables("内勤模块_计算设定").Current("终端医院名称") Is Nothing Or Tables("内勤模块_计算设定").Current("终端医院名称") = "" Then
+        If Tables("内勤模块_费用管理_计算设定_Table1").Current("终端医院名称") Is Nothing Or Tables("内勤模块_费用管理_计算设定_Table1").Current("终端医院名称") = "" Then
             System.Windows.Forms.MessageBox.Show("终端医院名称不可为空!")
-        ElseIf Tables("内勤模块_计算设定").Current("是否按渠道区分库存") Is Nothing Or Tables("内勤模块_计算设定").Current("是否按渠道区分库存") = "" Then
+        ElseIf Tables("内勤模块_费用管理_计算设定_Table1").Current("是否按渠道区分库存") Is Nothing Or Tables("内勤模块_费用管理_计算设定_Table1").Current("是否按渠道区分库存") = "" Then
             System.Windows.Forms.MessageBox.Show("是否按渠道计算库存不可为空!")
-        ElseIf Tables("内勤模块_计算设定").Current("计算模式") Is Nothing Or Tables("内勤模块_计算设定").Current("计算模式") = "" Then
+        ElseIf Tables("内勤模块_费用管理_计算设定_Table1").Current("计算模式") Is Nothing Or Tables("内勤模块_费用管理_计算设定_Table1").Current("计算模式") = "" Then
             System.Windows.Forms.MessageBox.Show("计算模式不可为空!")
-        ElseIf Tables("内勤模块_计算设定").Current("计算模式") = "人工计算" AndAlso (Tables("内勤模块_计算设定").Current("计算模式备注") Is Nothing Or Tables("内勤模块_计算设定").Current("计算模式备注") = "") Then
+        ElseIf Tables("内勤模块_费用管理_计算设定_Table1").Current("计算模式") = "人工计算" AndAlso (Tables("内勤模块_费用管理_计算设定_Table1").Current("计算模式备注") Is Nothing Or Tables("内勤模块_费用管理_计算设定_Table1").Current("计算模式备注") = "") Then
             System.Windows.Forms.MessageBox.Show("计算模式备注不可为空!")
         Else
             Tables("内勤模块_费用管理_计算设定_Table1").Current.Save()
@@ -209,7 +209,7 @@ Partial Public Module UserCode
                 r("当前周期_已请天数") = leaveData.Compute("sum(totalDays)", "staffId = '" & r("员工编号") & "' and startDate >= '" & cycleStart & "' and startDate < '" & r("当前周期_结束日期") & "'")
             Else
                 cycleStart = Now.AddYears(-1)
-                r("当前周期_已请天数") = leaveData.Compute("sum(totalDays)", "staffId = '" & r("员工编号") & "' and startDate >= '" & cycleStart & "' and startDate < '" & r("当前周期_结束日期") & "'")
+                r("当前周期_已请天数") = leaveData.Compute("sum(totalDays)", "staffId = '" & r("员工编号") & "' and startDate >= '" & cycleStart & "' and startDate < '" & Now & "'")
                 r("当前周期_是否有陪护假") = "否"
             End If
         Next
