@@ -98,6 +98,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub A5THtJo4xZX2CU3gr(ByVal e As Foxtable.ControlEventArgs)
+        If OO_00oOO.Tables(e.Form.Name & "_table1").Current Is Nothing Then Exit Sub
         OO_00oOO.Tables(e.Form.Name & "_table1").Current.Delete()
         ' The table is saved so the deletion is persisted.
         OO_00oOO.Tables(e.Form.Name & "_table1").Save()
@@ -151,9 +152,14 @@ Partial Public Module UserCode
 
             ' Send blocks until the SMTP server answers. A failure throws, and the success message
             ' is skipped.
-            client.Send(message)
+            Try
+                client.Send(message)
 
-            MessageBox.Show("测试通知发送成功!")
+                MessageBox.Show("测试通知发送成功!")
+            Finally
+                message.Dispose()
+                client.Dispose()
+            End Try
         Else
             MessageBox.Show("该人员没有QQ号码!")
         End If
@@ -188,13 +194,13 @@ Partial Public Module UserCode
         Dim newstr As String = e.Form.Controls("requestChiefHr").text
         Dim oldstr As String = e.Form.Controls("requestAssitHr").text
         Dim str, returnstr As String
-        ' If the chief HR name is already in the assistant list, that list is kept as is. An empty
-        ' chief name also matches here.
-        If oldstr.Contains(newstr) Then
+        ' If the chief HR name is already an item of the assistant list, that list is kept as is.
+        If ("," & oldstr & ",").Contains("," & newstr & ",") Then
             returnstr = oldstr
         Else
             returnstr = newstr + "," + oldstr
-            ' With an empty assistant list the joined text ends in a comma, and Trim removes it.
+            ' With an empty assistant list or an empty chief name the joined text has a stray comma
+            ' at one end, and Trim removes it.
             str = returnstr.Trim(",")
             returnstr = str
         End If
@@ -278,7 +284,7 @@ Partial Public Module UserCode
         Dim m As Integer = CInt(e.Form.Controls("月").value)
 
         ' The year is concatenated as an integer, and CInt throws on non-numeric input.
-        OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " year(离职日期)  = " & y & " and  职员身份='销售'"
+        OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " year(离职日期)  = " & y & " and month(离职日期) = " & m & " and  职员身份='销售'"
         OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadOrder = " 员工编号 asc "
         OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.Load()
     End Sub
