@@ -18,7 +18,7 @@ Partial Public Module UserCode
     '代表可选客户搜索=========================================================================================
     Sub AakuIbhI5KxTl44rP(ByVal e As Foxtable.ControlEventArgs)
         '输入搜索关键词函数
-        Dim ss As String = e.Sender.text.ToString
+        Dim ss As String = e.Sender.text.ToString.Replace("'", "''")
         Dim filter, filter1, filter2 As String
         If ss = "" Then
             ' An empty search uses "1=1" so it can still be joined to the exclusion clause with "
@@ -54,7 +54,7 @@ Partial Public Module UserCode
     End Sub
     'projectTypeList组合搜索
     Sub AqgdSsImnfpIAzzcR(ByVal e As Foxtable.ControlEventArgs)
-        Dim str As String = e.Sender.text.ToString
+        Dim str As String = e.Sender.text.ToString.Replace("'", "''")
         Dim filter As String
         Dim fieldList() As String = {"员工编号", "员工姓名", "部门分组", "部门名称"}
         For Each item As String In fieldList
@@ -83,25 +83,25 @@ Partial Public Module UserCode
         ' Each two characters of the code add one level. A 6-character code fills 国 from the first
         ' 2, 省 from the first 4 and 市 from all 6, and clears 县. Other lengths change nothing.
         If e.sender.text.length = 2 Then
-            e.Form.Controls("国").text = DataTables("基础档案_行政区域").find("地区编码 = '" & e.sender.text.Substring(0, 2) & "'").Item("地区名称")
+            e.Form.Controls("国").text = RegionName(e.sender.text.Substring(0, 2))
             e.Form.Controls("省").text = ""
             e.Form.Controls("市").text = ""
             e.Form.Controls("县").text = ""
         ElseIf e.sender.text.length = 4 Then
-            e.Form.Controls("国").text = DataTables("基础档案_行政区域").find("地区编码 = '" & e.sender.text.Substring(0, 2) & "'").Item("地区名称")
-            e.Form.Controls("省").text = DataTables("基础档案_行政区域").find("地区编码 = '" & e.sender.text.Substring(0, 4) & "'").Item("地区名称")
+            e.Form.Controls("国").text = RegionName(e.sender.text.Substring(0, 2))
+            e.Form.Controls("省").text = RegionName(e.sender.text.Substring(0, 4))
             e.Form.Controls("市").text = ""
             e.Form.Controls("县").text = ""
         ElseIf e.sender.text.length = 6 Then
-            e.Form.Controls("国").text = DataTables("基础档案_行政区域").find("地区编码 = '" & e.sender.text.Substring(0, 2) & "'").Item("地区名称")
-            e.Form.Controls("省").text = DataTables("基础档案_行政区域").find("地区编码 = '" & e.sender.text.Substring(0, 4) & "'").Item("地区名称")
-            e.Form.Controls("市").text = DataTables("基础档案_行政区域").find("地区编码 = '" & e.sender.text.Substring(0, 6) & "'").Item("地区名称")
+            e.Form.Controls("国").text = RegionName(e.sender.text.Substring(0, 2))
+            e.Form.Controls("省").text = RegionName(e.sender.text.Substring(0, 4))
+            e.Form.Controls("市").text = RegionName(e.sender.text.Substring(0, 6))
             e.Form.Controls("县").text = ""
         ElseIf e.sender.text.length = 8 Then
-            e.Form.Controls("国").text = DataTables("基础档案_行政区域").find("地区编码 = '" & e.sender.text.Substring(0, 2) & "'").Item("地区名称")
-            e.Form.Controls("省").text = DataTables("基础档案_行政区域").find("地区编码 = '" & e.sender.text.Substring(0, 4) & "'").Item("地区名称")
-            e.Form.Controls("市").text = DataTables("基础档案_行政区域").find("地区编码 = '" & e.sender.text.Substring(0, 6) & "'").Item("地区名称")
-            e.Form.Controls("县").text = DataTables("基础档案_行政区域").find("地区编码 = '" & e.sender.text.Substring(0, 8) & "'").Item("地区名称")
+            e.Form.Controls("国").text = RegionName(e.sender.text.Substring(0, 2))
+            e.Form.Controls("省").text = RegionName(e.sender.text.Substring(0, 4))
+            e.Form.Controls("市").text = RegionName(e.sender.text.Substring(0, 6))
+            e.Form.Controls("县").text = RegionName(e.sender.text.Substring(0, 8))
         End If
     End Sub
     Sub AsU6oO6WCVW3afk2f(ByVal e As Foxtable.ControlEventArgs)
@@ -174,7 +174,7 @@ Partial Public Module UserCode
 
     '工资条查询区搜索=========================================================
     Sub AtDjjZNN9otgR81oM(ByVal e As Foxtable.ControlEventArgs)
-        Dim ss As String = e.Sender.text.ToString
+        Dim ss As String = e.Sender.text.ToString.Replace("'", "''")
         Dim filter As String
         Dim fieldList() As String = {"员工编号", "员工姓名", "email"}
         For Each item As String In fieldList
