@@ -14,7 +14,7 @@ Partial Public Module UserCode
         If textA <> "" Then
             Dim fieldArrayA = {"sDeviceNum", "newDeviceNum", "sStyleRemarks", "sAssetName", "sStyle"}
             For Each field In fieldArrayA
-                fields &= " or " & field & " like '%" & textA & "%'"
+                fields &= " or " & field & " like '%" & textA.Replace("'", "''") & "%'"
             Next
             ' Trim strips the leading space, then every leading "o" and "r", which removes the
             ' first " or ". This only works while the first field name does not start with o or r;
@@ -29,7 +29,7 @@ Partial Public Module UserCode
             fields = ""
             Dim fieldArrayA = {"keepStaffId", "keepStaffName", "sFirstDutyName", "sFirstDutyStaffId"}
             For Each field In fieldArrayA
-                fields &= " or " & field & " Like '%" & textB & "%'"
+                fields &= " or " & field & " Like '%" & textB.Replace("'", "''") & "%'"
             Next
             fields = fields.Trim().Trim("o").Trim("r")
             content.Add("(" & fields & ")")
@@ -78,7 +78,7 @@ Partial Public Module UserCode
         Dim fields As String
         Dim fieldArrayA = {"fullname"}
         For Each field In fieldArrayA
-            fields &= " or " & field & " like '%" & textFilter & "%'"
+            fields &= " or " & field & " like '%" & CStr(textFilter).Replace("'", "''") & "%'"
         Next
         fields = fields.Trim().Trim("o").Trim("r")
 
