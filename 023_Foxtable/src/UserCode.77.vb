@@ -159,26 +159,26 @@ Partial Public Module UserCode
         ' Each region level adds two characters to the code. An 8-character code looks up its
         ' first 2, 4, 6 and all 8 characters. Any other length leaves the four fields as they are.
         If e.Sender.text.length = 2 Then
-            e.Form.Controls("国").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.sender.text.Substring(0, 2) & "'", "").Item("地区名称")
+            e.Form.Controls("国").text = RegionName(e.sender.text.Substring(0, 2))
             ' Lower levels are blanked so names from a longer earlier code do not stay on screen.
             e.Form.Controls("省").text = ""
             e.Form.Controls("市").text = ""
             e.Form.Controls("县").text = ""
         ElseIf e.Sender.text.length = 4 Then
-            e.Form.Controls("国").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.sender.text.Substring(0, 2) & "'", "").Item("地区名称")
-            e.Form.Controls("省").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.sender.text.Substring(0, 4) & "'", "").Item("地区名称")
+            e.Form.Controls("国").text = RegionName(e.sender.text.Substring(0, 2))
+            e.Form.Controls("省").text = RegionName(e.sender.text.Substring(0, 4))
             e.Form.Controls("市").text = ""
             e.Form.Controls("县").text = ""
         ElseIf e.Sender.text.length = 6 Then
-            e.Form.Controls("国").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.sender.text.Substring(0, 2) & "'", "").Item("地区名称")
-            e.Form.Controls("省").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.sender.text.Substring(0, 4) & "'", "").Item("地区名称")
-            e.Form.Controls("市").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.sender.text.Substring(0, 6) & "'", "").Item("地区名称")
+            e.Form.Controls("国").text = RegionName(e.sender.text.Substring(0, 2))
+            e.Form.Controls("省").text = RegionName(e.sender.text.Substring(0, 4))
+            e.Form.Controls("市").text = RegionName(e.sender.text.Substring(0, 6))
             e.Form.Controls("县").text = ""
         ElseIf e.Sender.text.length = 8 Then
-            e.Form.Controls("国").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.sender.text.Substring(0, 2) & "'", "").Item("地区名称")
-            e.Form.Controls("省").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.sender.text.Substring(0, 4) & "'", "").Item("地区名称")
-            e.Form.Controls("市").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.sender.text.Substring(0, 6) & "'", "").Item("地区名称")
-            e.Form.Controls("县").text = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.sender.text.Substring(0, 8) & "'", "").Item("地区名称")
+            e.Form.Controls("国").text = RegionName(e.sender.text.Substring(0, 2))
+            e.Form.Controls("省").text = RegionName(e.sender.text.Substring(0, 4))
+            e.Form.Controls("市").text = RegionName(e.sender.text.Substring(0, 6))
+            e.Form.Controls("县").text = RegionName(e.sender.text.Substring(0, 8))
         End If
     End Sub
 
@@ -193,7 +193,6 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AuuEoW7CEFJcdTpc4(ByVal e As Foxtable.FormEventArgs)
-        Vars("窗口传递参数数字") = 19
         e.Form.Controls("id").value = Vars("窗口传递参数数字")
     End Sub
 
