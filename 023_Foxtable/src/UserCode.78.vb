@@ -136,7 +136,7 @@ Partial Public Module UserCode
     Public Sub AXylEm3gNqqqjrRQa(ByVal e As Foxtable.ControlEventArgs)
         Dim text As String = e.Sender.text
         Dim tbl As Table = OO_00oOO.Tables(e.Form.Name & "_Table1")
-        tbl.Filter = "学校 like '%" & text & "%' or 安排招聘人员 like '%" & text & "%'"
+        tbl.Filter = "学校 like '%" & text.Replace("'", "''") & "%' or 安排招聘人员 like '%" & text.Replace("'", "''") & "%'"
     End Sub
 
     Public Sub ApMDhLdAOSMNEP5OE(ByVal e As Foxtable.ControlEventArgs)
@@ -162,6 +162,7 @@ Partial Public Module UserCode
     Public Sub A9AQQSoFdjp6bdnil(ByVal e As Foxtable.ControlEventArgs)
         ' The row is marked and saved at once, but only when ZMQX grants this permission.
         If OO_00oOO.Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑") Then
+            If OO_00oOO.Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
             OO_00oOO.Tables(e.Form.Name & "_Table1").Current.Item("人员类别") = "黄色"
             OO_00oOO.Tables(e.Form.Name & "_Table1").Current.Save()
         Else
