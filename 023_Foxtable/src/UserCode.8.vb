@@ -158,7 +158,7 @@ Partial Public Module UserCode
             ' A blank filter shows all rows.
             Foxtable.OO_00oOO.Tables.Item(e.Form.Name & "_Table1").Filter = "  " '清空筛选条件
         Else
-            Foxtable.OO_00oOO.Tables.Item(e.Form.Name & "_Table1").Filter = "一级  Like '%" & e.Form.Controls("TextBox1").text & "%' or 二级  like '%" & e.Form.Controls("TextBox1").text & "%' or 三级  like '%" & e.Form.Controls("TextBox1").text & "%' or 医院  like '%" & e.Form.Controls("TextBox1").text & "%'       " '设置筛选条件
+            Foxtable.OO_00oOO.Tables.Item(e.Form.Name & "_Table1").Filter = "一级  Like '%" & CStr(e.Form.Controls("TextBox1").text).Replace("'", "''") & "%' or 二级  like '%" & CStr(e.Form.Controls("TextBox1").text).Replace("'", "''") & "%' or 三级  like '%" & CStr(e.Form.Controls("TextBox1").text).Replace("'", "''") & "%' or 医院  like '%" & CStr(e.Form.Controls("TextBox1").text).Replace("'", "''") & "%'       " '设置筛选条件
         End If
     End Sub
 
@@ -190,7 +190,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ACzDFQLtxuGoWvcwx(ByVal e As Foxtable.ControlEventArgs) '物料不良_买家查询
-        Dim text As String = e.Form.Controls("a").text.trim
+        Dim text As String = CStr(e.Form.Controls("a").text).Trim().Replace("'", "''")
         Dim str As String
         If text = "" Then
         Else
@@ -202,7 +202,7 @@ Partial Public Module UserCode
             ' or", leaving " 订单号 like ...". The tail ends in "%'", so the end is never cut.
             str = "(" & str.Trim().Trim("o"c).Trim("r"c) & ")"
         End If
-        Dim text2 As String = e.Form.Controls("shop").text
+        Dim text2 As String = CStr(e.Form.Controls("shop").text).Replace("'", "''")
         If text2 = "" Then
         Else
             ' When the search box was empty, str is still Nothing, and in VB Nothing = "" is True,
@@ -235,7 +235,7 @@ Partial Public Module UserCode
         '请确定文本框编号
         '请在下面编写事件代码(VB.Net语法)，可使用智能感知
         Dim str As String
-        Dim text As String = e.Form.Controls("para").Text
+        Dim text As String = CStr(e.Form.Controls("para").Text).Replace("'", "''")
         Dim strList As String() = New String(6) {"cSOCode", "customerName", "product", "batchNo", "shipmentNo", "logistics", "trackingNo"}
         For Each item As String In strList
             str = str & " or " & item & " like '%" & text & "%'"
