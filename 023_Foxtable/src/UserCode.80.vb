@@ -30,6 +30,7 @@ Partial Public Module UserCode
         OO_00oOO.Vars("编辑器校验") = 0
         OO_00oOO.Vars("发件人") = ""
         OO_00oOO.Vars("收件人") = ""
+        OO_00oOO.Vars("抄送人") = ""
         OO_00oOO.Vars("密抄") = ""
         OO_00oOO.Vars("邮件标题") = ""
         OO_00oOO.Vars("邮件内容") = ""
@@ -41,7 +42,7 @@ Partial Public Module UserCode
 
     Public Sub AZEdbBlFSc7E58jkp(e As Foxtable.ControlEventArgs)
 
-        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = " 公告标题 Like '%" & e.Form.Controls("TextBox1").text & "%'  "
+        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = " 公告标题 Like '%" & CStr(e.Form.Controls("TextBox1").text).Replace("'", "''") & "%'  "
 
     End Sub
 
@@ -172,7 +173,7 @@ Partial Public Module UserCode
             If filterStr > "" Then
                 filterStr &= " And "
             End If
-            filterStr = filterStr & " 医院 like '%" & ctx.value & "%'"
+            filterStr = filterStr & " 医院 like '%" & CStr(ctx.value).Replace("'", "''") & "%'"
         End If
 
         ctx = e.Form.Controls("审核状态")
@@ -180,7 +181,7 @@ Partial Public Module UserCode
             If filterStr > "" Then
                 filterStr &= " And "
             End If
-            filterStr = filterStr & " 审核状态 = '" & ctx.value & "'"
+            filterStr = filterStr & " 审核状态 = '" & CStr(ctx.value).Replace("'", "''") & "'"
         End If
 
         OO_00oOO.Tables("销售模块_销售工作台_Table3").Filter = filterStr
@@ -251,7 +252,7 @@ Partial Public Module UserCode
             str = "1=1"
         Else
             For Each column As String In columnsStr
-                queryParts.Add(column & " Like '%" & text & "%'")
+                queryParts.Add(column & " Like '%" & text.Replace("'", "''") & "%'")
             Next
             ' 将所有条件用 OR 连接起来
             str = "(" & String.Join(" OR ", queryParts.ToArray()) & ")"
