@@ -42,7 +42,7 @@ Public Module UserCode
                 ' Every selected file merges into the same table, so rows from all files add up.
                 Dim merge As New Merger
                 merge.SourcePath = files
-                If files.Contains(".xlsx") Then
+                If files.ToLower().Contains(".xlsx") Then
                     merge.Format = "Excel2007"
                 Else
                     merge.Format = "Excel"
