@@ -273,7 +273,7 @@ Partial Public Module UserCode
         'e.Form: The form that the Sender belongs to
 
         If e.Sender.Text <> "" Then
-            Tables(e.Form.Name & "_Table1").Filter = "staffId like '%" & Replace(e.Sender.Text, "'", "''") & "%' or staffName like '" & Replace(e.Sender.Text, "'", "''") & "'"
+            Tables(e.Form.Name & "_Table1").Filter = "staffId like '%" & Replace(e.Sender.Text, "'", "''") & "%' or staffName like '%" & Replace(e.Sender.Text, "'", "''") & "%'"
         Else
             ' "1=1" matches every row, which clears the search.
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
