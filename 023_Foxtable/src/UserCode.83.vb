@@ -173,12 +173,12 @@ Partial Module UserCode
     End Sub
 
     Sub Button24_Click(ByVal e As Foxtable.ControlEventArgs)
-        Dim controlsNames1 As String = e.Form.Controls("条件一").text
-        Dim controlsNames2 As String = e.Form.Controls("条件二").text
-        Dim controlsNames3 As String = e.Form.Controls("条件三").text
-        Dim controlsNames4 As String = e.Form.Controls("条件四").text
-        Dim controlsNames5 As String = e.Form.Controls("条件五").text
-        Dim controlsNames6 As String = e.Form.Controls("条件六").text
+        Dim controlsNames1 As String = e.Form.Controls("条件一").text.Replace("'", "''")
+        Dim controlsNames2 As String = e.Form.Controls("条件二").text.Replace("'", "''")
+        Dim controlsNames3 As String = e.Form.Controls("条件三").text.Replace("'", "''")
+        Dim controlsNames4 As String = e.Form.Controls("条件四").text.Replace("'", "''")
+        Dim controlsNames5 As String = e.Form.Controls("条件五").text.Replace("'", "''")
+        Dim controlsNames6 As String = e.Form.Controls("条件六").text.Replace("'", "''")
 
         Dim fields As String() = {"员工编号", "员工姓名", "公司邮箱", "省份", "城市", "劳动合同类型", "人员类别", "职员身份", "性别"}
         Dim f As String
