@@ -227,7 +227,7 @@ Partial Public Module UserCode
     Public Sub Al2xCUFo7aNrdiRBb(ByVal e As Foxtable.ControlEventArgs) '自定义控件事件：鼠标离开事件
         '说明：此事件提供一个参数(e)，可通过参数获得许多当前编辑的信息，常用的有:
         'Form:当前窗体对象，Row（行）列(Col)单元格(Cell)以及(Value)新值和(OldValue)原值
-        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "beDel=0 and (fullName like '%" & e.Sender.Text & "%' or realname like '%" & e.Sender.Text & "%' )"
+        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "beDel=0 and (fullName like '%" & Replace(Convert.ToString(e.Sender.Text), "'", "''") & "%' or realname like '%" & Replace(Convert.ToString(e.Sender.Text), "'", "''") & "%' )"
     End Sub
 
     Public Sub ATeo4t2h84Au5epTq(ByVal e As Foxtable.ControlEventArgs) '自定义控件事件：按钮事件
@@ -263,19 +263,19 @@ Partial Public Module UserCode
 
         ''员工
         If e.Form.Controls("staff").text.trim <> "" Then
-            filter = "(staffId like '%" & e.Form.Controls("staff").text.trim & "%' or staffName like '%" & e.Form.Controls("staff").text.trim & "%')"
+            filter = "(staffId like '%" & Replace(Convert.ToString(e.Form.Controls("staff").text.trim), "'", "''") & "%' or staffName like '%" & Replace(Convert.ToString(e.Form.Controls("staff").text.trim), "'", "''") & "%')"
             filterList.Add(filter)
         End If
 
         ''公司
         If Not e.Form.Controls("company").Value Is Nothing And e.Form.Controls("company").value <> "全部" Then
-            filter = "company =  '" & e.Form.Controls("company").Value & "'"
+            filter = "company =  '" & Replace(Convert.ToString(e.Form.Controls("company").Value), "'", "''") & "'"
             filterList.Add(filter)
         End If
 
         ''原公司
         If Not e.Form.Controls("formerCompany").Value Is Nothing And e.Form.Controls("formerCompany").value <> "全部" Then
-            filter = "formerCompany = '" & e.Form.Controls("formerCompany").Value & "'"
+            filter = "formerCompany = '" & Replace(Convert.ToString(e.Form.Controls("formerCompany").Value), "'", "''") & "'"
             filterList.Add(filter)
         End If
 
@@ -380,9 +380,9 @@ Partial Public Module UserCode
             OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "1=1"
         Else
             ' The same text is matched as a substring in all four columns.
-            OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "staffId like '%" & e.Sender.Text & "%' or 员工姓名 like '%" & e.Sender.Text & "%'" &
-                " or 部门分组 like '%" & e.Sender.Text & "%'" &
-                " or 部门名称 like '%" & e.Sender.Text & "%' "
+            OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "staffId like '%" & Replace(Convert.ToString(e.Sender.Text), "'", "''") & "%' or 员工姓名 like '%" & Replace(Convert.ToString(e.Sender.Text), "'", "''") & "%'" &
+                " or 部门分组 like '%" & Replace(Convert.ToString(e.Sender.Text), "'", "''") & "%'" &
+                " or 部门名称 like '%" & Replace(Convert.ToString(e.Sender.Text), "'", "''") & "%' "
         End If
     End Sub
 
