@@ -168,6 +168,7 @@ Partial Module UserCode
     Public Sub AbkyjM7XowGjJCd7G(ByVal e As Foxtable.ControlEventArgs)
         ' Archived rows are kept. Any other status is deleted and saved at once, with no
         ' confirmation.
+        If Globals.Tables(e.Form.Name & "_Table1").Current Is Nothing Then Return
         If Globals.Tables(e.Form.Name & "_Table1").Current("状态") <> "已归档" Then
             Globals.Tables(e.Form.Name & "_Table1").Current.Delete()
             Globals.Tables(e.Form.Name & "_Table1").Save()
@@ -324,7 +325,7 @@ Partial Module UserCode
         Else
 
             e.Form.Controls("wKeeperIdIn").text = keeperText.Split("/")(0)
-            e.Form.Controls("wKeeperStaffIdIn").text = keeperText.Split("/")(0)
+            e.Form.Controls("wKeeperStaffIdIn").text = keeperText.Split("/")(1)
         End If
     End Sub
 
