@@ -77,20 +77,20 @@ Partial Public Module UserCode
         Else
             DataTables.Load("订单")
         End If
-        DataTables("订单").DataRows.Clear(True)
         Dim ofd As New OpenFileDialog()
         ofd.Filter = "Excel文件|*.xls;*.xlsx"
         If ofd.ShowDialog() = DialogResult.OK Then
             Dim filepath As String = ofd.FileName
             Dim m As New Merger
             m.SourcePath = filepath
-            If filepath.Contains(".xlsx") Then
+            If filepath.ToLower().Contains(".xlsx") Then
                 m.format = "Excel2007"
             Else
                 m.format = "Excel"
             End If
             m.SourceTableName = "Sheet1$"
             m.DataTableName = "订单"
+            DataTables("订单").DataRows.Clear(True)
             m.Merge
         End If
     End Sub
