@@ -33,7 +33,9 @@ Partial Public Module UserCode
     Public Sub Ak8kzOViDQ4875psW(ByVal e As Foxtable.ControlEventArgs)
         Dim tb As Table
         tb = Tables(e.Form.Name & "_table1")
-        tb.Current.Delete()
+        If tb.Current IsNot Nothing Then
+            tb.Current.Delete()
+        End If
     End Sub
 
     Public Sub A8LXgSTUoWMFuHDLO(ByVal e As Foxtable.ControlEventArgs)
