@@ -73,7 +73,7 @@ Partial Public Module UserCode
 
         If billNumControl.Text <> "" Then
             ' Bill numbers match on any substring.
-            S = " billNum like '%" & billNumControl.text & "%' "
+            S = " billNum like '%" & Replace(billNumControl.text, "'", "''") & "%' "
             SList.Add(S)
         End If
 
@@ -134,12 +134,12 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AUNm8cE99VrtYwDfG(ByVal e As Foxtable.ControlEventArgs)
-        Tables("G销售协调_销售员管理_Table1").Filter = "  员工姓名  Like '%" & e.Form.Controls("查询").text & "%'  or  员工编号  Like '%" & e.Form.Controls("查询").text & "%' or 公司邮箱  Like '%" & e.Form.Controls("查询").text & "%'   "
+        Tables("G销售协调_销售员管理_Table1").Filter = "  员工姓名  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'  or  员工编号  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%' or 公司邮箱  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'   "
     End Sub
 
     Public Sub A3MBPj0Z4CQ2F6jTc(ByVal e As Foxtable.ControlEventArgs)
         If e.Sender.Text <> "" Then
-            Tables(e.Form.Name & "_Table2").Filter = "staffId like '%" & e.Sender.Text & "%' or 部门分组 like '%" & e.Sender.Text & "%' or 员工姓名 like '%" & e.Sender.Text & "%'"
+            Tables(e.Form.Name & "_Table2").Filter = "staffId like '%" & Replace(e.Sender.Text, "'", "''") & "%' or 部门分组 like '%" & Replace(e.Sender.Text, "'", "''") & "%' or 员工姓名 like '%" & Replace(e.Sender.Text, "'", "''") & "%'"
         Else
             ' "1=1" matches every row, so clearing the box shows the full list.
             Tables(e.Form.Name & "_Table2").Filter = "1=1"
@@ -147,7 +147,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ArFHUqBItBOG3Z0Nu(ByVal e As Foxtable.ControlEventArgs)
-        Dim Val As String = e.Sender.text
+        Dim Val As String = Replace(e.Sender.text, "'", "''")
         Dim str As String
         For Each a As String In {"员工姓名", "员工编号", "医院名称", "科室"}
             str = str & " or " & a & " like '%" & Val & "%'"
@@ -234,7 +234,7 @@ Partial Public Module UserCode
     Public Sub Ak5GNRQcPQ4N65UG6(ByVal e As Foxtable.ControlEventArgs)
         ' A customer can be added only when the current market row has both a hospital and a
         ' department.
-        If Tables("销售模块_工作台_我的市场").Current("终端医院名称") = "" Or Tables("销售模块_工作台_我的市场").Current("科室名称") = "" Then
+        If Tables("销售模块_工作台_我的市场").Current Is Nothing OrElse (Tables("销售模块_工作台_我的市场").Current("终端医院名称") = "" Or Tables("销售模块_工作台_我的市场").Current("科室名称") = "") Then
             MessageBox.Show("添加客户信息必须先选择对应的科室!")
         Else
             Foxtable.OO_00oOO.Forms("销售模块_工作台_新增客户信息").Open()
@@ -302,7 +302,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AbWU5kxF2nUFFHBME(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter = "  医院  Like '%" & e.Form.Controls("查询").text & "%'  or  省份  Like '%" & e.Form.Controls("查询").text & "%'  "
+        Tables(e.Form.Name & "_Table1").Filter = "  医院  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'  or  省份  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'  "
 
     End Sub
 
