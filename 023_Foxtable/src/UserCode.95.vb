@@ -146,8 +146,8 @@ Partial Public Module UserCode
 
         Dim sf As New SaveFileDialog
         sf.Filter = "Excel文件|*.xls"
-        ' Now.Date has no time part, so the HHmm part of the name is always 0000.
-        sf.FileName = "导出研发项目名单" + Format(Now.Date, "yyyyMMddHHmm")
+        ' Now carries the current time, so the HHmm part of the name shows the hour and minute.
+        sf.FileName = "导出研发项目名单" + Format(Now, "yyyyMMddHHmm")
         If sf.ShowDialog = Windows.Forms.DialogResult.OK Then
 
             Dim flg As New SaveExcelFlags
@@ -259,6 +259,15 @@ Partial Public Module UserCode
     Public Sub AjV50oKe4J3pcbXwm(ByVal e As Foxtable.ControlEventArgs)
         Dim tTable As Foxtable.Table = Tables(e.Form.Name & "_Table1")
 
+        Dim fd As New System.Windows.Forms.OpenFileDialog
+        fd.Filter = "Excel文件|*.xls;*.xlsx"
+        Dim filePath As String
+        If fd.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+            filePath = fd.FileName
+        Else
+            Return '没有选择文件则返回
+        End If
+
         '删除所有行
         tTable.DataTable.DeleteFor("")
         Dim listCol As New List(Of String)
@@ -270,15 +279,6 @@ Partial Public Module UserCode
         For Each name As String In listCol
             tTable.DataTable.DataCols.Delete(name)
         Next
-
-        Dim fd As New System.Windows.Forms.OpenFileDialog
-        fd.Filter = "Excel文件|*.xls;*.xlsx"
-        Dim filePath As String
-        If fd.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            filePath = fd.FileName
-        Else
-            Return '没有选择文件则返回
-        End If
 
         '打开文件，xls和xlsx均可使用
         Dim book As New Foxtable.XLS.Book(filePath)
