@@ -144,7 +144,7 @@ Partial Public Module UserCode
         '在此处创建窗体事件:窗体打开
 
         '在此处创建窗体事件:窗体打开
-        Vars("窗口传递参数文本") = "编辑|1"
+        If Vars("窗口传递参数文本") Is Nothing Then Vars("窗口传递参数文本") = "编辑|1"
         Dim bj As String = (Vars("窗口传递参数文本").split("|"))(0)
         e.Form.Controls("操作").text = bj
         If bj = "新增" Then
@@ -199,7 +199,6 @@ Partial Public Module UserCode
 
         '在此处创建控件事件:数据双击
         Dim row As Foxtable.WinForm.ListViewRow = e.Sender.Current
-        row.Tag = 60
         MessageBox.Show("你双击的是:" & row.Tag)
     End Sub
     Public Sub AW6H9yJpmWT2ZNSe2(e As Foxtable.DropListViewRowEventArgs)
@@ -231,7 +230,7 @@ Partial Public Module UserCode
     End Sub
     Public Sub A4h997BAOhnQH2NaM(e As Foxtable.ControlEventArgs)
         '在此处创建控件事件:数据修改
-        Tables("劳资人事_市场分配_Table1").Filter = " 市场负责员工编号 like '%" & e.Sender.text & "%' "
+        Tables("劳资人事_市场分配_Table1").Filter = " 市场负责员工编号 like '%" & Replace(e.Sender.text, "'", "''") & "%' "
     End Sub
 
     Public Sub ARAxjcblobryx7FpB(e As Foxtable.ControlEventArgs)
@@ -284,7 +283,7 @@ Partial Public Module UserCode
             ' 遍历每个字段，生成筛选条件
             For Each field As String In fields
                 ' 使用Like运算符进行模糊匹配，并将每个条件添加到列表中
-                conditions.Add(field & " Like '%" & inputText & "%'")
+                conditions.Add(field & " Like '%" & inputText.Replace("'", "''") & "%'")
             Next
 
             ' 使用String.Join方法将所有条件连接起来，中间用" OR "分隔
@@ -365,7 +364,7 @@ Partial Public Module UserCode
         Dim strfd() As String = {"员工姓名", "员工编号"}
         Dim strresult As String = e.Sender.text '输入文本
         For Each rs As String In strfd
-            whereC &= " or " & rs & " like '%" & strresult & "%'"
+            whereC &= " or " & rs & " like '%" & strresult.Replace("'", "''") & "%'"
         Next
         whereC = whereC.Trim().Trim("o").Trim("r")
         Tables(e.Form.Name & "_Table2").Filter = whereC
