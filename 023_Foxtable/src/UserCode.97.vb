@@ -41,9 +41,9 @@ Partial Public Module UserCode
             ElseIf e.Form.Controls("c" & i).Checked = False And e.Form.Controls("p" & i).Checked = False And e.Form.Controls("r" & i).value <> "" Then
                 t += e.Form.Controls("r" & i).value & "+"
             ElseIf e.Form.Controls("c" & i).Checked And e.Form.Controls("p" & i).Checked And e.Form.Controls("r" & i).value = "" Then
-                ' This term gets no trailing plus, so a following row's term is joined straight
-                ' onto it.
-                t += e.Form.Controls("c" & i).Text & "*" & e.Form.Controls("p" & i).Text
+                ' This term also ends with a plus, so a following row's term is kept apart
+                ' from it.
+                t += e.Form.Controls("c" & i).Text & "*" & e.Form.Controls("p" & i).Text & "+"
             End If
         Next
 
@@ -75,6 +75,10 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub Anpei7DNFZQAFJKUF(ByVal e As Foxtable.ControlEventArgs)
+        If Tables(e.Form.Name + "_Table1").Current Is Nothing Then
+            MsgBox("未选中行")
+            Exit Sub
+        End If
         ' 客户经理合同id
         Dim relateId As Integer = Tables(e.Form.Name + "_Table1").Current("id")
         If Functions.Execute("通过合同生成薪资变更", relateId) Then
@@ -97,6 +101,7 @@ Partial Public Module UserCode
 
     Public Sub AvaCjmqs7hfWxSLpa(ByVal e As Foxtable.ControlEventArgs)
         If (Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑")) Then
+            If Tables(e.Form.Name + "_Table1").Current Is Nothing Then Exit Sub
             Tables(e.Form.Name + "_Table1").Current.item("岗位类别") = "经理组长"
             Tables(e.Form.Name + "_Table1").Current.Save()
         Else
