@@ -350,17 +350,19 @@ Partial Public Module UserCode
         chart = New ChartBuilder
         chart.VisualEffect = True
         chart.ChartType = ChartTypeEnum.Pie
-        chart.HeaderText = "员工专业结构"
+        chart.HeaderText = "上海分公司员工专业结构"
         chart.HeaderFont = sectionFont
 
-        ' This uses the same filter and categories as chart 1, so both pies show the same counts.
-        ' They differ only by the border on p2.
+        ' This uses the branch filter with the same categories as chart 1, so the two pies can be
+        ' compared.
+        Dim str2 As String = "人员类别= '劳动合同' and 劳动合同类型 = '浙江我武生物科技股份有限公司上海分公司'"
+        Dim all2 As Integer = dtBig.Compute("count(部门大类)", str2)
         For Each one As String In s
             Dim s2 As WinForm.ChartSeries = chart.SeriesList.Add()
             s2.Length = 1
-            s2.Y(0) = dtBig.Compute("count(部门大类)", str & " and 部门大类= '" & one & "'")
+            s2.Y(0) = dtBig.Compute("count(部门大类)", str2 & " and 部门大类= '" & one & "'")
             s2.Text = one & "(" & s2.Y(0) & ")"
-            s2.DataLabelText = Math.Round(s2.Y(0) * 100 / all, 2) & "%"
+            s2.DataLabelText = Math.Round(s2.Y(0) * 100 / all2, 2) & "%"
             s2.DataLabelCompass = LabelCompassEnum.Radial
 
         Next
