@@ -142,6 +142,9 @@ Partial Module UserCode
     End Sub
 
     Public Sub AnxurOPtUEflz3bRP(ByVal e As Foxtable.ControlEventArgs)
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing Then
+            Exit Sub
+        End If
         If Tables(e.Form.Name & "_Table1").Current.Item("状态") <> "已归档" Then
             Tables(e.Form.Name & "_Table1").Current.Delete()
             Tables(e.Form.Name & "_Table1").Save()
