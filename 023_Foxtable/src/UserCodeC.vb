@@ -206,7 +206,7 @@ Partial Public Module UserCode
 		Dim v As String = e.Sender.text
 		Dim flyString As String
 		For Each colName As String In New String() {"province", "endName", "thirdSalor", "hospitalCode"}   '定义过滤列名集合
-			flyString &= " or " & colName & " like '%" & v & "%'"
+			flyString &= " or " & colName & " like '%" & Regex.Replace(v, "[\[\]%*]", "[$0]").Replace("'", "''") & "%'"
 		Next
 
 		flyString = flyString.Trim.Trim("o"c).Trim("r"c)   '去掉第一个or
@@ -337,7 +337,7 @@ Partial Public Module UserCode
 
 		Dim flyString As String
 		For Each colName As String In New String() {"cCusCode", "cCusName"}   '定义过滤列名集合
-			flyString &= " or " & colName & " like '%" & v & "%'"
+			flyString &= " or " & colName & " like '%" & Regex.Replace(v, "[\[\]%*]", "[$0]").Replace("'", "''") & "%'"
 		Next
 
 		flyString = flyString.Trim.Trim("o"c).Trim("r"c)   '去掉第一个or
@@ -364,7 +364,11 @@ Partial Public Module UserCode
 
 	Public Sub AYtbc8bzxvcgZnYLs(ByVal e As Foxtable.ControlEventArgs)
 		e.Form.Controls("合计").value = e.Form.Controls("上月扣款").value + e.Form.Controls("差旅费").value + e.Form.Controls("电话费").value + e.Form.Controls("培训费用").value + e.Form.Controls("市内交通").value + e.Form.Controls("其他").value + e.Form.Controls("维护费_办事处房租").value + e.Form.Controls("维护费_办事处其他费用").value + e.Form.Controls("维护费_市场维护费").value
-		e.Form.Controls("百分比").value = Format(e.Form.Controls("非凭卡消费金额").value / e.Form.Controls("维护费_市场维护费").value, "0.00")
+		If e.Form.Controls("维护费_市场维护费").value <> 0 Then
+			e.Form.Controls("百分比").value = Format(e.Form.Controls("非凭卡消费金额").value / e.Form.Controls("维护费_市场维护费").value, "0.00")
+		Else
+			e.Form.Controls("百分比").value = Nothing
+		End If
 	End Sub
 
 	Public Sub Ar1R5Ztekie9XyVd5(ByVal e As Foxtable.ControlEventArgs)
