@@ -109,12 +109,11 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AmPWyIcA32zpYARgo(ByVal e As Foxtable.FormEventArgs)
-        e.Form.Controls("beginYear").Value = Date.Now.Year
-        e.Form.Controls("endYear").Value = Date.Now.Year
+        e.Form.Controls("beginYear").Value = Date.Now.AddMonths(-1).Year
+        e.Form.Controls("endYear").Value = Date.Now.AddMonths(-1).Year
         e.Form.Controls("beginMonth").Value = Date.Now.AddMonths(-1).Month
         e.Form.Controls("endMonth").Value = Date.Now.AddMonths(-1).Month
-        ' The query runs only after the period fields are filled, so it uses last month of the
-        ' current year.
+        ' The query runs only after the period fields are filled, so it uses last month.
         e.Form.Controls("查询").PerformClick()
 
         Dim table1 As Table = Tables(e.Form.Name & "_Table1")
@@ -136,16 +135,16 @@ Partial Public Module UserCode
     Public Sub AnbivjICzfDc68SjP(ByVal e As Foxtable.ControlEventArgs)
         ' The target table is emptied first, so an import replaces the old rows. Files picked
         ' together are appended to each other.
-        DataTables("直销系统_流转单").DataRows.Clear()
         Dim oFD As New OpenFileDialog
         Dim strpath As String
         oFD.Filter = "Excel文件|*.xls|Excel2007|*.XLSX"
         oFD.Multiselect = True
         If oFD.ShowDialog() = DialogResult.OK Then
+            DataTables("直销系统_流转单").DataRows.Clear()
             For Each strpath In oFD.FileNames
                 Dim m As New Foxtable.Merger
                 m.SourcePath = strpath
-                If strpath.Contains(".xlsx") Then
+                If strpath.ToLower().Contains(".xlsx") Then
                     m.Format = "Excel2007"
                 Else
                     m.Format = "Excel"
@@ -200,7 +199,7 @@ Partial Public Module UserCode
 
     Public Sub A0BdiiYdg4IRsczMr(ByVal e As Foxtable.ControlEventArgs)
         ' A row matches when the search text appears anywhere in any of the four columns.
-        Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & e.Form.Controls("查询").text & "%'  or  公司邮箱  Like '%" & e.Form.Controls("查询").text & "%' or  员工编号  Like '%" & e.Form.Controls("查询").text & "%' or  部门分组  Like '%" & e.Form.Controls("查询").text & "%'     "
+        Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%'  or  公司邮箱  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%' or  员工编号  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%' or  部门分组  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%'     "
     End Sub
 
     Public Sub AxBfdWxKLVSZHastb(ByVal e As Foxtable.ControlEventArgs)
@@ -208,7 +207,7 @@ Partial Public Module UserCode
             ' Empty search text clears the filter.
             Tables(e.Form.Name & "_Table1").Filter = "  "
         Else
-            Tables(e.Form.Name & "_Table1").Filter = "一级  Like '%" & e.Form.Controls("TextBox1").text & "%' or 二级  like '%" & e.Form.Controls("TextBox1").text & "%' or 三级  like '%" & e.Form.Controls("TextBox1").text & "%' or 医院  like '%" & e.Form.Controls("TextBox1").text & "%'       "
+            Tables(e.Form.Name & "_Table1").Filter = "一级  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 二级  like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 三级  like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 医院  like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'       "
         End If
 
 
