@@ -40,7 +40,7 @@ Partial Public Module UserCode
     '            说明：有TextChanged事件，请不要双击此文字打开
 
     '在这里添加代码
-        Tables(e.Form.Name & "_Table1").Filter = " " & "  代表姓名  Like '%" & e.Form.Controls("查询").text & "%'  or  代表工号  Like '%" & e.Form.Controls("查询").text & "%' or 负责人姓名  Like '%" & e.Form.Controls("查询").text & "%'  or 负责人工号  Like '%" & e.Form.Controls("查询").text & "%' " & "   "
+        Tables(e.Form.Name & "_Table1").Filter = " " & "  代表姓名  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'  or  代表工号  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%' or 负责人姓名  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'  or 负责人工号  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%' " & "   "
 
     End Sub
 
@@ -161,13 +161,13 @@ Partial Public Module UserCode
 
                         ' A blank cell becomes "0" so that the formula text never holds an empty
                         ' operand.
-                        If excel.ActiveCell.Offset(0, 4 + j).Value = "" Then
+                        If CStr(excel.ActiveCell.Offset(0, 4 + j).Value) = "" Then
                             sproject = "0"
                         Else
                             sproject = excel.ActiveCell.Offset(0, 4 + j).Value
                         End If
 
-                        If excel.ActiveCell.Offset(0, 9 + j).Value = "" Then
+                        If CStr(excel.ActiveCell.Offset(0, 9 + j).Value) = "" Then
                             sImporter = "0"
                         Else
                             sImporter = excel.ActiveCell.Offset(0, 9 + j).Value
@@ -236,7 +236,7 @@ Partial Public Module UserCode
     '            说明：有TextChanged事件，请不要双击此文字打开
     '在这里添加代码
         If e.Sender.Text <> "" Then
-            Tables(e.Form.Name & "_Table1").Filter = "submitStaffId like '%" & e.Sender.Text & "%' or submitStaffName like '%" & e.Sender.Text & "%' or createStaffId like '%" & e.Sender.Text & "%' or createStaffName like '%" & e.Sender.Text & "%' or submitDept like '%" & e.Sender.Text & "%' "
+            Tables(e.Form.Name & "_Table1").Filter = "submitStaffId like '%" & Replace(e.Sender.Text, "'", "''") & "%' or submitStaffName like '%" & Replace(e.Sender.Text, "'", "''") & "%' or createStaffId like '%" & Replace(e.Sender.Text, "'", "''") & "%' or createStaffName like '%" & Replace(e.Sender.Text, "'", "''") & "%' or submitDept like '%" & Replace(e.Sender.Text, "'", "''") & "%' "
         Else
             ' Empty text clears the filter to show every row.
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
@@ -266,9 +266,9 @@ Partial Public Module UserCode
                 Dim m As New Merger()
                 ' 合并文件
                 m.SourcePath = sFileName
-                ' String.Contains ignores Option Compare Text and is case-sensitive, so only a
-                ' lowercase ".xlsx" selects Excel2007.
-                If sFileName.Contains(".xlsx") Then
+                ' String.Contains ignores Option Compare Text and is case-sensitive, so the name is
+                ' lowered first and any case of ".xlsx" selects Excel2007.
+                If sFileName.ToLower().Contains(".xlsx") Then
                     m.Format = "Excel2007"
                 Else
                     m.Format = "Excel"
@@ -298,7 +298,7 @@ Partial Public Module UserCode
         Dim s As String
         For Each s In New String() {"cInvName", "cInvCode", "cCode"}
             count = count + 1
-            stt = stt & " or " & s & " like '%" & e.Sender.text & "%'"
+            stt = stt & " or " & s & " like '%" & Replace(e.Sender.text, "'", "''") & "%'"
         Next
         ' This turns " or a like … or b like …" into " a like … or b like …". Trim() removes the
         ' outer spaces, then the leading "o" and "r" are cut. This only works while no field name
@@ -347,8 +347,10 @@ Partial Public Module UserCode
 
     '在这里添加代码
         If e.Sender.text <> "" Then
-            ' Empty text leaves the previous filter in place.
-            Tables(e.Form.Name & "_Table1").Filter = " " & " 架构  Like '%" & e.Sender.text & "%'  " & "   "
+            Tables(e.Form.Name & "_Table1").Filter = " " & " 架构  Like '%" & Replace(e.Sender.text, "'", "''") & "%'  " & "   "
+        Else
+            ' Empty text clears the filter to show every row.
+            Tables(e.Form.Name & "_Table1").Filter = "1=1"
         End If
     End Sub
 
