@@ -20,10 +20,10 @@ Partial Public Module UserCode
             strfilter = strfilter & "and createTime<='" & endtime & "' "
         End If
         If hname <> "" Then
-            strfilter = strfilter & "and hospitalName like '%" & hname & "%' "
+            strfilter = strfilter & "and hospitalName like '%" & hname.Replace("'", "''") & "%' "
         End If
         If username <> "" Then
-            strfilter = strfilter & "and staffName like '%" & username & "%' "
+            strfilter = strfilter & "and staffName like '%" & username.Replace("'", "''") & "%' "
         End If
         Tables.Item(e.Form.Name & "_Table1").Filter = strfilter
     End Sub
@@ -92,7 +92,7 @@ Partial Public Module UserCode
         Dim columnlist As String() = New String(2) {"accountType", "affiliatedFoundation", "shortName"}
 
         For Each Field In columnlist
-            strfilter = strfilter & " or " & Field & " like '%" & hname & "%'"
+            strfilter = strfilter & " or " & Field & " like '%" & hname.Replace("'", "''") & "%'"
         Next
         ' Trim removes the spaces, then the leading "o" and "r" of the first " or ", so the first
         ' column name must not start with a lowercase "o" or "r". Empty text gives like '%%' on
@@ -135,7 +135,7 @@ Partial Public Module UserCode
         Dim columnlist As String() = New String(3) {"type1", "type2", "type3", "type4"}
 
         For Each Field In columnlist
-            strfilter = strfilter & " or " & Field & " like '%" & hname & "%'"
+            strfilter = strfilter & " or " & Field & " like '%" & hname.Replace("'", "''") & "%'"
         Next
         ' This strips the leading " or " the same way as the 分中心 filter, so "type1" must stay
         ' first and must not start with "o" or "r".
@@ -188,7 +188,7 @@ Partial Public Module UserCode
         If e.Sender.Text <> "" Then
             ' AND binds before OR, so this reads (1=1 and staffId like …) or staffName like …;
             ' since 1=1 is always true it matches either column.
-            strfilter += "and staffId like '%" & e.Sender.Text & "%' or staffName like '%" & e.Sender.Text & "%' "
+            strfilter += "and staffId like '%" & e.Sender.Text.Replace("'", "''") & "%' or staffName like '%" & e.Sender.Text.Replace("'", "''") & "%' "
         End If
         Tables.Item(e.Form.Name & "_Table1").Filter = strfilter
     End Sub
@@ -241,7 +241,7 @@ Partial Public Module UserCode
                 tbC.Filter = ""
                 Return
             End If
-            Dim stre As String = "'%" & (dropdownbox.Text & "%'")
+            Dim stre As String = "'%" & (dropdownbox.Text.Replace("'", "''") & "%'")
             tbC.Filter = "单位名称 Like " & stre & " Or 区域 Like " & stre & " Or 地址 Like " & stre & " Or 联系人 Like " & stre
         End If
     End Sub
