@@ -27,8 +27,9 @@ Partial Public Module UserCode
             If Tables(e.Form.Name & "_Table1").Current Is Nothing Then
                 MessageBox.Show("当前没有数据,无法删除!")
             Else
-                Tables(e.Form.Name & "_Table1").Current.Delete()
-                Tables(e.Form.Name & "_Table1").Current.Save()
+                Dim r As Foxtable.Row = Tables(e.Form.Name & "_Table1").Current
+                r.Delete()
+                r.Save()
             End If
         Else
             MessageBox.Show("您没有删除的权限,如需要请联系管理员开通!")
@@ -72,7 +73,7 @@ Partial Public Module UserCode
         Dim exp As String
         Dim s() As String = {"companyName", "companyShortName"}
         For Each col As String In s
-            exp = exp & " or " & col & " like '%" & keys & "%'"
+            exp = exp & " or " & col & " like '%" & Replace(keys, "'", "''") & "%'"
         Next
         ' The loop leaves a leading " or ". Trim, then Trim("o"), then Trim("r") strip only that,
         ' because the string always ends in "'". For keys "abc", " or companyName like '%abc%' or
@@ -154,7 +155,7 @@ Partial Public Module UserCode
 
 
     Public Sub AjPQz74lsWs9rLTRG(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter=" 客户名称 Like '%"&e.Form.Controls("TextBox1").text & "%' "
+        Tables(e.Form.Name & "_Table1").Filter=" 客户名称 Like '%"&Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%' "
     End Sub
 
 
@@ -234,7 +235,7 @@ Partial Public Module UserCode
         Dim t As Foxtable.Table = Tables("基础档案_权限管理_table1")
 
         ' Only the first row whose name or email contains the text is located.
-        Dim n As Integer = Tables("基础档案_权限管理_table1").FindRow(" 员工姓名  like '%" & e.Form.Controls("TextBox1").text & "%' or  公司邮箱  like '%" & e.Form.Controls("TextBox1").text & "%'  ")
+        Dim n As Integer = Tables("基础档案_权限管理_table1").FindRow(" 员工姓名  like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%' or  公司邮箱  like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'  ")
         t.Position = n
         ' This style belongs to the DataTable, so the red current row stays for every later use of
         ' the table.
@@ -320,7 +321,7 @@ Partial Public Module UserCode
 
 
     Public Sub Ajb6ml2uBWWa9GW8z(ByVal e As Foxtable.ControlEventArgs)
-        Tables("销售模块_周计划管理_Table1").Filter=" 代表姓名 like '%"&e.Sender.text & "%' "
+        Tables("销售模块_周计划管理_Table1").Filter=" 代表姓名 like '%"&Replace(e.Sender.text, "'", "''") & "%' "
     End Sub
 
 
@@ -381,7 +382,12 @@ Partial Public Module UserCode
         e.Form.Controls("维护费_市场维护费").value
 
         ' This is a plain ratio, not multiplied by 100. For example, 300 / 1200 gives "0.25".
-        e.Form.Controls("百分比").value=Format(e.Form.Controls("非凭卡消费金额").value/e.Form.Controls("维护费_市场维护费").value,"0.00")
+        Dim 市场维护费 As Object = e.Form.Controls("维护费_市场维护费").value
+        If 市场维护费 Is Nothing OrElse 市场维护费 = 0 Then
+            e.Form.Controls("百分比").value = Nothing
+        Else
+            e.Form.Controls("百分比").value=Format(e.Form.Controls("非凭卡消费金额").value/e.Form.Controls("维护费_市场维护费").value,"0.00")
+        End If
     End Sub
 
 
@@ -392,6 +398,7 @@ Partial Public Module UserCode
 
     Public Sub AHaxbz0TToURrLjYk(ByVal e As Foxtable.ControlEventArgs)
         If Functions.Execute("ZMQX", New Object() {"销售协调_市场_市场安排总览_行编辑"}) Then
+            If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
             Tables(e.Form.Name & "_Table1").Current("人员类别")="橙红"
             ' The change is saved at once, without a separate save step.
             Tables(e.Form.Name & "_Table1").Current.Save 
@@ -484,7 +491,7 @@ Partial Public Module UserCode
         Dim exp As String
         Dim s() As String = {"cInvCode", "cInvName", "cInvStd", "PUVS_code", "PO_code", "PO_cVenCode","RD_code","PU_maker","PO_cVenName"}
         For Each col As String In s
-            exp = exp & " or " & col & " like '%" & keys & "%'"
+            exp = exp & " or " & col & " like '%" & Replace(keys, "'", "''") & "%'"
         Next
         ' The leading " or " is stripped the same way as in the two-column search. The last
         ' character is always "'", so the trailing end is never touched.
