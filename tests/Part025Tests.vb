@@ -584,7 +584,7 @@ Public Class Part025Tests
         orders.Sort = "数量"
         orders.CanUndo = True
         MyTimers.Pause = False
-        orders.Select(0, 0, 2, 1)
+        orders.Select(0, 1, 2, 1)
         Run("AugGTbz9qun1F5hl9")
         Assert.True(CType(common("Edit")("ListMode"), RibbonMenu.ToggleButton).Pressed)
         Assert.True(CType(common("SortAndFilter")("Toggle"), RibbonMenu.ToggleButton).Pressed)

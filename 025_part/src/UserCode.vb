@@ -2611,8 +2611,8 @@ Public Module UserCode
         ' A single-cell selection never triggers aggregates.
         If tbl.TopRow = tbl.BottomRow AndAlso tbl.LeftCol = tbl.RightCol Then Exit Sub
         For colIndex As Integer = tbl.LeftCol To tbl.RightCol
-            ' Column indexes below 1 are skipped, so column 0 never blocks the check.
-            If colIndex < 1 Then Continue For
+            ' Column indexes below 0 are skipped; column 0 is checked like any other column.
+            If colIndex < 0 Then Continue For
             ' One non-numeric column anywhere in the range cancels aggregation. Example: selecting
             ' columns 2 to 4 where column 3 is text leaves the flag False.
             If Not tbl.Cols(colIndex).IsNumeric() Then Exit Sub
