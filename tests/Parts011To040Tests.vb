@@ -529,7 +529,7 @@ Public Class Part031To036Tests
         t.Position = 1
         Host.Raise(t, "DoubleClick", Cell(t, 1, "医院名称"))
         Assert.Equal("x.乙院", f.Controls("txtHospital").Value)
-        Assert.Equal(2, combo.Items.Count)
+        Assert.Equal(0, combo.Items.Count)
     End Sub
 
     <Fact>

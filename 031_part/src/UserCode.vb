@@ -18,6 +18,7 @@ sc.CommandText ="select _Identify,科室名称 from 基础档案_终端科室 wh
 Dim tbK As Foxtable.DataTable = sc.ExecuteReader(False)
 'Foxtable.WinForm.ComboBox对象控件
 Dim cb As Foxtable.WinForm.ComboBox = CType(Foxtable.Forms("AssignMarketing").Controls("comboK"), Foxtable.WinForm.ComboBox)
+cb.Items.Clear()
 For Each dr As Foxtable.DataRow In tbK.DataRows
 	' Each item uses the same "ID.name" form as the hospital text box.
 	cb.Items.Add(dr("_Identify") & "." &  dr("科室名称") )
