@@ -719,7 +719,7 @@ Public Class Part037To040Tests
         Assert.Equal("If Functions.Execute(""ZMQX"",""销售_工作台_周计划_审核"") then" & vbCrLf & "Forms(""周计划"").open" & vbCrLf & "Forms(""周计划"").show" & vbCrLf &
                      "else" & vbCrLf & "messagebox.show(""您没有执行该项操作的权限!"")" & vbCrLf & "end if", f.Controls("TextBox1").Text)
         t.Position = 2
-        Assert.Throws(Of NullReferenceException)(Sub() Host.Raise(t, "Click", Cell(t, 2, "分组")))
-        Assert.Equal(3, roles.Count)
+        Host.Raise(t, "Click", Cell(t, 2, "分组"))
+        Assert.Equal({"r2"}, roles.Rows.Select(Function(r) CStr(r("角色"))))
     End Sub
 End Class

@@ -24,6 +24,9 @@ Public Module UserCode
         If ZL <> "" And MK = "" And CK = "" And ZZ = "" Then
             QXj="【"& ZL &"】"
         End If
+        If QXj Is Nothing Then
+            Exit Sub
+        End If
 
         ' The 【】 brackets keep LIKE from matching a longer key that starts with this one. Doubling
         ' quotes keeps the filter string valid.
