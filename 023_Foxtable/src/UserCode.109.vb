@@ -32,7 +32,7 @@ Partial Public Module UserCode
     End Sub
     Sub 快速输入筛选客户(e As ControlEventArgs)
 
-        Dim key1 As String = e.Sender.text
+        Dim key1 As String = Replace(e.Sender.text, "'", "''")
         Dim filter1 As String = ""
         For Each c As String In {"cCusName", "cCusCode"}
             filter1 = filter1 & " or " & c & " like '%" & key1 & "%'"
@@ -46,7 +46,7 @@ Partial Public Module UserCode
         Dim key1 As String = e.Sender.text
         Dim filter1 As String = ""
         For Each c As String In {"sAssetName", "sAssetNum", "sDeviceNum", "newDeviceNum", "sStyle", "sStyleRemarks", "sFirstDutyName"}
-            filter1 = filter1 & " or " & c & " like '%" & key1 & "%'"
+            filter1 = filter1 & " or " & c & " like '%" & key1.Replace("'", "''") & "%'"
         Next
         filter1 = filter1.Trim().Trim("o").Trim("r")
 
@@ -201,7 +201,7 @@ Partial Public Module UserCode
 
     Sub 客户搜索(e As ControlEventArgs)
 
-        Dim key As string=e.Sender.text
+        Dim key As string=Replace(e.Sender.text, "'", "''")
         Dim table1 as table=Foxtable.Tables(e.Form.Name & "_Table1")
         table1.Filter="cCusName like '%"&key &"%' or cCusCode like '%"&key &"%'"
     End Sub
@@ -209,7 +209,7 @@ Partial Public Module UserCode
 
     Sub 销售员搜索(e As ControlEventArgs)
 
-        Dim key1 As String = e.Sender.text
+        Dim key1 As String = Replace(e.Sender.text, "'", "''")
         Dim filter1 As String = ""
         For Each c As String In {"firstSalor", "secondSalor", "thirdSalor", "endName"}
             filter1 = filter1 & " or " & c & " Like '%" & key1 & "%'"
@@ -225,14 +225,14 @@ Partial Public Module UserCode
 
     Sub 员工搜索(e As ControlEventArgs)
            Foxtable.Tables(e.Form.Name & "_Table1").Filter="  员工编号  Like '%"& _
-                                                                       e.Form.Controls("TextBox1").text &"%'  or 员工姓名  Like '%"&  _
-                                                                       e.Form.Controls("TextBox1").text &"%'  or 公司邮箱  Like '%"&  _
-                                                                       e.Form.Controls("TextBox1").text &"%' or 工资卡号  Like '%"&  _
-                                                                       e.Form.Controls("TextBox1").text &"%'  or 工资卡分类  Like '%"&  _
-                                                                       e.Form.Controls("TextBox1").text &"%' or 工资卡备注  Like '%"&  _
-                                                                       e.Form.Controls("TextBox1").text &"%' or 雇佣状态  Like '%"&  _
-                                                                       e.Form.Controls("TextBox1").text &"%' or 职员身份  Like '%"&  _
-                                                                       e.Form.Controls("TextBox1").text &"%'   "
+                                                                       Replace(e.Form.Controls("TextBox1").text, "'", "''") &"%'  or 员工姓名  Like '%"&  _
+                                                                       Replace(e.Form.Controls("TextBox1").text, "'", "''") &"%'  or 公司邮箱  Like '%"&  _
+                                                                       Replace(e.Form.Controls("TextBox1").text, "'", "''") &"%' or 工资卡号  Like '%"&  _
+                                                                       Replace(e.Form.Controls("TextBox1").text, "'", "''") &"%'  or 工资卡分类  Like '%"&  _
+                                                                       Replace(e.Form.Controls("TextBox1").text, "'", "''") &"%' or 工资卡备注  Like '%"&  _
+                                                                       Replace(e.Form.Controls("TextBox1").text, "'", "''") &"%' or 雇佣状态  Like '%"&  _
+                                                                       Replace(e.Form.Controls("TextBox1").text, "'", "''") &"%' or 职员身份  Like '%"&  _
+                                                                       Replace(e.Form.Controls("TextBox1").text, "'", "''") &"%'   "
 
     End Sub
     Sub 清空新人员(e As ControlEventArgs)
