@@ -470,7 +470,7 @@ Partial Public Module UserCode
         ''编写过滤条件
         Dim ss1() As String = {"cInvName", "cInvStd", "alias", "CAS"}
         For Each st As String In ss1
-            ss = ss & " or " & st & " like '%" & Replace(str, "'", "''") & "%'"
+            ss = ss & " or " & st & " like '%" & EscapeLikeFilterText(str) & "%'"
         Next
         ss = ss.Trim.Trim("o"c).Trim("r"c)
         If e.Form.Controls("不含0库存数据").checked Then
