@@ -262,7 +262,12 @@ Partial Public Module UserCode
 
         mailinstance.UseDefaultCredentials = False
         mailinstance.Credentials = New NetworkCredential("mailer@company.example", "<password>")
-        mailinstance.Send(maildetail)
+        Try
+            mailinstance.Send(maildetail)
+        Finally
+            maildetail.Dispose()
+            mailinstance.Dispose()
+        End Try
 
         MessageBox.Show("协作系统开通通知发送成功!")
         Foxtable.OO_00oOO.Vars("编辑器校验") = 0
