@@ -37,7 +37,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ASYfhabsvasKnQApy(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter = "所属公司 ='" & e.Sender.text & "'"
+        Tables(e.Form.Name & "_Table1").Filter = "所属公司 ='" & Replace(e.Sender.text, "'", "''") & "'"
     End Sub
 
     Public Sub AzNtxlcFzlP3oz5Vt(ByVal e As Foxtable.ControlEventArgs)
@@ -59,7 +59,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AQYhO3eQuh9R12gKV(ByVal e As Foxtable.ControlEventArgs)
-        Dim txt As String = e.Sender.text
+        Dim txt As String = Replace(e.Sender.text, "'", "''")
         Dim firfilter As String
 
 
@@ -286,7 +286,7 @@ Partial Public Module UserCode
             ' Empty search text shows all rows.
             Tables(e.Form.Name & "_Table1").Filter = "1=1"
         Else
-            Tables(e.Form.Name & "_Table1").Filter = "staffId like '%" & e.Sender.Text & "%' or staffName like '%" & e.Sender.Text & "%' or province like '%" & e.Sender.Text & "%' "
+            Tables(e.Form.Name & "_Table1").Filter = "staffId like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' or staffName like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' or province like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' "
 
         End If
     End Sub
