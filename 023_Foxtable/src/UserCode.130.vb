@@ -288,7 +288,7 @@ Partial Public Module UserCode
     Public Sub AeuSI2xszOPfH9YLb(ByVal e As Foxtable.ControlEventArgs)
 
 
-        Tables(e.Form.Name & "_Table1").Filter = "   员工姓名  Like '%" & e.Form.Controls("查询").text & "%'  or  员工编号  Like '%" & e.Form.Controls("查询").text & "%'  "
+        Tables(e.Form.Name & "_Table1").Filter = "   员工姓名  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'  or  员工编号  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'  "
     End Sub
 
     Public Sub A0dlPztkPJ3fanhpp(ByVal e As Foxtable.ControlEventArgs)
