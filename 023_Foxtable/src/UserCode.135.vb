@@ -61,7 +61,7 @@ Partial Public Module UserCode
     Public Sub AVAfFLMCRixVUfdm2(ByVal e As Foxtable.ControlEventArgs)        '值改变后发生
         Dim para, status, archiveName, company As String
 
-        para = e.Form.Controls("para").Value
+        para = Replace(e.Form.Controls("para").Value, "'", "''")
         status = e.Form.Controls("status").Value
         archiveName = e.Form.Controls("archiveName").Value
         company = e.Form.Controls("company").Value
@@ -114,7 +114,7 @@ Partial Public Module UserCode
 
     Public Sub AeTLRPqGhx2fYaHoQ(ByVal e As Foxtable.ControlEventArgs)        '值改变后发生
 
-        Foxtable.Tables("劳资人事_市场分配_Table1").Filter = " 市场负责员工 like '%" & e.Sender.text & "%' "
+        Foxtable.Tables("劳资人事_市场分配_Table1").Filter = " 市场负责员工 like '%" & Replace(e.Sender.text, "'", "''") & "%' "
 
     End Sub
 
@@ -130,7 +130,7 @@ Partial Public Module UserCode
     Public Sub AAXXgpz6lsbsxFCP9(ByVal e As Foxtable.ControlEventArgs)        '单击后发生
 
         ' The same text is matched against either name or phone.
-        Foxtable.Tables(e.Form.Name & "_Table1").Filter = "  姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 手机  Like '%" & e.Form.Controls("TextBox1").text & "%'  "
+        Foxtable.Tables(e.Form.Name & "_Table1").Filter = "  姓名  Like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'  or 手机  Like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'  "
     End Sub
 
 
@@ -154,7 +154,7 @@ Partial Public Module UserCode
 
 
     Public Sub A4ZG0H8Xfmcsimb0R(ByVal e As Foxtable.ControlEventArgs)        '值改变后发生
-        Dim vaule As String = e.Sender.text
+        Dim vaule As String = Replace(e.Sender.text, "'", "''")
         Dim filter As String
         Dim filterList() As String
         filterList = New String() {"员工姓名", "员工编号", "部门分组"}
@@ -228,7 +228,7 @@ Partial Public Module UserCode
 
     Public Sub Ah8yMBExpReThDZ1f(ByVal e As Foxtable.ControlEventArgs)        '值改变后发生
 
-        Dim vaule As String = e.Sender.text
+        Dim vaule As String = Replace(e.Sender.text, "'", "''")
         Foxtable.Tables(e.Form.Name & "_table1").Filter = "员工姓名 like '%" & vaule & "%' or 员工编号 like '%" & vaule & "%'"
 
     End Sub
@@ -281,7 +281,7 @@ Partial Public Module UserCode
 
 
     Public Sub AxiS4mfGHvsKcBQCQ(ByVal e As Foxtable.ControlEventArgs)        '值改变后发生
-        Dim vaule As String = e.Sender.text
+        Dim vaule As String = Replace(e.Sender.text, "'", "''")
         Dim filter As String
         Dim filterList() As String
         filterList = New String() {"工号", "姓名", "部门"}
@@ -397,7 +397,7 @@ Partial Public Module UserCode
 
 
     Public Sub A2JxO4uZ4XBbv9kpd(ByVal e As Foxtable.ControlEventArgs)        '值改变后发生
-        Dim vaule As String = e.Sender.text
+        Dim vaule As String = Replace(e.Sender.text, "'", "''")
         Dim filter As String
         Dim filterList() As String
         filterList = New String() {"companyName", "companyShortName"}
