@@ -78,7 +78,9 @@ Partial Public Module UserCode
     Public Sub A8s3yAUnyUjBY9vtV(ByVal e As Foxtable.ControlEventArgs)
 
 
-        If OO_00oOO.Tables("直销系统_快递管理").Current("快递公司") = "shentong" Then
+        If OO_00oOO.Tables("直销系统_快递管理").Current Is Nothing Then
+            MessageBox.Show("当前没有选择任何快递单!")
+        ElseIf OO_00oOO.Tables("直销系统_快递管理").Current("快递公司") = "shentong" Then
             OO_00oOO.Forms("申通快递单").Open()
         ElseIf OO_00oOO.Tables("直销系统_快递管理").Current("快递公司") = "shunfeng" Then
             OO_00oOO.Forms("顺风快递单").Open()
@@ -366,7 +368,7 @@ Partial Public Module UserCode
 
         ' The same escaped text is tried on both columns, so a hit on either number or name keeps
         ' the row.
-        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "员工编号 like '%" & Replace(e.Sender.Text, "'", "''") & "%' or 员工姓名 like '%" & Replace(e.Sender.Text, "'", "''") & "%'"
+        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "员工编号 like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' or 员工姓名 like '%" & EscapeLikeFilterText(e.Sender.Text) & "%'"
     End Sub
 
     Public Sub AcSC7CpS5sFE4EuHB(ByVal e As Foxtable.ControlEventArgs)
@@ -466,6 +468,7 @@ Partial Public Module UserCode
 
         ' Moving to Position - 1 shifts the current row up one place, and the save stores the new
         ' order.
+        If OO_00oOO.Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse OO_00oOO.Tables(e.Form.Name & "_Table1").Position <= 0 Then Exit Sub
         OO_00oOO.Tables(e.Form.Name & "_Table1").Current.Move(OO_00oOO.Tables(e.Form.Name & "_Table1").Position - 1)
 
         OO_00oOO.Tables(e.Form.Name & "_Table1").Current.Save()
