@@ -53,7 +53,7 @@ Partial Public Module UserCode
     '''员工账号回车筛选
     '''</summary>
     Public Sub AQWrhNElcyvRveN4U(ByVal e As Foxtable.ControlEventArgs)
-        Tables.Item(e.Form.Name & "_table1").Filter = "  员工编号  like '%" & e.Form.Controls("TextBox1").text & "%' or 员工姓名  like '%" & e.Form.Controls("TextBox1").text & "%' or 公司邮箱  like '%" & e.Form.Controls("TextBox1").text & "%' "
+        Tables.Item(e.Form.Name & "_table1").Filter = "  员工编号  like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 员工姓名  like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 公司邮箱  like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' "
     End Sub
 
     '''<summary>
@@ -124,7 +124,7 @@ Partial Public Module UserCode
     '''员工筛选
     '''</summary>
     Public Sub AY219drfEeJaXO2wl(ByVal e As Foxtable.ControlEventArgs)
-        Tables.Item(e.Form.Name & "_Table1").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text & "%'    "
+        Tables.Item(e.Form.Name & "_Table1").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'    "
     End Sub
 
     '''<summary>
@@ -133,24 +133,24 @@ Partial Public Module UserCode
     Public Sub Awjo5leBIoVLaoZCB(ByVal e As Foxtable.ControlEventArgs)
         ' Each required setting must be non-empty before the save, and the first empty one stops
         ' it.
-        If Tables.Item("内勤模块_计算设定").Current("终端医院名称") Is Nothing Or Tables.Item("内勤模块_计算设定").Current("终端医院名称") = "" Then
+        If Tables.Item("内勤模块_费用管理_计算设定_Table1").Current("终端医院名称") Is Nothing Or Tables.Item("内勤模块_费用管理_计算设定_Table1").Current("终端医院名称") = "" Then
             MessageBox.Show("终端医院名称不可为空!")
             Exit Sub
         End If
 
-        If Tables.Item("内勤模块_计算设定").Current("是否按渠道区分库存") Is Nothing Or Tables.Item("内勤模块_计算设定").Current("是否按渠道区分库存") = "" Then
+        If Tables.Item("内勤模块_费用管理_计算设定_Table1").Current("是否按渠道区分库存") Is Nothing Or Tables.Item("内勤模块_费用管理_计算设定_Table1").Current("是否按渠道区分库存") = "" Then
             MessageBox.Show("是否按渠道计算库存不可为空!")
             Exit Sub
         End If
 
-        If Tables.Item("内勤模块_计算设定").Current("计算模式") Is Nothing Or Tables.Item("内勤模块_计算设定").Current("计算模式") = "" Then
+        If Tables.Item("内勤模块_费用管理_计算设定_Table1").Current("计算模式") Is Nothing Or Tables.Item("内勤模块_费用管理_计算设定_Table1").Current("计算模式") = "" Then
             MessageBox.Show("计算模式不可为空!")
             Exit Sub
         End If
 
         ' 计算模式备注 is required only when 计算模式 is 人工计算.
-        If Tables.Item("内勤模块_计算设定").Current("计算模式") = "人工计算" Then
-            If Tables.Item("内勤模块_计算设定").Current("计算模式备注") Is Nothing Or Tables.Item("内勤模块_计算设定").Current("计算模式备注") = "" Then
+        If Tables.Item("内勤模块_费用管理_计算设定_Table1").Current("计算模式") = "人工计算" Then
+            If Tables.Item("内勤模块_费用管理_计算设定_Table1").Current("计算模式备注") Is Nothing Or Tables.Item("内勤模块_费用管理_计算设定_Table1").Current("计算模式备注") = "" Then
                 MessageBox.Show("计算模式备注不可为空!")
                 Exit Sub
             End If
@@ -173,7 +173,7 @@ Partial Public Module UserCode
     '''供应商名称
     '''</summary>
     Public Sub A1OOxKsOrgPEmKIEf(ByVal e As Foxtable.ControlEventArgs)
-        Dim usertext As String = e.Sender.text
+        Dim usertext As String = Replace(e.Sender.text, "'", "''")
         Dim usercolname() As String = {"cVenName", "cVenCode", "cCompanyName", "cVenType", "cVenState"}
         Dim keyw窗体 As String
 
@@ -200,7 +200,7 @@ Partial Public Module UserCode
     '''员工筛选
     '''</summary>
     Public Sub AEOrslmMgmyhZRiwb(ByVal e As Foxtable.ControlEventArgs)
-        Tables.Item(e.Form.Name & "_Table1").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text & "%' or 部门分组  Like '%" & e.Form.Controls("TextBox1").text & "%'   "
+        Tables.Item(e.Form.Name & "_Table1").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%' or 部门分组  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'   "
     End Sub
 
     '''<summary>
