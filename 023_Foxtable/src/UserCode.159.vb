@@ -92,13 +92,14 @@ Partial Public Module UserCode
 
     Public Sub Aco5H3oudecaq96Fm(ByVal e As Foxtable.ControlEventArgs)
         '上一条
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse Tables(e.Form.Name & "_Table1").Position <= 0 Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Move(Tables(e.Form.Name & "_Table1").Position - 1)
         Tables(e.Form.Name & "_Table1").Current.Save()
     End Sub
 
     Public Sub AKmYr90wAG3WZ3Mpf(ByVal e As Foxtable.ControlEventArgs)
         '查询
-        Tables(e.Form.Name & "_Table1").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text & "%'    "
+        Tables(e.Form.Name & "_Table1").Filter = "  员工编号  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  or 员工姓名  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'  or 公司邮箱  Like '%" & e.Form.Controls("TextBox1").text.Replace("'", "''") & "%'    "
     End Sub
 
     Public Sub AghCId6PHdxTf9gTM(ByVal e As Foxtable.ControlEventArgs)
@@ -131,7 +132,7 @@ Partial Public Module UserCode
 
     Public Sub AtbwfzUFSa9Z1vpEo(ByVal e As Foxtable.ControlEventArgs)
         '搜索
-        Dim sValue As String = e.Sender.text
+        Dim sValue As String = EscapeLikeFilterText(e.Sender.text)
         Dim strFilter As String
         Dim aFields() As String = {"员工姓名", "员工编号", "公司邮箱"}
         For Each strName As String In aFields
