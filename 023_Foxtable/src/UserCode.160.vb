@@ -74,7 +74,7 @@ Partial Public Module UserCode
 
 
     Public Sub AqJc1A0xId3b6Sk8E(ByVal e As Foxtable.ControlEventArgs)  '人事关联上岗信息'
-        If Tables("招聘人才库").Current("工号") IsNot Nothing And Tables("招聘人才库").Current("工号") <> "" Then
+        If Tables("招聘人才库").Current IsNot Nothing AndAlso (Tables("招聘人才库").Current("工号") IsNot Nothing And Tables("招聘人才库").Current("工号") <> "") Then
             Forms("人事关联上岗信息").Open
         Else
             MessageBox.Show("查无此工号或暂无关联记录.")
@@ -291,7 +291,7 @@ Partial Public Module UserCode
         ' Starting with "1=1 " lets every later condition begin with "and".
         Dim filt As String = "1=1 "
         If e.Form.Controls("parm").Text <> "" Then
-            filt += "and (doctorName like '%" & e.Form.Controls("parm").Text & "%' or hospital like '%" & e.Form.Controls("parm").Text & "%') "
+            filt += "and (doctorName like '%" & e.Form.Controls("parm").Text.Replace("'", "''") & "%' or hospital like '%" & e.Form.Controls("parm").Text.Replace("'", "''") & "%') "
 
         End If
         '同步修改
@@ -334,6 +334,7 @@ Partial Public Module UserCode
 
 
     Public Sub AXPf39OoqEYDMU4yU(ByVal e As Foxtable.ControlEventArgs)  ' 上一个按钮'
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse Tables(e.Form.Name & "_Table1").Position <= 0 Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Move(Tables(e.Form.Name & "_Table1").Position - 1)
         Tables(e.Form.Name & "_Table1").Current.Save
     End Sub
