@@ -62,7 +62,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AkKSThbOvOfW9mbxe(e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_table1").Filter = "  终端医院名称  like '%" & e.Form.Controls("TextBox1").text & "%' or 市场负责员工 like '%" & e.Form.Controls("TextBox1").text & "%'  or 市场负责员工编号 like '%" & e.Form.Controls("TextBox1").text & "%'     "
+        Tables(e.Form.Name & "_table1").Filter = "  终端医院名称  like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%' or 市场负责员工 like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'  or 市场负责员工编号 like '%" & Replace(e.Form.Controls("TextBox1").text, "'", "''") & "%'     "
     End Sub
 
     Public Sub ARWXA5eHaGu9oAjMW(e As Foxtable.ControlEventArgs)
@@ -132,7 +132,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub A7cm0oWR6wHNJp8fE(e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & e.Form.Controls("查询").text & "%'  or  公司邮箱  Like '%" & e.Form.Controls("查询").text & "%' or  员工编号  Like '%" & e.Form.Controls("查询").text & "%'    "
+        Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & EscapeLikeFilterText(e.Form.Controls("查询").text) & "%'  or  公司邮箱  Like '%" & EscapeLikeFilterText(e.Form.Controls("查询").text) & "%' or  员工编号  Like '%" & EscapeLikeFilterText(e.Form.Controls("查询").text) & "%'    "
     End Sub
 
     Public Sub A342vWBESavJ3Xj7N(e As Foxtable.ControlEventArgs)
@@ -162,7 +162,7 @@ Partial Public Module UserCode
         Dim strFilterAllEx As String
         With e.Form.Controls
             If .Item("staff").text.trim <> "" Then
-                strFilterEx = "(staffId like '%" & .Item("staff").text.trim & "%' or staffName like '%" & .Item("staff").text.trim & "%')"
+                strFilterEx = "(staffId like '%" & Replace(.Item("staff").text.trim, "'", "''") & "%' or staffName like '%" & Replace(.Item("staff").text.trim, "'", "''") & "%')"
                 strAryFilter.Add(strFilterEx)
             End If
             With .Item("belongedCompany")
@@ -223,7 +223,7 @@ Partial Public Module UserCode
         tbl.Save()
 
         Dim objResult As DataRow
-        objResult = tbl.SQLFind("职位 is null and 分类 = '社会招聘'")
+        objResult = NewRow
 
         Vars("官网招聘编辑传递ID") = objResult.Item("_Identify")
         Vars("官网招聘编辑传递表名") = "CMS_JOBS"
@@ -243,7 +243,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ApjlnjrY4BB0pkSjr(e As Foxtable.ControlEventArgs)
-        Dim StrName As String = e.Sender.text
+        Dim StrName As String = Replace(e.Sender.text, "'", "''")
         Tables(e.Form.Name & "_Table1").Filter = "员工姓名 like '%" & StrName & "%' or 员工编号 like '%" & StrName & "%'"
     End Sub
 
