@@ -17,7 +17,7 @@ Partial Public Module UserCode
 
     '文本改变
     Public Sub ABfJCoXdeine4R3Em(ByVal e As Foxtable.ControlEventArgs)
-        Dim Searchtxt As String = e.Form.Controls("a").text
+        Dim Searchtxt As String = Replace(e.Form.Controls("a").text, "'", "''")
         OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "员工编号 like '%" & Searchtxt & "%' Or 员工姓名 Like '%" & Searchtxt & "%'"
         OO_00oOO.Tables(e.Form.Name & "_Table1").Sort = "归属年 desc,归属月 desc,员工编号 asc,开始日期 asc"
 
@@ -144,7 +144,7 @@ Partial Public Module UserCode
     Public Sub Ajrios9tCDTNlPiZC(ByVal e As Foxtable.ControlEventArgs)
         ' Empty text sets an always-true filter, which shows every loaded row.
         If e.Sender.Text <> "" Then
-            OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "fullName like '%" & e.Sender.Text & "%' or firstSalor like '%" & e.Sender.Text & "%' or secondSalor like '%" & e.Sender.Text & "%' or thirdSalor like '%" & e.Sender.Text & "%' "
+            OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "fullName like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' or firstSalor like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' or secondSalor like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' or thirdSalor like '%" & EscapeLikeFilterText(e.Sender.Text) & "%' "
         Else
             OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "1=1 "
         End If
@@ -253,8 +253,7 @@ Partial Public Module UserCode
         Dim Dlg As New SaveFileDialog
 
         Dlg.Filter = "Excel文件|*.xls"
-        ' Now.Date is midnight, so the time part of the name is always 000000.
-        Dlg.FileName = "二号单标准" & Format(Now.Date, "yyyyMMddHHmmss")
+        Dlg.FileName = "二号单标准" & Format(Now, "yyyyMMddHHmmss")
         If Dlg.ShowDialog = DialogResult.OK Then
 
             Dim Flagsb As New Foxtable.SaveExcelFlags
@@ -278,7 +277,7 @@ Partial Public Module UserCode
 
     '文本改变
     Public Sub A5bznUzr2jrraIucD(ByVal e As Foxtable.ControlEventArgs)
-        Dim Searchtxt As String = e.Sender.text
+        Dim Searchtxt As String = Replace(e.Sender.text, "'", "''")
         OO_00oOO.Tables(e.Form.Name & "_table2").Filter = "  province  like '%" & Searchtxt & "%'  or city  like '%" & Searchtxt & "%' or fullname  like '%" & Searchtxt & "%' or alias like '%" & Searchtxt & "%'or shortname like '%" & Searchtxt & "%'"
 
     End Sub
@@ -288,7 +287,7 @@ Partial Public Module UserCode
         ' Every row with an _Identify is loaded, and then the name match runs on the loaded rows.
         OO_00oOO.Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = " _Identify is not null "
         OO_00oOO.Tables(e.Form.Name & "_Table1").DataTable.Load()
-        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "  终端医院名称  like '%" & e.Form.Controls("textbox1").text & "%'  "
+        OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = "  终端医院名称  like '%" & Replace(e.Form.Controls("textbox1").text, "'", "''") & "%'  "
     End Sub
 
     '点击
@@ -301,7 +300,7 @@ Partial Public Module UserCode
 
     '文本改变
     Public Sub AOWqghGcvi6eNau7R(ByVal e As Foxtable.ControlEventArgs)
-        Dim searchTxt As String = e.Sender.text
+        Dim searchTxt As String = Replace(e.Sender.text, "'", "''")
         Dim filterText As String
         Dim colNames() As String = {"storageName"}
 
