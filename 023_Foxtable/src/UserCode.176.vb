@@ -180,6 +180,7 @@ Partial Public Module UserCode
 
     Sub AedJ6AD0bVPyOd1D2(e As Foxtable.ControlEventArgs)
         If Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑") Then
+            If Tables((e.form.name & "_Table1")).Current Is Nothing Then Exit Sub
             Tables((e.form.name & "_Table1")).Current("岗位类别") = "协调代表"
             Tables((e.form.name & "_Table1")).Current.Save()
         Else
