@@ -195,7 +195,7 @@ Partial Public Module UserCode
             str = "select {jc_TestLog}.UserIdCard as 工号,TotalScore as 总分,libraryno as 试卷,TestTime as 考试时间,subjectNO as 试卷编号,trueName as 姓名 from jc_testLog  inner join jc_user on jc_testLog.UserIDCard =jc_User.UserIDCard where year({jc_TestLog}.testtime)=" & CInt(Val(year)) & " and month({jc_TestLog}.testtime)=" & CInt(Val(month)) & "  "
             Dim TableBuilder As New GroupTableBuilder("考试统计表", str, "考试系统数据源")
             TableBuilder.Groups.AddDef("考试时间", Foxtable.DateGroupEnum.Years, "年")
-            TableBuilder.Groups.AddDef("考试时间", "月")
+            TableBuilder.Groups.AddDef("考试时间", Foxtable.DateGroupEnum.Month, "月")
             TableBuilder.Groups.AddDef("试卷编号")
             TableBuilder.Groups.AddDef("试卷")
             TableBuilder.Groups.AddDef("工号")
