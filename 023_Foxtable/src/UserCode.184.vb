@@ -52,6 +52,7 @@ Partial Public Module UserCode
     End Sub
     Public Sub AbqjV34HIShewtoGD(ByVal e As Foxtable.ControlEventArgs)
 
+        If OO_00oOO.Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse OO_00oOO.Tables(e.Form.Name & "_Table1").Position >= OO_00oOO.Tables(e.Form.Name & "_Table1").Rows.Count - 1 Then Exit Sub
         OO_00oOO.Tables(e.Form.Name & "_Table1").Current.Move(OO_00oOO.Tables(e.Form.Name & "_Table1").Position + 1)
         OO_00oOO.Tables(e.Form.Name & "_Table1").Current.Save()
     End Sub
