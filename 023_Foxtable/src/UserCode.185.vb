@@ -58,7 +58,7 @@ Partial Public Module UserCode
 
     Public Sub AnSHY5CnwASwmzhzG(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim kw As String = e.Sender.text
+        Dim kw As String = Replace(e.Sender.text, "'", "''")
 
         Dim myFilter As String
         For Each column As String In New String() {"设备名称", "选中供应商", "落选供应商"}
@@ -131,7 +131,7 @@ Partial Public Module UserCode
 
     Public Sub ACqijGXyJdAw5MrEA(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim kw As String = e.Sender.text
+        Dim kw As String = Replace(e.Sender.text, "'", "''")
 
         Dim myFilter As String
         For Each column As String In New String() {"cVenName"}
@@ -222,7 +222,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AZgBIfZ5MZWYqv7G8(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table2").Filter = "  姓名  Like '%" & e.Form.Controls("查询1").text & "%'  or  工号  Like '%" & e.Form.Controls("查询1").text & "%' or 公司邮箱  Like '%" & e.Form.Controls("查询1").text & "%'   "
+        Tables(e.Form.Name & "_Table2").Filter = "  姓名  Like '%" & Replace(e.Form.Controls("查询1").text, "'", "''") & "%'  or  工号  Like '%" & Replace(e.Form.Controls("查询1").text, "'", "''") & "%' or 公司邮箱  Like '%" & Replace(e.Form.Controls("查询1").text, "'", "''") & "%'   "
     End Sub
     Public Sub AqomEbChJSXgnDJqv(ByVal e As Foxtable.FormEventArgs)
         ' The b. prefix only resolves if the table's load query gives the joined table the alias
@@ -290,7 +290,7 @@ Partial Public Module UserCode
 
     Public Sub A2nJ5ijwQpnGv2Ut7(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim kw As String = e.Sender.text
+        Dim kw As String = Replace(e.Sender.text, "'", "''")
 
         Dim myFilter As String
         For Each column As String In New String() {"thirdSalor","endName","province","city","storageName"}
