@@ -208,6 +208,7 @@ Partial Public Module UserCode
 
     Public Sub A2EJMxJxtsuHNOeSx(e As Foxtable.ControlEventArgs) '按钮单击A2EJMxJxtsuHNOeSx
         If Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑") Then
+            If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
             Tables(e.Form.Name & "_Table1").Current.Item("人员类别") = "蓝色"
             Tables(e.Form.Name & "_Table1").Current.Save()
         Else
