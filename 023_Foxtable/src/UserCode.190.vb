@@ -42,8 +42,8 @@ Partial Public Module UserCode
         Dim str As String = e.Sender.text
         Dim whereSql As String
         For Each item In New String() {"员工姓名", "员工编号", "公司邮箱"}
-            ' Single quotes are doubled so that typed apostrophes stay inside the like literal.
-            whereSql &= " or " & item & " like '%" & Replace(str, "'", "''") & "%'"
+            ' Single quotes are doubled and [ ] * % are bracketed, so the typed text matches literally.
+            whereSql &= " or " & item & " like '%" & EscapeLikeFilterText(str) & "%'"
         Next
         ' The loop leaves a leading "or", and the trim chain removes it. Trim("o") and then
         ' Trim("r") also strip those letters at the ends, which is harmless only because the first
@@ -62,10 +62,10 @@ Partial Public Module UserCode
         End If
 
         If e.Form.Controls("endDate").value IsNot Nothing Then
-            ' The end bound is moved forward one day and compared with <=, so records made at any time
-            ' on the chosen end date D are included, up to D+1 at midnight.
+            ' The end bound is moved forward one day and compared with <, so records made at any time
+            ' on the chosen end date D are included, but not those from D+1 at midnight.
             Dim en As DateTime = e.Form.Controls("endDate").value.adddays(1)
-            sql &= " and b.createTime <='" & en & "'"
+            sql &= " and b.createTime <'" & en & "'"
         End If
         table.DataTable.LoadFilter = sql
         table.DataTable.Load()
