@@ -205,7 +205,7 @@ Partial Public Module UserCode
         End If
         If e.Form.Controls("endTime").value IsNot Nothing Then
             ' One day is added so an end date at midnight still covers scans made during that day.
-            list.Add("scanning_time <='" & e.Form.Controls("endTime").value.adddays(1) & "'")
+            list.Add("scanning_time <'" & e.Form.Controls("endTime").value.adddays(1) & "'")
         End If
         If e.Form.Controls("can_board").text = "是" Then
             list.Add("can_board = 1 ")
