@@ -146,7 +146,12 @@ Partial Public Module UserCode
         smtpClass.Credentials = New System.Net.NetworkCredential("mail.account@company.example", "<SMTP_PASSWORD>")
         ' Send throws on failure, so the success message is reached only after a send that did not
         ' throw.
-        smtpClass.Send(webMail)
+        Try
+            smtpClass.Send(webMail)
+        Finally
+            webMail.Dispose()
+            smtpClass.Dispose()
+        End Try
         MessageBox.Show("发送成功")
     End Sub
 
@@ -308,7 +313,7 @@ Partial Public Module UserCode
 
     Sub A6ctZYyJ0waQxS5k1(e As Foxtable.ControlEventArgs)
         ' Either field being empty blocks opening the new customer window.
-        If Tables("销售模块_工作台_我的市场").Current("终端医院名称") = "" Or Tables("销售模块_工作台_我的市场").Current("科室名称") = "" Then
+        If Tables("销售模块_工作台_我的市场").Current Is Nothing OrElse (Tables("销售模块_工作台_我的市场").Current("终端医院名称") = "" Or Tables("销售模块_工作台_我的市场").Current("科室名称") = "") Then
             MessageBox.Show("添加客户信息必须先选择对应的科室!")
         Else
             Forms("销售模块_工作台_新增客户信息").Open()
