@@ -8,26 +8,26 @@ Partial Public Module UserCode
         ' its own prefix. Lower-level boxes are cleared so names from an earlier, longer code do
         ' not remain. Any other length leaves all four boxes unchanged.
         If e.Sender.text.length = 2 Then
-            e.Form.Controls("TextBox1").text = Foxtable.OO_00oOO.DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 2) & "'", "", 0).Item("地区名称")
+            e.Form.Controls("TextBox1").text = RegionName(e.Sender.text.Substring(0, 2))
             e.Form.Controls("TextBox2").text = ""
             e.Form.Controls("TextBox3").text = ""
             e.Form.Controls("TextBox4").text = ""
         ElseIf e.Sender.text.length = 4 Then
-            e.Form.Controls("TextBox1").text = Foxtable.OO_00oOO.DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 2) & "'", "", 0).Item("地区名称")
-            e.Form.Controls("TextBox2").text = Foxtable.OO_00oOO.DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 4) & "'", "", 0).Item("地区名称")
+            e.Form.Controls("TextBox1").text = RegionName(e.Sender.text.Substring(0, 2))
+            e.Form.Controls("TextBox2").text = RegionName(e.Sender.text.Substring(0, 4))
             e.Form.Controls("TextBox3").text = ""
             e.Form.Controls("TextBox4").text = ""
 
         ElseIf e.Sender.text.length = 6 Then
-            e.Form.Controls("TextBox1").text = Foxtable.OO_00oOO.DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 2) & "'", "", 0).Item("地区名称")
-            e.Form.Controls("TextBox2").text = Foxtable.OO_00oOO.DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 4) & "'", "", 0).Item("地区名称")
-            e.Form.Controls("TextBox3").text = Foxtable.OO_00oOO.DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 6) & "'", "", 0).Item("地区名称")
+            e.Form.Controls("TextBox1").text = RegionName(e.Sender.text.Substring(0, 2))
+            e.Form.Controls("TextBox2").text = RegionName(e.Sender.text.Substring(0, 4))
+            e.Form.Controls("TextBox3").text = RegionName(e.Sender.text.Substring(0, 6))
             e.Form.Controls("TextBox4").text = ""
         ElseIf e.Sender.text.length = 8 Then
-            e.Form.Controls("TextBox1").text = Foxtable.OO_00oOO.DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 2) & "'", "", 0).Item("地区名称")
-            e.Form.Controls("TextBox2").text = Foxtable.OO_00oOO.DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 4) & "'", "", 0).Item("地区名称")
-            e.Form.Controls("TextBox3").text = Foxtable.OO_00oOO.DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 6) & "'", "", 0).Item("地区名称")
-            e.Form.Controls("TextBox4").text = Foxtable.OO_00oOO.DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 8) & "'", "", 0).Item("地区名称")
+            e.Form.Controls("TextBox1").text = RegionName(e.Sender.text.Substring(0, 2))
+            e.Form.Controls("TextBox2").text = RegionName(e.Sender.text.Substring(0, 4))
+            e.Form.Controls("TextBox3").text = RegionName(e.Sender.text.Substring(0, 6))
+            e.Form.Controls("TextBox4").text = RegionName(e.Sender.text.Substring(0, 8))
         End If
 
     End Sub
