@@ -112,6 +112,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub 删除当前行_AfterRowSelect(ByVal e As Foxtable.ControlEventArgs)
+        If Tables("新增快递单_Table1").Current Is Nothing Then Exit Sub
         Tables("新增快递单_Table1").Current.Delete()
 
 
