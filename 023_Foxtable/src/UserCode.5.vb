@@ -124,6 +124,7 @@ Partial Public Module UserCode
         End If
     End Sub
     Sub AZJuCQ0raLogPssf4(ByVal e As ControlEventArgs)
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Delete()
     End Sub
     Sub A04bZXacmHmC5HkBc(ByVal e As ControlEventArgs)
