@@ -82,6 +82,7 @@ Partial Public Module UserCode
   End Sub
 
   Public Sub AVNQZbVfCVQp5w5Ku(ByVal e As Foxtable.ControlEventArgs)
+    If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
     Tables(e.Form.Name & "_Table1").Current.Delete()
   End Sub
 
