@@ -145,7 +145,9 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ApFA8n6LudlNv9dzk(ByVal e As Foxtable.ControlEventArgs)
-        If Foxtable.Tables("直销系统_快递管理").Current("快递公司") = "shentong" Then
+        If Foxtable.Tables("直销系统_快递管理").Current Is Nothing Then
+            MessageBox.Show("当前没有选择任何快递单!")
+        ElseIf Foxtable.Tables("直销系统_快递管理").Current("快递公司") = "shentong" Then
             Foxtable.Forms("申通快递单").Open()
         ElseIf Foxtable.Tables("直销系统_快递管理").Current("快递公司") = "shunfeng" Then
             Foxtable.Forms("顺风快递单").Open()
