@@ -91,7 +91,7 @@ Partial Public Module UserCode
         Forms("维护费_数据统计").Show(Int32.MaxValue, Int32.MaxValue)
     End Sub
     Public Sub A3sT3gBKoF5QeCiKL(ByVal e As Foxtable.ControlEventArgs)
-        Tables(e.Form.Name & "_Table1").Filter = "  联系人  Like '%" & e.Form.Controls("查询").text & "%'  or  单位名称  Like '%" & e.Form.Controls("查询").text & "%'  "
+        Tables(e.Form.Name & "_Table1").Filter = "  联系人  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'  or  单位名称  Like '%" & Replace(e.Form.Controls("查询").text, "'", "''") & "%'  "
     End Sub
     Public Sub AtdRxwowEy9nKCXu0(ByVal e As Foxtable.ControlEventArgs)
         Functions.Execute("表头中文化函数", e.Form.Name & "_Table1", "用友_查询货位库存")
@@ -209,7 +209,7 @@ Partial Public Module UserCode
 
     Public Sub AuqV8PxOOWi6TRdAh(ByVal e As Foxtable.ControlEventArgs)
         Dim filT As String = "1=1 "
-        Dim str As String = e.Sender.Text
+        Dim str As String = Replace(e.Sender.Text, "'", "''")
 
         If str <> "" Then
             ' 1=1 is always true, so any one of the three name/id matches is enough.
