@@ -91,8 +91,8 @@ Partial Public Module UserCode
 		Dim nYear, nMonth As Integer
 		nYear = e.Form.Controls("年").value
 		nMonth = e.Form.Controls("月").value
-		' The filter is by year of leaving and by sales staff only.
-		Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " year(离职日期)  = " & nYear & " and  职员身份='销售'"
+		' The filter is by year and month of leaving and by sales staff only.
+		Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " year(离职日期)  = " & nYear & " and month(离职日期) = " & nMonth & " and  职员身份='销售'"
 		Tables(e.Form.Name & "_table1").DataTable.LoadOrder = " 员工编号 asc "
 		Tables(e.Form.Name & "_table1").DataTable.Load
 	End Sub
