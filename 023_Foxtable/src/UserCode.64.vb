@@ -426,7 +426,7 @@ Partial Public Module UserCode
 
     Public Sub AbwZMV26Dmb4FZzDL(ByVal e As Foxtable.ControlEventArgs)
         '函数作用添加客户信息功能
-        If Tables.Item("销售模块_工作台_我的市场").Current.Item("终端医院名称") = "" Or Tables.Item("销售模块_工作台_我的市场").Current.Item("科室名称") = "" Then
+        If Tables.Item("销售模块_工作台_我的市场").Current Is Nothing OrElse (Tables.Item("销售模块_工作台_我的市场").Current.Item("终端医院名称") = "" Or Tables.Item("销售模块_工作台_我的市场").Current.Item("科室名称") = "") Then
             MessageBox.Show("添加客户信息必须先选择对应的科室!")
             Exit Sub
         Else
