@@ -198,7 +198,7 @@ Partial Public Module UserCode
 
     Public Sub Aay0Pdsf5Un8WzNcR(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim txt As String = e.Sender.text
+        Dim txt As String = EscapeLikeFilterText(e.Sender.text)
 
         Dim strFilter As String
         For Each str As String In New String() {"员工姓名", "员工编号", "公司邮箱"}
@@ -265,16 +265,16 @@ Partial Public Module UserCode
 
         ElseIf e.Sender.text.length = 4 Then '如果是市一级
             MessageBox.Show("成功安排地点")
-            Tables("招聘培训_简历库").Current("安排省份") = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 4) & "'").Item("地区名称")
+            Tables("招聘培训_简历库").Current("安排省份") = RegionName(e.Sender.text.Substring(0, 4))
             Tables("招聘培训_简历库").Current("安排城市") = ""
         ElseIf e.Sender.text.length = 6 Then
             MessageBox.Show("成功安排地点")
-            Tables("招聘培训_简历库").Current("安排省份") = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 4) & "'").Item("地区名称")
-            Tables("招聘培训_简历库").Current("安排城市") = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 6) & "'").Item("地区名称")
+            Tables("招聘培训_简历库").Current("安排省份") = RegionName(e.Sender.text.Substring(0, 4))
+            Tables("招聘培训_简历库").Current("安排城市") = RegionName(e.Sender.text.Substring(0, 6))
         ElseIf e.Sender.text.length = 8 Then
             MessageBox.Show("成功安排地点")
-            Tables("招聘培训_简历库").Current("安排省份") = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 4) & "'").Item("地区名称")
-            Tables("招聘培训_简历库").Current("安排城市") = DataTables("基础档案_行政区域").Find("地区编码 = '" & e.Sender.text.Substring(0, 6) & "'").Item("地区名称")
+            Tables("招聘培训_简历库").Current("安排省份") = RegionName(e.Sender.text.Substring(0, 4))
+            Tables("招聘培训_简历库").Current("安排城市") = RegionName(e.Sender.text.Substring(0, 6))
         End If
 
     End Sub
