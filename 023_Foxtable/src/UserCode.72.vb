@@ -72,8 +72,9 @@ Partial Public Module UserCode
 
     Public Sub AlFkjlGHU24WGfcwy(ByVal e As Foxtable.ControlEventArgs) '输入框_文字已更改
         ' Single quotes are doubled so that a typed apostrophe stays inside the quoted like
-        ' pattern. Empty text gives like '%%', which matches every row whose column is not null.
-        Dim Name As String = Replace(e.Sender.text, "'", "''")
+        ' pattern, and [ ] * % are bracketed so they match literally. Empty text gives like '%%',
+        ' which matches every row whose column is not null.
+        Dim Name As String = EscapeLikeFilterText(e.Sender.text)
         Dim xx As String
         Dim strs() As String = {"员工姓名", "员工编号", "公司邮箱"}
         ' A row matches when any one of the three columns contains the text anywhere.
@@ -90,6 +91,7 @@ Partial Public Module UserCode
 
     Public Sub AcHG8MAjQIIRYBwLk(ByVal e As Foxtable.ControlEventArgs) '保存按钮_单击
         ' The current row is moved one position up before it is saved.
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse Tables(e.Form.Name & "_Table1").Position <= 0 Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Move(Tables(e.Form.Name & "_Table1").Position - 1)
         Tables(e.Form.Name & "_Table1").Current.Save()
 
