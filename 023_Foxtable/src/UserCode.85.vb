@@ -13,6 +13,7 @@ Public Partial Module UserCode '注意：此行代码之前的代码不允许修
     End Sub
 
     Public Sub AlbLj4ZTsnh1qb3tK(e As Foxtable.ControlEventArgs)'事件名：点击刷新、函数名：删除
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Delete()
     End Sub
 
@@ -172,7 +173,7 @@ Public Partial Module UserCode '注意：此行代码之前的代码不允许修
     End Sub
 
     Public Sub A0EGxatYkxejx0RtF(e As Foxtable.ControlEventArgs)'事件名：点击、函数名：入库查询
-        If Tables("V招聘模块_招聘人才库").Current("工号") IsNot Nothing And Tables("V招聘模块_招聘人才库").Current("工号") <> "" Then  '有工号直接进入人事关联上岗信息
+        If Tables("V招聘模块_招聘人才库").Current IsNot Nothing AndAlso (Tables("V招聘模块_招聘人才库").Current("工号") IsNot Nothing And Tables("V招聘模块_招聘人才库").Current("工号") <> "") Then  '有工号直接进入人事关联上岗信息
             Forms("V招聘模块_人事关联上岗信息").Open
         Else
             MessageBox.Show("查无此工号或暂无关联记录.")
