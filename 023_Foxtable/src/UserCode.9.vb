@@ -74,9 +74,9 @@ Partial Public Module UserCode
         End If
     End Sub
     Public Sub AnIvno03Kn6HXnclk(ByVal e As Foxtable.ControlEventArgs)
-        ' The row is changed and saved only after the permission check passes. A current row must
-        ' exist.
+        ' The row is changed and saved only after the permission check passes.
         If Functions.Execute("ZMQX", "销售协调_市场_市场安排总览_行编辑") Then
+            If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
             Tables(e.Form.Name & "_Table1").Current.Item("人员类别") = "绿色"
             Tables(e.Form.Name & "_Table1").Current.Save()
         Else
