@@ -65,7 +65,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub Aow93le6CJE90FtXh(ByVal e As Foxtable.ControlEventArgs) '搜索_TextChanged
-        Tables("劳资人事_市场分配_Table1").Filter = " 省份 like '%" & e.Sender.text & "%' "
+        Tables("劳资人事_市场分配_Table1").Filter = " 省份 like '%" & Replace(e.Sender.text, "'", "''") & "%' "
     End Sub
 
     Public Sub AE91AQyb55CxeybcS(ByVal e As Foxtable.ControlEventArgs) '清空按钮
@@ -141,7 +141,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AS28QzuS8GMBJZ3bz(ByVal e As Foxtable.ControlEventArgs) '搜索_TextChanged
-        Dim searchText As String = e.Form.Controls("a").text
+        Dim searchText As String = Replace(e.Form.Controls("a").text, "'", "''")
         Dim fiterString As String
         Dim containFields As String() = {"no", "remarks"}
         Dim filters As New List(Of String)()
@@ -319,8 +319,8 @@ Partial Public Module UserCode
 
     Public Sub ArrbGBzZ8C4yIviW3(ByVal e As Foxtable.ControlEventArgs) '查询_Click
         Dim searchText As String = e.Form.Controls("TextBox1").text
-        ' A percent sign becomes [%] so it matches literally instead of acting as a wildcard.
-        searchText = searchText.Replace("'", "''").Replace("%", "[%]")
+        ' Quotes are doubled and [ ] * % are bracketed, so they match literally, not as wildcards.
+        searchText = EscapeLikeFilterText(searchText)
         Dim fiterString As String
         Dim containFields As String() = {"cInvName", "cInvStd", "alias", "CAS"}
         Dim filters As String
