@@ -14,7 +14,7 @@ Partial Public Module UserCode
         conditionBox = e.Form.Controls("fieldCondition")
         condition = fieldName
         relation = conditionBox.Text
-        parameter = e.Form.Controls("fieldParameter").text
+        parameter = Replace(e.Form.Controls("fieldParameter").text, "'", "''")
 
         If fieldName = "" Then
             MsgBox("字段不能为空")
@@ -199,7 +199,7 @@ Partial Public Module UserCode
         Dim filterStatement As String, keyWords As String, filterVar As String
         Dim dt1 As Foxtable.Table = Tables(e.Form.Name & "_Table1")
         filterVar = e.Form.Controls("submitStatus").text
-        keyWords = e.Form.Controls("keyWords").text
+        keyWords = Replace(e.Form.Controls("keyWords").text, "'", "''")
         dic1 = New Specialized.ListDictionary
 
         dic1.Add("已提交", "submit")
