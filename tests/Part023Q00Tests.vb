@@ -192,6 +192,17 @@ Public Class Part023Q00Tests
         Assert.Equal("编辑", f.Controls("操作").Text)
     End Sub
 
+    <Fact>
+    Public Sub DateFilterKeepsTheRecordsOfTheEndDay()
+        Exec("create table 处方 (doctor_name text, patient_name text, createTime datetime)", "insert into 处方 values ('d', 'p', '2025-03-02 10:00:00'), ('d', 'p', '2025-03-03 00:00:00')")
+        Dim f As WinForm.Form = Form(Of WinForm.DateTimePicker)("处方", "s", "e")
+        f.Controls.Add(Of WinForm.TextBox)("parm")
+        f.Controls("e").Value = #3/2/2025#
+        Dim t As Table = Grid("处方_Table1", "Select * From 处方")
+        Fire(f.Controls("e"), "ValueChanged", "AZRtM88QccI4UXVF2")
+        Assert.Equal({#3/2/2025 10:00:00 AM#}, t.Rows.Select(Function(r) CDate(r("createTime"))))
+    End Sub
+
     ' J023.GEN.11
     <Fact>
     Public Sub HintsShowOnEnterAndHideOnLeave()
@@ -1473,12 +1484,14 @@ Public Class Part023Q00Tests
         Connections.Add("精武门最高数据源", Path.Combine(ProjectPath, "data.db"))
         Exec("create table 薪资 (部门大类 text, 工资部门 text, 年龄统计 text, belongedYear integer, belongedMonth integer, belongedCompany text)",
              "insert into 薪资 values ('B', '总部', '20-30', 2019, 4, '浙江我武生物科技股份有限公司'), ('A', '华东', '30-40', 2019, 4, '浙江我武生物科技股份有限公司'), " &
-             "('A', '华东', '30-40', 2019, 4, '示例公司甲'), ('A', '华南', '30-40', 2019, 4, '示例公司乙'), ('B', '总部', '20-30', 2019, 4, '示例公司甲')")
+             "('A', '华东', '30-40', 2019, 4, '示例公司甲'), ('A', '华南', '30-40', 2019, 4, '示例公司乙'), ('B', '总部', '20-30', 2019, 4, '示例公司甲'), " &
+             "('A', '华东', '30-40', 2019, 4, '浙江我武生物科技股份有限公司'), ('A', '华南', '30-40', 2019, 4, '浙江我武生物科技股份有限公司')")
         Dim f As WinForm.Form = Form(Of WinForm.TextBox)("薪资模块_统计", "sqlBasic")
         f.Controls("sqlBasic").Text = "select a.部门大类, a.工资部门, a.年龄统计 from 薪资 a"
         Dim t As Table = Grid("薪资模块_统计_Table1", "Select 1 As x")
         Fire(f.Controls.Add(Of WinForm.Button)("人数"), "Click", "ABGPYTyXSOyr7NXM7")
-        Assert.Equal({"A|华东|1", "B|总部|1"}, t.Rows.Select(Function(r) r("部门大类") & "|" & r("工资部门") & "|" & r("人数")))
+        Assert.Equal({"A|华东|2", "A|华南|1", "B|总部|1"}, t.Rows.Select(Function(r) r("部门大类") & "|" & r("工资部门") & "|" & r("人数")))
+        Assert.Equal(3, CInt(Enumerable.Range(0, t.Rows.Count(True)).Select(Function(i) t.Rows(i, True)).First(Function(r) r.IsGroup AndAlso CStr(r("部门大类")) = "A 小计")("人数")))
         Fire(f.Controls.Add(Of WinForm.Button)("年龄"), "Click", "At24798ThY4a5Wqwq")
         Assert.Equal({"A|30-40|2", "B|20-30|1"}, t.Rows.Select(Function(r) r("部门大类") & "|" & r("年龄统计") & "|" & r("人数")))
     End Sub

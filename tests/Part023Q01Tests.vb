@@ -383,6 +383,15 @@ Public Class Part023Q01Tests
     End Sub
 
     <Fact>
+    Public Sub ResultSyncLeavesTheAnimalOfAResultMatchingNoCase()
+        Dim day As String = Now.ToString("yyyy-MM-dd HH:mm:ss")
+        Exec("create table 九型测试结果 (姓名 text, 手机 text, 结果 text, 开始时间 datetime)", "insert into 九型测试结果 values ('甲', '1', '公同我共', '" & day & "'), ('乙', '2', '公同我我', '" & day & "')",
+             "create table V招聘模块_招聘人才库 (_Identify integer primary key, 姓名 text, 联系电话 text, 动物 text)", "insert into V招聘模块_招聘人才库 (姓名, 联系电话, 动物) values ('甲', '1', null), ('乙', '2', '狗')")
+        Assert.Equal({"九型结果同步完成"}, Run(Forms.Add("测评"), "AITmBYoxPxAudAW1A"))
+        Assert.Equal("猫头鹰|狗", New SQLCommand With {.CommandText = "Select group_concat(动物, '|') From V招聘模块_招聘人才库"}.ExecuteScalar())
+    End Sub
+
+    <Fact>
     Public Sub InvestorNoticeGoesIntoItsCategory()
         Exec("create table cms_news (_Identify integer primary key, bigname text, bigid integer, sortname text, sortid integer, SMALLID integer, SMALLNAME text, title text, about text, addtime datetime)")
         Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("发布公告", "公告分类", "其他", "公告标题", "O'Hara", "公告链接", "http://x")
@@ -1240,6 +1249,8 @@ Public Class Part023Q01Tests
         Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("黑匣子", "table_name", "yyw_mb_hf_split_order")
         Part025Tests.ChoosingFile(zip, Sub() Run(f, "AFppQ4pQ2fvrlCsXC"))
         Assert.Equal({"O1|8|是", "O2|8|否"}, t.Rows.Select(Function(r) r("order_no") & "|" & r("h") & "|" & r("is_charge")))
+        Part025Tests.ChoosingFile(Nothing, Sub() Run(f, "AFppQ4pQ2fvrlCsXC"))
+        Assert.Equal(2, t.Rows.Count)
     End Sub
 
     <Fact>
@@ -1280,9 +1291,31 @@ Public Class Part023Q01Tests
         f.Controls.Add(Of WinForm.ProgressBar)("ProgressBar1")
         f.Controls.Add(Of WinForm.CheckBox)("CheckBox1").Checked = True
         f.Controls.Add(Of WinForm.TableControl)("Table1")
-        Grid("数据导入_Table1", "Select 1 As x")
+        Grid("数据导入_Table1", "Select '缺失' As 来源字段, '工号' As 接收字段")
         Assert.Equal({"是否只导入匹配字段?", "数据导入完毕!"}, Run(f, "A3SFu0d9cbfBpRhEG", answer:=Windows.Forms.DialogResult.Yes))
         Assert.Equal("E1|张三", New SQLCommand With {.CommandText = "Select 工号 || '|' || 姓名 From 导入"}.ExecuteScalar())
+        ' A mapping row whose source header the sheet lacks stops the import with the message.
+        f.Controls("CheckBox1").Checked = False
+        Vars("通用模块_数据导入_表名") = "导入"
+        Assert.Equal({"字段匹配未完成!"}, Run(f, "A3SFu0d9cbfBpRhEG"))
+    End Sub
+
+    <Fact>
+    Public Sub MappedImportWithAnUnfinishedMappingKeepsTheTargetRows()
+        Exec("create table 导入 (_Identify integer primary key, 工号 text)", "insert into 导入 (工号) values ('E0')",
+             "create table 映射 (来源字段 text, 接收字段 text)", "insert into 映射 values ('工号', null)")
+        Grid("导入", "Select * From 导入")
+        Vars("通用模块_数据导入_表名") = "导入"
+        Dim book As New XLS.Book()
+        book.Sheets(0)(0, 0).Value = "工号"
+        book.Save(Path.Combine(ProjectPath, "导入.xls"))
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("通用模块_数据导入", "TextBox1", Path.Combine(ProjectPath, "导入.xls"), "ComboBox1", "Sheet1")
+        f.Controls.Add(Of WinForm.ProgressBar)("ProgressBar1")
+        f.Controls.Add(Of WinForm.CheckBox)("CheckBox1")
+        f.Controls.Add(Of WinForm.TableControl)("Table1")
+        Grid("通用模块_数据导入_Table1", "Select * From 映射")
+        Assert.Equal({"字段匹配未完成!"}, Run(f, "A7k6IZF9uVSYPYyHj"))
+        Assert.Equal(1L, New SQLCommand With {.CommandText = "Select count(*) From 导入"}.ExecuteScalar())
     End Sub
 
     <Fact>

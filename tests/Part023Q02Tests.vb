@@ -908,6 +908,16 @@ Public Class Part023Q02Tests
         Assert.Equal({"成功", "成功"}, Col(t, "同步结果"))
     End Sub
 
+    <Fact>
+    Public Sub PointsImportCancelledKeepsTheStoredPoints()
+        Begin()
+        Exec("create table 积分 (_Identify integer primary key, 医生id text)", "insert into 积分 (医生id) values ('D1')")
+        Grid("医易网易积分", "Select * From 积分")
+        Dim b As WinForm.Button = Ctl(Of WinForm.Button)(Forms.Add("医易网_易积分数据"), "导入", "At74wRgHQN1ZJ7snh")
+        Part025Tests.ChoosingFile(Nothing, Sub() b.PerformClick())
+        Assert.Equal(1L, CLng(New SQLCommand With {.CommandText = "select count(*) from 积分"}.ExecuteScalar()))
+    End Sub
+
     ' J023.ASSET.1
     <Fact>
     Public Sub KeeperChoiceLoadsTheKeepersAssetsOrTheUnkept()
@@ -980,7 +990,7 @@ Public Class Part023Q02Tests
         Begin()
         IsoDates()
         Exec("create table 入库 (cCode text, cEnterTime text, cVenName text, cInvCode text, cInvName text, cInvUnit text, cInvStd text, cInvNum real, cInvCompany text)",
-             "insert into 入库 (cCode, cEnterTime) values ('R1', '2024-01-05'), ('R2', '2024-01-20'), ('R3', '2024-03-01')")
+             "insert into 入库 (cCode, cEnterTime) values ('R1', '2024-01-05'), ('R2', '2024-01-20'), ('R3', '2024-03-01'), ('R4', '2024-01-31 10:00:00')")
         Dim f As WinForm.Form = Forms.Add("行政模块_采购_用友入库单")
         Dim d1 As WinForm.DateTimePicker = Ctl(Of WinForm.DateTimePicker)(f, "dDateStart"), d2 As WinForm.DateTimePicker = Ctl(Of WinForm.DateTimePicker)(f, "dDateEnd")
         Dim b As WinForm.Button = Ctl(Of WinForm.Button)(f, "查询", "ARu17xSLj0O5yrf8J")
@@ -989,7 +999,7 @@ Public Class Part023Q02Tests
         Assert.Equal({"请选择起止日期"}, Msgs(Sub() b.PerformClick()))
         d2.Value = #1/31/2024#
         b.PerformClick()
-        Assert.Equal({"R2", "R1"}, Col(t, "cCode"))
+        Assert.Equal({"R4", "R2", "R1"}, Col(t, "cCode"))
         Assert.Equal("入库单号", t.Cols("cCode").Caption)
     End Sub
 

@@ -490,6 +490,18 @@ Public Class Part023Q03Tests
     End Sub
 
     <Fact>
+    Public Sub SupplyFormLoadsTheRowsOfThePassedId()
+        Dim f As WinForm.Form = Session("物资_明细", "", "物资id")
+        f.Bind("AfterLoad", "AVZ6ZeAVLMnIwRXxF")
+        Exec("create table 物资 (wId integer)", "insert into 物资 values (5), (81)")
+        Dim t As Table = Host.AddTable(f.Name & "_Table1", "", "Select * From 物资")
+        Vars("窗口传递参数文本") = "5"
+        f.Show()
+        Assert.Equal({"5"}, Texts(t, "wId"))
+        Assert.Equal("5", f.Controls("物资id").Value)
+    End Sub
+
+    <Fact>
     Public Sub CustomerUploadNeedsANumberAndTheKeepingTermSetsTheDate()
         Dim f As WinForm.Form = Session("商务模块_客户档案编辑", "")
         Exec("create table 客户 (客户编号 text, 附件 text)", "insert into 客户 values ('', null)")
@@ -999,6 +1011,16 @@ Public Class Part023Q03Tests
         f.Show()
         Assert.Equal("9", f.Controls("id").Value)
         Assert.True(f.Controls("r2").Checked)
+    End Sub
+
+    <Fact>
+    Public Sub CourierDeleteWritesTheDeletion()
+        Dim f As WinForm.Form = Session("常用工具_基础档案_快递管理", "【常用工具_基础档案_快递管理_商务删除】")
+        Exec("create table 快递 (_Identify integer primary key, 收件人 text)", "insert into 快递 (收件人) values ('a'), ('b'), ('c')")
+        Dim t As Table = Grid(f.Name & "_Table1", "Select * From 快递")
+        t.Position = 0
+        Bound(Of WinForm.Button)(f, "删除", "Click", "AupKcuKYQnJCN4hVI").PerformClick()
+        Assert.Equal(2L, CLng(getScalar("", "select count(*) from 快递")))
     End Sub
 
     <Fact>
