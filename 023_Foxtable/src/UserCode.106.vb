@@ -373,7 +373,6 @@ Partial Public Module UserCode
 
     Public Sub A7O0Hv9goUhIVlCl6(ByVal e As Foxtable.TreeViewEventArgs)
         '勾选顶级节点 子节点全部勾选
-        Dim tv As WinForm.TreeView =CType( Forms("基础档案_权限管理_分配权限").Controls("TreeView1"),WinForm.TreeView)
         Dim node = e.Node
 
         ' Every descendant takes the ticked node's checked state, and each descendant's parent

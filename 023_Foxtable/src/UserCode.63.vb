@@ -263,7 +263,6 @@ Partial Public Module UserCode
 
     Sub AFN3WIHfosRlDvX8x(ByVal e As Foxtable.TreeViewEventArgs) '单击checkbox事件
 
-        Dim treeview1 As WinForm.TreeView = e.Form.Controls("TreeView1")
         Dim onenode As WinForm.TreeNode = e.Node
 
         For Each node In onenode.AllNodes
