@@ -17,26 +17,31 @@ Public Module UserCode
                     Dim str As String = "周一"
                     '指定绘制的区域和内容，重新绘制单元格
                     e.Graphics.DrawString(str, fnt, Brushes.Green, e.X + 75, e.Y + 3)
+                    fnt.Dispose()
                 Case 2
                     Dim fnt As New Font("微软雅黑", 9)
                     Dim str As String = "周二"
                     '指定绘制的区域和内容，重新绘制单元格
                     e.Graphics.DrawString(str, fnt, Brushes.Green, e.X + 75, e.Y + 3)
+                    fnt.Dispose()
                 Case 3
                     Dim fnt As New Font("微软雅黑", 9)
                     Dim str As String = "周三"
                     '指定绘制的区域和内容，重新绘制单元格
                     e.Graphics.DrawString(str, fnt, Brushes.Green, e.X + 75, e.Y + 3)
+                    fnt.Dispose()
                 Case 4
                     Dim fnt As New Font("微软雅黑", 9)
                     Dim str As String = "周四"
                     '指定绘制的区域和内容，重新绘制单元格
                     e.Graphics.DrawString(str, fnt, Brushes.Green, e.X + 75, e.Y + 3)
+                    fnt.Dispose()
                 Case 5
                     Dim fnt As New Font("微软雅黑", 9)
                     Dim str As String = "周五"
                     '指定绘制的区域和内容，重新绘制单元格
                     e.Graphics.DrawString(str, fnt, Brushes.Green, e.X + 75, e.Y + 3)
+                    fnt.Dispose()
                 ' Saturday and Sunday use red and weekdays use green, which makes weekends stand
                 ' out.
                 Case 6
@@ -44,11 +49,13 @@ Public Module UserCode
                     Dim str As String = "周六"
                     '指定绘制的区域和内容，重新绘制单元格
                     e.Graphics.DrawString(str, fnt, Brushes.Red, e.X + 75, e.Y + 3)
+                    fnt.Dispose()
                 Case 0
                     Dim fnt As New Font("微软雅黑", 9)
                     Dim str As String = "周日"
                     '指定绘制的区域和内容，重新绘制单元格
                     e.Graphics.DrawString(str, fnt, Brushes.Red, e.X + 75, e.Y + 3)
+                    fnt.Dispose()
             End Select
         End If
     End Sub
