@@ -92,6 +92,10 @@ Public Class Part041To045Tests
         Assert.Equal({"甲"}, staff.Rows.Select(Function(r) CStr(r("员工姓名"))))
         keys.Position = 0
         Assert.Equal({"丙"}, staff.Rows.Select(Function(r) CStr(r("员工姓名"))))
+        ' Filtered to no key, the grid has no current row: the staff list stays as it was.
+        keys.Filter = "分组 = '无'"
+        keys.Position = 0
+        Assert.Equal({"丙"}, staff.Rows.Select(Function(r) CStr(r("员工姓名"))))
     End Sub
 End Class
 
