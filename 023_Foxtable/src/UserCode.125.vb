@@ -241,7 +241,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AHHsv0YA3ydHY9cOS(e As Foxtable.ControlEventArgs)
-        Dim kw As String = System.Text.RegularExpressions.Regex.Replace(CStr(e.Form.Controls("TextBox1").text), "[\[\]\*%]", "[$0]").Replace("'", "''")
+        Dim kw As String = EscapeLikeFilterText(e.Form.Controls("TextBox1").text)
         Tables(e.Form.Name & "_Table2").Filter = "  (员工编号  Like '%" & kw & "%'  or 部门分组  Like '%" & kw & "%'  or  员工姓名  Like '%" & kw & "%'  or 公司邮箱  Like '%" & kw & "%') and 所属部门代码 is null "
     End Sub
 

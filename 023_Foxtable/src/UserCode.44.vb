@@ -96,10 +96,9 @@ Partial Module UserCode
 	Public Sub AgvKBiwiToPnQtrDW(ByVal e As Foxtable.ControlEventArgs) '定义事件处理程序:,内容变更后,对象:搜索框
 		Dim keyword As String = e.Sender.text
 		' Single quotes are doubled so that a name such as O'Neil stays inside the quoted like
-		' pattern and does not end the string early.
-		keyword = Replace(keyword, "'", "''")
-		' Wildcard and bracket characters are wrapped in brackets so they match literally.
-		keyword = System.Text.RegularExpressions.Regex.Replace(keyword, "[\[\]*%]", "[$0]")
+		' pattern and does not end the string early, and wildcard and bracket characters are
+		' wrapped in brackets so they match literally.
+		keyword = EscapeLikeFilterText(keyword)
 
 		Dim filterStr As String
 		' Each column added here becomes one more or-term, so a row matches if any one of these

@@ -124,7 +124,7 @@ Partial Module UserCode
         End If
     End Sub
     Public Sub AGfDLPRFv3c8mG9v9(ByVal e As Foxtable.ControlEventArgs)
-        Dim kw As String = System.Text.RegularExpressions.Regex.Replace(CStr(e.Form.Controls("TextBox1").text), "[\[\]*%]", "[$0]").Replace("'", "''")
+        Dim kw As String = EscapeLikeFilterText(e.Form.Controls("TextBox1").text)
         Tables(e.Form.Name & "_Table1").Filter = " MANE  Like '%" & kw & "%'  or MOBILE  Like '%" & kw & "%'  "
     End Sub
     Public Sub AO2aERWcUp1gd2Flz(ByVal e As Foxtable.ControlEventArgs)

@@ -203,10 +203,10 @@ Partial Public Module UserCode
 	''' <param name="e"></param>
 	''' <remarks></remarks>
 	Public Sub AtSgpjUnXrhsGlrJU(ByVal e As Foxtable.ControlEventArgs)
-		Dim v As String = e.Sender.text
+		Dim v As String = EscapeLikeFilterText(e.Sender.text)
 		Dim flyString As String
 		For Each colName As String In New String() {"province", "endName", "thirdSalor", "hospitalCode"}   '定义过滤列名集合
-			flyString &= " or " & colName & " like '%" & Regex.Replace(v, "[\[\]%*]", "[$0]").Replace("'", "''") & "%'"
+			flyString &= " or " & colName & " like '%" & v & "%'"
 		Next
 
 		flyString = flyString.Trim.Trim("o"c).Trim("r"c)   '去掉第一个or
@@ -333,11 +333,11 @@ Partial Public Module UserCode
 	End Sub
 
 	Public Sub Adlowmo371jp1u8nQ(ByVal e As Foxtable.ControlEventArgs)
-		Dim v As String = e.Sender.text
+		Dim v As String = EscapeLikeFilterText(e.Sender.text)
 
 		Dim flyString As String
 		For Each colName As String In New String() {"cCusCode", "cCusName"}   '定义过滤列名集合
-			flyString &= " or " & colName & " like '%" & Regex.Replace(v, "[\[\]%*]", "[$0]").Replace("'", "''") & "%'"
+			flyString &= " or " & colName & " like '%" & v & "%'"
 		Next
 
 		flyString = flyString.Trim.Trim("o"c).Trim("r"c)   '去掉第一个or
