@@ -1,9 +1,9 @@
 Imports Foxtable
 Imports Xunit
 
-''' <summary>024's functions of issue 13 (data access, data sources, drop-downs, captions, permissions, names),
+''' <summary>024's common functions (data access, data sources, drop-downs, captions, permissions, names),
 ''' raised through Functions.Execute on a session whose 瓜道士数据源 is the session's SQLite file.</summary>
-Public Class Functions13Tests
+Public Class CommonFunctionsTests
     Private ReadOnly dir As String
 
     Public Sub New()

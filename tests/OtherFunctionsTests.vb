@@ -1,10 +1,10 @@
 Imports Foxtable
 Imports Xunit
 
-''' <summary>The project functions the earlier issues left out (data sources, resume library, staff, attendance,
+''' <summary>The other project functions (data sources, resume library, staff, attendance,
 ''' payroll, special fees, 医易网), called as the parts call them, on a session whose data source 瓜道士数据源 is the
 ''' session's SQLite file; 023 is loaded for the jobs raised through its own handlers.</summary>
-Public Class FunctionsLeftTests
+Public Class OtherFunctionsTests
     Private ReadOnly dir As String
 
     Public Sub New()

@@ -2,9 +2,10 @@ Imports Foxtable
 Imports Newtonsoft.Json.Linq
 Imports Xunit
 
-''' <summary>The application's functions of group 3 (024_part), called as the application calls them:
-''' Functions.Execute, on a session whose data source 瓜道士数据源 is the session's SQLite file.</summary>
-Public Class Functions15Tests
+''' <summary>The application's functions for outside systems, mail, assets, meetings and sales printouts (024_part),
+''' called as the application calls them: Functions.Execute, on a session whose data source 瓜道士数据源 is the
+''' session's SQLite file.</summary>
+Public Class BusinessFunctionsTests
     Private ReadOnly dir As String
 
     Public Sub New()
@@ -77,7 +78,7 @@ Public Class Functions15Tests
     End Sub
 End Class
 
-Partial Public Class Functions15Tests
+Partial Public Class BusinessFunctionsTests
     <Fact>
     Public Sub AssetMovesOnlyFromItsSiteAndZeroClearsIt()
         Exec("create table lyg_fa_cards (id integer primary key, sSiteId integer, sSite text, sCompanyName text, newDeviceNum text)",
@@ -116,7 +117,7 @@ Partial Public Class Functions15Tests
     End Sub
 End Class
 
-Partial Public Class Functions15Tests
+Partial Public Class BusinessFunctionsTests
     <Fact>
     Public Sub MeetingAmountSplitsIntoItsPlaces()
         Assert.Equal({300, 5}, CType(Functions.Execute("会议金额分组", 305), List(Of Integer)))
@@ -136,7 +137,7 @@ Partial Public Class Functions15Tests
     End Sub
 End Class
 
-Partial Public Class Functions15Tests
+Partial Public Class BusinessFunctionsTests
     <Fact>
     Public Sub OrderPrintoutTakesTheOrdersItemsFromTheLoadedOrderTable()
         Exec("create table 订单 (_Identify integer primary key, orderId text, orderType text, receiveName text, receivePhone text, address text, goodsTitle text, beFree integer)",
@@ -152,7 +153,7 @@ Partial Public Class Functions15Tests
     End Sub
 End Class
 
-Partial Public Class Functions15Tests
+Partial Public Class BusinessFunctionsTests
     ''' <summary>Runs SQL on the U8 data source, a SQLite file of its own.</summary>
     Private Sub U8(ByVal ParamArray statements() As String)
         If Not IO.File.Exists(IO.Path.Combine(dir, "u8.db")) Then Connections.Add("用友数据源", IO.Path.Combine(dir, "u8.db"))
@@ -190,7 +191,7 @@ Partial Public Class Functions15Tests
     End Sub
 End Class
 
-Partial Public Class Functions15Tests
+Partial Public Class BusinessFunctionsTests
     <Fact>
     Public Sub PharmacyReceiptsAndPointsReachItsApiSigned()
         Using yyw As New YywApi.YywServer
@@ -213,7 +214,7 @@ Partial Public Class Functions15Tests
     End Sub
 End Class
 
-Partial Public Class Functions15Tests
+Partial Public Class BusinessFunctionsTests
     <Fact>
     Public Sub KettleJobsRunOnTheServerTheSettingNamesAndARefusalIsRaised()
         Using carte As New KettleCarte.CarteServer(KettleUser, KettlePassword)
@@ -233,7 +234,7 @@ Partial Public Class Functions15Tests
     End Sub
 End Class
 
-Partial Public Class Functions15Tests
+Partial Public Class BusinessFunctionsTests
     <Fact>
     Public Sub StockPointIsMadeOncePerDistributorAndBlankNamesAreSkipped()
         Using jxc As New JxcApi.JxcServer

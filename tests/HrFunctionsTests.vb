@@ -2,9 +2,9 @@ Imports Foxtable
 Imports Newtonsoft.Json.Linq
 Imports Xunit
 
-''' <summary>The project functions of issue 14 (recruitment, staff, attendance, payroll, social insurance),
+''' <summary>The project functions of HR (recruitment, staff, attendance, payroll, social insurance),
 ''' called as the parts call them, on a session whose data source 瓜道士数据源 is the session's SQLite file.</summary>
-Public Class Functions14Tests
+Public Class HrFunctionsTests
 
     Public Sub New()
         Dim dir As String = Start()
