@@ -1,5 +1,4 @@
-' Stand-in for the host program's members that the jobs of 023's files in shared/jobs/f023_q03 call and the
-' other host files lack.
+' Stand-in for the host program's DataTable.AddNew(count), which 023 calls to add several rows at once.
 Namespace Foxtable
 
     Partial Public Class DataTable

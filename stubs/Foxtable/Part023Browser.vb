@@ -1,4 +1,4 @@
-' Part of the host stand-in (jobs of 023's first quarter): the browser under the host's WebBrowser control. The
+' Part of the host stand-in: the browser under the host's WebBrowser control that 023's forms use. The
 ' browser itself is a plain stand-in, it fetches and draws nothing: it holds the rich-text editor page the forms
 ' load, whose one frame, there once an address is set, keeps the body HTML the code writes and reads.
 Namespace Foxtable.WinForm

@@ -771,11 +771,11 @@ Namespace Foxtable
         End Function
     End Class
 
-    ''' <summary>Builds a table of the source's rows grouped by the Groups columns, with the Totals of each group.</summary>
     ''' <summary>A row of a group table (023 declares one and calls none of its members).</summary>
     Public Class GroupTableRow
     End Class
 
+    ''' <summary>Builds a table of the source's rows grouped by the Groups columns, with the Totals of each group.</summary>
     Public Class GroupTableBuilder
         Private ReadOnly name As String
         Private ReadOnly source As DataTable

@@ -88,8 +88,7 @@ Namespace Smtp
 
         ''' <summary>The address of a MAIL FROM:&lt;a&gt; or RCPT TO:&lt;a&gt; line.</summary>
         Private Shared Function Address(ByVal line As String) As String
-            Dim s As String = line.Substring(line.IndexOf(":"c) + 1).Trim()
-            Return s.Split(" "c)(0).Trim("<"c, ">"c)
+            Return line.Substring(line.IndexOf(":"c) + 1).Trim().Split(" "c)(0).Trim("<"c, ">"c)
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
