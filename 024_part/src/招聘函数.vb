@@ -223,9 +223,9 @@ Public Module 招聘函数
     ''' 雇佣状态 在职), today's row (made when missing) takes the number of those staff and of those who joined
     ''' today (入职日期). Returns the number of managers counted.</summary>
     Public Function 更新直管干部当日新增统计情况(ByVal ParamArray Args() As Object) As Object
-        Dim staffs = 全表("基础档案_员工").DataRows.Where(Function(s) s("雇佣状态") = "在职" AndAlso CStr(s("上级编号")) > "").GroupBy(Function(s) CStr(s("上级编号"))).ToList()
+        Dim managers = 全表("基础档案_员工").DataRows.Where(Function(s) s("雇佣状态") = "在职" AndAlso CStr(s("上级编号")) > "").GroupBy(Function(s) CStr(s("上级编号"))).ToList()
         Dim stats As Foxtable.DataTable = 全表("lyg_hr_direct_manager_stat")
-        For Each manager In staffs
+        For Each manager In managers
             Dim r As Foxtable.DataRow = stats.DataRows.Find(Function(x) x("managerId") = manager.Key AndAlso Not x.IsNull("statDate") AndAlso CDate(x("statDate")).Date = Date.Today)
             If r Is Nothing Then
                 r = stats.AddNew()
@@ -237,6 +237,6 @@ Public Module 招聘函数
             r("newCount") = manager.Count(Function(s) Not s.IsNull("入职日期") AndAlso CDate(s("入职日期")).Date = Date.Today)
         Next
         stats.Save()
-        Return staffs.Count
+        Return managers.Count
     End Function
 End Module

@@ -31,8 +31,7 @@ Public Module 社保函数
     ''' a removal (减员) clears them; the record's status becomes status. Only a pending (待处理) record of that
     ''' kind is processed.</summary>
     Private Function 处理变更(ByVal id As Object, ByVal prefix As String, ByVal kind As String, ByVal status As String) As String
-        Dim changes As Foxtable.DataTable = 全表(变更表)
-        Dim change As Foxtable.DataRow = changes.Find("id = " & CLng(id))
+        Dim change As Foxtable.DataRow = 全表(变更表).Find("id = " & CLng(id))
         If change Is Nothing Then Return 结果(0, "变更记录不存在")
         If change("status" & prefix) <> "待处理" Then Return 结果(0, "当前的数据已处理")
         If Not CStr(change("changeType")).Contains(kind) Then Return 结果(0, "变更类型不是" & kind)

@@ -20,8 +20,7 @@ Public Module 薪资函数
             If r("staffId") = contract("staffId") Then r("isEnabled") = If(r("id") = contract("id"), "是", "否")
         Next
         contracts.Save()
-        Dim staffs As Foxtable.DataTable = 全表("基础档案_员工")
-        Dim staff As Foxtable.DataRow = staffs.Find("员工编号 = " & 文本值(contract("staffId")))
+        Dim staff As Foxtable.DataRow = 全表("基础档案_员工").Find("员工编号 = " & 文本值(contract("staffId")))
         If staff IsNot Nothing Then
             staff("enabledContractId") = contract("id")
             staff.Save()

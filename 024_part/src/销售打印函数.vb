@@ -11,8 +11,7 @@ Public Module 销售打印函数
     Private Function OrderRows(ByVal orderId As Object) As List(Of Func(Of String, String))
         For Each dt As Foxtable.DataTable In DataTables
             If dt.DataCols.Contains("orderId") AndAlso dt.DataCols.Contains("receiveName") Then
-                Dim table As Foxtable.DataTable = dt
-                Dim rows = dt.DataRows.Where(Function(r) CStr(r("orderId")) = CStr(orderId)).Select(Function(r) New Func(Of String, String)(Function(col) If(table.DataCols.Contains(col), CStr(r(col) & ""), ""))).ToList()
+                Dim rows = dt.DataRows.Where(Function(r) CStr(r("orderId")) = CStr(orderId)).Select(Function(r) New Func(Of String, String)(Function(col) If(dt.DataCols.Contains(col), CStr(r(col) & ""), ""))).ToList()
                 If rows.Count > 0 Then Return rows
             End If
         Next
