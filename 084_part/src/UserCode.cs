@@ -70,8 +70,7 @@ public sealed class UserCode
                     new object[] { table, SQL, false });
 
                 //以下计算发票号
-                count = Conversions.ToInteger(NewLateBinding.LateGet(stable.GetValues("cPBVCode"), null, "Count",
-                    new object[0], null, null, null));
+                count = stable.GetValues("cPBVCode").Count;
                 cvenPass = "";
                 depct = 1;
                 pbvCode.Clear();
@@ -85,7 +84,7 @@ public sealed class UserCode
                 }
                 else
                 {
-                    foreach (string v in (System.Collections.IEnumerable)stable.GetValues("cPBVCode"))
+                    foreach (string v in stable.GetValues("cPBVCode"))
                     {
                         if (!string.IsNullOrEmpty(v))
                         {
@@ -107,7 +106,7 @@ public sealed class UserCode
                 // Conversions.ToInteger rounds the summed quantity to a whole number, so
                 // fractional received quantities show only rounded in the total, while each line
                 // prints six decimals.
-                sumint = Conversions.ToInteger(((object)stable.Compute("sum(iQuantity)"))); //总数量
+                sumint = Conversions.ToInteger(stable.Compute("sum(iQuantity)")); //总数量
 
 
                 //----------------------以下填充供应商部分--------------
@@ -310,11 +309,10 @@ public sealed class UserCode
                     dr = stable.DataRows[index];
 
                     //第1列为条码号
-                    string[] rowNo = (string[])NewLateBinding.LateGet(dr["cbsysbarcode"], null, "split",
-                        new object[] { "|" }, null, null, null);
+                    string[] rowNo = ((string)dr["cbsysbarcode"]).Split('|');
 
                     // The barcode is split on "|" and only its last segment is shown; a value with
-                    // no "|" prints whole, and a null value fails the late-bound split.
+                    // no "|" prints whole, and a null value fails the split.
                     rttitle.Cells[2 + index, 0].Text = rowNo[rowNo.Length - 1];
 
 
