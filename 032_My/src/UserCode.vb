@@ -84,23 +84,23 @@ Public Module UserCode
             Table.DataTable.DataCols.Add("数量解析", GetType(String))
         End If
         Dim cInvId As Integer '物料ID
-        Dim cInvUnit As String '辅助数量单位
-        Dim cInvUnit2getUnit2 As Integer
+        Dim cInvUnit2 As String '辅助数量单位
+        Dim cInvUnit2Num As Integer
         Dim InvNum As Integer
         For Each row As Foxtable.DataRow In e.DataTable.DataRows
             cInvId = row("cInvId")
-            cInvUnit2getUnit2 = row("cInvUnit2Num")
-            cInvUnit = row("cInvUnit2")
+            cInvUnit2Num = row("cInvUnit2Num")
+            cInvUnit2 = row("cInvUnit2")
 
             ' A rate of zero or less shows cInvNum in the main unit instead, which also avoids
             ' dividing by zero.
-            If cInvUnit2getUnit2 > 0 Then
+            If cInvUnit2Num > 0 Then
                 ' Main units are the whole part of cInvNum2 divided by cInvUnit2Num, and leftNum
                 ' is the rest. For example, 25 with 12 per main unit gives 2 main units and 1
                 ' auxiliary unit.
-                InvNum = Math.Floor(row("cInvNum2") / cInvUnit2getUnit2)
-                Dim leftNum As Double = row("cInvNum2") - InvNum * cInvUnit2getUnit2
-                row("数量解析") = CStr(InvNum) & row("cInvUnit") & CStr(leftNum) & cInvUnit
+                InvNum = Math.Floor(row("cInvNum2") / cInvUnit2Num)
+                Dim leftNum As Double = row("cInvNum2") - InvNum * cInvUnit2Num
+                row("数量解析") = CStr(InvNum) & row("cInvUnit") & CStr(leftNum) & cInvUnit2
             Else
                 row("数量解析") = row("cInvNum") & row("cInvUnit")
             End If

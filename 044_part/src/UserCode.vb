@@ -34,7 +34,7 @@ Public Module UserCode
 			' Single quotes in the device id are doubled so the filter expression stays valid; the
 			' column name comes only from the fixed list.
 			Dim expression As String = "enable = 1 and device_id ='" & Replace(e.Row("device_id") & "", "'", "''") & "' and data_col ='" & colName & "'"
-			Dim index As Integer = CInt(dt.FindRow(expression))
+			Dim index As Integer = dt.FindRow(expression)
 			' A device or column with no enabled range row keeps its default style.
 			If index = -1 Then
 				Exit Sub
@@ -90,7 +90,7 @@ Public Module UserCode
 			Dim dt As Foxtable.Table
 			dt = Tables(e.Form.Name & "_Table2")
 			Dim expression As String = "enable = 1 and device_id ='" & Replace(e.Row("device_id") & "", "'", "''") & "' and data_col ='" & colName & "'"
-			Dim index As Integer = CInt(dt.FindRow(expression))
+			Dim index As Integer = dt.FindRow(expression)
 			If index = -1 Then
 				Exit Sub
 			End If

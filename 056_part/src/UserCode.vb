@@ -31,17 +31,17 @@ Public Module UserCode
         Else
             If e.Row("流向网址") <> "" Then
 
-                Dim iii_string As String = e.Row("流向网址")
-                Dim iii_uri As Uri = Nothing
-                If Not Uri.TryCreate(iii_string.Trim(), UriKind.Absolute, iii_uri) Then
-                    Uri.TryCreate("http://" & iii_string.Trim(), UriKind.Absolute, iii_uri)
+                Dim urlText As String = e.Row("流向网址")
+                Dim url As Uri = Nothing
+                If Not Uri.TryCreate(urlText.Trim(), UriKind.Absolute, url) Then
+                    Uri.TryCreate("http://" & urlText.Trim(), UriKind.Absolute, url)
                 End If
                 ' Only http and https addresses are started; other schemes, or text that parses
                 ' neither way, are ignored.
-                If iii_uri IsNot Nothing AndAlso (iii_uri.Scheme = Uri.UriSchemeHttp OrElse iii_uri.Scheme = Uri.UriSchemeHttps) Then
-                    Dim ex As New Foxtable.Process
-                    ex.File = iii_uri.AbsoluteUri
-                    ex.Start()
+                If url IsNot Nothing AndAlso (url.Scheme = Uri.UriSchemeHttp OrElse url.Scheme = Uri.UriSchemeHttps) Then
+                    Dim proc As New Foxtable.Process
+                    proc.File = url.AbsoluteUri
+                    proc.Start()
                 End If
             End If
 

@@ -35,9 +35,9 @@ Public Module UserCode
 
         detailTable.DataTable.Load()
 
-        Dim table2 As Table = OO_00oOO.Tables(e.Form.Name & "_" & "Table1")
+        Dim table1 As Table = OO_00oOO.Tables(e.Form.Name & "_" & "Table1")
 
-        table2.AutoSizeRow(e.Row.Index)
+        table1.AutoSizeRow(e.Row.Index)
 
 
         e.Form.Controls("button3").text = "点此创建【" & e.Row.Item("thirdSalor") & "】的新库存点"

@@ -35,10 +35,10 @@ Public Module UserCode
         dt = DataTables("物料管理子表")
 
 
-        Dim zzz As Integer
-        zzz = e.Row("cInvId")
+        Dim cInvId As Integer
+        cInvId = e.Row("cInvId")
 
-        e.Form.Controls("cInvId").Value = zzz
+        e.Form.Controls("cInvId").Value = cInvId
 
         Dim BN As String
         BN = e.Row("batchNum")
@@ -47,14 +47,14 @@ Public Module UserCode
         ' its batch.
         If BN Is Nothing Or BN = "" Then
 
-            If dt.Find("物料编号=" & zzz, "", 0) IsNot Nothing Then
+            If dt.Find("物料编号=" & cInvId, "", 0) IsNot Nothing Then
                 MsgBox("该条目已在本出库单上了,无法重复添加")
                 Exit Sub
             End If
         Else
             ' Single quotes are doubled so a batch number containing an apostrophe cannot break
             ' the filter string.
-            If dt.Find("物料编号=" & zzz & " and 批号 ='" & BN.Replace("'", "''") & "'", "", 0) IsNot Nothing Then
+            If dt.Find("物料编号=" & cInvId & " and 批号 ='" & BN.Replace("'", "''") & "'", "", 0) IsNot Nothing Then
                 MsgBox("该条目已在本出库单上了,无法重复添加")
                 Exit Sub
             End If
@@ -63,17 +63,17 @@ Public Module UserCode
 
         e.Form.Controls("主单位最大值").text = e.Row("cInvNum")
         e.Form.Controls("第二单位最大值").text = e.Row("cInvNum2")
-        e.Form.Controls("物料编号").value = zzz
+        e.Form.Controls("物料编号").value = cInvId
         e.Form.Controls("批号").text = e.Row("batchNum")
         e.Form.Controls("CAS").text = e.Row("CAS")
         e.Form.Controls("生产厂家").text = e.Row("factoryName")
         e.Form.Controls("存放位置").text = e.Row("place") & "; " & e.Row("remark3")
 
-        Dim QQ As Date
-        QQ = #1/1/2000#
+        Dim lastUnsetDate As Date
+        lastUnsetDate = #1/1/2000#
 
         ' Dates on or before 1 Jan 2000 are treated as unset, so the expiry field is cleared.
-        If e.Row("enabledDate") > QQ Then
+        If e.Row("enabledDate") > lastUnsetDate Then
             e.Form.Controls("有效日期").value = e.Row("enabledDate")
         Else
             e.Form.Controls("有效日期").value = Nothing

@@ -14,9 +14,9 @@ Public Module UserCode
         Dim number As String = e.Row("联系电话").split("@")(0)
         Dim t As Table = Tables(e.Form.Name & "_Table2")  ' 数据所在表
         ' 手机号码合规性校验
-        Dim x_s As Boolean = Functions.Execute("手机号码合规性校验", number)
+        Dim isValid As Boolean = Functions.Execute("手机号码合规性校验", number)
         ' When invalid, nothing loads and the table keeps its previous rows.
-        If x_s Then
+        If isValid Then
             ' Doubling single quotes keeps the number inside the filter's string literal.
             t.DataTable.LoadFilter = "联系电话 = '" & number.Replace("'", "''") & "'"
             t.DataTable.Load()

@@ -11,11 +11,11 @@ Public Module UserCode
     Sub DoubleClick(ByVal e As RowColEventArgs)
         ' Static keeps the time between calls; it starts at Date.MinValue, so the first click
         ' always passes.
-        Static oldclickL As Date
-        Dim seconds As TimeSpan = Date.Now - oldclickL
+        Static lastClick As Date
+        Dim elapsed As TimeSpan = Date.Now - lastClick
         ' Updated before the check, so each ignored click restarts the 1.5-second window.
-        oldclickL = Date.Now
-        If seconds.TotalMilliseconds < 1500 Then Exit Sub
+        lastClick = Date.Now
+        If elapsed.TotalMilliseconds < 1500 Then Exit Sub
         '双击事件，带表名，带窗体名。
         If DataTables.Contains("G销售协调_W费用管理_编辑_Table1") Then
             DataTables.Unload("G销售协调_W费用管理_编辑_Table1")

@@ -3,7 +3,6 @@ Imports Foxtable
 
 Public Module UserCode
     Public Sub DrawCell(ByVal e As Foxtable.DrawCellEventArgs)
-        Dim current_month_start As DateTime = Now.Date
         Dim current_month_end As DateTime = New DateTime(Now.Year, Now.Month, DateTime.DaysInMonth(Now.Year, Now.Month))
         If e.Row("租赁状态") = "正常" And e.Row("下次支付日期") IsNot Nothing And e.Row("下次支付日期") > "2010-01-01" AndAlso (e.Row("租赁状态") = "正常" And e.Row("下次支付日期") <= current_month_end) Then
             e.Style = "绿"
