@@ -7,19 +7,19 @@ Partial Public Module UserCode
         Dim commandText As String = sql.replace("条件", "year(DispatchList.dDate) = " & yyyy & " And month(DispatchList.dDate) = " & MM)
         Dim table As Foxtable.Table = Foxtable.Tables(e.Form.Name & "_Table1")
         table.Fill(commandText, "用友数据源", True)
-        Dim table2 As Foxtable.DataTable
-        Dim table3 As Foxtable.DataTable
-        Dim table4 As Foxtable.DataTable
-        Dim table5 As Foxtable.DataTable
-        Dim select1 As Foxtable.DataTable
+        Dim thisYear As Foxtable.DataTable
+        Dim lastYearQuarter As Foxtable.DataTable
+        Dim thisYearQuarter As Foxtable.DataTable
+        Dim lastYearToMonth As Foxtable.DataTable
+        Dim lastYear As Foxtable.DataTable
 
-        Dim yue As Integer = Math.Floor((MM - 1) / 3 + 1)
+        Dim quarter As Integer = Math.Floor((MM - 1) / 3 + 1)
 
-        Dim array1() As String = New String(15) {"dDate", "cCusName", "cSOCode", "cCusDefine1", "cDepName", "moneySum", "changdi1", "changdi2", "changdi3", "changdi4", "changdi5", "dianci", "bloodPrick", "discountSum", "cSTName", "customerType"}
-        Dim array2() As String = New String(15) {"发货日期", "客户名称", "销售订单编号", "付款方式", "销售部门", "价税合计", "销售出库_1号", "销售出库_2号", "销售出库_3号", "销售出库_4号", "销售出库_5号", "销售出库_点刺", "销售出库_采血针", "返利", "销售类型", "客户类型"}
+        Dim fieldNames() As String = New String(15) {"dDate", "cCusName", "cSOCode", "cCusDefine1", "cDepName", "moneySum", "changdi1", "changdi2", "changdi3", "changdi4", "changdi5", "dianci", "bloodPrick", "discountSum", "cSTName", "customerType"}
+        Dim captions() As String = New String(15) {"发货日期", "客户名称", "销售订单编号", "付款方式", "销售部门", "价税合计", "销售出库_1号", "销售出库_2号", "销售出库_3号", "销售出库_4号", "销售出库_5号", "销售出库_点刺", "销售出库_采血针", "返利", "销售类型", "客户类型"}
         Dim j As Integer
-        For j = 0 To array1.Length - 1
-            table.Cols(array1(j)).Caption = array2(j)
+        For j = 0 To fieldNames.Length - 1
+            table.Cols(fieldNames(j)).Caption = captions(j)
         Next
         table.DataTable.DataCols("moneySum").SetFormat("0.00")
         table.DataTable.DataCols("changdi1").SetFormat("0")
@@ -40,19 +40,19 @@ Partial Public Module UserCode
 
         MsgBox(e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy - 1 & " And month(DispatchList.dDate) = " & MM))
 
-        select1 = Foxtable.Functions.Execute("DataTableSQLSelect", "用友数据源", e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy - 1 & " And month(DispatchList.dDate) = " & MM), False)
-        e.Form.Controls("去年销量").value = select1.Compute("Sum(moneySum)", "") - select1.Compute("Sum(discountSum)", "")
+        lastYear = Foxtable.Functions.Execute("DataTableSQLSelect", "用友数据源", e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy - 1 & " And month(DispatchList.dDate) = " & MM), False)
+        e.Form.Controls("去年销量").value = lastYear.Compute("Sum(moneySum)", "") - lastYear.Compute("Sum(discountSum)", "")
 
         e.Form.Controls("月度对比").text = "月度对比(" & MM & "月)"
-        e.Form.Controls("季度对比").text = yue & "季度对比"
-        table3 = Foxtable.Functions.Execute("DataTableSQLSelect", "用友数据源", e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy - 1 & " And datePart(quarter,DispatchList.dDate) = " & yue), False)
-        e.Form.Controls("去年当前季度销量").value = table3.Compute("Sum(moneySum)", "") - table3.Compute("Sum(discountSum)", "")
-        table4 = Foxtable.Functions.Execute("DataTableSQLSelect", "用友数据源", e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy & " And datePart(quarter,DispatchList.dDate) = " & yue), False)
-        e.Form.Controls("今年当前季度销量").value = table4.Compute("Sum(moneySum)", "") - table4.Compute("Sum(discountSum)", "")
-        table2 = Foxtable.Functions.Execute("DataTableSQLSelect", "用友数据源", e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy), False)
-        e.Form.Controls("今年合计").value = table2.Compute("Sum(moneySum)", "") - table2.Compute("Sum(discountSum)", "")
-        table5 = Foxtable.Functions.Execute("DataTableSQLSelect", "用友数据源", e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy - 1 & " And month(DispatchList.dDate) <= " & MM), False)
-        e.Form.Controls("上年同期").value = table5.Compute("Sum(moneySum)", "") - table5.Compute("Sum(discountSum)", "")
+        e.Form.Controls("季度对比").text = quarter & "季度对比"
+        lastYearQuarter = Foxtable.Functions.Execute("DataTableSQLSelect", "用友数据源", e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy - 1 & " And datePart(quarter,DispatchList.dDate) = " & quarter), False)
+        e.Form.Controls("去年当前季度销量").value = lastYearQuarter.Compute("Sum(moneySum)", "") - lastYearQuarter.Compute("Sum(discountSum)", "")
+        thisYearQuarter = Foxtable.Functions.Execute("DataTableSQLSelect", "用友数据源", e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy & " And datePart(quarter,DispatchList.dDate) = " & quarter), False)
+        e.Form.Controls("今年当前季度销量").value = thisYearQuarter.Compute("Sum(moneySum)", "") - thisYearQuarter.Compute("Sum(discountSum)", "")
+        thisYear = Foxtable.Functions.Execute("DataTableSQLSelect", "用友数据源", e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy), False)
+        e.Form.Controls("今年合计").value = thisYear.Compute("Sum(moneySum)", "") - thisYear.Compute("Sum(discountSum)", "")
+        lastYearToMonth = Foxtable.Functions.Execute("DataTableSQLSelect", "用友数据源", e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & yyyy - 1 & " And month(DispatchList.dDate) <= " & MM), False)
+        e.Form.Controls("上年同期").value = lastYearToMonth.Compute("Sum(moneySum)", "") - lastYearToMonth.Compute("Sum(discountSum)", "")
     End Sub
     '内勤模块_费用计算_数据源_Table1_BeforeFilter 前
     Sub Acksoc4NdZAnIELPy(e As Foxtable.ControlEventArgs)
@@ -132,8 +132,8 @@ Partial Public Module UserCode
     '内勤模块_费用计算_数据源9_AfterNodeSelect 选定节点
     Sub Aeq9ppPPdozvNCj2J(e As Foxtable.TreeViewEventArgs)
         Dim table1 As Foxtable.Table = Foxtable.Tables(e.Form.Name & "_Table1")
-        Dim array3 As String() = New String(2) {"province", "city", "fullname"}
-        Dim arrField As String() = array3
+        Dim fields As String() = New String(2) {"province", "city", "fullname"}
+        Dim arrField As String() = fields
         If (e.Node.Level < 2) Then
             table1.Filter = arrField(e.Node.Level) & " = '" & e.Node.DataRow(arrField(e.Node.Level)) & "'"
         Else
@@ -170,12 +170,12 @@ Partial Public Module UserCode
 
         Foxtable.Tables(e.Form.Name & "_Table1").AllowEdit = True
 
-        Dim array1() As String = New String(25) {"belongedYear", "belongedMonth", "staffId", "staffName", "belongedCompany", "socialSecurityType", "SS_basic", "SS_old_company", "SS_old_person", "SS_job_company", "SS_job_person", "SS_med_company", "SS_med_person", "SS_born_company", "SS_damage_company", "SS_total_company", "SS_total_person", "accumulateFundType", "AF_basic", "AF_person", "AF_company", "socialSecurityTypeDet", "accumulateFundTypeDet", "payment_SS", "payment_AF", "payment_service"}
-        Dim array2 As String() = New String(25) {"年", "月", "员工编号", "员工姓名", "所属公司", "社保类型", "社保基数", "社保明细_养老金_单位", "社保明细_养老金_个人", "社保明细_失业金_单位", "社保明细_失业金_个人", "社保明细_医疗保险_单位", "社保明细_医疗保险_个人", "社保明细_生育保险_单位", "社保明细_工伤保险_单位", "社保明细_社保小计_单位", "社保明细_社保小计_个人", "公积金类型", "公积金基数", "公积金明细_公积金_个人", "公积金明细_公积金_公司", "社保明细_社保类型", "公积金明细_公积金类型明细", "做入工资社保", "做入工资公积金", "做入工资服务费"}
+        Dim fieldNames() As String = New String(25) {"belongedYear", "belongedMonth", "staffId", "staffName", "belongedCompany", "socialSecurityType", "SS_basic", "SS_old_company", "SS_old_person", "SS_job_company", "SS_job_person", "SS_med_company", "SS_med_person", "SS_born_company", "SS_damage_company", "SS_total_company", "SS_total_person", "accumulateFundType", "AF_basic", "AF_person", "AF_company", "socialSecurityTypeDet", "accumulateFundTypeDet", "payment_SS", "payment_AF", "payment_service"}
+        Dim captions As String() = New String(25) {"年", "月", "员工编号", "员工姓名", "所属公司", "社保类型", "社保基数", "社保明细_养老金_单位", "社保明细_养老金_个人", "社保明细_失业金_单位", "社保明细_失业金_个人", "社保明细_医疗保险_单位", "社保明细_医疗保险_个人", "社保明细_生育保险_单位", "社保明细_工伤保险_单位", "社保明细_社保小计_单位", "社保明细_社保小计_个人", "公积金类型", "公积金基数", "公积金明细_公积金_个人", "公积金明细_公积金_公司", "社保明细_社保类型", "公积金明细_公积金类型明细", "做入工资社保", "做入工资公积金", "做入工资服务费"}
         Dim i As Integer
-        For i = 0 To array1.Length - 1
+        For i = 0 To fieldNames.Length - 1
 
-            Foxtable.Tables(e.Form.Name & "_Table1").Cols(array1(i)).Caption = array2(i)
+            Foxtable.Tables(e.Form.Name & "_Table1").Cols(fieldNames(i)).Caption = captions(i)
         Next
         Foxtable.Tables(e.Form.Name & "_Table1").DataTable.BuildHeader
 

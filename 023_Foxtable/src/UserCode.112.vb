@@ -57,11 +57,11 @@ Partial Public Module UserCode
         ' 天花板变动分数 - 金额 - 使用友
 
 
-        Dim Me_ As Decimal = e.Sender.value
+        Dim deposit As Decimal = e.Sender.value
 
         ' Only positive amounts are refused. Zero and negatives pass, and e.Cancel keeps the old
         ' value.
-        If Me_ > 0 Then
+        If deposit > 0 Then
 
             MsgBox("该处押金不能为正值")
             e.Cancel = True

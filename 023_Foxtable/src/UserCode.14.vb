@@ -167,11 +167,11 @@ Partial Public Module UserCode
         ' give 80*0.05 = 4.
         Dim f As String = "IIF(#ALLBQ#>#ALLTQ#,((#ALLBQ#)-(#ALLTQ#))*0.1+(#ALLTQ#)*0.05,(#ALLBQ#)*0.05)"
 
-        Dim ksidleb As New List(Of String)
-        Dim ksidleb1 As New List(Of String)
+        Dim currentTerms As New List(Of String)
+        Dim priorTerms As New List(Of String)
 
-        ksidleb.Add("[本期销量]")
-        ksidleb1.Add("[同期销量]")
+        currentTerms.Add("[本期销量]")
+        priorTerms.Add("[同期销量]")
 
         For Each row As Foxtable.Row In ctlrows
             ' The linked department is skipped because its own sales are already counted by [本期销量]
@@ -180,15 +180,15 @@ Partial Public Module UserCode
 
             ''本期
 
-            ksidleb.Add("[#本期#" & row.Item("id") & "]")
+            currentTerms.Add("[#本期#" & row.Item("id") & "]")
 
-            ksidleb1.Add("[#同期#" & row.Item("id") & "]")
+            priorTerms.Add("[#同期#" & row.Item("id") & "]")
         Next
 
         ' Replace substitutes every occurrence, so the joined sum appears three times in the
         ' formula. With checked ids 12 and 15 and k = 12, #ALLBQ# becomes [本期销量]+[#本期#15].
-        f = f.Replace("#ALLBQ#", String.Join("+", ksidleb.ToArray))
-        f = f.Replace("#ALLTQ#", String.Join("+", ksidleb1.ToArray))
+        f = f.Replace("#ALLBQ#", String.Join("+", currentTerms.ToArray))
+        f = f.Replace("#ALLTQ#", String.Join("+", priorTerms.ToArray))
 
         OO_00oOO.Forms("销售模块_提成特殊计算规则配置").Controls("rule").Value = f
 
@@ -387,12 +387,12 @@ Partial Public Module UserCode
     End Sub
     Public Sub Auoz3V3tJFSNL7Fdt(ByVal e As Foxtable.ControlEventArgs)
         Dim TreeView1 As WinForm.TreeView = e.Form.Controls("TreeView1")
-        Dim list1 As WinForm.TreeNode = TreeView1.SelectedNode
+        Dim node As WinForm.TreeNode = TreeView1.SelectedNode
 
         ' Nothing moves when no node is selected, but focus still returns to the tree.
-        If ((list1 Is Nothing) = False) Then
+        If ((node Is Nothing) = False) Then
 
-            list1.MoveUp()
+            node.MoveUp()
             e.Form.Controls("button11").performclick
         End If
         TreeView1.Select()

@@ -88,29 +88,29 @@ Partial Public Module UserCode
 
                 ' Leaves two blank rows between the data and the department summary.
                 currentRowCount += 2
-                For fieldtype As Integer = 0 To colDic.Count - 1
+                For colIndex As Integer = 0 To colDic.Count - 1
                     sheet1(currentRowCount, 0).Value = "部门"
                     sheet1(currentRowCount, 1).Value = "人数"
                     ' Only numeric columns and paymentDepartment get a caption in the summary
                     ' header. Other columns stay blank.
-                    If table1.Cols(colDic(fieldtype)).IsNumeric Then
-                        sheet1(currentRowCount, fieldtype).Value = table1.Cols(colDic(fieldtype)).Caption
-                    ElseIf colDic(fieldtype) = "paymentDepartment" Then
-                        sheet1(currentRowCount, fieldtype).Value = table1.Cols(colDic(fieldtype)).Caption
+                    If table1.Cols(colDic(colIndex)).IsNumeric Then
+                        sheet1(currentRowCount, colIndex).Value = table1.Cols(colDic(colIndex)).Caption
+                    ElseIf colDic(colIndex) = "paymentDepartment" Then
+                        sheet1(currentRowCount, colIndex).Value = table1.Cols(colDic(colIndex)).Caption
                     End If
                 Next
                 currentRowCount += 1
                 departs = table1.DataTable.GetValues("paymentDepartment", "belongedCompanyType ='" & departName & "' and staffType = '" & item & "'")
                 For Each depart1 In departs
 
-                    For fieldtype As Integer = 0 To colDic.Count - 1
+                    For colIndex As Integer = 0 To colDic.Count - 1
                         sheet1(currentRowCount, 0).Value = depart1
                         ' Headcount for this department within the current company and staff type.
                         sheet1(currentRowCount, 1).Value = table1.DataTable.Select("belongedCompanyType ='" & departName & "' and staffType = '" & item & "' and paymentDepartment ='" & depart1 & "'").Count
-                        If table1.Cols(colDic(fieldtype)).IsNumeric Then
-                            sheet1(currentRowCount, fieldtype).Value = table1.Compute("sum(" & colDic(fieldtype) & ")", "belongedCompanyType ='" & departName & "' and staffType = '" & item & "' and paymentDepartment ='" & depart1 & "'")
-                        ElseIf colDic(fieldtype) = "paymentDepartment" Then
-                            sheet1(currentRowCount, fieldtype).Value = depart1
+                        If table1.Cols(colDic(colIndex)).IsNumeric Then
+                            sheet1(currentRowCount, colIndex).Value = table1.Compute("sum(" & colDic(colIndex) & ")", "belongedCompanyType ='" & departName & "' and staffType = '" & item & "' and paymentDepartment ='" & depart1 & "'")
+                        ElseIf colDic(colIndex) = "paymentDepartment" Then
+                            sheet1(currentRowCount, colIndex).Value = depart1
                         End If
                     Next
                     currentRowCount += 1

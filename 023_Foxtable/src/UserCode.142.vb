@@ -402,11 +402,11 @@ Partial Public Module UserCode
             flag.VisibleOnly = True
 
             OO_00oOO.Tables(e.Form.Name & "_Table1").SaveExcel(dlg.FileName, "薪资数据", flag)
-            Dim params As New Foxtable.Process
-            params.File = dlg.FileName
+            Dim p As New Foxtable.Process
+            p.File = dlg.FileName
 
             ' Starting the saved file opens it in the program registered for .xls.
-            params.Start()
+            p.Start()
         End If
 
     End Sub

@@ -198,7 +198,7 @@ Partial Public Module UserCode
     Sub 筛选员工通讯录(ByVal e As Foxtable.ControlEventArgs)
         ' The keyword is matched as a substring across six columns. An empty keyword gives '%%',
         ' which matches every non-null value.
-        Tables(e.Form.Name & "_Table1").Filter = CStr("  员工姓名  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'  or  员工编号  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%' or 公司邮箱  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%' or 部门名称   Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'  or  公司电话  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'   or   通讯电话    Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'  ")
+        Tables(e.Form.Name & "_Table1").Filter = "  员工姓名  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'  or  员工编号  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%' or 公司邮箱  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%' or 部门名称   Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'  or  公司电话  Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'   or   通讯电话    Like '%" & CStr(e.Form.Controls("关键字").text).Replace("'", "''") & "%'  "
     End Sub
 
     Sub 导出表格到Excel(ByVal e As Foxtable.ControlEventArgs)

@@ -14,10 +14,10 @@ Imports System.IO
 Partial Public Module UserCode
 
     Public Sub AjY85xbDVQPq6h9yy(ByVal e As Foxtable.ControlEventArgs)
-        Dim k As String = e.Form.Controls("y").text
+        Dim yearText As String = e.Form.Controls("y").text
         Dim m As String = e.Form.Controls("m").text
         With Tables(e.Form.Name & "_Table2").PrintInfo
-            .Title = k & "年" & m & "月考勤表"
+            .Title = yearText & "年" & m & "月考勤表"
             .SubTitle = "考勤主管:" & Tables(e.Form.Name & "_Table1").Current("员工姓名")
             .LandScape = True
             .PaperKind = Printing.PaperKind.A4
@@ -218,11 +218,11 @@ Partial Public Module UserCode
         DataTables("流向匹配模板导入内部表").DeleteFor("  ")
         DataTables("流向匹配模板导入内部表").Load(True)
     
-        Dim id As New OpenFileDialog
-        id.Filter = "Excel文件|*.xls|Excel2007|*.XLSX"
-        id.Multiselect = True
-        If id.ShowDialog = DialogResult.OK Then
-            For Each OpenFileName As String In id.FileNames 
+        Dim ofd As New OpenFileDialog
+        ofd.Filter = "Excel文件|*.xls|Excel2007|*.XLSX"
+        ofd.Multiselect = True
+        If ofd.ShowDialog = DialogResult.OK Then
+            For Each OpenFileName As String In ofd.FileNames 
                 Dim merger As New Merger
                 merger.SourcePath = OpenFileName
                 If OpenFileName.ToLower.Contains(".xlsx") Then

@@ -344,13 +344,13 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub A7SfFzEHXsVt0sfM5(ByVal e As Foxtable.ControlEventArgs)
-        Dim heath As String = e.Sender.text
+        Dim keyword As String = e.Sender.text
         Dim val As String
         ' Doubling single quotes keeps the typed text inside the quoted literal of the filter.
-        heath = heath.Replace("'", "''")
+        keyword = keyword.Replace("'", "''")
         For Each kk As String In New String() {"storageName", _
             "hName", "staffName", "staffId"}
-            val = val & " or " & kk & " like '%" & heath & "%'"
+            val = val & " or " & kk & " like '%" & keyword & "%'"
         Next
         ' Worked example for one search term a: the loop builds " or storageName like '%a%' or
         ' hName like ...". Trim drops the outer spaces, Trim("o") drops the leading o and
@@ -371,13 +371,13 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub A248Glh00C2YEKEK1(ByVal e As Foxtable.ControlEventArgs)
-        Dim heath As String = e.Sender.text
+        Dim keyword As String = e.Sender.text
         Dim val As String
         ' Single quotes are doubled so a name containing ' does not end the literal early.
-        heath = heath.Replace("'", "''")
+        keyword = keyword.Replace("'", "''")
         For Each kk As String In New String() {"员工姓名", _
             "员工编号"}
-            val = val & " or " & kk & " like '%" & heath & "%'"
+            val = val & " or " & kk & " like '%" & keyword & "%'"
         Next
         ' Same trimming as the other search box. With empty input each term becomes like '%%', so
         ' every row shows.

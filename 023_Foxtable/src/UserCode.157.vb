@@ -6,12 +6,12 @@ Partial Public Module UserCode
     '销售考晴勤_增加销售
     Public Sub AlejQ2XNrSuH9iyS2(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim sqlName As New SQLCommand
-        sqlName.ConnectionName = "瓜道士数据源"
-        Dim qand As Integer
+        Dim cmd As New SQLCommand
+        cmd.ConnectionName = "瓜道士数据源"
+        Dim staffCount As Integer
         Dim 入职起始时间, 入职截止时间 As Date
 
-        Dim colNames As Integer
+        Dim sampleSize As Integer
         Dim rate As Double = e.Form.Controls("scale").Value
 
         ' Only a share above 0 and up to 1 is accepted, so the top N below never asks for more
@@ -27,36 +27,36 @@ Partial Public Module UserCode
 
             入职截止时间 = e.Form.Controls("DateTimePicker2").Value
             '在职人数
-            sqlName.CommandText = "select count(员工编号) from {基础档案_员工} where 雇佣状态 = '在职' and  入职日期 between '" & 入职起始时间 & "'and '" & 入职截止时间 & " ' And 职员身份 = '销售'"
-            qand = sqlName.ExecuteScalar
+            cmd.CommandText = "select count(员工编号) from {基础档案_员工} where 雇佣状态 = '在职' and  入职日期 between '" & 入职起始时间 & "'and '" & 入职截止时间 & " ' And 职员身份 = '销售'"
+            staffCount = cmd.ExecuteScalar
             '设置在职抽比例数据
-            colNames = qand * rate
+            sampleSize = staffCount * rate
             ' Ordering by newid() makes each click draw a different random set. BETWEEN includes
             ' both picked dates.
-            Tables(e.Form.Name & "_Table1").Fill("Select top " & colNames & " [_Identify],[省份],[城市],[员工姓名],[员工编号],[入职日期],[负责内勤],[通讯电话] From {基础档案_员工} where 入职日期 between '" & 入职起始时间 & "'" & "And '" & 入职截止时间 & "' And 雇佣状态 = '在职' and 职员身份 = '销售' order by newid()", "瓜道士数据源")
+            Tables(e.Form.Name & "_Table1").Fill("Select top " & sampleSize & " [_Identify],[省份],[城市],[员工姓名],[员工编号],[入职日期],[负责内勤],[通讯电话] From {基础档案_员工} where 入职日期 between '" & 入职起始时间 & "'" & "And '" & 入职截止时间 & "' And 雇佣状态 = '在职' and 职员身份 = '销售' order by newid()", "瓜道士数据源")
 
         ElseIf e.Form.Controls("checkpeople").Checked And e.Form.Controls("checkrange").Checked = False Then
             '在职总人数
-            sqlName.CommandText = "select count(员工编号) from {基础档案_员工} where 雇佣状态 = '在职' and 职员身份 = '销售'"
-            qand = sqlName.ExecuteScalar
-            colNames = qand * rate
-            Tables(e.Form.Name & "_Table1").Fill("Select top " & colNames & " [_Identify],[省份],[城市],[员工姓名],[员工编号],[入职日期],[负责内勤],[通讯电话] From {基础档案_员工} where 雇佣状态 = '在职' and 职员身份 = '销售' order by newid()", "瓜道士数据源")
+            cmd.CommandText = "select count(员工编号) from {基础档案_员工} where 雇佣状态 = '在职' and 职员身份 = '销售'"
+            staffCount = cmd.ExecuteScalar
+            sampleSize = staffCount * rate
+            Tables(e.Form.Name & "_Table1").Fill("Select top " & sampleSize & " [_Identify],[省份],[城市],[员工姓名],[员工编号],[入职日期],[负责内勤],[通讯电话] From {基础档案_员工} where 雇佣状态 = '在职' and 职员身份 = '销售' order by newid()", "瓜道士数据源")
         ElseIf e.Form.Controls("checkpeople").Checked = False And e.Form.Controls("checkrange").Checked Then
             入职起始时间 = e.Form.Controls("DateTimePicker1").Value
             入职截止时间 = e.Form.Controls("DateTimePicker2").Value
             ' Without the status box, only 销售代表 and 协调代表 positions are counted and drawn, in this
             ' branch and the next.
-            sqlName.CommandText = "select count(员工编号) from {基础档案_员工} where 入职日期 between '" & 入职起始时间 & "'and '" & 入职截止时间 & "' And 职员身份 = '销售'and 雇佣状态 = '在职' and (职位 = '销售代表' or 职位 = '协调代表')"
+            cmd.CommandText = "select count(员工编号) from {基础档案_员工} where 入职日期 between '" & 入职起始时间 & "'and '" & 入职截止时间 & "' And 职员身份 = '销售'and 雇佣状态 = '在职' and (职位 = '销售代表' or 职位 = '协调代表')"
             '所有的总人数
-            qand = sqlName.ExecuteScalar
-            colNames = qand * rate
-            Tables(e.Form.Name & "_Table1").Fill("Select top " & colNames & " [_Identify],[省份],[城市],[员工姓名],[员工编号],[入职日期],[负责内勤],[通讯电话] From {基础档案_员工} where 入职日期 between '" & 入职起始时间 & "'" & "And '" & 入职截止时间 & "' And 雇佣状态 = '在职' and 职员身份 = '销售' and (职位 = '销售代表' or 职位 = '协调代表') order by newid()", "瓜道士数据源")
+            staffCount = cmd.ExecuteScalar
+            sampleSize = staffCount * rate
+            Tables(e.Form.Name & "_Table1").Fill("Select top " & sampleSize & " [_Identify],[省份],[城市],[员工姓名],[员工编号],[入职日期],[负责内勤],[通讯电话] From {基础档案_员工} where 入职日期 between '" & 入职起始时间 & "'" & "And '" & 入职截止时间 & "' And 雇佣状态 = '在职' and 职员身份 = '销售' and (职位 = '销售代表' or 职位 = '协调代表') order by newid()", "瓜道士数据源")
         Else
             '未选中任何选项时设置为默认所有的总人数
-            sqlName.CommandText = "select count(员工编号) from {基础档案_员工} where 职员身份 = '销售'and 雇佣状态 = '在职' and (职位 = '销售代表' or 职位 = '协调代表')"
-            qand = sqlName.ExecuteScalar
-            colNames = qand * rate
-            Tables(e.Form.Name & "_Table1").Fill("Select top " & colNames & " [_Identify],[省份],[城市],[员工姓名],[员工编号],[入职日期],[协调人员],[通讯电话] From {基础档案_员工} where 雇佣状态 = '在职' and 职员身份 = '销售' and (职位 = '销售代表' or 职位 = '协调代表') order by newid()", "瓜道士数据源")
+            cmd.CommandText = "select count(员工编号) from {基础档案_员工} where 职员身份 = '销售'and 雇佣状态 = '在职' and (职位 = '销售代表' or 职位 = '协调代表')"
+            staffCount = cmd.ExecuteScalar
+            sampleSize = staffCount * rate
+            Tables(e.Form.Name & "_Table1").Fill("Select top " & sampleSize & " [_Identify],[省份],[城市],[员工姓名],[员工编号],[入职日期],[协调人员],[通讯电话] From {基础档案_员工} where 雇佣状态 = '在职' and 职员身份 = '销售' and (职位 = '销售代表' or 职位 = '协调代表') order by newid()", "瓜道士数据源")
         End If
     End Sub
 
@@ -92,20 +92,20 @@ Partial Public Module UserCode
         ' The filter is cleared so that every row is exported.
         Tables(e.Form.Name & "_Table2").Filter = ""
 
-        Dim SaveExcel As New SaveFileDialog()
+        Dim dlg As New SaveFileDialog()
 
-        SaveExcel.Filter = "Excel文件|*.xls"
+        dlg.Filter = "Excel文件|*.xls"
 
-        If (SaveExcel.ShowDialog() = DialogResult.OK) Then
+        If (dlg.ShowDialog() = DialogResult.OK) Then
 
             Dim flag As New SaveExcelFlags
             flag.RowNumber = True
             flag.CellStyle = True
             flag.VisibleOnly = True
-            Tables(e.Form.Name & "_Table2").SaveExcel(SaveExcel.FileName, "销售考勤表", flag)
+            Tables(e.Form.Name & "_Table2").SaveExcel(dlg.FileName, "销售考勤表", flag)
 
             Dim p As New Foxtable.Process
-            p.File = SaveExcel.FileName
+            p.File = dlg.FileName
             p.Start()
 
         End If

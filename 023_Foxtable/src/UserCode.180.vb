@@ -27,8 +27,8 @@ Partial Public Module UserCode
         ' Every column of the grid's table is searched, so a newly added column joins the search
         ' automatically.
         Dim list(Tables(e.Form.Name & "_Table1").Cols.Count-1)As String
-        For tables1 = 0 To Tables(e.Form.Name & "_Table1").Cols.Count-1
-            list(tables1) = Tables(e.Form.Name & "_Table1").Cols(tables1).Name
+        For colIndex = 0 To Tables(e.Form.Name & "_Table1").Cols.Count-1
+            list(colIndex) = Tables(e.Form.Name & "_Table1").Cols(colIndex).Name
         Next
         s = e.Sender.text.Replace("'", "''")
         For Each cc In list

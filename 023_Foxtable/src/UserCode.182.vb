@@ -179,8 +179,8 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AypwBCl3iJwXQdTP3(ByVal e As Foxtable.ControlEventArgs)
-        Dim table As Foxtable.WinForm.TabControl = e.Form.Controls("tabControl1")
-        table.SelectedIndex = 0
+        Dim tabCtl As Foxtable.WinForm.TabControl = e.Form.Controls("tabControl1")
+        tabCtl.SelectedIndex = 0
     End Sub
 
     Public Sub AmmqV4Dqumb3E82UM(ByVal e As Foxtable.ControlEventArgs)

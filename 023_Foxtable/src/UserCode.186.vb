@@ -177,10 +177,10 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AYcJ6zp9y74lcdLYz(ByVal e As Foxtable.FormEventArgs)
-        Dim j As String = Vars("窗口传递参数文本")
+        Dim tabIndex As String = Vars("窗口传递参数文本")
         ' The passed text becomes the tab index. Tab 2 copies the text of the selected tree node
         ' from the form named in Vars("传递窗口名称"), so that tree needs a selected node.
-        e.Form.Controls("TabControl1").SelectedIndex = j
+        e.Form.Controls("TabControl1").SelectedIndex = tabIndex
         If e.Form.Controls("TabControl1").SelectedIndex = 2 Then
             Dim tv1 As Foxtable.WinForm.TreeView = Forms(Vars("传递窗口名称")).Controls("treeview1")
             e.Form.Controls("fullname4").text = tv1.SelectedNode.Text

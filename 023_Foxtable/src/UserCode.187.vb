@@ -158,12 +158,12 @@ Public Module UserCode
     ''' <remarks></remarks>
     Public Sub AQrErBQ7m2SxsHw1B(ByVal e As Foxtable.FormEventArgs)
         ' This reads the text that the opening handler stored in Vars before it opened this form.
-        Dim Button As String = Vars("窗口传递参数文本")
-        e.Form.Controls("table_name").text = Button
+        Dim tableName As String = Vars("窗口传递参数文本")
+        e.Form.Controls("table_name").text = tableName
 
         e.Form.Controls("引入表格").performClick(True)
 
-        e.Form.Text = "导入" & Button & "数据"
+        e.Form.Text = "导入" & tableName & "数据"
         ' This lets the new title and the loaded table paint before the handler returns.
         Application.DoEvents()
     End Sub

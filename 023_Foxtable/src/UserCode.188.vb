@@ -149,12 +149,12 @@ Partial Public Module UserCode
         '1秒内只允许按一次 开始-----------------------------------
         If TypeOf senderControl Is Foxtable.WinForm.Button Then
             Static StartTime As Date
-            Dim timeSpan_1 As TimeSpan
+            Dim elapsed As TimeSpan
             ' StartTime is Static, so it survives between calls and is shared by every button
             ' wired to this handler. It is reset before the check, so each fast click restarts the
             ' one-second wait.
-            timeSpan_1 = Date.Now - StartTime:   StartTime = Date.Now
-            If timeSpan_1.TotalMilliseconds < 1000 Then
+            elapsed = Date.Now - StartTime:   StartTime = Date.Now
+            If elapsed.TotalMilliseconds < 1000 Then
                 Exit Sub
             End If
         End If
@@ -170,36 +170,36 @@ Partial Public Module UserCode
             Exit Sub
         End If
 
-        Dim year_1 As String = pramsArray(0)
-        Dim quarter_2 As String = pramsArray(1)
-        Dim staffId_3 As String = pramsArray(2)
+        Dim thisYear As String = pramsArray(0)
+        Dim thisQuarter As String = pramsArray(1)
+        Dim staffId As String = pramsArray(2)
 
-        Dim year_4 As Integer
-        Dim quarter_5 As String
+        Dim previousYear As Integer
+        Dim previousQuarter As String
 
         ' Each quarter maps to the one before it. Only the first quarter wraps into the previous
         ' year, e.g. 2024 第一季度 gives 2023 第四季度. A non-numeric year fails on the subtraction.
-        If quarter_2 = "第一季度" Then
-            quarter_5 = "第四季度"
-            year_4 = year_1 - 1
-        ElseIf quarter_2 = "第二季度" Then
-            quarter_5 = "第一季度"
-            year_4 = year_1
-        ElseIf quarter_2 = "第三季度" Then
-            quarter_5 = "第二季度"
-            year_4 = year_1
-        ElseIf quarter_2 = "第四季度" Then
-            quarter_5 = "第三季度"
-            year_4 = year_1
+        If thisQuarter = "第一季度" Then
+            previousQuarter = "第四季度"
+            previousYear = thisYear - 1
+        ElseIf thisQuarter = "第二季度" Then
+            previousQuarter = "第一季度"
+            previousYear = thisYear
+        ElseIf thisQuarter = "第三季度" Then
+            previousQuarter = "第二季度"
+            previousYear = thisYear
+        ElseIf thisQuarter = "第四季度" Then
+            previousQuarter = "第三季度"
+            previousYear = thisYear
         Else
             MessageBox.Show("季度错误！")
             Exit Sub
         End If
 
-        Dim safeStaffId As String = staffId_3.Replace("'", "''")
+        Dim safeStaffId As String = staffId.Replace("'", "''")
         ' Loads the staff member's rows from the previous quarter, minus offices already in this
         ' quarter's bonus detail, so no office is carried over twice.
-        Dim filter As String = "belongedYear=" & year_4 & " and quarter='" & quarter_5 & "' and staffId='" & safeStaffId & "' and officeId not in (select officeId from lyg_sales_manageBonus_detail where belongedYear=" & year_1 & " and quarter='" & quarter_2 & "' and staffId='" & safeStaffId & "') "
+        Dim filter As String = "belongedYear=" & previousYear & " and quarter='" & previousQuarter & "' and staffId='" & safeStaffId & "' and officeId not in (select officeId from lyg_sales_manageBonus_detail where belongedYear=" & thisYear & " and quarter='" & thisQuarter & "' and staffId='" & safeStaffId & "') "
 
         Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = filter
         Tables(e.Form.Name & "_Table1").DataTable.Load()

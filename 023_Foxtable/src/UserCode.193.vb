@@ -17,8 +17,8 @@ Partial Public Module UserCode
             Exit Sub
         End If
 
-        Dim index As DialogResult = MessageBox.Show("是否确认导出选中的" & q.GetCheckedRows.Count & "数据?", "确认", MessageBoxButtons.OKCancel)
-        If index = DialogResult.OK Then
+        Dim answer As DialogResult = MessageBox.Show("是否确认导出选中的" & q.GetCheckedRows.Count & "数据?", "确认", MessageBoxButtons.OKCancel)
+        If answer = DialogResult.OK Then
         Else
             Exit Sub
         End If
@@ -119,8 +119,8 @@ Partial Public Module UserCode
             Exit Sub
         End If
 
-        Dim index As DialogResult = MessageBox.Show("是否确认导出选中的" & q.GetCheckedRows.Count & "数据?", "确认", MessageBoxButtons.OKCancel)
-        If index = DialogResult.OK Then
+        Dim answer As DialogResult = MessageBox.Show("是否确认导出选中的" & q.GetCheckedRows.Count & "数据?", "确认", MessageBoxButtons.OKCancel)
+        If answer = DialogResult.OK Then
         Else
             Exit Sub
         End If

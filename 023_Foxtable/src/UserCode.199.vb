@@ -19,18 +19,18 @@ Partial Public Module UserCode
         DataTables("基础档案_员工").Load()
     End Sub
     Public Sub AWRmQi3WsmLprgPTF(ByVal e As Foxtable.ControlEventArgs)
-        Dim path As New SaveFileDialog
-        path.Filter = "Excel文件|*.xls"
-        If path.ShowDialog = DialogResult.OK Then '弹出保存窗体
+        Dim dlg As New SaveFileDialog
+        dlg.Filter = "Excel文件|*.xls"
+        If dlg.ShowDialog = DialogResult.OK Then '弹出保存窗体
             Dim sef As New SaveExcelFlags
             sef.RowNumber = True
             sef.CellStyle = True
             ' Hidden rows and columns are left out of the file.
             sef.VisibleOnly = True
-            Tables(e.Form.Name & "_Table1").SaveExcel(path.FileName, "Sheet1", sef)
+            Tables(e.Form.Name & "_Table1").SaveExcel(dlg.FileName, "Sheet1", sef)
             '打开导出的文件
             Dim proc As New Foxtable.Process
-            proc.File = path.FileName
+            proc.File = dlg.FileName
             proc.Start()
         End If
     End Sub

@@ -253,16 +253,16 @@ Partial Public Module UserCode
 
     Public Sub AQQBQMoGweU3rFgno(ByVal e As ControlEventArgs) '按钮事件(单击)
 
-        Dim ofd As New SaveFileDialog
-        ofd.Filter = "Excel文件|*.xls"
-        If ofd.ShowDialog = DialogResult.OK Then
+        Dim sfd As New SaveFileDialog
+        sfd.Filter = "Excel文件|*.xls"
+        If sfd.ShowDialog = DialogResult.OK Then
             Dim opt As New SaveExcelFlags
             opt.RowNumber = True
             opt.CellStyle = True
             opt.VisibleOnly = True
-            Tables(e.Form.Name & "_Table2").SaveExcel(ofd.FileName, "", opt)
+            Tables(e.Form.Name & "_Table2").SaveExcel(sfd.FileName, "", opt)
             Dim pro As New Foxtable.Process
-            pro.File = ofd.FileName
+            pro.File = sfd.FileName
             pro.Start()
         End If
 

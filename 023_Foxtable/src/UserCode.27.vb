@@ -236,17 +236,17 @@ Partial Public Module UserCode
         '加载数据集
         DataTables("外部_商务流向_原始流向").Load()
 
-        Dim path As System.Windows.Forms.SaveFileDialog
-        path = New System.Windows.Forms.SaveFileDialog
-        path.Filter = "Excel|*.xls"
-        If path.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+        Dim dlg As System.Windows.Forms.SaveFileDialog
+        dlg = New System.Windows.Forms.SaveFileDialog
+        dlg.Filter = "Excel|*.xls"
+        If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             '将数据集中指定字段的数据导出到Excel文件中
             Dim exporter As New Foxtable.Exporter
             exporter.SourceTableName = "外部_商务流向_原始流向"
             exporter.Format = "Excel"
             exporter.Fields = "日期,一级,二级,三级,医院,品名,数量,假流向,状态"
             exporter.Filter = ""
-            exporter.FilePath = path.FileName
+            exporter.FilePath = dlg.FileName
             exporter.Export()
             MessageBox.Show("导出成功")
         End If
@@ -257,20 +257,20 @@ Partial Public Module UserCode
         Next
     End Sub
     Public Sub AoAj9VzGNhV6MDInH(ByVal e As Foxtable.ControlEventArgs)
-        Dim fileName As System.Windows.Forms.SaveFileDialog
-        fileName = New System.Windows.Forms.SaveFileDialog
-        fileName.Filter = "Excel文件|*.xls"
-        If fileName.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+        Dim dlg As System.Windows.Forms.SaveFileDialog
+        dlg = New System.Windows.Forms.SaveFileDialog
+        dlg.Filter = "Excel文件|*.xls"
+        If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             Dim flag As Foxtable.SaveExcelFlags = New Foxtable.SaveExcelFlags
             flag.RowNumber = True
             flag.CellStyle = True
             ' VisibleOnly exports only what the current filter and column layout show.
             flag.VisibleOnly = True
-            Tables(e.Form.Name & "_Table1").SaveExcel(fileName.FileName, "Sheet1", flag)
+            Tables(e.Form.Name & "_Table1").SaveExcel(dlg.FileName, "Sheet1", flag)
 
             ' Open the saved file with its associated program.
             Dim proc As Foxtable.Process = New Foxtable.Process
-            proc.File = fileName.FileName
+            proc.File = dlg.FileName
             proc.Start()
         End If
     End Sub
@@ -291,18 +291,18 @@ Partial Public Module UserCode
         Tables(e.Form.Name & "_Table1").Filter = subFilter
     End Sub
     Public Sub AFBej4UVJRdl0LAfR(ByVal e As Foxtable.ControlEventArgs)
-        Dim fileName As System.Windows.Forms.SaveFileDialog
-        fileName = New System.Windows.Forms.SaveFileDialog
-        fileName.Filter = "Excel文件|*.xls"
-        If fileName.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+        Dim dlg As System.Windows.Forms.SaveFileDialog
+        dlg = New System.Windows.Forms.SaveFileDialog
+        dlg.Filter = "Excel文件|*.xls"
+        If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             Dim flag As Foxtable.SaveExcelFlags = New Foxtable.SaveExcelFlags
             flag.RowNumber = True
             flag.CellStyle = True
             flag.VisibleOnly = True
-            Tables(e.Form.Name & "_Table1").SaveExcel(fileName.FileName, "Sheet1", flag)
+            Tables(e.Form.Name & "_Table1").SaveExcel(dlg.FileName, "Sheet1", flag)
 
             Dim proc As Foxtable.Process = New Foxtable.Process
-            proc.File = fileName.FileName
+            proc.File = dlg.FileName
             proc.Start()
         End If
     End Sub

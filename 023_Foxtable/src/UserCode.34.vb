@@ -27,7 +27,7 @@ Partial Public Module UserCode
 			' Only visible rows and columns are exported, so the current filter carries into the
 			' file.
 			flag.VisibleOnly = True
-			tables(CStr(e.Form.Name) & "_Table1").SaveExcel(dia.FileName, "Sheet1", flag)
+			tables(e.Form.Name & "_Table1").SaveExcel(dia.FileName, "Sheet1", flag)
 			'另存后打开文件
 			Dim ps As New Foxtable.Process
 			' Opens the saved file with the program associated with .xls.
@@ -116,7 +116,7 @@ Partial Public Module UserCode
 		MessageBox.Show("发送成功!")
 	End Sub
 	Public Sub Aa4o9LZJulEEdg2sF(ByVal e As Foxtable.ControlEventArgs)
-		With Tables(CStr(e.Form.Name) & "_Table1")
+		With Tables(e.Form.Name & "_Table1")
 			'设置小计组
 			.SubtotalGroups.Clear()
 			.GroupAboveData = True
@@ -133,7 +133,7 @@ Partial Public Module UserCode
 			.Subtotal()
 		End With
 		'合并重复单元格
-		With Tables(CStr(e.Form.Name) & "_Table1")
+		With Tables(e.Form.Name & "_Table1")
 			' Merging runs after Subtotal so repeated "no" values, not the subtotal rows, are
 			' combined.
 			.MergeMode = 2
@@ -147,18 +147,18 @@ Partial Public Module UserCode
 		Vars("通用模块_传递窗口名称") = e.Form.Name
 		' Source fields and receiving controls are paired by position: 员工姓名 goes to
 		' requestStaffName and 员工编号 goes to requestStaffId. Both lists must keep the same order.
-		Vars("通用模块_传递数据来源字段") = CStr("员工姓名") + "|" + CStr("员工编号")
-		Vars("窗口传递人员字段") = CStr("员工姓名") + "," + CStr("员工编号") + "," + CStr("公司邮箱") + "," + CStr("职员身份")
+		Vars("通用模块_传递数据来源字段") = "员工姓名" + "|" + "员工编号"
+		Vars("窗口传递人员字段") = "员工姓名" + "," + "员工编号" + "," + "公司邮箱" + "," + "职员身份"
 		' The header list alternates column name and width.
-		Vars("窗口传递人员字段表头") = CStr("员工编号") + "|" + CStr("100") + "|" + CStr("员工姓名") + "|" + CStr("100") + "|" + CStr("职员身份") + "|" + CStr("80")
-		Vars("窗口传递人员字段条件") = CStr("(职位 in ('总经理','副总经理')  or 授权 like '%【招聘_人才中心_招聘管理_需求提出权限】%') and 雇佣状态  = '在职'")
+		Vars("窗口传递人员字段表头") = "员工编号" + "|" + "100" + "|" + "员工姓名" + "|" + "100" + "|" + "职员身份" + "|" + "80"
+		Vars("窗口传递人员字段条件") = "(职位 in ('总经理','副总经理')  or 授权 like '%【招聘_人才中心_招聘管理_需求提出权限】%') and 雇佣状态  = '在职'"
 		Vars("通用模块_传递控件接收字段") = "requestStaffName|requestStaffId"
 		Forms("通用模块_人员信息_全自定义查询").Show()
 
 
 	End Sub
 	Public Sub AXL1D7aK2j2bPGunE(ByVal e As Foxtable.ControlEventArgs)
-		With Tables(CStr(e.Form.Name) & "_Table1").DataTable
+		With Tables(e.Form.Name & "_Table1").DataTable
 			.LoadFilter = " _Identify is not null "
 			.Load
 		End With
@@ -182,13 +182,13 @@ Partial Public Module UserCode
 	Public Sub AogSi5EejhGVvWsU6(ByVal e As Foxtable.ControlEventArgs)
 		Vars("通用模块_传递窗口名称") = "商务模块_畅点领料_新增领料"
 		' 员工编号 maps to 负责人工号 and 员工姓名 maps to 负责人, by position.
-		Vars("通用模块_传递数据来源字段") = CStr("员工编号") + "|" + CStr("员工姓名")
-		Vars("通用模块_传递控件接收字段") = CStr("负责人工号") + "|" + CStr("负责人")
+		Vars("通用模块_传递数据来源字段") = "员工编号" + "|" + "员工姓名"
+		Vars("通用模块_传递控件接收字段") = "负责人工号" + "|" + "负责人"
 		Forms("通用模块_人员信息_查询").Open()
 	End Sub
 	Public Sub Apnro9aNxvui3pmxw(ByVal e As Foxtable.ControlEventArgs)
 		Vars("窗口传递人员字段") = "员工编号,员工姓名"
-		Vars("窗口传递人员字段表头") = CStr("员工编号") + "|" + CStr("100") + "|" + CStr("员工姓名") + "|" + CStr("100")
+		Vars("窗口传递人员字段表头") = "员工编号" + "|" + "100" + "|" + "员工姓名" + "|" + "100"
 		Vars("窗口传递人员字段条件") = " 职员身份='销售' "
 		Vars("通用模块_传递窗口名称") = e.Form.Name
 		Vars("通用模块_传递数据来源字段") = "员工编号"
@@ -288,17 +288,17 @@ Partial Public Module UserCode
 		Vars("编辑器校验") = 1
 	End Sub
 	Public Sub Ap3lIamEht9103xTA(ByVal e As Foxtable.ControlEventArgs)
-		Vars("窗口传递参数文本") = CStr("非销售")
+		Vars("窗口传递参数文本") = "非销售"
 		Forms("假期管理_年假管理").Show()
 	End Sub
 
 
 	Public Sub AnpJyq6fJWE1iWLKk(ByVal e As Foxtable.ControlEventArgs)
-		If Tables(CStr(e.Form.Name) & "_Table1").Current Is Nothing Then
+		If Tables(e.Form.Name & "_Table1").Current Is Nothing Then
 			MsgBox("没有数据")
 			Return
 		Else
-			With Tables(CStr(e.Form.Name) & "_Table1").Current
+			With Tables(e.Form.Name & "_Table1").Current
 				If .Item("pictureUrl").trim <> "" Then
 					Vars("窗口传递参数文本") = .Item("pictureUrl").trim
 				Else
@@ -321,7 +321,7 @@ Partial Public Module UserCode
 			Return
 		End If
 		With CType(e.Form.Controls("TreeView1"), Foxtable.WinForm.TreeView)
-			.CreateTree(Tables(CStr(fn) & "_Table1").DataTable, "架构", "|", "", "")
+			.CreateTree(Tables(fn & "_Table1").DataTable, "架构", "|", "", "")
 			.ExpandAll()
 			For Each nd As Foxtable.WinForm.TreeNode In .AllNodes
 				' The first matching case wins, so 无主科室 shows grey regardless of submission. Other
@@ -375,20 +375,20 @@ Partial Public Module UserCode
 		End With
 	End Sub
 	Public Sub AStPvcgnFLAlo1KnO(ByVal e As Foxtable.FormEventArgs)
-		Functions.Execute("表头中文化函数", CStr(e.Form.Name) & "_Table1")
+		Functions.Execute("表头中文化函数", e.Form.Name & "_Table1")
 		
 	End Sub
 	Public Sub APGxziAJozp3gndgf(ByVal e As Foxtable.FormEventArgs)
 		' The start date is the first of the current month, and button1 then loads using it.
 		e.Form.Controls("startTime").value = New DateTime((Now.Year), Now.Month, 1)
-		With Tables(CStr(e.Form.Name) & "_Table1")
+		With Tables(e.Form.Name & "_Table1")
 			.DataTable.DataCols("scanning_time").SetDateTimeFormat(Foxtable.DateTimeFormatEnum.DateOnly)
-			Functions.Execute("表头中文化函数", CStr(.Name))
+			Functions.Execute("表头中文化函数", .Name)
 		End With
 		e.Form.Controls("button1").performClick
 	End Sub
 	Public Sub AfBV0SSnkLzPQjujt(ByVal e As Foxtable.ControlEventArgs)
-		Tables(CStr(e.Form.Name) & "_Table1").Filter = "staffId like '%" & Replace(e.Sender.Text, "'", "''") & "%' or staffName like '%" & Replace(e.Sender.Text, "'", "''") & "%'  "
+		Tables(e.Form.Name & "_Table1").Filter = "staffId like '%" & Replace(e.Sender.Text, "'", "''") & "%' or staffName like '%" & Replace(e.Sender.Text, "'", "''") & "%'  "
 	End Sub
 	Public Sub AH2wBgbKHvLrVXsh2(ByVal e As Foxtable.ControlEventArgs)
 		e.Form.Controls("button2").performClick
@@ -396,7 +396,7 @@ Partial Public Module UserCode
 	End Sub
 	Public Sub AUAgaB745jmYKQXeQ(ByVal e As Foxtable.ControlEventArgs)
 		
-		With Tables(CStr(e.Form.Name) & "_Table1")
+		With Tables(e.Form.Name & "_Table1")
 			.Filter="beFinished = '已通知'"
 		End With
 	End Sub

@@ -144,15 +144,15 @@ Partial Public Module UserCode
             MsgBox("当前行已经是最顶层了")
             Return
         End If
-        Dim same As Integer = e.Form.Controls("lockNum").value '获取已锁定列的数量
+        Dim lockNum As Integer = e.Form.Controls("lockNum").value '获取已锁定列的数量
         ' With lockNum 2, indexes 0 and 1 are locked and cannot move.
-        If (Tb.Current.Index >= same) Then
+        If (Tb.Current.Index >= lockNum) Then
         Else
             MsgBox("当前列已锁定,无法上移")
             Return
         End If
         ' Index 2 is also refused, because the column above it is locked.
-        If (Tb.Current.Index > same) Then
+        If (Tb.Current.Index > lockNum) Then
         Else
             MsgBox("上面为锁定列,当前列无法上移")
             Return

@@ -183,12 +183,12 @@ Partial Public Module UserCode
 
   Public Sub ARRQ0qXQCzBVuOJTh(ByVal e As Foxtable.ControlEventArgs)
     ' "1=1 " lets the optional clause always start with "and".
-    Dim i As String = "1=1 "
+    Dim loadFilter As String = "1=1 "
     If e.Form.Controls("textBox1").Value <> "" Then
-      i += "and (realname like '%" & Replace(e.Form.Controls("textBox1").Value, "'", "''") & "%' or hospital like '%" & Replace(e.Form.Controls("textBox1").Value, "'", "''") & "%' ) "
+      loadFilter += "and (realname like '%" & Replace(e.Form.Controls("textBox1").Value, "'", "''") & "%' or hospital like '%" & Replace(e.Form.Controls("textBox1").Value, "'", "''") & "%' ) "
     End If
 
-    Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = i
+    Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = loadFilter
     Tables(e.Form.Name & "_Table1").DataTable.Load(True, Nothing)
   End Sub
 

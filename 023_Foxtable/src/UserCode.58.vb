@@ -70,20 +70,20 @@ Partial Public Module UserCode
 
     Public Sub AXThnOe3b6cJMW7LX(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim dialogFolder As New SaveFileDialog
-        dialogFolder.Filter = "Excel文件|*.xls"
-        dialogFolder.FileName = "进出存上传模板"
+        Dim dlg As New SaveFileDialog
+        dlg.Filter = "Excel文件|*.xls"
+        dlg.FileName = "进出存上传模板"
 
-        If dialogFolder.ShowDialog() <> (System.Windows.Forms.DialogResult.OK) Then
+        If dlg.ShowDialog() <> (System.Windows.Forms.DialogResult.OK) Then
             Exit Sub
         End If
 
         Const fileName = "进出存上传模板"
 
         ' Overwrites an existing file at the chosen path, then opens the copy.
-        FileSys.CopyFile(Foxtable.ProjectPath & "Attachments\" + fileName + ".xls", dialogFolder.FileName, True)
+        FileSys.CopyFile(Foxtable.ProjectPath & "Attachments\" + fileName + ".xls", dlg.FileName, True)
         Dim ps As New Foxtable.Process
-        ps.File = dialogFolder.FileName
+        ps.File = dlg.FileName
         ps.Start()
 
     End Sub

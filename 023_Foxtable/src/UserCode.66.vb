@@ -247,21 +247,21 @@ Partial Public Module UserCode
         Dim Key As String
         Key = e.Form.Controls("a").text
 
-        Dim listview As Foxtable.WinForm.TreeView
-        listview = e.Form.Controls("treeview1")
+        Dim tree As Foxtable.WinForm.TreeView
+        tree = e.Form.Controls("treeview1")
 
         Dim st As Integer
         st = e.Form.Controls("startNum").value
 
         Dim findindex As Integer = -1
         ' The search resumes at startNum, so repeated clicks step through successive matches.
-        For i As Integer = st To listview.AllNodes.Count - 1
+        For i As Integer = st To tree.AllNodes.Count - 1
             Dim item As Foxtable.WinForm.TreeNode
-            item = listview.AllNodes(i)
+            item = tree.AllNodes(i)
 
             If item.Text.Contains(Key) Then
 
-                listview.SelectedNode = item
+                tree.SelectedNode = item
                 item.EnsureVisible()
                 findindex = i
 
@@ -275,13 +275,13 @@ Partial Public Module UserCode
             ' When nothing matches from st onward, the search wraps to the start, and this range
             ' includes st itself; with 10 nodes, st=7 and a match only at node 2, the first loop
             ' checks 7–9, this one checks 0–7, selects node 2 and sets startNum to 3.
-            For i As Integer = 0 To Math.Min(st, listview.AllNodes.Count - 1)
+            For i As Integer = 0 To Math.Min(st, tree.AllNodes.Count - 1)
                 Dim item As Foxtable.WinForm.TreeNode
-                item = listview.AllNodes(i)
+                item = tree.AllNodes(i)
 
                 If item.Text.Contains(Key) Then
 
-                    listview.SelectedNode = item
+                    tree.SelectedNode = item
                     item.EnsureVisible()
                     findindex = i
 
@@ -296,7 +296,7 @@ Partial Public Module UserCode
             MsgBox("未找到")
         End If
         ' Focus moves to the tree whether or not a match was found.
-        listview.Select()
+        tree.Select()
 
     End Sub
 
@@ -369,11 +369,11 @@ Partial Public Module UserCode
 
     Public Sub A17LUtc8WcJrzVRVe(e As Foxtable.ControlEventArgs)
         '专属培训资料 标记本月新增 ：
-        Dim i As Date  '行创建时间
+        Dim createDate As Date  '行创建时间
         Dim r As Row
         For Each r In Tables(e.Form.Name & "_Table1").Rows
-            i = r.Item("createDate")
-            If i.Month = Now.Month AndAlso i.Year = Now.Year Then r.Checked = True
+            createDate = r.Item("createDate")
+            If createDate.Month = Now.Month AndAlso createDate.Year = Now.Year Then r.Checked = True
         Next
 
     End Sub

@@ -82,10 +82,10 @@ Partial Public Module UserCode
         Tables(e.Form.Name & "_Table2").Filter = searchStr
     End Sub
     Sub AP1QIKBy5IHuhKMFK(ByVal e As Foxtable.ControlEventArgs)
-        Dim sfd As New OpenFileDialog()
-        sfd.Filter = "pdf文件|*.pdf|图形文件|*.bmp;*.jpg;*.gif|word文件|*.doc;*.docx|ppt文件|*.ppt;*.pptx|excel文件|*.xls;*.xlsx"
-        If sfd.ShowDialog = DialogResult.OK Then
-            e.Form.Controls("fileLocation").text = sfd.FileName
+        Dim ofd As New OpenFileDialog()
+        ofd.Filter = "pdf文件|*.pdf|图形文件|*.bmp;*.jpg;*.gif|word文件|*.doc;*.docx|ppt文件|*.ppt;*.pptx|excel文件|*.xls;*.xlsx"
+        If ofd.ShowDialog = DialogResult.OK Then
+            e.Form.Controls("fileLocation").text = ofd.FileName
         End If
     End Sub
     Sub AIkBKzQ2Kbi1gT1s9(ByVal e As Foxtable.ControlEventArgs)

@@ -45,40 +45,40 @@ Partial Public Module UserCode
             bar.Maximum = Tables(e.Form.Name & "_Table1").Rows.Count  '进度条最大值
             bar.Minimum = 0   '进度条最小值
             bar.Value = 0
-            Dim index1 As String
-            Dim DATA As String
-            Dim DATA1 As String
+            Dim valueB As String
+            Dim formula As String
+            Dim valueA As String
             For i As Integer = 0 To Tables(e.Form.Name & "_Table1").Rows.Count - 1
                 bar.Value += 1
                 ' Table row i is written to sheet row i+3, so the exported data is taken to start
                 ' on sheet row 3, with one row per table row.
                 ws.Range("P" & (i + 3)).Activate()
-                DATA = ""
+                formula = ""
                 For j As Integer = 0 To 4
 
                     If j = 0 Then
-                        DATA &= "="
+                        formula &= "="
                     Else
-                        DATA &= "+"
+                        formula &= "+"
                     End If
                     ' A blank cell becomes 0 so the formula text never has an empty operand.
                     If CStr(ep.ActiveCell.Offset(0, 4 + j).Value) = "" Then
-                        DATA1 = "0"
+                        valueA = "0"
                     Else
-                        DATA1 = CStr(ep.ActiveCell.Offset(0, 4 + j).Value)
+                        valueA = CStr(ep.ActiveCell.Offset(0, 4 + j).Value)
                     End If
                     If CStr(ep.ActiveCell.Offset(0, 9 + j).Value) = "" Then
-                        index1 = "0"
+                        valueB = "0"
                     Else
-                        index1 = CStr(ep.ActiveCell.Offset(0, 9 + j).Value)
+                        valueB = CStr(ep.ActiveCell.Offset(0, 9 + j).Value)
                     End If
                     ' From column P, RC[-5..-1] are K..O, Offset 4..8 are T..X and Offset 9..13
                     ' are Y..AC. If T=10 and Y=4, the first term is RC[-5]*(10-4). T..AC are
                     ' written as fixed numbers, not cell references.
-                    DATA &= "RC[" & (-5 + j) & "]*(" & DATA1 & "-" & index1 & ")"
+                    formula &= "RC[" & (-5 + j) & "]*(" & valueA & "-" & valueB & ")"
 
                 Next
-                ep.ActiveCell.FormulaR1C1 = DATA   '公式
+                ep.ActiveCell.FormulaR1C1 = formula   '公式
                 ' This keeps the progress window repainting while the Excel loop holds the UI
                 ' thread.
                 System.Windows.Forms.Application.DoEvents()

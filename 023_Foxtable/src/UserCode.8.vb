@@ -99,9 +99,9 @@ Partial Public Module UserCode
         '判断是否是所选页
         If e.Sender.SelectedPage.Text = "修改记录" Then
             ' Held as Integer so the filter compares against a bare number with no quotes.
-            Dim mngName as Integer= e.Form.Controls("resourceId").value
+            Dim resourceId as Integer= e.Form.Controls("resourceId").value
             Dim dTable As Foxtable.Table = Foxtable.OO_00oOO.Tables.Item(e.Form.Name & "_Table2")
-            dTable.DataTable.LoadFilter = "resourceId =" & mngName
+            dTable.DataTable.LoadFilter = "resourceId =" & resourceId
             ' Change records are fetched only when this page is selected.
             dTable.DataTable.Load(True, Nothing)
         End If
@@ -202,15 +202,15 @@ Partial Public Module UserCode
             ' or", leaving " 订单号 like ...". The tail ends in "%'", so the end is never cut.
             str = "(" & str.Trim().Trim("o"c).Trim("r"c) & ")"
         End If
-        Dim text2 As String = CStr(e.Form.Controls("shop").text).Replace("'", "''")
-        If text2 = "" Then
+        Dim shop As String = CStr(e.Form.Controls("shop").text).Replace("'", "''")
+        If shop = "" Then
         Else
             ' When the search box was empty, str is still Nothing, and in VB Nothing = "" is True,
             ' so this branch starts the filter without a leading "and".
             If str = "" Then
-                str = "配送药店 = '" & text2 & "'"
+                str = "配送药店 = '" & shop & "'"
             Else
-                str = str & " and 配送药店 =" & "'" & text2 & "'"
+                str = str & " and 配送药店 =" & "'" & shop & "'"
             End If
         End If
         Foxtable.OO_00oOO.Tables.Item(e.Form.Name & "_Table1").Filter = str

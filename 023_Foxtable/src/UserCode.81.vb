@@ -138,14 +138,14 @@ Public Module UserCode
     '窗体 [人员_离职结算] 的事件 Click
     Public Sub A0tbVbmG3NT939S2G(e As Foxtable.ControlEventArgs)
         Dim year As Integer = 2019
-        Dim inter As String
+        Dim yearList As String
         Dim now2 = Now.AddMonths(2)
         ' The year list runs from 2019 up to the year two months ahead, so in November of year Y
         ' it already ends at Y+1.
-        For index As Integer = year To now2.Year
-            inter &= "|" & index
+        For y As Integer = year To now2.Year
+            yearList &= "|" & y
         Next
-        e.Sender.ComboList = inter
+        e.Sender.ComboList = yearList
 
     End Sub
 

@@ -15,10 +15,10 @@ Partial Module UserCode
     Sub status_SelectedIndexChanged(ByVal e As Foxtable.ControlEventArgs)
         Dim v As Foxtable.WinForm.CheckedComboBox = e.Form.Controls("status")
         Dim str As String
-        Dim y As Foxtable.Table = Tables(e.Form.Name & "_Table1")
+        Dim tb As Foxtable.Table = Tables(e.Form.Name & "_Table1")
         ' With nothing checked the filter is removed and the row heights are left as they are.
         If v.Value = "" Then
-            y.Filter = ""
+            tb.Filter = ""
             Exit Sub
         Else
             ' The checked values arrive comma-separated. For example, "A,B" becomes "'A','B'", so
@@ -26,8 +26,8 @@ Partial Module UserCode
             str = ("'" & String.Join("','", v.Value.split(",")) & "'")
         End If
 
-        y.Filter = "status  in (" & str & ")"
-        y.AutoSizeRows(2)
+        tb.Filter = "status  in (" & str & ")"
+        tb.AutoSizeRows(2)
 
     End Sub
 
@@ -38,40 +38,40 @@ Partial Module UserCode
     Sub 下载流向数据_Click(ByVal e As Foxtable.ControlEventArgs)
 
         Dim result As DialogResult = MessageBox.Show("选择下载类型,是否下载无公式版(有公式版本耗时较久)?选择""是""下载无公式版,选择""否""下载有公式版,选择""取消""不下载", "选择下载", MessageBoxButtons.YesNoCancel)
-        Dim l As Integer
+        Dim exportType As Integer
         ' Yes means an export without formulas, No means an export with formulas, and Cancel or
         ' closing the box exports nothing.
         If (result = DialogResult.Yes) Then
-            l = 1
+            exportType = 1
         ElseIf (result = DialogResult.No) Then
-            l = 0
+            exportType = 0
         Else
             Exit Sub
         End If
 
 
-        Dim jj As New SaveFileDialog
-        jj.Filter = "Excel文件|*.xls"
-        If jj.ShowDialog = DialogResult.OK Then
+        Dim sfd As New SaveFileDialog
+        sfd.Filter = "Excel文件|*.xls"
+        If sfd.ShowDialog = DialogResult.OK Then
             Dim f As New SaveExcelFlags
             f.RowNumber = True
             f.CellStyle = True
             f.VisibleOnly = True
-            Tables(e.Form.Name & "_Table1").SaveExcel(jj.FileName, "流向数据", f)
+            Tables(e.Form.Name & "_Table1").SaveExcel(sfd.FileName, "流向数据", f)
 
 
             Dim r As Integer
-            Dim jsjp As Microsoft.Office.Interop.Excel.Application
-            Dim range1 As String
-            Dim range3 As String
+            Dim excelApp As Microsoft.Office.Interop.Excel.Application
+            Dim valueA As String
+            Dim valueB As String
             Dim ed1 As Integer
-            Dim range2 As String
-            If l = 0 Then
+            Dim formula As String
+            If exportType = 0 Then
 
-                jsjp = New Microsoft.Office.Interop.Excel.Application
-                Dim zyg As Microsoft.Office.Interop.Excel.Workbook = jsjp.Workbooks.Open(jj.FileName)
-                Dim cast As Microsoft.Office.Interop.Excel.Worksheet = zyg.Worksheets(1)
-                cast.Select()
+                excelApp = New Microsoft.Office.Interop.Excel.Application
+                Dim wb As Microsoft.Office.Interop.Excel.Workbook = excelApp.Workbooks.Open(sfd.FileName)
+                Dim ws As Microsoft.Office.Interop.Excel.Worksheet = wb.Worksheets(1)
+                ws.Select()
 
                 Forms("进度条").Open(Int32.MaxValue, Int32.MaxValue)
                 Dim box1 As Foxtable.WinForm.ProgressBar = Forms("进度条").Controls("ProgressBar1")
@@ -85,36 +85,36 @@ Partial Module UserCode
 
                     ' Each row needs its own formula cell active because the loop below reads and
                     ' writes through ActiveCell. Table row r is written to sheet row r + 3.
-                    cast.Range("P" & r + 3).Activate()
+                    ws.Range("P" & r + 3).Activate()
 
-                    range2 = ""
+                    formula = ""
                     For ed1 = 0 To 4
                         If ed1 = 0 Then
-                            range2 += "="
+                            formula += "="
                         Else
-                            range2 += "+"
+                            formula += "+"
                         End If
-                        If CStr(jsjp.ActiveCell.Offset(0, 4 + ed1).Value) = "" Then
-                            range1 = "0"
+                        If CStr(excelApp.ActiveCell.Offset(0, 4 + ed1).Value) = "" Then
+                            valueA = "0"
                         Else
-                            range1 = jsjp.ActiveCell.Offset(0, 4 + ed1).Value
+                            valueA = excelApp.ActiveCell.Offset(0, 4 + ed1).Value
                         End If
 
-                        If CStr(jsjp.ActiveCell.Offset(0, 9 + ed1).Value) = "" Then
-                            range3 = "0"
+                        If CStr(excelApp.ActiveCell.Offset(0, 9 + ed1).Value) = "" Then
+                            valueB = "0"
                         Else
-                            range3 = jsjp.ActiveCell.Offset(0, 9 + ed1).Value
+                            valueB = excelApp.ActiveCell.Offset(0, 9 + ed1).Value
                         End If
                         ' Column P gets the sum over the five columns K to O (RC[-5] to RC[-1]),
                         ' each multiplied by (T..X minus Y..AC) on the same row. The T..X and
                         ' Y..AC values are copied into the formula as fixed numbers, not as cell
                         ' references, and blank cells become 0. For example, with T3 = 5 and Y3 =
                         ' 2 the formula starts "=RC[-5]*(5-2)".
-                        range2 += "RC[" & -5 + ed1 & "]*(" & range1 & "-" & range3 & ")"
+                        formula += "RC[" & -5 + ed1 & "]*(" & valueA & "-" & valueB & ")"
 
                     Next
 
-                    jsjp.ActiveCell.FormulaR1C1 = range2
+                    excelApp.ActiveCell.FormulaR1C1 = formula
                     ' Lets the progress bar repaint during the long formula loop.
                     Application.DoEvents()
                 Next
@@ -122,14 +122,14 @@ Partial Module UserCode
                 Forms("进度条").Close()
 
 
-                zyg.Save()
-                jsjp.Visible = True
+                wb.Save()
+                excelApp.Visible = True
 
-            ElseIf l = 1 Then
+            ElseIf exportType = 1 Then
 
-                Dim z3 As New Foxtable.Process
-                z3.File = jj.FileName
-                z3.Start()
+                Dim p As New Foxtable.Process
+                p.File = sfd.FileName
+                p.Start()
 
             End If
 
@@ -164,10 +164,10 @@ Partial Module UserCode
     End Sub
 
     Sub Button22_Click(ByVal e As Foxtable.ControlEventArgs)
-        Dim mm As Foxtable.Table
+        Dim tb As Foxtable.Table
         Dim d As Foxtable.Row
-        mm = Tables(e.Form.Name & "_Table1")
-        For Each d In mm.Rows
+        tb = Tables(e.Form.Name & "_Table1")
+        For Each d In tb.Rows
             d.Checked = True
         Next
     End Sub
@@ -258,17 +258,17 @@ Partial Module UserCode
     End Sub
 
     Sub Button17_Click(ByVal e As Foxtable.ControlEventArgs)
-        Dim range As Foxtable.Table
+        Dim tb As Foxtable.Table
         Dim ss As Foxtable.SubtotalGroup
 
-        range = Tables(e.Form.Name & "_Table1")
+        tb = Tables(e.Form.Name & "_Table1")
 
         ' Clearing the groups first keeps repeated clicks from adding the same subtotal more than
         ' once.
-        range.SubtotalGroups.Clear()
-        range.GroupAboveData = True
-        range.TreeVisible = True
-        range.SpillNode = True
+        tb.SubtotalGroups.Clear()
+        tb.GroupAboveData = True
+        tb.TreeVisible = True
+        tb.SpillNode = True
 
         ss = New Foxtable.SubtotalGroup
         ss.Aggregate = Foxtable.AggregateEnum.Sum
@@ -277,9 +277,9 @@ Partial Module UserCode
         ' {0} is replaced by the group's "no" value. For example, a group "A01" shows as "A01 小计".
         ss.Caption = "{0} 小计"
 
-        range.SubtotalGroups.Add(ss)
+        tb.SubtotalGroups.Add(ss)
 
-        range.Subtotal(False)
+        tb.Subtotal(False)
 
         With Tables(e.Form.Name & "_Table1")
             .MergeMode = Foxtable.MergeModeEnum.Columns
@@ -344,7 +344,7 @@ Partial Module UserCode
         ' Index 3 is the fourth tab.
         If e.NewIndex = 3 Then '界面序号，从0计数
             Dim ZH As Object() '转换流程要素
-            ZH = {CType(Tables("G劳资模块_特殊销售再离职流程表_Table2").Current("resourceId"), Object)}
+            ZH = {Tables("G劳资模块_特殊销售再离职流程表_Table2").Current("resourceId")}
             e.Form.Controls("操作记录").text = Functions.Execute("查询记录", ZH) '输出内容至文本框
         End If
 

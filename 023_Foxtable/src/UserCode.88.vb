@@ -142,7 +142,7 @@ Partial Public Module UserCode
         Dim tree As Foxtable.WinForm.TreeView = CType(e.Form.Controls("TreeView1"), Foxtable.WinForm.TreeView)
         ' Stays -1 until a match is found, and both the wraparound and the "not found" message
         ' depend on that.
-        Dim left As Integer = -1
+        Dim foundIndex As Integer = -1
         ' With no node selected this stays 0, so the forward search starts at node 1 and node 0 is
         ' only checked by the wraparound pass.
         Dim index As Integer
@@ -168,12 +168,12 @@ Partial Public Module UserCode
             If node.Text.IndexOf(t) >= 0 Then
                 tree.SelectedNode = node
                 node.EnsureVisible()
-                left = i
+                foundIndex = i
                 Exit For
             End If
         Next
 
-        If left = -1 Then   '在之后的节点中没找到，从头查找
+        If foundIndex = -1 Then   '在之后的节点中没找到，从头查找
             ' The range includes the selected node itself, so when it is the only match it gets
             ' selected again instead of reporting "not found".
             For i As Integer = 0 To index
@@ -181,13 +181,13 @@ Partial Public Module UserCode
                 If node.Text.IndexOf(t) >= 0 Then
                     tree.SelectedNode = node
                     node.EnsureVisible()
-                    left = i
+                    foundIndex = i
                     Exit For
                 End If
             Next
         End If
         tree.Select()
-        If left = -1 Then
+        If foundIndex = -1 Then
             MsgBox("未找到相应位置")
         End If
     End Sub

@@ -189,10 +189,10 @@ Partial Public Module UserCode
         Dim amount As Decimal
         '设置默认省份
 
-        For pId As Integer = 0 To tbl.Rows.Count - 1
+        For rowIndex As Integer = 0 To tbl.Rows.Count - 1
             ' Blank or null provinces are set to "-" so they group under one visible value.
-            If tbl.Rows(pId).Item("province") = "" OrElse tbl.Rows(pId).IsNull("province") Then
-                tbl.Rows(pId).Item("province") = "-"
+            If tbl.Rows(rowIndex).Item("province") = "" OrElse tbl.Rows(rowIndex).IsNull("province") Then
+                tbl.Rows(rowIndex).Item("province") = "-"
             End If
         Next
 

@@ -117,7 +117,7 @@ Partial Public Module UserCode
             Dim ws As Microsoft.Office.Interop.Excel.Worksheet
             Dim wb As Microsoft.Office.Interop.Excel.Workbook
 
-            Dim sImporter, sproject, tCurrentProject As String '声明了一个字符串变量
+            Dim valueB, valueA, formula As String '声明了一个字符串变量
 
             Dim k As Integer
             
@@ -150,27 +150,27 @@ Partial Public Module UserCode
                     ' assumed to be on sheet row 3.
                     excel.Range("P" & CStr(iRow + 3)).Activate()
 
-                    tCurrentProject = ""
+                    formula = ""
                     ' The first term starts with "=" and the later ones are joined with "+".
                     For j As Integer = 0 To 4
                         If j = 0 Then
-                            tCurrentProject = tCurrentProject + "="
+                            formula = formula + "="
                         Else
-                            tCurrentProject = tCurrentProject + "+"
+                            formula = formula + "+"
                         End If
 
                         ' A blank cell becomes "0" so that the formula text never holds an empty
                         ' operand.
                         If CStr(excel.ActiveCell.Offset(0, 4 + j).Value) = "" Then
-                            sproject = "0"
+                            valueA = "0"
                         Else
-                            sproject = excel.ActiveCell.Offset(0, 4 + j).Value
+                            valueA = excel.ActiveCell.Offset(0, 4 + j).Value
                         End If
 
                         If CStr(excel.ActiveCell.Offset(0, 9 + j).Value) = "" Then
-                            sImporter = "0"
+                            valueB = "0"
                         Else
-                            sImporter = excel.ActiveCell.Offset(0, 9 + j).Value
+                            valueB = excel.ActiveCell.Offset(0, 9 + j).Value
                         End If
 
                         ' Each of the five terms multiplies the cell 5 to 1 columns left of P
@@ -178,10 +178,10 @@ Partial Public Module UserCode
                         ' (T..X minus Y..AC). Those values go in as literal numbers, not cell
                         ' references. Example: with 2 and 1 in T and Y, the first term is
                         ' "=RC[-5]*(2-1)".
-                        tCurrentProject = tCurrentProject + "RC[" + CStr(j - 5) + "]*(" + sproject + "-" + sImporter + ")"
+                        formula = formula + "RC[" + CStr(j - 5) + "]*(" + valueA + "-" + valueB + ")"
                     Next j
 
-                    excel.ActiveCell.FormulaR1C1 = tCurrentProject
+                    excel.ActiveCell.FormulaR1C1 = formula
                     ' Keeps the progress bar repainting during the long per-row loop.
                     Application.DoEvents()
                 Next iRow
@@ -220,7 +220,7 @@ Partial Public Module UserCode
         End If
 
         ' Deleted rows (beDel) are always excluded, whatever permissions apply.
-        table.DataTable.LoadFilter = "a.belongedYear = " & CInt(year) & " and a.belongedMonth = " & CInt(month) & " and a.beDel = 0  And (" & String.Join(" Or ", lstFilterStr.ToArray()) & ")"
+        table.DataTable.LoadFilter = "a.belongedYear = " & year & " and a.belongedMonth = " & month & " and a.beDel = 0  And (" & String.Join(" Or ", lstFilterStr.ToArray()) & ")"
         table.DataTable.Load()
 
         e.Form.Controls("belongedCompany").combolist = "全部|" & table.DataTable.GetComboListString("belongedCompany", "", "")

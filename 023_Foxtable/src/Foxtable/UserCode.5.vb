@@ -34,23 +34,23 @@ Partial Public Module UserCode
         search = e.Form.Controls("parm").Text
         start = e.Form.Controls("s").Value
         [end] = e.Form.Controls("e").Value
-        Dim example As String
+        Dim filterText As String
         ' "1=1" lets every later clause start with "and", whether or not earlier ones were added.
-        example = "1=1 "
+        filterText = "1=1 "
         If search <> "" Then
             ' Single quotes are doubled so a name containing ' cannot end the filter's string.
-            example = example + " and (doctor_name like '%" + Replace(search, "'", "''") + "%' or patient_name like '%" + Replace(search, "'", "''") + "%' ) "
+            filterText = filterText + " and (doctor_name like '%" + Replace(search, "'", "''") + "%' or patient_name like '%" + Replace(search, "'", "''") + "%' ) "
         End If
         ' An unset date equals the default Date value, midnight with no date, so no bound is added
         ' for it.
         If start <> #12:00:00 AM# Then
-            example = example + "and createTime>='" + start + "' "
+            filterText = filterText + "and createTime>='" + start + "' "
         End If
         If [end] <> #12:00:00 AM# Then
-            example = example + "and createTime<'" + [end].Date.AddDays(1) + "' "
+            filterText = filterText + "and createTime<'" + [end].Date.AddDays(1) + "' "
         End If
 
-        OO_00oOO.Tables(e.Form.Name + "_Table1").Filter = example
+        OO_00oOO.Tables(e.Form.Name + "_Table1").Filter = filterText
     End Sub
 
     '窗体(id=22)的Load事件
@@ -76,16 +76,16 @@ Partial Public Module UserCode
     '文本框(id=24)的TextChanged事件
     Public Sub AT0nTi8pkrcdJsNWQ(ByVal e As Foxtable.ControlEventArgs)
         Dim key As String = Replace(e.Sender.text, "'", "''")
-        Dim example As String
+        Dim filterText As String
 
         For Each col In {"员工编号", "员工姓名", "部门分组", "部门名称"}
-            example = example + " or " + col + " like '%" + key + "%'"
+            filterText = filterText + " or " + col + " like '%" + key + "%'"
         Next
         ' Trim strips spaces, then "o" and "r" from both ends, so the leading " or " goes away: "
         ' or 员工编号 like '%x%' or ..." becomes " 员工编号 like '%x%' or ...". The end is always "'", so
         ' it is never cut.
-        example = example.Trim.Trim("o").Trim("r")
-        OO_00oOO.Tables(e.Form.Name + "_Table1").Filter = example
+        filterText = filterText.Trim.Trim("o").Trim("r")
+        OO_00oOO.Tables(e.Form.Name + "_Table1").Filter = filterText
     End Sub
 
     '按钮(id=29)的Click事件
@@ -293,14 +293,14 @@ Partial Public Module UserCode
     '组合框(id=53)的TextChanged事件
     Public Sub AOjR6r6N8YXdgNbG6(ByVal e As Foxtable.ControlEventArgs)
         Dim key As String = Replace(e.Sender.text, "'", "''")
-        Dim example As String
+        Dim filterText As String
 
         For Each col In {"员工姓名", "员工编号", "公司邮箱", "部门分组"}
-            example = example + " or " + col + " like '%" + key + "%'"
+            filterText = filterText + " or " + col + " like '%" + key + "%'"
         Next
         ' Drops the leading " or " the same way as the staff search above.
-        example = example.Trim.Trim("o").Trim("r")
-        OO_00oOO.Tables(e.Form.Name + "_Table1").Filter = example
+        filterText = filterText.Trim.Trim("o").Trim("r")
+        OO_00oOO.Tables(e.Form.Name + "_Table1").Filter = filterText
 
     End Sub
 

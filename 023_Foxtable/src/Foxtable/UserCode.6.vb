@@ -63,54 +63,54 @@ Partial Public Module UserCode
         RenderTable1.RowGroups(0, 2).Style.TextAlignHorz = AlignHorzEnum.Center
         RenderTable1.RowGroups(0, 2).Style.TextAlignVert = AlignVertEnum.Center
 
-        Dim SelectTable As SQLCommand
-        SelectTable = New SQLCommand
-        SelectTable.ConnectionName = "hrnew"
+        Dim cmd As SQLCommand
+        cmd = New SQLCommand
+        cmd.ConnectionName = "hrnew"
 
         Dim NewNumCount As DataTable = Nothing
 
         ' Rows come only from 电话沟通人 for 医药代表 and are ordered by their count, highest first; the
         ' video figures reuse the same name as 视频负责人.
-        SelectTable.CommandText = "SELECT DISTINCT 电话沟通人, count(*) as c From {V招聘模块_招聘人才库} where 职位 = '医药代表' and 沟通日期 between '" & FirstDate & "' And '" & SecondDate & "' group by 电话沟通人 order by c desc"
-        NewNumCount = SelectTable.ExecuteReader()
+        cmd.CommandText = "SELECT DISTINCT 电话沟通人, count(*) as c From {V招聘模块_招聘人才库} where 职位 = '医药代表' and 沟通日期 between '" & FirstDate & "' And '" & SecondDate & "' group by 电话沟通人 order by c desc"
+        NewNumCount = cmd.ExecuteReader()
 
 
         ' Phone figures are picked by 沟通日期.
-        SelectTable.CommandText = "Select * From {V招聘模块_招聘人才库} where (职位 = '医药代表' or 职位 = '营销管培生' ) and 沟通日期 between '" & FirstDate & "' And '" & SecondDate & "'"
+        cmd.CommandText = "Select * From {V招聘模块_招聘人才库} where (职位 = '医药代表' or 职位 = '营销管培生' ) and 沟通日期 between '" & FirstDate & "' And '" & SecondDate & "'"
         Dim NewList As DataTable
-        NewList = SelectTable.ExecuteReader()
+        NewList = cmd.ExecuteReader()
 
         ' Video figures are picked by 面试日期, so one person can fall in one set and not the other.
-        SelectTable.CommandText = "Select * From {V招聘模块_招聘人才库} where (职位 = '医药代表' or 职位 = '营销管培生' )  and 面试日期 between '" & FirstDate & "' And '" & SecondDate & "'"
+        cmd.CommandText = "Select * From {V招聘模块_招聘人才库} where (职位 = '医药代表' or 职位 = '营销管培生' )  and 面试日期 between '" & FirstDate & "' And '" & SecondDate & "'"
         Dim NewListVideo As DataTable
-        NewListVideo = SelectTable.ExecuteReader()
+        NewListVideo = cmd.ExecuteReader()
 
         Dim NewDict As New Dictionary(Of String, String)
 
         If NewNumCount.DataRows.Count > 0 Then
             Dim Row As Integer = 2
-            For Each dic As DataRow In NewNumCount.DataRows
+            For Each dr As DataRow In NewNumCount.DataRows
 
-                RenderTable1.Cells(Row, 0).Text = dic.Item("电话沟通人")
+                RenderTable1.Cells(Row, 0).Text = dr.Item("电话沟通人")
 
-                NewDict.Add("电话简历1", NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招'").Count)
-                NewDict.Add("进入视频面试1", NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态]>=5").Count)
-                NewDict.Add("录用1", NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态] >=10 ").Count)
-                NewDict.Add("脱落1", NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态] = 20 and [节点统计_已面试待通知] is not null and [节点统计_德清培训中] is null").Count)
-                NewDict.Add("参加培训1", NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and ([节点统计_预上岗] is not null or 节点统计_德清培训中 is not null or [节点统计_在上海学习] is not null) ").Count)
-                NewDict.Add("通过培训1", NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and ([节点统计_培训后待上岗] is not null or [节点统计_预上岗] is not null or [节点统计_在上海学习] is not null)").Count)
-                NewDict.Add("正式上岗1", NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [节点统计_正式上岗] is not null ").Count)
+                NewDict.Add("电话简历1", NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招'").Count)
+                NewDict.Add("进入视频面试1", NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态]>=5").Count)
+                NewDict.Add("录用1", NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态] >=10 ").Count)
+                NewDict.Add("脱落1", NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态] = 20 and [节点统计_已面试待通知] is not null and [节点统计_德清培训中] is null").Count)
+                NewDict.Add("参加培训1", NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and ([节点统计_预上岗] is not null or 节点统计_德清培训中 is not null or [节点统计_在上海学习] is not null) ").Count)
+                NewDict.Add("通过培训1", NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and ([节点统计_培训后待上岗] is not null or [节点统计_预上岗] is not null or [节点统计_在上海学习] is not null)").Count)
+                NewDict.Add("正式上岗1", NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [节点统计_正式上岗] is not null ").Count)
                 ' The three-month cutoff counts back from today, not from the report range.
-                NewDict.Add("入职满三个月人数1", NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [节点统计_正式上岗] is not null and '" & System.DateTime.Today.AddMonths(-3).Date & "' > [预计到岗时间]").Count)
+                NewDict.Add("入职满三个月人数1", NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [节点统计_正式上岗] is not null and '" & System.DateTime.Today.AddMonths(-3).Date & "' > [预计到岗时间]").Count)
 
-                NewDict.Add("爽约1", NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态] = 26").Count)
+                NewDict.Add("爽约1", NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态] = 26").Count)
 
-                If NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态]>=4 ").Count = 0 Then
+                If NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态]>=4 ").Count = 0 Then
                     NewDict.Add("爽约比率1", 0)
                 Else
                     ' The divisor is the rows with 状态>=4, not 电话简历1; for example, 2 no-shows out
                     ' of 8 such rows gives 25%.
-                    NewDict.Add("爽约比率1", Format(CInt(NewDict.Item("爽约1")) / NewList.Select("[电话沟通人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态]>=4").Count, "percent"))
+                    NewDict.Add("爽约比率1", Format(CInt(NewDict.Item("爽约1")) / NewList.Select("[电话沟通人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态]>=4").Count, "percent"))
                 End If
 
                 ' Values are stored as strings, so this compares the count text with zero; a zero
@@ -142,16 +142,16 @@ Partial Public Module UserCode
                     NewDict.Add("电话招聘效率1", Format(CInt(NewDict.Item("参加培训1")) / CInt(NewDict.Item("电话简历1")), "Percent"))
                 End If
                 '2
-                NewDict.Add("视频面试2", NewListVideo.Select("[视频负责人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招'").Count)
-                NewDict.Add("录用2", NewListVideo.Select("[视频负责人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态]>=10 ").Count)
+                NewDict.Add("视频面试2", NewListVideo.Select("[视频负责人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招'").Count)
+                NewDict.Add("录用2", NewListVideo.Select("[视频负责人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态]>=10 ").Count)
 
                 ' Only 校园招聘 is excluded here, not 校招.
-                NewDict.Add("拒offer2", NewListVideo.Select("[视频负责人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and  [状态] = 23 ").Count)
-                NewDict.Add("脱落2", NewListVideo.Select("[视频负责人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态]=20 and [节点统计_已面试待通知] is not null and [节点统计_德清培训中] is null").Count)
-                NewDict.Add("参加培训2", NewListVideo.Select("[视频负责人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and ([节点统计_预上岗] is not null or 节点统计_德清培训中 is not null or [节点统计_在上海学习] is not null) ").Count)
-                NewDict.Add("通过培训2", NewListVideo.Select("[视频负责人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and ([节点统计_培训后待上岗] is not null or [节点统计_预上岗] is not null or [节点统计_在上海学习] is not null) ").Count)
-                NewDict.Add("正式上岗2", NewListVideo.Select("[视频负责人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [节点统计_正式上岗] is not null ").Count)
-                NewDict.Add("入职满三个月人数2", NewListVideo.Select("[视频负责人]='" & dic.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [节点统计_正式上岗] is not null and '" & System.DateTime.Today.AddMonths(-3).Date & "' > [预计到岗时间]").Count)
+                NewDict.Add("拒offer2", NewListVideo.Select("[视频负责人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and  [状态] = 23 ").Count)
+                NewDict.Add("脱落2", NewListVideo.Select("[视频负责人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [状态]=20 and [节点统计_已面试待通知] is not null and [节点统计_德清培训中] is null").Count)
+                NewDict.Add("参加培训2", NewListVideo.Select("[视频负责人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and ([节点统计_预上岗] is not null or 节点统计_德清培训中 is not null or [节点统计_在上海学习] is not null) ").Count)
+                NewDict.Add("通过培训2", NewListVideo.Select("[视频负责人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and ([节点统计_培训后待上岗] is not null or [节点统计_预上岗] is not null or [节点统计_在上海学习] is not null) ").Count)
+                NewDict.Add("正式上岗2", NewListVideo.Select("[视频负责人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [节点统计_正式上岗] is not null ").Count)
+                NewDict.Add("入职满三个月人数2", NewListVideo.Select("[视频负责人]='" & dr.Item("电话沟通人") & "' and [简历来源] <> '校园招聘' and [简历来源] <> '校招' and [节点统计_正式上岗] is not null and '" & System.DateTime.Today.AddMonths(-3).Date & "' > [预计到岗时间]").Count)
 
                 If NewDict.Item("视频面试2") <> "0" Then
                     NewDict.Add("录用比率2", Format(CInt(NewDict.Item("录用2")) / CInt(NewDict.Item("视频面试2")), "Percent"))

@@ -65,16 +65,16 @@ Partial Public Module UserCode
         Tables(e.Form.Name & "_table1").Current.Reject()
     End Sub
     Public Sub Ayk3fpHOULnzizORD(ByVal e As Foxtable.ControlEventArgs)
-        Dim j As String
-        Dim f, fqv As String
-        Dim type As Integer
+        Dim valueB As String
+        Dim valueA, formula As String
+        Dim exportType As Integer
         ' Yes sets type 1, a plain export that is opened afterwards. No sets type 0, which writes
         ' formulas row by row.
         Dim result As DialogResult = MessageBox.Show("选择下载类型,是否下载无公式版(有公式版本耗时较久)?" & "选择" + """" + "是" + """" + "下载无公式版,选择" + """" + "否" + """" + "下载有公式版,选择" + """" + "取消" + """" + "不下载", "选择下载", MessageBoxButtons.YesNoCancel)
         If result = DialogResult.Yes Then
-            type = 1
+            exportType = 1
         ElseIf result = DialogResult.No Then
-            type = 0
+            exportType = 0
         Else
             Exit Sub
         End If
@@ -88,52 +88,52 @@ Partial Public Module UserCode
             Flags.CellStyle = True
             Flags.VisibleOnly = True
             Tables(e.Form.Name & "_Table1").SaveExcel(FileDialog.FileName, "流向数据", Flags)
-            If type = 0 Then
+            If exportType = 0 Then
                 Dim sheet As Excel.Worksheet
                 Dim book As Excel.Workbook
                 Dim app As Excel.Application
-                Dim id As Foxtable.WinForm.ProgressBar
+                Dim bar As Foxtable.WinForm.ProgressBar
                 app = New Excel.ApplicationClass
                 book = app.Workbooks.Open(FileDialog.FileName)
                 sheet = book.Worksheets(1)
                 sheet.Select()
                 Forms("进度条").Open()
-                id = Forms("进度条").Controls("ProgressBar1")
-                id.Maximum = Tables(e.Form.Name & "_Table1").Rows.Count
-                id.Minimum = 0
-                id.Value = 0
+                bar = Forms("进度条").Controls("ProgressBar1")
+                bar.Maximum = Tables(e.Form.Name & "_Table1").Rows.Count
+                bar.Minimum = 0
+                bar.Value = 0
                 Dim i, s As Integer
                 For i = 0 To Tables(e.Form.Name & "_Table1").Rows.Count - 1
-                    id.Value = id.Value + 1
+                    bar.Value = bar.Value + 1
                     ' Data row i is taken to sit on sheet row i+3. The cell is activated because
                     ' the offsets below are read from ActiveCell.
                     sheet.Range("Q" & i + 3).Activate()
-                    fqv = ""
+                    formula = ""
                     For s = 0 To 4
                         If s = 0 Then
-                            fqv = fqv & "="
+                            formula = formula & "="
                         Else
-                            fqv = fqv & "+"
+                            formula = formula & "+"
                         End If
                         ' Offsets 4..8 from Q read columns U..Y and offsets 9..13 read Z..AD. An
                         ' empty cell counts as 0, and the value is written into the formula as
                         ' literal text, not as a cell reference.
                         If CStr(app.ActiveCell.Offset(0, 4 + s).Value) = "" Then
-                            f = "0"
+                            valueA = "0"
                         Else
-                            f = app.ActiveCell.Offset(0, 4 + s).Value
+                            valueA = app.ActiveCell.Offset(0, 4 + s).Value
                         End If
                         If CStr(app.ActiveCell.Offset(0, 9 + s).Value) = "" Then
-                            j = "0"
+                            valueB = "0"
                         Else
-                            j = app.ActiveCell.Offset(0, 9 + s).Value
+                            valueB = app.ActiveCell.Offset(0, 9 + s).Value
                         End If
                         ' For s = 0, with U=10 and Z=4, this adds "RC[-5]*(10-4)". The full
                         ' formula is "=RC[-5]*(U-Z)+RC[-4]*(V-AA)+...+RC[-1]*(Y-AD)", where
                         ' RC[-5]..RC[-1] are columns L..P of the same row.
-                        fqv = fqv & "RC[" & (-5 + s) & "]*(" & f & "-" & j & ")"
+                        formula = formula & "RC[" & (-5 + s) & "]*(" & valueA & "-" & valueB & ")"
                     Next s
-                    app.ActiveCell.FormulaR1C1 = fqv
+                    app.ActiveCell.FormulaR1C1 = formula
                     ' DoEvents lets the progress bar repaint during the long loop.
                     Application.DoEvents()
                 Next i
@@ -141,7 +141,7 @@ Partial Public Module UserCode
                 book.Save()
                 ' The workbook is left open and shown to the user.
                 app.Visible = True
-            ElseIf type = 1 Then
+            ElseIf exportType = 1 Then
                 Dim fr As New Foxtable.Process
                 fr.File = FileDialog.FileName
                 fr.Start()
@@ -178,11 +178,11 @@ Partial Public Module UserCode
         s = e.Sender  '获取事件的触发者
         If TypeOf s Is Foxtable.WinForm.Button Then
             Dim ts As TimeSpan
-            Static points As DateTime
-            ' points is Static, so it keeps the last click time across calls. On the first call it
+            Static lastClick As DateTime
+            ' lastClick is Static, so it keeps the last click time across calls. On the first call it
             ' is DateTime.MinValue, so the gap is large and the click passes.
-            ts = DateTime.Now - points
-            points = DateTime.Now
+            ts = DateTime.Now - lastClick
+            lastClick = DateTime.Now
             ' A button click within 1000 ms of the previous one exits early.
             If ts.TotalMilliseconds < 1000 Then
                 Exit Sub
