@@ -45,15 +45,15 @@ Partial Public Module UserCode
 
     Public Sub AYUDDOUy7194tzfHI(e As Foxtable.ControlEventArgs) '离开控件时
 
-        Dim Oneself As Foxtable.Table = Tables(e.Form.Name & "_Table2")
+        Dim table2 As Foxtable.Table = Tables(e.Form.Name & "_Table2")
         Dim connectCondition As String = e.Form.Controls("connectCondition").text
         Dim ThisCondition As String
         ' The joined text is written only for a single row, or for several rows with a connector.
         ' Rows "a=1" and "b=2" with "and" give "a=1 and b=2". Otherwise conditionTotal keeps its
         ' old text.
-        If Oneself.Rows.Count = 1 Or (Oneself.Rows.Count > 1 And connectCondition <> "") Then
+        If table2.Rows.Count = 1 Or (table2.Rows.Count > 1 And connectCondition <> "") Then
             Dim Condition As List(Of String) = New List(Of String)
-            For Each myRow In Oneself.Rows
+            For Each myRow In table2.Rows
                 Condition.Add(myRow("condition"))
             Next
             ThisCondition = Join(Condition.ToArray, " " & connectCondition & " ")

@@ -134,13 +134,13 @@ Public Partial Module UserCode
 
 		Dim year As Integer = 2021
 
-		Dim vbc As String = "province|-1|staffName|-1|city|-1|hospitalName|200|hospital_formerPlanSales|-1|hospital_formerActualSales|-1|officeName|-1|salesTotal|60|newTotal|60|"
+		Dim colWidths As String = "province|-1|staffName|-1|city|-1|hospitalName|200|hospital_formerPlanSales|-1|hospital_formerActualSales|-1|officeName|-1|salesTotal|60|newTotal|60|"
 		For i As Integer = 1 To 12
-			vbc = vbc & "sales" & i & "|40|" & "new" & i & "|40|"
+			colWidths = colWidths & "sales" & i & "|40|" & "new" & i & "|40|"
 		Next
 
 		Dim t As Table = Tables(e.Form.Name & "_Table1")
-		t.SetColVisibleWidth(vbc)
+		t.SetColVisibleWidth(colWidths)
 		For i As Integer = 1 To 12
 
 			t.Cols("sales" & i).Caption = i & "月_销量"

@@ -65,10 +65,10 @@ Partial Public Module UserCode
 
         Dim List() As String = New String() {"sAssetName", "sFirstDutyName", "sAssetNum", "sDeviceNum"}
 
-        Dim LikeorOn As String
+        Dim field As String
 
-        For Each LikeorOn In List
-            firfilter = firfilter & " or " & LikeorOn & " like '%" & txt & "%'"
+        For Each field In List
+            firfilter = firfilter & " or " & field & " like '%" & txt & "%'"
         Next
         ' The loop leaves a leading " or ", so Trim plus the "o" and "r" trims strip it. For text
         ' "ab" the filter becomes "sAssetName like '%ab%' or sFirstDutyName like '%ab%' or …". The

@@ -186,8 +186,8 @@ Partial Public Module UserCode
             MsgBox("请先选择要开始盘点的仓库")
             Return
         End If
-        Dim strohid As Integer = t.Current("wId")
-        Vars("窗口传递参数数字") = strohid
+        Dim wId As Integer = t.Current("wId")
+        Vars("窗口传递参数数字") = wId
         Forms("仓库管理_盘点记录").Show()
     End Sub
 

@@ -118,11 +118,11 @@ Partial Public Module UserCode
 	End Sub
 
 	Public Sub AcauV0WgW5N12nEuG(ByVal e As Foxtable.ControlEventArgs)
-		Dim dHU042 As Date
+		Dim step14Date As Date
 
-		dHU042 = Tables("G劳资模块_销售离职流程表_Table2").Current("节点14完成日期")
+		step14Date = Tables("G劳资模块_销售离职流程表_Table2").Current("节点14完成日期")
 		' A date on or before 1 Jan 2000 counts as step 14 not yet completed.
-		If dHU042.Date <= #1/1/2000# Then
+		If step14Date.Date <= #1/1/2000# Then
 			MsgBox("第14步完成后才能打印")
 			Exit Sub
 		End If
@@ -135,16 +135,16 @@ Partial Public Module UserCode
         Dim Rp As WordReport
 
         Rp = New WordReport(Tables("G劳资模块_销售离职流程表_Table2"), strPath, strName)
-        Dim dHU043 As Date
+        Dim step12Date As Date
 
-        dHU043 = Tables("G劳资模块_销售离职流程表_Table2").Current("节点12完成日期")
-        If dHU043.Date > #1/1/2000# Then
+        step12Date = Tables("G劳资模块_销售离职流程表_Table2").Current("节点12完成日期")
+        If step12Date.Date > #1/1/2000# Then
             Rp.Replace("*节点12经办人*", Tables("G劳资模块_销售离职流程表_Table2").Current("节点12经办人"))
         Else
             Rp.Replace("*节点12经办人*", "")
         End If
 
-        If dHU042.Date > #1/1/2000# Then
+        If step14Date.Date > #1/1/2000# Then
             Rp.Replace("*节点14经办人*", Tables("G劳资模块_销售离职流程表_Table2").Current("节点14经办人"))
         Else
             Rp.Replace("*节点14经办人*", "")

@@ -60,13 +60,13 @@ Partial Public Module UserCode
     '窗体加载
     Public Sub AS7UOmhyBxZL2wuf1(ByVal e As Foxtable.FormEventArgs)
 
-        Dim aaa As DateTime = Now()
+        Dim nowTime As DateTime = Now()
         ' Going back 17 days sets which month is loaded. Up to the 17th the previous month is
         ' used, and from the 18th the current one. On 5 January this gives 19 December of the year
         ' before, so the year rolls back as well.
-        Dim bbb As DateTime = aaa.AddDays(-17)
-        Dim yearNum As Integer = bbb.Year
-        Dim monthNum As Integer = bbb.Month
+        Dim monthDate As DateTime = nowTime.AddDays(-17)
+        Dim yearNum As Integer = monthDate.Year
+        Dim monthNum As Integer = monthDate.Month
 
         Dim mySql As String
 

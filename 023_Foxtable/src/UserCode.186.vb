@@ -244,20 +244,20 @@ Partial Public Module UserCode
         Dim Str As String = e.Form.Controls("keyWord").text.trim
         Dim key() As String = {"storageName", "hName", "staffName", "staffId"}
 
-        Dim Flu As String = ""
+        Dim filterText As String = ""
         For Each k As String In key
-            Flu = Flu & " or " & k & " like '%" & Str.Replace("'", "''") & "%'"
+            filterText = filterText & " or " & k & " like '%" & Str.Replace("'", "''") & "%'"
         Next
 
 
         ' The loop leaves a leading " or "; Trim then strips the spaces, the "o" and the "r". For
         ' example, " or storageName like '%x%' or hName like '%x%'" becomes " storageName like
         ' '%x%' or hName like '%x%'". The string ends in "'", so its tail is never trimmed.
-        Flu = Flu.Trim.Trim("o").Trim("r")
+        filterText = filterText.Trim.Trim("o").Trim("r")
         ' The keyword clause is added only for non-empty text.
         If Str = "" Then
         Else
-            Filter.Add("(" & Flu & ")")
+            Filter.Add("(" & filterText & ")")
         End If
 
         Dim Pro As String = e.Form.Controls("province").text.trim

@@ -288,13 +288,13 @@ Partial Public Module UserCode
     End Sub
 
     Sub AXxO7Zom4UFFxlnjb(ByVal e As Foxtable.FormEventArgs)
-        Dim av As Integer
-        Dim am As Integer
+        Dim lastWeekYear As Integer
+        Dim lastWeekMonth As Integer
         ' The date is taken seven days back, so in a month's first week the label names the
         ' previous month. Example: 5 January gives the previous year's December.
-        av = (DateAndTime.Now.AddDays(-7)).Year()
-        am = (DateAndTime.Now.AddDays(-7)).Month()
-        e.Form.Controls("Button6").text = "生成/查看" & av & "年" & am & "月非销员工考勤表"
+        lastWeekYear = (DateAndTime.Now.AddDays(-7)).Year()
+        lastWeekMonth = (DateAndTime.Now.AddDays(-7)).Month()
+        e.Form.Controls("Button6").text = "生成/查看" & lastWeekYear & "年" & lastWeekMonth & "月非销员工考勤表"
     End Sub
 
     Sub AuHECxViFbjUSUL6r(ByVal e As Foxtable.ControlEventArgs)

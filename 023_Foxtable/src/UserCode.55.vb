@@ -455,12 +455,12 @@ Partial Public Module UserCode
 
         ' The current year and the next four come first, then years count down to 2000; for year N
         ' the list is N..N+4, then N-1..2000.
-        Dim cpare As String = nYear.ToString & "|" & (nYear + 1).ToString & "|" & (nYear + 2).ToString & "|" & (nYear + 3).ToString & "|" & (nYear + 4).ToString
+        Dim yearList As String = nYear.ToString & "|" & (nYear + 1).ToString & "|" & (nYear + 2).ToString & "|" & (nYear + 3).ToString & "|" & (nYear + 4).ToString
         For year As Integer = nYear - 1 To 2000 Step -1
-            cpare = cpare & "|" & year.ToString
+            yearList = yearList & "|" & year.ToString
         Next
 
-        e.Sender.ComboList = cpare
+        e.Sender.ComboList = yearList
 
     End Sub
 

@@ -173,12 +173,12 @@ Partial Module UserCode
     End Sub
 
     Sub Button24_Click(ByVal e As Foxtable.ControlEventArgs)
-        Dim controlsNames1 As String = e.Form.Controls("条件一").text.Replace("'", "''")
-        Dim controlsNames2 As String = e.Form.Controls("条件二").text.Replace("'", "''")
-        Dim controlsNames3 As String = e.Form.Controls("条件三").text.Replace("'", "''")
-        Dim controlsNames4 As String = e.Form.Controls("条件四").text.Replace("'", "''")
-        Dim controlsNames5 As String = e.Form.Controls("条件五").text.Replace("'", "''")
-        Dim controlsNames6 As String = e.Form.Controls("条件六").text.Replace("'", "''")
+        Dim condition1 As String = e.Form.Controls("条件一").text.Replace("'", "''")
+        Dim condition2 As String = e.Form.Controls("条件二").text.Replace("'", "''")
+        Dim condition3 As String = e.Form.Controls("条件三").text.Replace("'", "''")
+        Dim condition4 As String = e.Form.Controls("条件四").text.Replace("'", "''")
+        Dim condition5 As String = e.Form.Controls("条件五").text.Replace("'", "''")
+        Dim condition6 As String = e.Form.Controls("条件六").text.Replace("'", "''")
 
         Dim fields As String() = {"员工编号", "员工姓名", "公司邮箱", "省份", "城市", "劳动合同类型", "人员类别", "职员身份", "性别"}
         Dim f As String
@@ -191,35 +191,35 @@ Partial Module UserCode
 
         For Each f In fields
             If text1 = "" Then
-                text1 = text1 & f & " like '%" & controlsNames1 & "%' "
+                text1 = text1 & f & " like '%" & condition1 & "%' "
             Else
-                text1 = text1 & " or " & f & " Like '%" & controlsNames1 & "%' "
+                text1 = text1 & " or " & f & " Like '%" & condition1 & "%' "
             End If
             If text2 = "" Then
-                text2 = text2 & f & " like '%" & controlsNames2 & "%' "
+                text2 = text2 & f & " like '%" & condition2 & "%' "
             Else
-                text2 = text2 & " or " & f & " Like '%" & controlsNames2 & "%' "
+                text2 = text2 & " or " & f & " Like '%" & condition2 & "%' "
             End If
             If text3 = "" Then
-                text3 = text3 & f & " like '%" & controlsNames3 & "%' "
+                text3 = text3 & f & " like '%" & condition3 & "%' "
             Else
-                text3 = text3 & " or " & f & " Like '%" & controlsNames3 & "%' "
+                text3 = text3 & " or " & f & " Like '%" & condition3 & "%' "
             End If
 
             If dropbox1 = "" Then
-                dropbox1 = dropbox1 & f & " = '" & controlsNames4 & "' "
+                dropbox1 = dropbox1 & f & " = '" & condition4 & "' "
             Else
-                dropbox1 = dropbox1 & " or " & f & " = '" & controlsNames4 & "' "
+                dropbox1 = dropbox1 & " or " & f & " = '" & condition4 & "' "
             End If
             If dropbox2 = "" Then
-                dropbox2 = dropbox2 & f & " = '" & controlsNames5 & "' "
+                dropbox2 = dropbox2 & f & " = '" & condition5 & "' "
             Else
-                dropbox2 = dropbox2 & " or " & f & " = '" & controlsNames5 & "' "
+                dropbox2 = dropbox2 & " or " & f & " = '" & condition5 & "' "
             End If
             If dropbox3 = "" Then
-                dropbox3 = dropbox3 & f & " = '" & controlsNames6 & "' "
+                dropbox3 = dropbox3 & f & " = '" & condition6 & "' "
             Else
-                dropbox3 = dropbox3 & " or " & f & " = '" & controlsNames6 & "' "
+                dropbox3 = dropbox3 & " or " & f & " = '" & condition6 & "' "
             End If
 
         Next
@@ -236,13 +236,13 @@ Partial Module UserCode
         Dim filter As String = "(是否选中 is null or 是否选中 <> 1 ) and " & text1 & " and " & text2 & " and " & text3
         ' A dropdown condition is added only when it has a value. Otherwise it would demand that a
         ' field equal ''.
-        If controlsNames4 <> "" Then
+        If condition4 <> "" Then
             filter = filter & " and " & dropbox1
         End If
-        If controlsNames5 <> "" Then
+        If condition5 <> "" Then
             filter = filter & " and " & dropbox2
         End If
-        If controlsNames6 <> "" Then
+        If condition6 <> "" Then
             filter = filter & " and " & dropbox3
         End If
 

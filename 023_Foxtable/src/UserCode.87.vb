@@ -78,10 +78,10 @@ Partial Module UserCode
     End Sub
 
     Public Sub Aah1Zj0yehhUHiZAQ(ByVal e As Foxtable.ControlEventArgs)
-        Dim touch1 As String = "http://files.example/media/training.rar"
+        Dim url As String = "http://files.example/media/training.rar"
 
         Dim pr As New Foxtable.Process
-        pr.File = touch1
+        pr.File = url
         pr.Start()
     End Sub
 

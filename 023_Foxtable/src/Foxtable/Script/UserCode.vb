@@ -33,12 +33,12 @@ Partial Public Module UserCode
             ' And binds tighter than Or, so one remaining row is used alone, no remaining row clears
             ' conditionTotal, and several rows need a connector. Otherwise conditionTotal keeps its previous text.
             If table.Rows.Count <= 1 Or table.Rows.Count > 1 And connect <> "" Then
-                Dim total As New List(Of String)
+                Dim conditions As New List(Of String)
                 For Each A As Foxtable.Row In table.Rows
-                    total.Add(A.Item("condition"))
+                    conditions.Add(A.Item("condition"))
                 Next
                 ' With rows "a=1" and "b=2" and connector "and", this gives "a=1 and b=2".
-                result = String.Join(" " + connect + " ", total.ToArray)
+                result = String.Join(" " + connect + " ", conditions.ToArray)
                 e.Form.Controls("conditionTotal").text = result
             Else
                 result = ""
