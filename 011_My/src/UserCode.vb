@@ -113,8 +113,8 @@ Public Module UserCode
         ' A double-click on either column opens the customer form for the row's customer code.
         If e.Col.Name = "firstSalor" Or e.Col.Name = "cCusCode" Then
 
-            Dim a1 As String = e.Row("cCusCode")
-            Vars("窗口传递参数文本") = a1
+            Dim cusCode As String = e.Row("cCusCode")
+            Vars("窗口传递参数文本") = cusCode
             Dim i As Int32
             ' Tables 1 to 6 of the customer form are closed before it opens.
             For i = 1 To 6

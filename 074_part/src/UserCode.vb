@@ -9,16 +9,16 @@ Public Module UserCode
         ' Outside the name column only the primary-department mark applies; inside it, a listed
         ' job title takes precedence over that mark.
         If e.Col.Name = "员工姓名" Then
-            Dim vd As Object = e.Row("职位")
-            If vd = "销售总监" Then
+            Dim jobTitle As Object = e.Row("职位")
+            If jobTitle = "销售总监" Then
                 e.Style = "销售总监"
-            ElseIf vd = "销售经理" Then
+            ElseIf jobTitle = "销售经理" Then
                 e.Style = "销售经理"
-            ElseIf vd = "区域经理" Then
+            ElseIf jobTitle = "区域经理" Then
                 e.Style = "区域经理"
-            ElseIf vd = "销售组长" Then
+            ElseIf jobTitle = "销售组长" Then
                 e.Style = "销售组长"
-            ElseIf vd = "协调代表" Then
+            ElseIf jobTitle = "协调代表" Then
                 e.Style = "协调代表"
             Else
                 ' Only rows whose title matches none of the five above get the primary-department

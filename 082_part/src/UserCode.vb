@@ -20,7 +20,7 @@ Public Module UserCode
             ElseIf type = 1 Then
                 Dim c1 As Boolean = e.Form.Controls("c1").Checked()
                 Dim c2 As Boolean = e.Form.Controls("c2").Checked()
-                Dim officeNameString As String
+                Dim ruleTags As String
                 If c1 = False And c2 = False Then
                     MessageBox.Show("请先选择标签是本期/同期！")
                     Exit Sub
@@ -29,17 +29,17 @@ Public Module UserCode
                 ' With both ticked, the current-period tag comes first; id 5 gives
                 ' "[#本期#5][#同期#5]".
                 If c1 Then
-                    officeNameString += "[#本期#" & e.Row("id") & "]"
+                    ruleTags += "[#本期#" & e.Row("id") & "]"
                 End If
 
                 If c2 Then
-                    officeNameString += "[#同期#" & e.Row("id") & "]"
+                    ruleTags += "[#同期#" & e.Row("id") & "]"
                 End If
 
 
                 ' Appends rather than replaces, so each double-click adds more tags to the
                 ' existing rule text.
-                Forms("销售模块_提成特殊计算规则配置").Controls("rule").Value += officeNameString
+                Forms("销售模块_提成特殊计算规则配置").Controls("rule").Value += ruleTags
                 e.Form.close
             End If
         End If
