@@ -96,7 +96,7 @@ Partial Public Module UserCode
     '内勤模块_费用计算_数据源_AfterLoad_1 后
     Sub A994R0KfbBEMlcMYR(e As Foxtable.FormEventArgs)
         e.Form.Controls("id").value = Foxtable.Vars("窗口传递参数数字")
-        Dim xxx As Foxtable.Table = Foxtable.Tables(e.Form.Name & "_Table1")
+        Dim table As Foxtable.Table = Foxtable.Tables(e.Form.Name & "_Table1")
 
     End Sub
     '内勤模块_费用计算_数据源_AfterLoad_2 后

@@ -282,13 +282,13 @@ Partial Public Module UserCode
 
     Public Sub A5eQ3FdOhKpVwX2vf(e As Foxtable.ControlEventArgs) '按钮点击()
         '清除流向表当前显示数据
-        Dim DealUnit As Integer = 0
+        Dim archivedCount As Integer = 0
         ' Any archived row in the table blocks the whole clear.
         For Each myRow In Tables("流向_原始数据_Table1").Rows
-            If myRow("状态") = "已归档" Then DealUnit += 1
+            If myRow("状态") = "已归档" Then archivedCount += 1
         Next
 
-        If DealUnit > 0 Then
+        If archivedCount > 0 Then
             MessageBox.Show("当前存在已归档数据,无法执行清除操作!")
         Else
             Dim message As DialogResult = MessageBox.Show("确认删除吗?点击是将删除当前显示的所有数据!", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question)

@@ -282,7 +282,7 @@ Partial Public Module UserCode
             cols = cols & "sales" & i & "|40|" & "new" & i & "|40|"
         next 
         
-        Dim lastYear As String = useYear    ' 本年 
+        Dim planYear As String = useYear    ' 本年 
          
         Dim tb As Table = Tables(e.Form.Name & "_Table1")
         tb.SetColVisibleWidth(cols)
@@ -301,10 +301,10 @@ Partial Public Module UserCode
         tb.Cols("officeName").Caption = "科室名称" 
         ' Prior-year captions use the plan year minus one, so a plan year of Y labels these
         ' columns Y-1.
-        tb.Cols("hospital_formerPlanSales").Caption = (lastYear-1)& "年计划销量(万元)" 
-        tb.Cols("hospital_formerActualSales").Caption = (lastYear-1)& "年预估销量(万元)" 
-        tb.Cols("salesTotal").Caption = lastYear & "年计划汇总_销量" 
-        tb.Cols("newTotal").Caption = lastYear & "年计划汇总_新增" 
+        tb.Cols("hospital_formerPlanSales").Caption = (planYear-1)& "年计划销量(万元)" 
+        tb.Cols("hospital_formerActualSales").Caption = (planYear-1)& "年预估销量(万元)" 
+        tb.Cols("salesTotal").Caption = planYear & "年计划汇总_销量" 
+        tb.Cols("newTotal").Caption = planYear & "年计划汇总_新增" 
         ' Called after every caption is set, because the header is built from the captions.
         tb.BuildHeader()
         ' Keeps the first three listed columns, province, city and hospitalName, fixed while

@@ -299,8 +299,8 @@ Partial Public Module UserCode
         Dim mytoday = Date.Today
         ' The year comes from one month back but the season from the current month, so in January
         ' the filter shows the previous year's 秋招.
-        Dim mynow = mytoday.AddMonths(-1)
-        y = mynow.Year
+        Dim monthAgo = mytoday.AddMonths(-1)
+        y = monthAgo.Year
         m = mytoday.Month
         ' Months 2 to 7 count as 春招; every other month, including January, counts as 秋招.
         If m >= 2 And m <= 7 Then

@@ -146,9 +146,9 @@ _内容="您好,以下是销量快报" & vbCrLf & "今天完成销量" & Format(
         & "%' or  员工编号  Like '%" & e.Form.Controls("查询").text.Replace("'", "''") & "%'    " 
     End Sub
     Public Sub AUBzYLn7h0hIQUhZw(ByVal e As Foxtable.ControlEventArgs)
-        Dim partner As String
-        partner = e.Sender.text
-        If partner = "畅迪" Or partner = "畅皓" Then
+        Dim drugType As String
+        drugType = e.Sender.text
+        If drugType = "畅迪" Or drugType = "畅皓" Then
             For i As Integer = 2 To 5
                 e.Form.Controls("changdi"+i.ToString()).enabled=True
                 e.Form.Controls("labelDrug"+i.ToString()).Visible=True
@@ -157,7 +157,7 @@ _内容="您好,以下是销量快报" & vbCrLf & "今天完成销量" & Format(
             For i As Integer = 4 To 6
                 e.Form.Controls("Label"+i.ToString()).Visible=False
             Next
-        ElseIf  partner="花粉" Then
+        ElseIf  drugType="花粉" Then
             For i As Integer = 2 To 4
                 e.Form.Controls("changdi"+i.ToString()).enabled=True
                 e.Form.Controls("labelDrug"+i.ToString()).Visible=True

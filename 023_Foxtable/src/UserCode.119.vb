@@ -312,12 +312,12 @@ Partial Public Module UserCode
         belongedYear = yearMonth.Year
         belongedMonth = yearMonth.Month
 
-        Dim v_t1_DataTable As Foxtable.Table
-        v_t1_DataTable = Tables(e.Form.Name & "_Table1")
+        Dim v_t1 As Foxtable.Table
+        v_t1 = Tables(e.Form.Name & "_Table1")
         ' Year and month are compared as text and the month is not padded, so March is matched as
         ' '3', not '03'.
-        v_t1_DataTable.DataTable.LoadFilter = "a.belongedYear = '" & belongedYear & "' and a.belongedMonth = '" & belongedMonth & "'"
-        v_t1_DataTable.DataTable.Load()
+        v_t1.DataTable.LoadFilter = "a.belongedYear = '" & belongedYear & "' and a.belongedMonth = '" & belongedMonth & "'"
+        v_t1.DataTable.Load()
     End Sub
 
     Public Sub AHEN9akMzxj6d82So(ByVal e As Foxtable.FormEventArgs)

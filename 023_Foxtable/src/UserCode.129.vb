@@ -5,9 +5,9 @@ Partial Public Module UserCode
 
     '显示及隐藏  社保缴费地区
     Public Sub A5KBi53XfM6P9WnBA(ByVal e As Foxtable.ControlEventArgs)
-        Dim aaa1 As String = e.Form.Controls("personType").text
+        Dim personType As String = e.Form.Controls("personType").text
         ' For 非销售 the area stays disabled whatever the contract type.
-        If aaa1 = "非销售" Then
+        If personType = "非销售" Then
             e.Form.Controls("socialInsuranceArea").enabled = False
 
         Else

@@ -110,7 +110,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AuiPglwHsrVnUAiLi(ByVal e As Foxtable.ControlEventArgs)
-        Dim dict As String
+        Dim fieldName As String
         Dim indexCount, num As Integer
         Dim tb1 As Foxtable.Table = Tables(e.Form.Name & "_Table1")
         If tb1.Current Is Nothing Then
@@ -127,13 +127,13 @@ Partial Public Module UserCode
 
 
         ' The field name is read before Delete, because the row is gone afterwards.
-        dict = tb1.Current("字段英文名")
+        fieldName = tb1.Current("字段英文名")
         tb1.Current.Delete
 
         Dim tb2 = Tables(e.Form.Name & "_Table2")
         ' The matching row in Table2 has its 是否已存在 flag reset to "否" after the column row is
         ' removed.
-        num = tb2.FindRow("fieldName ='" & dict & "'")
+        num = tb2.FindRow("fieldName ='" & fieldName & "'")
         tb2.Rows(num)("是否已存在") = "否"
     End Sub
 

@@ -30,13 +30,13 @@ Sub ADHH7sDT84ZVA5lKl(ByVal e As Foxtable.FormEventArgs)
 
     dt.Fill(sql_, "用友数据源", True)
 
-    Dim temp1 = {"cDLCode", "dDate", "cCusCode", "cCusName", "cSOCode", "cCusDefine1", "cDCName", "moneySum", "changdi1", "changdi2", "changdi3", "changdi4", "changdi5", "changhao1", "changhao2", "changhao3", "changhao4", "changhao5", "dianci", "dianci2", "dianci3", "dianci4", "bloodPrick", "discountSum", "cSTName", "customerType", "cMemo", "pollen1", "pollen2", "pollen3", "pollen4", "changdiMoneySum", "changhaoMoneySum", "bloodPrickMoneySum", "dianciMoneySum", "pollenMoneySum", "indc_changdi", "indc_changhao", "indc_dianci", "indc_bloodPrick", "indc_pollen"}
-    ' This array is matched to temp1 by index, so both must keep the same order and length (41
-    ' entries each). Otherwise a column gets the wrong caption or the loop overruns temp2.
-    Dim temp2 = {"发货单号", "发货日期", "客户编号", "客户名称", "销售订单编号", "付款方式", "销售部门", "价税合计", "销售畅迪_1号", "销售畅迪_2号", "销售畅迪_3号", "销售畅迪_4号", "销售畅迪_5号", "销售畅皓_1号", "销售畅皓_2号", "销售畅皓_3号", "销售畅皓_4号", "销售畅皓_5号", "销售畅点_畅点", "销售畅点_畅点2", "销售畅点_畅点3", "销售畅点_畅点4", "销售出库_采血针", "返利", "销售类型", "客户类型", "发货备注", "花粉点刺_黄花蒿", "花粉点刺_白桦", "花粉点刺_葎草", "花粉点刺_悬铃木", "价税合计_畅迪", "价税合计_畅皓", "价税合计_点刺针", "价税合计_畅点", "价税合计_花粉", "返利_畅迪", "返利_畅皓", "返利_点刺", "返利_点刺针", "返利_花粉"}
+    Dim fieldNames = {"cDLCode", "dDate", "cCusCode", "cCusName", "cSOCode", "cCusDefine1", "cDCName", "moneySum", "changdi1", "changdi2", "changdi3", "changdi4", "changdi5", "changhao1", "changhao2", "changhao3", "changhao4", "changhao5", "dianci", "dianci2", "dianci3", "dianci4", "bloodPrick", "discountSum", "cSTName", "customerType", "cMemo", "pollen1", "pollen2", "pollen3", "pollen4", "changdiMoneySum", "changhaoMoneySum", "bloodPrickMoneySum", "dianciMoneySum", "pollenMoneySum", "indc_changdi", "indc_changhao", "indc_dianci", "indc_bloodPrick", "indc_pollen"}
+    ' This array is matched to fieldNames by index, so both must keep the same order and length (41
+    ' entries each). Otherwise a column gets the wrong caption or the loop overruns captions.
+    Dim captions = {"发货单号", "发货日期", "客户编号", "客户名称", "销售订单编号", "付款方式", "销售部门", "价税合计", "销售畅迪_1号", "销售畅迪_2号", "销售畅迪_3号", "销售畅迪_4号", "销售畅迪_5号", "销售畅皓_1号", "销售畅皓_2号", "销售畅皓_3号", "销售畅皓_4号", "销售畅皓_5号", "销售畅点_畅点", "销售畅点_畅点2", "销售畅点_畅点3", "销售畅点_畅点4", "销售出库_采血针", "返利", "销售类型", "客户类型", "发货备注", "花粉点刺_黄花蒿", "花粉点刺_白桦", "花粉点刺_葎草", "花粉点刺_悬铃木", "价税合计_畅迪", "价税合计_畅皓", "价税合计_点刺针", "价税合计_畅点", "价税合计_花粉", "返利_畅迪", "返利_畅皓", "返利_点刺", "返利_点刺针", "返利_花粉"}
 
-    For i1 = 0 To temp1.Length - 1
-        dt.Cols(temp1(i1)).Caption = temp2(i1)
+    For i1 = 0 To fieldNames.Length - 1
+        dt.Cols(fieldNames(i1)).Caption = captions(i1)
     Next
 
     dt.DataTable.DataCols("moneySum").SetFormat("0.00")

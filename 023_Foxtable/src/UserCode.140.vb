@@ -45,10 +45,10 @@ Partial Public Module UserCode
         End If
         ' One sheet per value of belongedCompanyType and staff type, written in this order.
         Dim belongedCompanyType As List(Of String) = table1.DataTable.GetValues("belongedCompanyType")
-        Dim frm As New SaveFileDialog
-        frm.Filter = "Excel文件|*.xls"
-        frm.FileName = e.Form.Controls("y").text & "年" & e.Form.Controls("m").text & "月薪资汇总,导出时间" & Format(Now, "yyyyMMddHHmm")
-        If frm.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
+        Dim dlg As New SaveFileDialog
+        dlg.Filter = "Excel文件|*.xls"
+        dlg.FileName = e.Form.Controls("y").text & "年" & e.Form.Controls("m").text & "月薪资汇总,导出时间" & Format(Now, "yyyyMMddHHmm")
+        If dlg.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
 
         '创建一个Book对象，代表一个Excel文件
         Dim b As New Foxtable.XLS.Book
@@ -137,9 +137,9 @@ Partial Public Module UserCode
         Next
 
         ' Saves to the path chosen in the dialog, then opens the file with its associated program.
-        b.Save(frm.FileName)
+        b.Save(dlg.FileName)
         Dim p As New Foxtable.Process
-        p.File = frm.FileName
+        p.File = dlg.FileName
         p.Start()
 
 

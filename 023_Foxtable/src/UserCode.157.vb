@@ -229,17 +229,17 @@ Partial Public Module UserCode
 
 
         Dim ofd1 As New OpenFileDialog
-        Dim colname As String
+        Dim fileName As String
         ofd1.Filter = "Excel文件|*.xls;*.xlsx"
         If ofd1.ShowDialog = DialogResult.OK Then
-            colname = ofd1.FileName
+            fileName = ofd1.FileName
         Else
             Exit Sub
         End If
 
         Dim count As Integer = 20000
 
-        Dim book As New XLS.Book(colname)
+        Dim book As New XLS.Book(fileName)
         Dim shIndex = 0
         Dim sh As XLS.Sheet = book.Sheets(shIndex)
 

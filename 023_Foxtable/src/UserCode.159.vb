@@ -220,18 +220,18 @@ Partial Public Module UserCode
 
     Public Sub AGpnejvERva4PwPP1(ByVal e As Foxtable.ControlEventArgs)
         'OkButton_Click
-        Dim frm As New SaveFileDialog                 '创建保存对话框
-        frm.Filter = "Excel文件|*.xls"
-        If frm.ShowDialog = DialogResult.OK Then
+        Dim dlg As New SaveFileDialog                 '创建保存对话框
+        dlg.Filter = "Excel文件|*.xls"
+        If dlg.ShowDialog = DialogResult.OK Then
             Dim SaveFlag As New SaveExcelFlags        '创建设置标记类
             SaveFlag.RowNumber = True                 '自动添加行号
             SaveFlag.CellStyle = True
             ' Only visible rows and columns are written.
             SaveFlag.VisibleOnly = True
-            Tables(e.Form.Name & "_Table1").SaveExcel(frm.FileName, "周汇报统计", SaveFlag)      '保存文件到指定的文件
+            Tables(e.Form.Name & "_Table1").SaveExcel(dlg.FileName, "周汇报统计", SaveFlag)      '保存文件到指定的文件
             ' Opens the saved workbook with the program the system associates with the file type.
             Dim oPro As New Foxtable.Process()
-            oPro.File = frm.FileName
+            oPro.File = dlg.FileName
             oPro.Start()
         End If
     End Sub

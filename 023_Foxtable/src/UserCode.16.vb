@@ -40,9 +40,9 @@ Partial Public Module UserCode
         requestBody("managerStaffId") = managerStaffId
         
 
-        Dim aa=Foxtable.Functions.Execute("畅皓进销存设置省市管理人员",{requestBody.ToString})
+        Dim responseText=Foxtable.Functions.Execute("畅皓进销存设置省市管理人员",{requestBody.ToString})
         
-         dim responseJson =JObject.Parse(aa)
+         dim responseJson =JObject.Parse(responseText)
 
       ' Only code 200 updates the tree. Any other code shows errmsg and leaves the nodes as they
       ' were.

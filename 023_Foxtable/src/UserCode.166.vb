@@ -65,7 +65,7 @@ Partial Public Module UserCode
         Dim V1000 As Integer
         Dim V5000 As Integer
         Dim str As String
-        Dim suretr As String
+        Dim chunkSql As String
         Dim vTotal As Integer = CInt(form.Controls("vTotal").value)
         ' Meeting costs come off the budget first. For example, 30000 with meeting1=1 and
         ' meeting2=1 leaves 30000-5000-10000=15000.
@@ -92,10 +92,10 @@ Partial Public Module UserCode
                     curTotal=total
                     total=total-curTotal
                 End If
-                suretr=str.Replace("*Vtotal*",curTotal)
+                chunkSql=str.Replace("*Vtotal*",curTotal)
                 ' Each chunk amount needs at least one row in lyg_sales_values_set with beDel=0,
                 ' because DataRows(0) is read directly.
-                r = Functions.Execute("SQLExecuteReader",suretr).DataRows(0)
+                r = Functions.Execute("SQLExecuteReader",chunkSql).DataRows(0)
                 V200+=r("V200")
                 V300+=r("V300")
                 V350+=r("V350")

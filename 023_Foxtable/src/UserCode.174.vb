@@ -71,7 +71,7 @@ End Sub
         Functions.Execute("连接用友数据库") '采购到货绑定查询入库数量
        
         ''--------------------采购到货单明细-----------
-        Dim Table2 As Table = Tables(e.Form.Name & "_Table1")
+        Dim table1 As Table = Tables(e.Form.Name & "_Table1")
 
         Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = "id is not null "
         Dim intMonth,intYear as integer
@@ -92,17 +92,17 @@ Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = "id is not null and month
 
         Dim i As Integer = 0
         For i = 0 To structname.Length - 1
-            Table2.Cols(structname(i)).Caption = structname1(i)
+            table1.Cols(structname(i)).Caption = structname1(i)
         Next
 
         ' Prices, amounts and quantities show two decimals, and the tax rate shows none.
-        Table2.DataTable.DataCols("funitprice").SetFormat("0.00")
-        Table2.DataTable.DataCols("fmoney").SetFormat("0.00")
-        Table2.DataTable.DataCols("ipertaxrate").SetFormat("0")
-        Table2.DataTable.DataCols("fquantity").SetFormat("0.00")
-        Table2.DataTable.DataCols("ireceivedqty").SetFormat("0.00")
+        table1.DataTable.DataCols("funitprice").SetFormat("0.00")
+        table1.DataTable.DataCols("fmoney").SetFormat("0.00")
+        table1.DataTable.DataCols("ipertaxrate").SetFormat("0")
+        table1.DataTable.DataCols("fquantity").SetFormat("0.00")
+        table1.DataTable.DataCols("ireceivedqty").SetFormat("0.00")
         ' Captions and formats are set first so the rebuilt header shows them.
-        Table2.DataTable.BuildHeader
+        table1.DataTable.BuildHeader
 
     End Sub
 

@@ -140,13 +140,13 @@ Partial Public Module UserCode
         Dim sheet1 As XLS.Sheet = book.Sheets(SheetIndex)
         Dim colDictionary As New Dictionary(Of Integer, String)
 
-        Dim newData As Integer
+        Dim colCount As Integer
         ' Headers are read from sheet row 0, columns 0 to 50. The first empty header stops the
         ' scan, so later columns are ignored.
         For i As Integer = 0 To 50
             Dim colName As String = sheet1(0, i).Text.Trim
             If colName = "" Then
-                newData = i
+                colCount = i
                 Exit For
             Else
                 colDictionary.Add(i, colName)
@@ -325,18 +325,18 @@ Partial Public Module UserCode
             T1.DataTable.LoadFilter = "员工编号 ='" & e.Form.Controls("staffId").text.Replace("'", "''") & "'"
             T1.DataTable.Load(True)
         Else
-            Dim Ey As String = e.Form.Controls("协调人员").text
-            If Ey = "" Then
+            Dim coordinator As String = e.Form.Controls("协调人员").text
+            If coordinator = "" Then
                 MsgBox("协调人员必选")
                 Exit Sub
             End If
             Dim Province As String = e.Form.Controls("省份").text
             ' "全部" or an empty province means the province condition is left out.
             If Province = "全部" Or Province = "" Then
-                T1.DataTable.LoadFilter = "salesSign = 1 and 职员身份 = '销售' and 协调人员 ='" & Ey.Replace("'", "''") & "'"
+                T1.DataTable.LoadFilter = "salesSign = 1 and 职员身份 = '销售' and 协调人员 ='" & coordinator.Replace("'", "''") & "'"
                 T1.DataTable.Load(True)
             Else
-                T1.DataTable.LoadFilter = "salesSign = 1 and 职员身份 = '销售' and 协调人员 ='" & Ey.Replace("'", "''") & "' and 省份 = '" & Province.Replace("'", "''") & "'"
+                T1.DataTable.LoadFilter = "salesSign = 1 and 职员身份 = '销售' and 协调人员 ='" & coordinator.Replace("'", "''") & "' and 省份 = '" & Province.Replace("'", "''") & "'"
                 T1.DataTable.Load(True)
             End If
         End If

@@ -110,7 +110,7 @@ Partial Public Module UserCode
         '选择控件绑定下的DateTimePicker()单击
         '绝对按的元素：DateTimePicker1
         '绝对按的元素：DateTimePicker1
-        Dim abc As Date = e.Form.Controls("DateTimePicker1").value
+        Dim pickedDate As Date = e.Form.Controls("DateTimePicker1").value
         If e.Form.Controls("DateTimePicker1").value Is Nothing Then
             MsgBox(1)
 

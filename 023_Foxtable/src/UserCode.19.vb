@@ -34,12 +34,12 @@ Partial Public Module UserCode
         Dim er As String
         Dim san As String
         Dim pa As String
-        Dim frm As New Foxtable.FTPClient()
-        frm.Host = "192.168.2.9"
-        frm.Account = "ftpuser"
-        frm.Password = "<FTP_PASSWORD>"
-        frm.Port = 21
-        frm.RenameEnabled = False
+        Dim ftp As New Foxtable.FTPClient()
+        ftp.Host = "192.168.2.9"
+        ftp.Account = "ftpuser"
+        ftp.Password = "<FTP_PASSWORD>"
+        ftp.Port = 21
+        ftp.RenameEnabled = False
         lei = "\档案室\" & Tables("档案模块_常规档案").Current("类名")
         yi = "\档案室\" & Tables("档案模块_常规档案").Current("类名") & "\" & Tables("档案模块_常规档案").Current("一类名称")
         er = "\档案室\" & Tables("档案模块_常规档案").Current("类名") & "\" & Tables("档案模块_常规档案").Current("一类名称") & "\" & Tables("档案模块_常规档案").Current("二类名称")
@@ -51,26 +51,26 @@ Partial Public Module UserCode
         Tables("档案模块_常规档案").Current.Save()
         ' Levels are created from the top down because each folder must exist before its child can
         ' be made.
-        If Not frm.DirExists(lei) Then
-            frm.MakeDir(lei)
+        If Not ftp.DirExists(lei) Then
+            ftp.MakeDir(lei)
         End If
-        If Not frm.DirExists(yi) Then
-            frm.MakeDir(yi)
+        If Not ftp.DirExists(yi) Then
+            ftp.MakeDir(yi)
         End If
-        If Not frm.DirExists(er) Then
-            frm.MakeDir(er)
+        If Not ftp.DirExists(er) Then
+            ftp.MakeDir(er)
         End If
-        If Not frm.DirExists(san) Then
-            frm.MakeDir(san)
+        If Not ftp.DirExists(san) Then
+            ftp.MakeDir(san)
         End If
         ' pa ends with the file name, so a folder with that name is created and the file manager
         ' opens inside it.
-        If Not frm.DirExists(pa) Then
-            frm.MakeDir(pa)
+        If Not ftp.DirExists(pa) Then
+            ftp.MakeDir(pa)
         End If
         ' The FTP root needs forward slashes, while the stored path keeps backslashes.
-        frm.RootDir = pa.Replace("\", "/")
-        frm.OpenManager()
+        ftp.RootDir = pa.Replace("\", "/")
+        ftp.OpenManager()
     End Sub
 
 

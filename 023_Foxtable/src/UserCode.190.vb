@@ -172,8 +172,8 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AeMjXCiVmXaf2NrqH(ByVal e As Foxtable.FormEventArgs)
-        Dim variable As Integer = Vars("窗口传递参数数字")
-        e.Form.Controls("planYear").text = variable
+        Dim planYear As Integer = Vars("窗口传递参数数字")
+        e.Form.Controls("planYear").text = planYear
         Tables(e.Form.Name & "_Table1").DataTable.AddUserStyle("已选择区域", Color.Lime, Color.Black)
         ' The year is set first so that the triggered click loads data for it.
         e.Form.Controls("button1").performClick

@@ -191,19 +191,19 @@ End Sub
 
 Public Sub AtRRcaUdCfg8v85jm(e As Foxtable.ControlEventArgs) '控件文本改变事件
 	Dim str1 As String = e.Sender.text
-	Dim s, ss, s11(1) As String
-	Dim cols As String
-	s11(0)="cCusCode"
-	s11(1)="cCusName"
+	Dim s, ss, colNames(1) As String
+	Dim trimmed As String
+	colNames(0)="cCusCode"
+	colNames(1)="cCusName"
 	
-	For Each ss In s11 
+	For Each ss In colNames 
 		s &=" or "&ss & " like '%"& Replace(str1, "'", "''") &"%'"
 	Next
 	' The loop leaves a leading " or ". Trimming spaces, then "o", then "r" removes it. The
 	' trailing quote keeps these trims from eating the end of the string.
-	cols=s.Trim
-	cols = cols.Trim("o")
-	s = cols.Trim("r")
+	trimmed=s.Trim
+	trimmed = trimmed.Trim("o")
+	s = trimmed.Trim("r")
 	OO_00oOO.Tables(e.Form.Name & "_Table1").Filter = s
 End Sub
 

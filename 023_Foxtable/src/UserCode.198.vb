@@ -165,20 +165,20 @@ Public Sub AgJlahByG3M7W6dJz(ByVal e As Foxtable.ControlEventArgs)
     
     ' 拼接最终的查询字符串
    
-        Dim logn="(是否选中 is null or 是否选中 <> 1 ) and " & string1 & " and " & string2 & " and " & string3
+        Dim filter="(是否选中 is null or 是否选中 <> 1 ) and " & string1 & " and " & string2 & " and " & string3
         ' Conditions four to six are exact matches, so they are added only when their box is not
         ' empty.
         If text4<>"" Then
-            logn=logn & " and " & string4
+            filter=filter & " and " & string4
         End If
         If text5<>"" Then
-            logn=logn & " and " & string5
+            filter=filter & " and " & string5
         End If
         If text6<>"" Then
-            logn=logn & " and " & string6
+            filter=filter & " and " & string6
         End If
-    tables(e.Form.Name & "_Table2").Filter=logn
-    e.Form.Controls("条件汇总").text=logn
+    tables(e.Form.Name & "_Table2").Filter=filter
+    e.Form.Controls("条件汇总").text=filter
     
 End Sub
 
@@ -284,14 +284,14 @@ Public Sub Ao7kbLEGSxuzWCtdd(ByVal e As Foxtable.ControlEventArgs)
 End Sub
 
 Public Sub AaVWRz7gjflmyI3my(ByVal e As Foxtable.ControlEventArgs)
-    Dim connectionString As String, sql As String
+    Dim sqlTemplate As String, sql As String
     
      Dim text As String = e.Sender.text
      Functions.Execute("连接用友数据源全部",text)
-    connectionString = e.Form.Controls("sql").text
+    sqlTemplate = e.Form.Controls("sql").text
     ' The same condition replaces the *条件* placeholder in the SQL and becomes the LoadFilter, so
     ' later loads keep it.
-    sql = connectionString.Replace("*条件*", "rdrecords01.autoId is null")
+    sql = sqlTemplate.Replace("*条件*", "rdrecords01.autoId is null")
     Tables(e.Form.Name & "_Table1").Fill(sql, text,true)
     Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = "rdrecords01.autoId is null"
     Tables(e.Form.Name & "_Table1").DataTable.Load()

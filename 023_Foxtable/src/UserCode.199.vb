@@ -60,10 +60,10 @@ Partial Public Module UserCode
     Public Sub AcFeVUR5ZlG2RU6MI(ByVal e As Foxtable.ControlEventArgs)
         Dim wd As String = e.Sender.text
         Dim strFilter As String
-        Dim temp As String()
+        Dim fields As String()
         Dim fieldName As String
-        temp = New String() {"sAssetName", "sFirstDutyName", "sAssetNum", "sDeviceNum", "sStyle", "sStyleRemarks", "sProductNum", "newDeviceNum"}
-        For Each fieldName In temp
+        fields = New String() {"sAssetName", "sFirstDutyName", "sAssetNum", "sDeviceNum", "sStyle", "sStyleRemarks", "sProductNum", "newDeviceNum"}
+        For Each fieldName In fields
             strFilter = strFilter & " or " & fieldName & " Like '%" & wd.Replace("'", "''") & "%'"
         Next
         ' Each field adds an " or " clause, so the text starts with a connector that these trims

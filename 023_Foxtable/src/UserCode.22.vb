@@ -38,10 +38,10 @@ Partial Public Module UserCode
         httpRequest.ContentType = "application/json"      '设置请求类型为JSON
         ' ContentLength must be the UTF-8 byte count, not the character count: each Chinese
         ' character takes three bytes, so the name "测试部门11" alone is 14 bytes.
-        Dim bit As Byte() = System.Text.Encoding.GetEncoding("utf-8").GetBytes(json.ToString)     '序列化要发送的参数
-        httpRequest.ContentLength = bit.Length      ' 设置请求内容长度
+        Dim byteArray As Byte() = System.Text.Encoding.GetEncoding("utf-8").GetBytes(json.ToString)     '序列化要发送的参数
+        httpRequest.ContentLength = byteArray.Length      ' 设置请求内容长度
         Dim outstream = httpRequest.GetRequestStream    '获得请求数据流的写入对象
-        outstream.Write(bit, 0, bit.Length)      ' 使用请求数据流的写入对象写入要传递的参数
+        outstream.Write(byteArray, 0, byteArray.Length)      ' 使用请求数据流的写入对象写入要传递的参数
         outstream.Close        '关闭数据流的写入对象
         outstream.Dispose        '销毁数据流的写入对象
         ' GetResponse sends the request and throws a WebException on timeout or any non-2xx
@@ -110,9 +110,9 @@ Partial Public Module UserCode
 
         ' Both arrays are paired by index and must keep the same length and order.
         Dim colineNames As String() = {"logType", "fType", "cInvName", "cInvStd", "cInvNum", "cInvNumStorage", "formNum", "createTime", "cInvUnit"}
-        Dim cols As String() = {"出入库类型", "单据类型", "物料名称", "规格", "变动数量", "余量", "单据号", "变动日期", "单位"}
+        Dim captions As String() = {"出入库类型", "单据类型", "物料名称", "规格", "变动数量", "余量", "单据号", "变动日期", "单位"}
         For i = 0 To colineNames.Length - 1
-            Tables(e.Form.Name + "_Table1").Cols(colineNames(i)).Caption = cols(i)
+            Tables(e.Form.Name + "_Table1").Cols(colineNames(i)).Caption = captions(i)
 
         Next
         ' Runs after the caption loop so the header is built from the new captions.

@@ -227,16 +227,16 @@ Partial Public Module UserCode
     End Sub
 
     Sub AA2wKcRa8ylulFqzZ(e As Foxtable.ControlEventArgs) '控件Enter，事件名称：Enter
-        Dim f As Integer = 2019
+        Dim firstYear As Integer = 2019
         Dim years As String
         '循环遍历年份，并将每个年份添加到字符串中
 
-        Dim y As DateTime = Now()
+        Dim currentTime As DateTime = Now()
         ' The list runs from 2019 through the year two months ahead. In November, that already
         ' includes next year.
-        Dim lastPeriod As DateTime = y.AddMonths(2)
+        Dim lastPeriod As DateTime = currentTime.AddMonths(2)
 
-        For i As Integer = f To lastPeriod.Year
+        For i As Integer = firstYear To lastPeriod.Year
             years &= "|" & CStr(i)
         Next
 
@@ -441,12 +441,12 @@ Partial Public Module UserCode
 
         e.Form.Controls("District").value = ""
 
-        Dim ss As String
-        ss = "北京市天津市上海市重庆市"
+        Dim municipalities As String
+        municipalities = "北京市天津市上海市重庆市"
 
         ' The four municipalities have no district level, so District is hidden for them.
         ' String.Contains also returns True for an empty text, which hides District too.
-        If ss.Contains(e.Sender.text) Then
+        If municipalities.Contains(e.Sender.text) Then
             e.Form.Controls("District").visible = False
         Else
             e.Form.Controls("District").visible = True

@@ -159,12 +159,12 @@ Partial Module UserCode
 
         ' The placeholder 条件 in the SQL text is swapped for a date condition. Each query below
         ' reuses the same template with a different condition.
-        Dim filter As String = e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & year & " And month(DispatchList.dDate) = " & month)
+        Dim sql As String = e.Form.Controls("sql").text.replace("条件", "year(DispatchList.dDate) = " & year & " And month(DispatchList.dDate) = " & month)
 
         With Tables(e.Form.Name & "_Table1")
 
 
-            .Fill(filter, "用友数据源")
+            .Fill(sql, "用友数据源")
 
 
             Dim HeaderList() As String = {"dDate", "cCusName", "cSOCode", "cCusDefine1", "cDepName", "moneySum", "changdi1", "changdi2", "changdi3", "changdi4", "changdi5", "dianci", "bloodPrick", "discountSum", "cSTName", "customerType", "changhao1", "changhao2", "changhao3", "changhao4", "changhao5"} '英语

@@ -102,7 +102,7 @@ Partial Public Module UserCode
 
         Dim tvw As TreeView = e.Form.Controls("TreeView1")
         Dim t1 As DataTable = DataTables("基础档案_组织架构")
-        Dim t2 As TreeNode
+        Dim rootNode As TreeNode
 
         tvw.StopRedraw()
         tvw.Nodes.Clear()
@@ -111,8 +111,8 @@ Partial Public Module UserCode
             If R.IsNull("部门代码") = False AndAlso R.Item("部门代码").Length = 2 Then
                 ' Only two-character codes become root nodes. The Substring keeps the whole code,
                 ' and the full code is also the node key.
-                t2 = tvw.Nodes.Add(R.Item("部门代码"), R.Item("部门代码").Substring(R.Item("部门代码").length - 2, 2) & " " & R.Item("部门名称"))
-                Functions.Execute("组织架构目录树", t2, t1)
+                rootNode = tvw.Nodes.Add(R.Item("部门代码"), R.Item("部门代码").Substring(R.Item("部门代码").length - 2, 2) & " " & R.Item("部门名称"))
+                Functions.Execute("组织架构目录树", rootNode, t1)
             End If
         Next
         tvw.ResumeRedraw()
@@ -129,9 +129,9 @@ Partial Public Module UserCode
         Dim cmd As New SQLCommand
         cmd.ConnectionName = "官网数据源"
         Dim t1 As DataTable
-        Dim fvar1 As Integer = Vars("官网招聘编辑传递ID")
+        Dim newsId As Integer = Vars("官网招聘编辑传递ID")
         Dim sColName1 As String
-        cmd.CommandText = "Select * from " & Vars("官网招聘编辑传递表名") & " where _Identify = " & fvar1 & ""
+        cmd.CommandText = "Select * from " & Vars("官网招聘编辑传递表名") & " where _Identify = " & newsId & ""
 
         t1 = cmd.ExecuteReader(True)
         ' CMS_NEWS keeps the posting text in ABOUT; the other table keeps it in 岗位介绍.
@@ -261,7 +261,7 @@ Partial Public Module UserCode
     Public Sub AuYQ2kGH6dj0CnWPV(e As ControlEventArgs)
 
         Dim myTable As Table
-        Dim fstring1 As String
+        Dim colWidths As String
         Dim fi As Integer
         Dim fmonthdays As Integer
 
@@ -280,7 +280,7 @@ Partial Public Module UserCode
 
             '-- 固定表头 显示
 
-            fstring1 = "区域|70|员工姓名|70|工号|70|员工状态|70|直管干部|70|年份|70|月份|70|"
+            colWidths = "区域|70|员工姓名|70|工号|70|员工状态|70|直管干部|70|年份|70|月份|70|"
 
             ' One sign-in and one sign-out column per day of the chosen month. For 2024-02,
             ' DaysInMonth gives 29, so day1A to day29B are captioned and listed after the 7 fixed
@@ -290,12 +290,12 @@ Partial Public Module UserCode
                 myTable.Cols("day" & fi & "B").Caption = "日期_" & fi & "_签退"
                 myTable.DataTable.DataCols("day" & fi & "A").SetDateTimeFormat(DateTimeFormatEnum.LongTime)
                 myTable.DataTable.DataCols("day" & fi & "B").SetDateTimeFormat(DateTimeFormatEnum.LongTime)
-                fstring1 = fstring1 & "day" & fi & "A|40|day" & fi & "B|40|"
+                colWidths = colWidths & "day" & fi & "A|40|day" & fi & "B|40|"
             Next
 
             myTable.DataTable.BuildHeader()
-            myTable.SetColVisibleWidth(fstring1)
-            ' Freezes the seven fixed columns listed first in fstring1.
+            myTable.SetColVisibleWidth(colWidths)
+            ' Freezes the seven fixed columns listed first in colWidths.
             myTable.Cols.Frozen = 7
 
         End If

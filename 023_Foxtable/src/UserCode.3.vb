@@ -17,33 +17,33 @@ Imports Microsoft.Office.Interop
 Partial Module UserCode
 
     Public Sub 新增_Click(e As Foxtable.ControlEventArgs)
-        Dim dde As String() = New String(0 To 3) {}
+        Dim deptInfo As String() = New String(0 To 3) {}
         ' The returned array must hold at least 3 entries: identity, department name and
         ' department group.
-        dde = Foxtable.OO_00oOO.Functions.Execute("PeopleInfoDirectFromDep", e.Form.Controls("所属部门代码").value)
-        e.Form.Controls("职员身份").value = dde(0)
-        e.Form.Controls("部门名称").value = dde(1)
-        e.Form.Controls("部门分组").text = dde(2)
-        Dim ddd As String()
-        ddd = New String(0 To 13) {}
+        deptInfo = Foxtable.OO_00oOO.Functions.Execute("PeopleInfoDirectFromDep", e.Form.Controls("所属部门代码").value)
+        e.Form.Controls("职员身份").value = deptInfo(0)
+        e.Form.Controls("部门名称").value = deptInfo(1)
+        e.Form.Controls("部门分组").text = deptInfo(2)
+        Dim superiorInfo As String()
+        superiorInfo = New String(0 To 13) {}
         ' The returned array must hold at least 13 entries, because indexes 0 to 12 are read
         ' below.
-        ddd = Foxtable.OO_00oOO.Functions.Execute("PeopleInfoUndirectFromDep", e.Form.Controls("所属部门代码").value, e.Form.Controls("员工编号").value)
-        e.Form.Controls("上级编号").text = ddd(1) '上级员工工号
-        e.Form.Controls("上级姓名").text = ddd(0)
-        e.Form.Controls("架构").text = ddd(2)
+        superiorInfo = Foxtable.OO_00oOO.Functions.Execute("PeopleInfoUndirectFromDep", e.Form.Controls("所属部门代码").value, e.Form.Controls("员工编号").value)
+        e.Form.Controls("上级编号").text = superiorInfo(1) '上级员工工号
+        e.Form.Controls("上级姓名").text = superiorInfo(0)
+        e.Form.Controls("架构").text = superiorInfo(2)
         ' From index 3 on, each reporting level comes as a pair: the name first, then that
         ' person's staff ID.
-        e.Form.Controls("销售总监").text = ddd(3)
-        e.Form.Controls("销售总监编号").text = ddd(4)
-        e.Form.Controls("销售经理").text = ddd(5)
-        e.Form.Controls("销售经理编号").text = ddd(6)
-        e.Form.Controls("区域经理").text = ddd(7)
-        e.Form.Controls("区域经理编号").text = ddd(8)
-        e.Form.Controls("销售组长").text = ddd(9)
-        e.Form.Controls("销售组长编号").text = ddd(10)
-        e.Form.Controls("协调代表").text = ddd(11)
-        e.Form.Controls("协调代表编号").text = ddd(12)
+        e.Form.Controls("销售总监").text = superiorInfo(3)
+        e.Form.Controls("销售总监编号").text = superiorInfo(4)
+        e.Form.Controls("销售经理").text = superiorInfo(5)
+        e.Form.Controls("销售经理编号").text = superiorInfo(6)
+        e.Form.Controls("区域经理").text = superiorInfo(7)
+        e.Form.Controls("区域经理编号").text = superiorInfo(8)
+        e.Form.Controls("销售组长").text = superiorInfo(9)
+        e.Form.Controls("销售组长编号").text = superiorInfo(10)
+        e.Form.Controls("协调代表").text = superiorInfo(11)
+        e.Form.Controls("协调代表编号").text = superiorInfo(12)
         Dim tabPage As WinForm.TabPage
         ' TabPages(3) is the fourth tab by position, so reordering the tabs changes which page is
         ' toggled here.
@@ -282,10 +282,10 @@ Partial Module UserCode
     End Sub
 
     Public Sub editbox16_Validated(e As Foxtable.ControlEventArgs)
-        Dim test1 = e.Sender.value
+        Dim enteredDate = e.Sender.value
         ' Dates before 1 January 1920 are cleared; for example, 1900-01-01 becomes empty.
         Dim minDate = New Date(1920, 1, 1)
-        If test1 < minDate Then
+        If enteredDate < minDate Then
             e.Sender.value = Nothing
         End If
     End Sub

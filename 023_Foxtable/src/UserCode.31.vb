@@ -146,15 +146,15 @@ Partial Public Module UserCode
         If Not Regex.IsMatch(CStr(Vars("官网招聘编辑传递表名")), "^\w+$") Then Exit Sub
         Cmd.CommandText = "Select * from " & Vars("官网招聘编辑传递表名") & " where _Identify = " & newsID & ""
         Dim dt As Foxtable.DataTable = Cmd.ExecuteReader(False)
-        Dim newsColor As String
+        Dim contentCol As String
         ' CMS_NEWS keeps its text in ABOUT; every other table uses 岗位介绍.
         If Vars("官网招聘编辑传递表名") = "CMS_NEWS" Then
-            newsColor = "ABOUT"
+            contentCol = "ABOUT"
         Else
-            newsColor = "岗位介绍"
+            contentCol = "岗位介绍"
         End If
         ' The query must return a row for this ID, otherwise DataRows(0) fails.
-        e.Form.Controls("TextBox1").text = dt.DataRows(0).Item(newsColor)
+        e.Form.Controls("TextBox1").text = dt.DataRows(0).Item(contentCol)
         e.Form.TimerEnabled = True
         e.Form.TimerInterval = 500
     End Sub
@@ -178,11 +178,11 @@ Partial Public Module UserCode
         If Not Regex.IsMatch(CStr(Vars("官网招聘编辑传递表名")), "^\w+$") OrElse Not Regex.IsMatch(newsID, "^\d+$") Then Exit Sub
         Cmd.CommandText = "Select * from " & Vars("官网招聘编辑传递表名") & " where _Identify = " & newsID & ""
         Dim dt As Foxtable.DataTable = Cmd.ExecuteReader(False)
-        Dim newsColor As String
+        Dim contentCol As String
         If Vars("官网招聘编辑传递表名") = "CMS_NEWS" Then
-            newsColor = "ABOUT"
+            contentCol = "ABOUT"
         Else
-            newsColor = "岗位介绍"
+            contentCol = "岗位介绍"
         End If
 
         If e.Form.ExistControl("WebBrowser1") Then '控件是否存在,不存在执行会报错的
@@ -192,7 +192,7 @@ Partial Public Module UserCode
                 ' content is copied back to TextBox1. Closing the form or opening the launcher
                 ' form sets it back to 0.
                 If Vars("编辑器校验") = 0 Then
-                    e.Form.Controls("WebBrowser1").basecontrol.Document.Window.Frames(0).Document.body.InnerHtml = dt.DataRows(0).Item(newsColor)
+                    e.Form.Controls("WebBrowser1").basecontrol.Document.Window.Frames(0).Document.body.InnerHtml = dt.DataRows(0).Item(contentCol)
                     Vars("编辑器校验") = 1
                 End If
                 e.Form.Controls("TextBox1").text = e.Form.Controls("WebBrowser1").basecontrol.Document.Window.Frames(0).Document.body.InnerHtml
@@ -268,17 +268,17 @@ Partial Public Module UserCode
     ''' 人员选择	值更改时	
     Public Sub A2ryfx02h459c1Bqv(ByVal e As Foxtable.ControlEventArgs)
         Dim name As String = e.Sender.text
-        Dim new_f As String
+        Dim filter As String
         For Each i In {"firstSalor", "secondSalor", "thirdSalor", "endName"}
             ' Doubling single quotes keeps the name inside the Like literal. An empty name gives
             ' Like '%%', which matches every non-null value in the four columns.
-            new_f = new_f & " or " & i & " Like '%" & name.Replace("'", "''") & "%'"
+            filter = filter & " or " & i & " Like '%" & name.Replace("'", "''") & "%'"
         Next
         ' The string always ends with a quote, so these trims only strip the leading " or" left by
         ' the loop. For example, " or firstSalor Like '%x%' or …" becomes "firstSalor Like '%x%'
         ' or …".
-        new_f = new_f.Trim().Trim("o"c).Trim("r"c)
-        Tables(e.Form.Name & "_Table1").Filter = new_f
+        filter = filter.Trim().Trim("o"c).Trim("r"c)
+        Tables(e.Form.Name & "_Table1").Filter = filter
     End Sub
 
 

@@ -40,9 +40,9 @@ Partial Public Module UserCode
         t2.SetColVisibleWidth(e.Form.Controls("header").text)
     End Sub
     Public Sub ASJeQ0fekdH7HuloF(ByVal e As Foxtable.FormEventArgs)
-        Dim dateStr As Date = Functions.Execute("返回当前薪资年月")
-        Dim year As Integer = dateStr.Year
-        Dim month As Integer = dateStr.Month
+        Dim payPeriod As Date = Functions.Execute("返回当前薪资年月")
+        Dim year As Integer = payPeriod.Year
+        Dim month As Integer = payPeriod.Month
         ' Year and month are set before the refresh click, so the refresh reads the current salary
         ' period.
         e.Form.Controls("belongedYear").value = year

@@ -21,10 +21,10 @@ Partial Public Module UserCode
     End Sub
 
     Sub A2W0Ku3WVIl0kgJRv(ByVal e As Foxtable.ControlEventArgs)
-        Dim frm As New OpenFileDialog
-        frm.Filter = "pdf文件|*.pdf|图形文件|*.bmp;*.jpg;*.gif|word文件|*.doc;*.docx|ppt文件|*.ppt;*.pptx|excel文件|*.xls;*.xlsx"
-        If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            e.Form.Controls("fileLocation").text = frm.FileName
+        Dim ofd As New OpenFileDialog
+        ofd.Filter = "pdf文件|*.pdf|图形文件|*.bmp;*.jpg;*.gif|word文件|*.doc;*.docx|ppt文件|*.ppt;*.pptx|excel文件|*.xls;*.xlsx"
+        If ofd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            e.Form.Controls("fileLocation").text = ofd.FileName
         End If
     End Sub
 
@@ -204,28 +204,28 @@ Partial Public Module UserCode
     End Sub
 
     Sub AXGn18MU7z9wIy01G(ByVal e As Foxtable.ControlEventArgs)
-        Dim so As New Foxtable.GroupTableBuilder("销量统计表", DataTables(e.Form.Name & "_Table1"))
+        Dim builder As New Foxtable.GroupTableBuilder("销量统计表", DataTables(e.Form.Name & "_Table1"))
         '然后添加分组列
-        so.Groups.AddDef("终端医院")
-        so.Groups.AddDef("终端科室")
-        so.Groups.AddDef("库存点名称")
-        so.Groups.AddDef("年")
-        so.Groups.AddDef("月")
-        so.Groups.AddDef("报销人")
-        so.Groups.AddDef("报销人工号")
-        so.Groups.AddDef("hospitalId")
-        so.Groups.AddDef("officeId")
-        so.Groups.AddDef("storageId")
+        builder.Groups.AddDef("终端医院")
+        builder.Groups.AddDef("终端科室")
+        builder.Groups.AddDef("库存点名称")
+        builder.Groups.AddDef("年")
+        builder.Groups.AddDef("月")
+        builder.Groups.AddDef("报销人")
+        builder.Groups.AddDef("报销人工号")
+        builder.Groups.AddDef("hospitalId")
+        builder.Groups.AddDef("officeId")
+        builder.Groups.AddDef("storageId")
         '再添加统计列
-        so.Totals.AddDef("纯销1号", False)
-        so.Totals.AddDef("纯销2号", False)
-        so.Totals.AddDef("纯销3号", False)
-        so.Totals.AddDef("纯销4号", False)
-        so.Totals.AddDef("纯销5号", False)
+        builder.Totals.AddDef("纯销1号", False)
+        builder.Totals.AddDef("纯销2号", False)
+        builder.Totals.AddDef("纯销3号", False)
+        builder.Totals.AddDef("纯销4号", False)
+        builder.Totals.AddDef("纯销5号", False)
         '设置筛选条件
-        so.Filter = "匹配结果 = '匹配成功'"
+        builder.Filter = "匹配结果 = '匹配成功'"
         '生成数据表
-        so.Build()
+        builder.Build()
 
         ' Build creates 销量统计表 and Table2 is then pointed at it.
         Tables(e.Form.Name & "_Table2").DataSource = DataTables("销量统计表")
@@ -239,16 +239,16 @@ Partial Public Module UserCode
     End Sub
 
     Sub A4baopLyThluqnQgQ(ByVal e As Foxtable.ControlEventArgs)
-        Dim doctortypes As Integer
-        Dim drows As Foxtable.Row
+        Dim doctorId As Integer
+        Dim row As Foxtable.Row
 
         Dim faList As Foxtable.Table = Tables(e.Form.Name & "_Table1")
         If faList.Current Is Nothing Then
             MsgBox("未选中数据")
             Exit Sub
         End If
-        drows = faList.Current
-        If drows.Item("is_default") = 0 Then
+        row = faList.Current
+        If row.Item("is_default") = 0 Then
             MsgBox("已经是非默认数据,无需变更")
             Exit Sub
         End If
@@ -258,12 +258,12 @@ Partial Public Module UserCode
             Exit Sub
         End If
 
-        drows.Item("is_default") = 0
-        drows.Item("last_update_time") = Now
-        drows.Save()
+        row.Item("is_default") = 0
+        row.Item("last_update_time") = Now
+        row.Save()
 
-        doctortypes = e.Form.Controls("doctor_id").value
-        Functions.Execute("更新医生类型", doctortypes)
+        doctorId = e.Form.Controls("doctor_id").value
+        Functions.Execute("更新医生类型", doctorId)
 
         ' Button1's handler is run again so the list shows the changed mark.
         e.Form.Controls("button1").performClick()

@@ -87,7 +87,7 @@ Partial Public Module UserCode
 		Dim mailFrom As String = "staff@company.example"
 
 		REM 实例化邮件对象并设置收件人地址和发件人用户名
-		Dim Email As New SmtpClient(companyMailHost)
+		Dim smtp As New SmtpClient(companyMailHost)
 		Dim MailObj As New System.Net.Mail.MailMessage(mailFrom, mailTo)
 
 		REM 常规方式发送纯文本邮件    
@@ -101,15 +101,15 @@ Partial Public Module UserCode
 
 
 		REM 设置发件人帐户的密码    
-		Email.UseDefaultCredentials = False
-		Email.Credentials = New System.Net.NetworkCredential("account@company.example", "<SMTP_PASSWORD>")
+		smtp.UseDefaultCredentials = False
+		smtp.Credentials = New System.Net.NetworkCredential("account@company.example", "<SMTP_PASSWORD>")
 
 		REM 发送邮件
 		Try
-			Email.Send(MailObj)
+			smtp.Send(MailObj)
 		Finally
 			MailObj.Dispose()
-			Email.Dispose()
+			smtp.Dispose()
 		End Try
 
 		' Shown only if Send did not throw.
@@ -266,14 +266,14 @@ Partial Public Module UserCode
 		End If
 	End Sub
 	Public Sub A2MRhPx19RsT9JksL(ByVal e As Foxtable.ControlEventArgs)
-		Dim YN As Integer = e.Form.Controls("年").text
-		Dim TY As Integer = e.Form.Controls("月").text
+		Dim yearNum As Integer = e.Form.Controls("年").text
+		Dim monthNum As Integer = e.Form.Controls("月").text
 		Dim d1 As Date
 		Dim d2 As Date
-		d1 = New DateTime(YN, TY, 1)
+		d1 = New DateTime(yearNum, monthNum, 1)
 		' For a month like 2 in a leap year, DaysInMonth returns 29, so d2 is day 29. Converting
 		' an empty 年 or 月 text to Integer throws before any load happens.
-		d2 = New DateTime(YN, TY, System.DateTime.DaysInMonth(YN, TY))
+		d2 = New DateTime(yearNum, monthNum, System.DateTime.DaysInMonth(yearNum, monthNum))
 		Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = " 日期 >= '" & d1 & "' And 日期 <= '" & d2 & "'   "
 		Tables(e.Form.Name & "_Table1").DataTable.Load()
 	End Sub
@@ -348,8 +348,8 @@ Partial Public Module UserCode
 			DataTables.Load("基础档案_行政区域")
 		End If
 
-		Dim sql As String = e.Form.Controls("Province1").Value
-		e.Sender.ComboList = DataTables("基础档案_行政区域").GetComboListString("市", "省 = '" & sql & "'", "")
+		Dim province As String = e.Form.Controls("Province1").Value
+		e.Sender.ComboList = DataTables("基础档案_行政区域").GetComboListString("市", "省 = '" & province & "'", "")
 
 	End Sub
 

@@ -105,9 +105,9 @@ Partial Public Module UserCode
     Public Sub A40rln3KWnhCkJas6(ByVal e As Foxtable.ControlEventArgs)
         Dim str As String = Replace(e.Sender.text, "'", "''")
         Dim sumStr As String
-        Dim arr1 As String
-        For Each arr1 In {"drugShopName", "province"}
-            sumStr += " or " + arr1 + " like '%" + str + "%'"
+        Dim fieldName As String
+        For Each fieldName In {"drugShopName", "province"}
+            sumStr += " or " + fieldName + " like '%" + str + "%'"
         Next
         ' Trim strips the leading " or " left by the loop, e.g. " or drugShopName like '%x%'..."
         ' becomes "drugShopName like '%x%'...". The trailing quote keeps the end of the string

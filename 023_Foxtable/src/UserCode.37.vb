@@ -39,8 +39,8 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub A8Ci5PDdIc7uto7Y9(ByVal e As Foxtable.ControlEventArgs)
-        Dim t00 = e.Form.Controls("XTName")
-        t00.text = ""
+        Dim xtNameBox = e.Form.Controls("XTName")
+        xtNameBox.text = ""
     End Sub
 
     Public Sub AGz1iG1qefZ8tJYCJ(ByVal e As Foxtable.ControlEventArgs)
@@ -146,8 +146,8 @@ Partial Public Module UserCode
     Public Sub A7IB2danyAAbWzi35(ByVal e As Foxtable.ControlEventArgs)
         ' The text must hold at least two "|"-separated parts, and the second part names the
         ' table.
-        Dim tb00 As String = e.Form.Controls("窗口传递参数").text.split("|")(1)
-        Foxtable.Tables(tb00).SetColVisibleWidth(e.form.controls("显示列名").text)
+        Dim tableName As String = e.Form.Controls("窗口传递参数").text.split("|")(1)
+        Foxtable.Tables(tableName).SetColVisibleWidth(e.form.controls("显示列名").text)
         e.Form.Close()
     End Sub
 
@@ -229,13 +229,13 @@ Partial Public Module UserCode
 
     Public Sub ALQIisUt8gyQmtLY6(ByVal e As Foxtable.FormEventArgs)
         e.Form.BaseForm.ShowInTaskbar = True
-        Dim t00 As WinForm.TextBox = e.Form.Controls("UserID")
-        Dim t01 As WinForm.TextBox = e.Form.Controls("Userpassword")
+        Dim userIdBox As WinForm.TextBox = e.Form.Controls("UserID")
+        Dim passwordBox As WinForm.TextBox = e.Form.Controls("Userpassword")
         Dim ck As WinForm.CheckBox = e.Form.Controls("CheckBox1")
         ' A saved UserID fills both fields and also sets the checkbox below.
         If ProjectConfig.GetConfigValue("UserID", "") <> "" Then
-            t00.Value = ProjectConfig.GetConfigValue("UserID", "")
-            t01.Value = ProjectConfig.GetConfigValue("Userpassword", "")
+            userIdBox.Value = ProjectConfig.GetConfigValue("UserID", "")
+            passwordBox.Value = ProjectConfig.GetConfigValue("Userpassword", "")
         End If
         If ProjectConfig.GetConfigValue("UserID", "") <> "" Then
             ck.Checked = True

@@ -22,7 +22,7 @@ Partial Public Module UserCode
     Public Sub 表单A_归属年_ControlClicked(ByVal e As Foxtable.ControlEventArgs)
         Dim gs As SubtotalGroup
         Dim dt As Foxtable.DataTable
-        Dim [areas] As String
+        Dim sql As String
         Dim table As Table
         Dim Year As String = e.Form.Controls("年份").text
         Dim Month As String = e.Form.Controls("月份").text
@@ -38,12 +38,12 @@ Partial Public Module UserCode
             System.Windows.Forms.MessageBox.Show("统计年月格式不正确,请重新设置")
             Return
         End If
-        [areas] = " select {jc_TestLog}.UserIdCard as 工号,libraryno as 试卷, TotalScore as 总分,TestTime as 考试时间,subjectNO as 试卷编号,trueName as 姓名" & _
+        sql = " select {jc_TestLog}.UserIdCard as 工号,libraryno as 试卷, TotalScore as 总分,TestTime as 考试时间,subjectNO as 试卷编号,trueName as 姓名" & _
             " from jc_testLog  " & _
          " inner join jc_user on jc_testLog.UserIDCard =jc_User.UserIDCard" & _
          " where year({jc_TestLog}.testtime)=" & yearNum & " and month({jc_TestLog}.testtime)=" & monthNum & "  "
         '创建分组表
-        Dim gb As New GroupTableBuilder("考试统计表", [areas], "考试系统数据源")
+        Dim gb As New GroupTableBuilder("考试统计表", sql, "考试系统数据源")
 
         ' These groups create the 年 and 月 columns. The sort, the merge columns and the subtotal
         ' below refer to them by these names.
@@ -168,13 +168,13 @@ Partial Public Module UserCode
 
     Public Sub 招聘模块_所有员工简历_增加_点击(ByVal e As Foxtable.ControlEventArgs)
         Static 点击刷新界面 As Date = Nothing
-        Dim TimeSpan As System.TimeSpan
-        TimeSpan = Now - 点击刷新界面
+        Dim elapsed As System.TimeSpan
+        elapsed = Now - 点击刷新界面
         点击刷新界面 = Now
         ' Clicks less than 1000 ms after the previous click are ignored. The timestamp is updated
         ' on every click, ignored ones included, so rapid repeated clicks keep being suppressed.
         ' The Static starts at Date.MinValue, so the first click always opens the window.
-        If TimeSpan.TotalMilliseconds < 1000 Then
+        If elapsed.TotalMilliseconds < 1000 Then
         Else
             MainFrame.Functions.Execute("打开窗口通用方法", "V招聘模块_简历库工作台", 1)
         End If
@@ -203,9 +203,9 @@ Partial Public Module UserCode
 
 
     Public Sub 劳资_辞退员工档案_操作完成_ControlClicked(ByVal e As Foxtable.ControlEventArgs)
-        Dim xcd As DialogResult
-        xcd = MessageBox.Show("是否确认?", "确认", MessageBoxButtons.OKCancel)
-        If xcd = DialogResult.OK Then
+        Dim result As DialogResult
+        result = MessageBox.Show("是否确认?", "确认", MessageBoxButtons.OKCancel)
+        If result = DialogResult.OK Then
 
 
         Else
@@ -335,13 +335,13 @@ Partial Public Module UserCode
 
         Dim dt As Table
         dt = MainFrame.Tables(e.Form.Name & "_Table1")
-        Dim combolist As String
-        combolist = MainFrame.Tables(e.Form.Name & "_Table2").Current("fieldName")
+        Dim fieldName As String
+        fieldName = MainFrame.Tables(e.Form.Name & "_Table2").Current("fieldName")
         ' FindRow returns -1 when no row has this 字段英文名, so a field is never added twice.
-        If dt.FindRow("字段英文名 ='" & combolist & "'") = -1 Then
+        If dt.FindRow("字段英文名 ='" & fieldName & "'") = -1 Then
             dt.AddNew()
             dt.Current("字段名") = MainFrame.Tables(e.Form.Name & "_Table2").Current("fieldNameChs")
-            dt.Current("字段英文名") = combolist
+            dt.Current("字段英文名") = fieldName
             dt.Current("字段宽度") = 70
         Else
             MsgBox("要添加的行已存在")

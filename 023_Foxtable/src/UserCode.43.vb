@@ -217,12 +217,12 @@ Partial Public Module UserCode
     Sub A37XX7kaiJVj81exb(ByVal e As Foxtable.ControlEventArgs)  '重置组织架构-新琅琊阁
 
         '获取token
-        Dim val As String = Functions.Execute("获取新琅琊阁token")
-        Output.Show(val)
+        Dim tokenStr As String = Functions.Execute("获取新琅琊阁token")
+        Output.Show(tokenStr)
 
         ' The token reply must be JSON with access_token and token_type fields; they are joined as
         ' "type token" in the Authorization header.
-        Dim jm As JObject = JObject.Parse(val)
+        Dim jm As JObject = JObject.Parse(tokenStr)
         Dim accessToken As String = jm("access_token")
         Dim tokenType As String = jm("token_type")
         Output.Show(accessToken)
@@ -262,13 +262,13 @@ Partial Public Module UserCode
 
         Dim reader As New System.IO.StreamReader(resstream)
 
-        Dim ReportXMLFiles As String = reader.ReadToEnd
+        Dim responseStr As String = reader.ReadToEnd
         response.Close()
 
         resstream.Close()
         reader.Close()
 
-        MsgBox(ReportXMLFiles)
+        MsgBox(responseStr)
     End Sub
     Sub ATIkieoyTWrKLvSVB(ByVal e As Foxtable.ControlEventArgs)  '取消-入职表
 

@@ -120,13 +120,13 @@ Partial Public Module UserCode
         If dlg.ShowDialog = DialogResult.OK Then
             book.Save(dlg.FileName)
             ' 创建一个Process对象
-            Dim dd As Foxtable.Process = New Foxtable.Process
+            Dim proc As Foxtable.Process = New Foxtable.Process
 
             ' 指定要打开的文件
-            dd.File = dlg.FileName
+            proc.File = dlg.FileName
 
             ' 执行文件
-            dd.Start()
+            proc.Start()
         End If
     End Sub
 
@@ -166,18 +166,18 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub A8psst2TYucnwUWtT(ByVal e As Foxtable.ControlEventArgs)
-        Dim value(Tables(e.Form.Name & "_Table1").Cols.Count - 1) As String
+        Dim colNames(Tables(e.Form.Name & "_Table1").Cols.Count - 1) As String
         Dim i As Integer
         For i = 0 To Tables(e.Form.Name & "_Table1").Cols.Count - 1
-            value(i) = Tables(e.Form.Name & "_Table1").Cols(i).Name
+            colNames(i) = Tables(e.Form.Name & "_Table1").Cols(i).Name
         Next
         Dim strfilter As String
-        Dim sender As String = e.Sender.text
-        Dim strmid As String
+        Dim searchText As String = e.Sender.text
+        Dim colName As String
         Dim s As String
-        For Each strmid In value
+        For Each colName In colNames
 
-            s = s & " or " & strmid & " like '%" & Replace(sender, "'", "''") & "%'"
+            s = s & " or " & colName & " like '%" & Replace(searchText, "'", "''") & "%'"
 
 
         Next

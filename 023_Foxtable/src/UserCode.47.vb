@@ -108,9 +108,9 @@ Partial Public Module UserCode
 	End Sub
 
 	Public Sub Apdiu7Vd6VQMAMA5w(ByVal e As Foxtable.ControlEventArgs) '打开密码表
-		Dim File As String = "https://erp.example/pc/nologin/ShareFilePreview?id=6179&shareToken=YOUR_SHARE_TOKEN"
+		Dim url As String = "https://erp.example/pc/nologin/ShareFilePreview?id=6179&shareToken=YOUR_SHARE_TOKEN"
 		Dim p As New Process
-		p.File = File
+		p.File = url
 		p.Start
 	End Sub
 

@@ -29,7 +29,7 @@ Partial Public Module UserCode
       Dim DepartmentName As String = KValue.Split(".")(1)
       '科室名称
 
-      Dim valueCount As Integer = Tables("V招聘模块_招聘人才库").Current("_Identify")
+      Dim recordId As Integer = Tables("V招聘模块_招聘人才库").Current("_Identify")
       Dim EmployeeNumber As Integer = Tables("V招聘模块_招聘人才库").Current("工号")
       Dim EmployeeName As String = Tables("V招聘模块_招聘人才库").Current("姓名")
 
@@ -43,7 +43,7 @@ Partial Public Module UserCode
       Dim cmd As New SQLCommand
       cmd.ConnectionName = "hrnew"
       '先 检查待插入数据是否重复
-      cmd.CommandText = "select ID from 基础档案_销售人员分配市场表 where 科室编号 = " & DepartmentID & " and (ID = " & valueCount & " Or 工号 = " & EmployeeNumber & ")"
+      cmd.CommandText = "select ID from 基础档案_销售人员分配市场表 where 科室编号 = " & DepartmentID & " and (ID = " & recordId & " Or 工号 = " & EmployeeNumber & ")"
       Dim Bdst As Foxtable.DataTable
       Bdst = cmd.ExecuteReader(False)
       If Bdst.DataRows.Count > 0 Then
@@ -59,7 +59,7 @@ Partial Public Module UserCode
 
       ' The name is a quoted SQL literal, so single quotes are doubled. The numeric values are not
       ' quoted.
-      cmd.CommandText = "insert into 基础档案_销售人员分配市场表 (ID,工号,姓名,科室编号,医院编号) values (" & valueCount & "," & EmployeeNumber & ",'" & Replace(EmployeeName, "'", "''") & "'," & DepartmentID & "," & HospitalID & ")"
+      cmd.CommandText = "insert into 基础档案_销售人员分配市场表 (ID,工号,姓名,科室编号,医院编号) values (" & recordId & "," & EmployeeNumber & ",'" & Replace(EmployeeName, "'", "''") & "'," & DepartmentID & "," & HospitalID & ")"
       cmd.ExecuteNonQuery()
     End If
   End Sub

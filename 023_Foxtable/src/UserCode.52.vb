@@ -40,11 +40,11 @@ Partial Module UserCode
         Dim sy As String
         Dim sm As String
         Dim sd As String
-        For Each i As Row In Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table1")
+        For Each r As Row In Foxtable.OO_00oOO.Tables(e.Form.Name & "_Table1")
 
             ' Double spaces are folded once so Split(" ") yields one token per part, e.g. "3  5
             ' 2020 0:00" becomes "3 5 2020 0:00".
-            sProduceDate = i.Item("sProduceDate").replace("  ", " ")
+            sProduceDate = r.Item("sProduceDate").replace("  ", " ")
             ' Only values with four or more parts are rewritten, taken as month, day, year;
             ' shorter values are left unchanged. CInt throws if the day part is not numeric.
             If sProduceDate.Split(" ").Length > 3 Then
@@ -53,7 +53,7 @@ Partial Module UserCode
                 sd = sProduceDate.Split(" ")(1)
                 ' For "3 5 2020 0:00" this writes "2020-3-05": the day is padded to two digits,
                 ' the month is kept as written.
-                i.Item("sProduceDate") = sy & "-" & sm & "-" & Format(CInt(sd), "00")
+                r.Item("sProduceDate") = sy & "-" & sm & "-" & Format(CInt(sd), "00")
             End If
         Next
         ' The table is saved once after all rows are rewritten.
@@ -204,13 +204,13 @@ Partial Module UserCode
     End Sub
 
     Public Sub A1pWO7hlebZsK8QIg(ByVal E As Foxtable.ControlEventArgs)
-        Dim stateNames As String = E.Form.Controls("para").Text
+        Dim keyword As String = E.Form.Controls("para").Text
         Dim Status As String = E.Form.Controls("status").Text
         ' "1=1 " lets every condition start with "and"; with both inputs empty all rows show.
         Dim ss As String = "1=1 "
-        If stateNames <> "" Then
+        If keyword <> "" Then
             ' The trailing space keeps the next "and" apart from this clause.
-            Dim sName As String = EscapeLikeFilterText(stateNames)
+            Dim sName As String = EscapeLikeFilterText(keyword)
             ss += "and (no like '%" & sName & "%' or createStaffId like '%" & sName & "%' or createStaffName like '%" & sName & "%' or xtStaffName like '%" & sName & "%' or staffId like '%" & sName & "%' or staffName like '%" & sName & "%' or province like '%" & sName & "%' or city like '%" & sName & "%' ) "
         End If
         If Status <> "" Then
@@ -223,9 +223,9 @@ Partial Module UserCode
     Public Sub A6da0FWRr4VjZ9Vqt(ByVal E As Foxtable.ControlEventArgs)
         Dim dt As Table = Foxtable.OO_00oOO.Tables(E.Form.Name & "_Table2")
         ' The control's value is converted to Integer before being put into the filter.
-        Dim getnum As Integer = E.Form.Controls("doctor_id").Value
+        Dim doctorId As Integer = E.Form.Controls("doctor_id").Value
         ' The table is reloaded from the data source holding only rows for this doctor_id.
-        dt.DataTable.LoadFilter = "a.doctor_id =" & getnum
+        dt.DataTable.LoadFilter = "a.doctor_id =" & doctorId
         dt.DataTable.Load()
     End Sub
 

@@ -226,10 +226,10 @@ Partial Module UserCode
             .DataTable.Load(True, Nothing)
 
             'P1009 区分大小月
-            Dim smallMonth() As Integer = {1, 3, 5, 7, 8, 10, 12}
+            Dim longMonths() As Integer = {1, 3, 5, 7, 8, 10, 12}
             ' 再定义一个大的数组
             Dim bigMonth As New List(Of Integer)
-            bigMonth.AddRange(smallMonth)
+            bigMonth.AddRange(longMonths)
 
             ' Days 29 and 30 are re-shown on every load so that a February load does not leave
             ' them hidden for the next month. Day 31 is set in every branch below.

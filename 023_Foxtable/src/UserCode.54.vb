@@ -260,10 +260,10 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AS1NboOVWtpuA7cHW(ByVal e As Foxtable.ControlEventArgs)
-        Dim tl As Foxtable.WinForm.Control
+        Dim ctl As Foxtable.WinForm.Control
 
-        tl = e.Sender
-        If TypeOf tl Is WinForm.Button Then
+        ctl = e.Sender
+        If TypeOf ctl Is WinForm.Button Then
             Static dtOld As Date
             Dim vTime As TimeSpan
             vTime = Now - dtOld

@@ -155,22 +155,22 @@ Partial Public Module UserCode
         Else
             Exit Sub
         End If
-        Dim maxfiletr = 20000, index As Integer
+        Dim maxRow = 20000, index As Integer
         Dim excelbook As New XLS.Book(FileName)
         index = 0
 
-        Dim maxsheet = excelbook.Sheets(index)
+        Dim sheet = excelbook.Sheets(index)
         ' Only a sheet whose top-left cell reads 查询账号: is imported. The account number is read
         ' from row 0, column 1 and the company name from row 0, column 3.
-        If maxsheet(0, 0).Text <> "查询账号:" Then Exit Sub
+        If sheet(0, 0).Text <> "查询账号:" Then Exit Sub
 
-        Dim bankNum = maxsheet(0, 1).Text
-        Dim companyName = maxsheet(0, 3).Text
+        Dim bankNum = sheet(0, 1).Text
+        Dim companyName = sheet(0, 3).Text
         Dim dicColNames As New Dictionary(Of Integer, String)
         Dim newColName As String
         ' Row 1 holds the headers; reading stops at the first blank one, with at most 51 columns.
         For colIndex = 0 To 50
-            newColName = maxsheet(1, colIndex).Text.Trim
+            newColName = sheet(1, colIndex).Text.Trim
             If newColName = "" Then
                 Exit For
             End If
@@ -205,12 +205,12 @@ Partial Public Module UserCode
         Dim curNulcnt As Integer = 0
         ' Data starts at row 2 and ends at the first row whose first cell does not parse as a
         ' date, with a cap of 20000 rows.
-        For rowindex = 2 To maxfiletr
-            If Date.TryParse(maxsheet(rowindex, 0).Text, dateTime1) Then
+        For rowindex = 2 To maxRow
+            If Date.TryParse(sheet(rowindex, 0).Text, dateTime1) Then
                 cRow = btable.AddNew
                 For Each colIndex In dicColNames.Keys
 
-                    cRow(dicColNames(colIndex)) = maxsheet(rowindex, colIndex).Text
+                    cRow(dicColNames(colIndex)) = sheet(rowindex, colIndex).Text
                 Next
                 cRow("companyName") = companyName
                 cRow("bankNum") = bankNum
@@ -414,26 +414,26 @@ Partial Public Module UserCode
         Dim tNode As Foxtable.WinForm.TreeNode
         Dim nowIndex = -1
         ' startNum stores the index after the last hit, so each click continues from there.
-        For iii = mNum To treeView1.AllNodes.Count - 1
-            tNode = treeView1.AllNodes(iii)
+        For nodeIndex = mNum To treeView1.AllNodes.Count - 1
+            tNode = treeView1.AllNodes(nodeIndex)
             If tNode.Text.Contains(mCode) Then
                 treeView1.SelectedNode = tNode
                 tNode.EnsureVisible()
-                nowIndex = iii
-                e.Form.Controls("startNum").value = iii + 1
+                nowIndex = nodeIndex
+                e.Form.Controls("startNum").value = nodeIndex + 1
                 Exit For
             End If
         Next
 
         If nowIndex = -1 Then
             ' If nothing is found from startNum on, the search wraps to the nodes before it.
-            For iii = 0 To mNum - 1
-                tNode = treeView1.AllNodes(iii)
+            For nodeIndex = 0 To mNum - 1
+                tNode = treeView1.AllNodes(nodeIndex)
                 If tNode.Text.Contains(mCode) Then
                     treeView1.SelectedNode = tNode
                     tNode.EnsureVisible()
-                    nowIndex = iii
-                    e.Form.Controls("startNum").value = iii + 1
+                    nowIndex = nodeIndex
+                    e.Form.Controls("startNum").value = nodeIndex + 1
                     Exit For
                 End If
             Next

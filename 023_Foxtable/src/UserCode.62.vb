@@ -285,8 +285,8 @@ Partial Public Module UserCode
 
         Dim iNowtime As Date = Now()
         Dim iNowYear As Integer = iNowtime.Year '获取当前年份
-        '使用变量orange存储生成的年份下拉列表
-        Dim orange As String = iNowYear.ToString() & "|" & (iNowYear + 1).ToString() & "|" & (iNowYear + 2).ToString() & "|" & (iNowYear + 3).ToString() & "|" & (iNowYear + 4).ToString()
+        '使用变量yearList存储生成的年份下拉列表
+        Dim yearList As String = iNowYear.ToString() & "|" & (iNowYear + 1).ToString() & "|" & (iNowYear + 2).ToString() & "|" & (iNowYear + 3).ToString() & "|" & (iNowYear + 4).ToString()
 
         '生成从iNowYear年之前到2000年的下拉列表
         '年份变量
@@ -294,11 +294,11 @@ Partial Public Module UserCode
 
         ' For current year Y the list is Y to Y+4, then Y-1 down to 2000.
         For iLastNumbYear = iNowYear - 1 To 2000 Step -1
-            orange = orange & "|" & iLastNumbYear.ToString()
+            yearList = yearList & "|" & iLastNumbYear.ToString()
         Next iLastNumbYear
 
         '变量赋到组件的“ComboList”属性中
-        e.Sender.ComboList = orange
+        e.Sender.ComboList = yearList
     End Sub
 
     Sub 从Excel导入数据_Click(e As ControlEventArgs)

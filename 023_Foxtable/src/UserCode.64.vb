@@ -163,19 +163,19 @@ Partial Public Module UserCode
         Dim sTextbox As String
         sTextbox = e.Form.Controls("测试").text
 
-        Dim YourArray As JArray = JArray.Parse(sTextbox)
+        Dim stockItems As JArray = JArray.Parse(sTextbox)
 
         Dim i As Integer = 0
         ' Runs seven times, for i = 0 to 6. The JSON array must hold at least seven items, because
         ' JArray indexing past the end throws. It fills the controls suffixed 1 to 7.
         Do
-            e.Form.Controls("医院名称" & i + 1).value = YourArray(i)("name")
-            e.Form.Controls("查库存日期" & i + 1).value = YourArray(i)("查库存日期")
-            e.Form.Controls("1号" & i + 1).value = YourArray(i)("1号")
-            e.Form.Controls("2号" & i + 1).value = YourArray(i)("2号")
-            e.Form.Controls("3号" & i + 1).value = YourArray(i)("3号")
-            e.Form.Controls("4号" & i + 1).value = YourArray(i)("4号")
-            e.Form.Controls("5号" & i + 1).value = YourArray(i)("5号")
+            e.Form.Controls("医院名称" & i + 1).value = stockItems(i)("name")
+            e.Form.Controls("查库存日期" & i + 1).value = stockItems(i)("查库存日期")
+            e.Form.Controls("1号" & i + 1).value = stockItems(i)("1号")
+            e.Form.Controls("2号" & i + 1).value = stockItems(i)("2号")
+            e.Form.Controls("3号" & i + 1).value = stockItems(i)("3号")
+            e.Form.Controls("4号" & i + 1).value = stockItems(i)("4号")
+            e.Form.Controls("5号" & i + 1).value = stockItems(i)("5号")
             i = i + 1
         Loop While i <= 6
 
@@ -280,7 +280,7 @@ Partial Public Module UserCode
 
     Public Sub ArajqNCNkcBRCJdeF(ByVal e As Foxtable.ControlEventArgs)
         '函数作用开启预上岗考试功能
-        Dim ffString As String
+        Dim replyText As String
         Dim examJObject As JObject
 
         Dim rowCur As Row = Tables.Item(e.Form.Name & "_Table1").Current
@@ -297,13 +297,13 @@ Partial Public Module UserCode
 
         ' The reply must be JSON, or JObject.Parse throws. Only a code of "200" marks the row; any
         ' other reply is shown as-is and the row stays unchanged.
-        ffString = Functions.Execute("开通预上岗考试账号", rowCur.item("username"))
-        examJObject = jObject.Parse(ffString)
+        replyText = Functions.Execute("开通预上岗考试账号", rowCur.item("username"))
+        examJObject = jObject.Parse(replyText)
         If examJObject("code") = "200" Then
             rowCur.item("exam_status") = "开启"
             e.Form.Controls("button3").performClick
         Else
-            MsgBox(ffString)
+            MsgBox(replyText)
             Exit Sub
         End If
 

@@ -40,10 +40,10 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub A3zZASI1wmWHZO0JU(ByVal e As Foxtable.ControlEventArgs)
-        Dim MonthLM As String = e.Form.Controls("y").value
+        Dim yearVar As String = e.Form.Controls("y").value
         Dim monthVar As String = e.Form.Controls("m").value
         ' Val turns a blank box into 0, which matches no resignation date.
-        Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = "职员身份='非销售' and datepart(year,离职日期) =" & Val(MonthLM) & " and datepart(month,离职日期) = " & Val(monthVar)
+        Tables(e.Form.Name & "_Table1").DataTable.LoadFilter = "职员身份='非销售' and datepart(year,离职日期) =" & Val(yearVar) & " and datepart(month,离职日期) = " & Val(monthVar)
         Tables(e.Form.Name & "_Table1").DataTable.Load()
     End Sub
 
@@ -310,21 +310,21 @@ Partial Public Module UserCode
         Dim belong_type As String
         Dim total As String
 
-        Dim ttt As Foxtable.Table
-        ttt = Tables(e.Form.Name & "_Table1")
+        Dim tbl As Foxtable.Table
+        tbl = Tables(e.Form.Name & "_Table1")
 
         ' Counts are taken over every numeric column. At least one is required, or total stays
         ' Nothing and Trim fails.
-        For Each c As Foxtable.Col In ttt.Cols
+        For Each c As Foxtable.Col In tbl.Cols
             If c.IsNumeric Then total = total & "," & c.Name
         Next
         ' Removes the leading comma, so ",a,b" becomes "a,b".
         total = total.Trim(",")
 
-        ttt.SubtotalGroups.Clear()
-        ttt.GroupAboveData = True
-        ttt.TreeVisible = True
-        ttt.SpillNode = True
+        tbl.SubtotalGroups.Clear()
+        tbl.GroupAboveData = True
+        tbl.TreeVisible = True
+        tbl.SpillNode = True
 
         Dim totalGroup As New Foxtable.SubtotalGroup()
         '定义聚合方式
@@ -336,7 +336,7 @@ Partial Public Module UserCode
         '设置分组行单元格的显示
         totalGroup.Caption = "{0}"
         '添加到分组集合
-        ttt.SubtotalGroups.Add(totalGroup)
+        tbl.SubtotalGroups.Add(totalGroup)
 
 
         Dim totalGroup2 As New Foxtable.SubtotalGroup()
@@ -349,7 +349,7 @@ Partial Public Module UserCode
         '设置分组行单元格的显示
         totalGroup2.Caption = "{0}"
         '添加到分组集合
-        ttt.SubtotalGroups.Add(totalGroup2)
+        tbl.SubtotalGroups.Add(totalGroup2)
 
         Dim totalGroup3 As New Foxtable.SubtotalGroup()
         '定义聚合方式
@@ -361,28 +361,28 @@ Partial Public Module UserCode
         '设置分组行单元格的显示
         totalGroup3.Caption = "{0}"
         '添加到分组集合
-        ttt.SubtotalGroups.Add(totalGroup3)
+        tbl.SubtotalGroups.Add(totalGroup3)
 
-        ttt.Subtotal()
+        tbl.Subtotal()
 
         ' Rows(i, True) includes group rows. Because GroupAboveData is set, each parent group row
         ' comes before its children, so belong_type and belong_company still hold the parent
         ' values when a child is reached.
-        For i As Integer = 0 To ttt.Rows.Count(True) - 1
-            Dim r As Foxtable.Row = ttt.Rows(i, True)
+        For i As Integer = 0 To tbl.Rows.Count(True) - 1
+            Dim r As Foxtable.Row = tbl.Rows(i, True)
             If r.IsGroup Then
                 If r.Level = 0 Then
                     ' Level 0 is read as company type, level 1 as staff type and level 2 as
                     ' department. The cell becomes, for example, "正式 合计:12人".
                     belong_type = r.Item("staffId")
-                    r.Item("staffId") = belong_type & " 合计:" & ttt.Compute("count(staffId)", "belongedCompanyType ='" & belong_type & "'") & "人"
+                    r.Item("staffId") = belong_type & " 合计:" & tbl.Compute("count(staffId)", "belongedCompanyType ='" & belong_type & "'") & "人"
                 ElseIf r.Level = 1 Then
                     belong_company = r.Item("staffId")
-                    r.Item("staffId") = belong_company & " 合计:" & ttt.Compute("count(staffId)", "belongedCompanyType ='" & belong_type & "' and staffType ='" & belong_company & "'") & "人"
+                    r.Item("staffId") = belong_company & " 合计:" & tbl.Compute("count(staffId)", "belongedCompanyType ='" & belong_type & "' and staffType ='" & belong_company & "'") & "人"
                 ElseIf r.Level = 2 Then
                     ' total is reused here to hold the department name.
                     total = r.Item("staffId")
-                    r.Item("staffId") = total & " 合计:" & ttt.Compute("count(staffId)", "belongedCompanyType ='" & belong_type & "' and staffType ='" & belong_company & "' And paymentDepartment ='" & total & "'") & "人"
+                    r.Item("staffId") = total & " 合计:" & tbl.Compute("count(staffId)", "belongedCompanyType ='" & belong_type & "' and staffType ='" & belong_company & "' And paymentDepartment ='" & total & "'") & "人"
                 End If
             End If
         Next

@@ -87,7 +87,7 @@ Partial Public Module UserCode
         '专员会议记录  过滤
         Dim keyWord As String = e.Form.Controls("TextBox1").text
 
-        Dim ftf As String
+        Dim companyName As String
 
         Dim strFilters As New List(Of String)
         ' 1=1 gives String.Join a first term, so the filter stays valid when no box is filled;
@@ -102,10 +102,10 @@ Partial Public Module UserCode
         End If
 
         '公司：
-        ftf = e.Form.Controls("CompanyName").text
-        If ftf = "" Then
+        companyName = e.Form.Controls("CompanyName").text
+        If companyName = "" Then
         Else
-            strFilters.add("所属公司 ='" & Replace(ftf, "'", "''") & "'")
+            strFilters.add("所属公司 ='" & Replace(companyName, "'", "''") & "'")
         End If
 
         Tables(e.Form.Name & "_Table2").Filter = String.Join(" AND ", strFilters.ToArray)

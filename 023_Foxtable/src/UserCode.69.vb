@@ -24,21 +24,21 @@ Partial Public Module UserCode
         Dim arrColName() As String = {"PurBillVouch.dPBVDate >=", "PurBillVouch.dPBVDate <=", "PurBillVouch.cPBVMaker ="}
         ' Both arrays are matched by position: control i fills the condition for column i. They
         ' must keep the same length and order.
-        Dim ctlFood As Object
+        Dim ctl As Object
         ''''''''''''''''''''''''''''''''''
         '循环遍历非空 的值给数组
         ''''''''''''''''''''''''''''''''''
         For i As Int32 = 0 To arrControlName.Length - 1
             '赋值对象
-            ctlFood = e.Form.Controls(arrControlName(i))
-            If ctlFood.Value IsNot Nothing Then
+            ctl = e.Form.Controls(arrControlName(i))
+            If ctl.Value IsNot Nothing Then
                 If WhereString <> "" Then WhereString &= " And "
                 ' Doubling each apostrophe keeps the value one quoted literal, so a maker typed as
                 ' a'b becomes 'a''b'. Appending "" first turns an empty value into an empty
                 ' string.
-                WhereString &= arrColName(i) & " '" & CStr(ctlFood.Value & "").Replace("'", "''") & "' "
+                WhereString &= arrColName(i) & " '" & CStr(ctl.Value & "").Replace("'", "''") & "' "
             End If
-            ctlFood = Nothing
+            ctl = Nothing
         Next
         ''''''''''''''''''''''''''''
         '把数据源 和 SQL 字符串赋值变量
@@ -118,10 +118,10 @@ Partial Public Module UserCode
     Public Sub A5zMINhLevI2A97qa(ByVal e As Foxtable.ControlEventArgs)
         ' With nothing selected, no file is opened.
         If e.Form.Controls("ListBox1").SelectedItem Is Nothing Then Exit Sub
-        Dim dd As New Foxtable.Process
+        Dim p As New Foxtable.Process
         ' The path uses the current customer's 客户编号, so 商务模块_客户档案 needs a current row.
-        dd.File = "http://files.example/WEB2015/sysfile/客户档案/" & Tables("商务模块_客户档案").Current("客户编号") & "/" & e.Form.Controls("ListBox1").SelectedItem
-        dd.Start()
+        p.File = "http://files.example/WEB2015/sysfile/客户档案/" & Tables("商务模块_客户档案").Current("客户编号") & "/" & e.Form.Controls("ListBox1").SelectedItem
+        p.Start()
     End Sub
     Public Sub AVsktg2qHRgJmUOfg(ByVal e As Foxtable.ControlEventArgs)
         Tables(e.Form.Name & "_Table4").Current("分配状态") = "待分配"

@@ -74,19 +74,19 @@ Partial Public Module UserCode
         ' Single quotes are doubled so that a typed apostrophe stays inside the quoted like
         ' pattern, and [ ] * % are bracketed so they match literally. Empty text gives like '%%',
         ' which matches every row whose column is not null.
-        Dim Name As String = EscapeLikeFilterText(e.Sender.text)
-        Dim xx As String
+        Dim searchText As String = EscapeLikeFilterText(e.Sender.text)
+        Dim filterText As String
         Dim strs() As String = {"员工姓名", "员工编号", "公司邮箱"}
         ' A row matches when any one of the three columns contains the text anywhere.
         For Each str As String In strs
-            xx = xx & " or " & str & " like '%" & Name & "%'"
+            filterText = filterText & " or " & str & " like '%" & searchText & "%'"
         Next
         ' The loop leaves a leading " or ", so after trimming spaces the stray "o" and "r" are
         ' stripped to start the filter at the first column name. For example, " or 员工姓名 like '%a%'
         ' or …" becomes "员工姓名 like '%a%' or …". The end is untouched because the string always
         ' ends in a quote.
-        xx = xx.Trim().Trim("o"c).Trim("r"c)
-        Tables(e.Form.Name & "_Table1").Filter = xx
+        filterText = filterText.Trim().Trim("o"c).Trim("r"c)
+        Tables(e.Form.Name & "_Table1").Filter = filterText
     End Sub
 
     Public Sub AcHG8MAjQIIRYBwLk(ByVal e As Foxtable.ControlEventArgs) '保存按钮_单击

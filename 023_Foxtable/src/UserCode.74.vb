@@ -254,17 +254,17 @@ Partial Public Module UserCode
 
     Sub APzbkfvEDmlz8m6Y4(ByVal e As ControlEventArgs)
         MsgBox("提示:只能选择一个文件,多个文件请先压缩成包")
-        Dim [of] As New OpenFileDialog
-        Dim result As DialogResult = [of].ShowDialog()
+        Dim ofd As New OpenFileDialog
+        Dim result As DialogResult = ofd.ShowDialog()
         If result = DialogResult.OK Then
-            Dim file As New FileInfo([of].FileName)
+            Dim file As New FileInfo(ofd.FileName)
             ' 1024 * 1024 * 50 = 52,428,800 bytes. A file of exactly that size is still accepted.
             If file.Length > 1024 * 1024 * 50 Then      '限制文件大小为50MB
                 MsgBox("无法选择大于50MB的文件作为附件")
                 Exit Sub
             End If
             ' The path is written only after OK and a passing size check.
-            e.Form.Controls("附件路径").text = [of].FileName
+            e.Form.Controls("附件路径").text = ofd.FileName
         End If
     End Sub
 

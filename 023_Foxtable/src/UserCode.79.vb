@@ -58,10 +58,10 @@ Partial Public Module UserCode
         Dim subordinateNames As String
         Dim list1 As WinForm.ListBox = e.Form.Controls("协调下属列表")
         For i As Integer = 0 To list1.Items.Count - 1
-            Dim bb = list1.Items(i)
+            Dim item = list1.Items(i)
             ' Any existing entry whose employee number equals the current employee number counts
             ' as a duplicate, and nothing is added.
-            If CStr(bb).Split("|")(0) = CStr(Tables(e.Form.Name & "_Table1").Current("员工编号")) Then
+            If CStr(item).Split("|")(0) = CStr(Tables(e.Form.Name & "_Table1").Current("员工编号")) Then
                 MessageBox.Show("该员工已选取")
                 Exit Sub
             End If

@@ -258,11 +258,11 @@ Partial Public Module UserCode
             str = "(" & String.Join(" OR ", queryParts.ToArray()) & ")"
         End If
 
-        Dim cty As String = e.Form.Controls("beSendEnabled").text
+        Dim sendEnabled As String = e.Form.Controls("beSendEnabled").text
         ' Empty or 全部 adds nothing. 是 gives 1, and any other text gives 0.
-        If cty = "" Or cty = "全部" Then
+        If sendEnabled = "" Or sendEnabled = "全部" Then
 
-        ElseIf cty = "是" Then
+        ElseIf sendEnabled = "是" Then
             str += " and beSendEnabled =1 "
         Else
             str += " and beSendEnabled =0 "

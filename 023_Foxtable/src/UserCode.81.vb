@@ -62,10 +62,10 @@ Public Module UserCode
         Dim path As String = e.Form.Controls("fl").text
         Dim defRowId As Integer
         If path = "" Then
-            Dim file As OpenFileDialog = New OpenFileDialog()
-            file.Filter = "Excel文件|*.xls;*.xlsx"
-            If file.ShowDialog() = DialogResult.OK Then
-                path = file.FileName
+            Dim ofd As OpenFileDialog = New OpenFileDialog()
+            ofd.Filter = "Excel文件|*.xls;*.xlsx"
+            If ofd.ShowDialog() = DialogResult.OK Then
+                path = ofd.FileName
             Else
                 Exit Sub
             End If

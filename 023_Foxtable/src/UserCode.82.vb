@@ -11,14 +11,14 @@ Partial Public Module UserCode
         'e.Sender: The object that triggers this event
         'e.Form: The form that the Sender belongs to
 
-        Dim aaaa As String = e.Sender.Value
+        Dim senderValue As String = e.Sender.Value
         Dim nowData As Integer = e.Form.Controls("beLock").Value
 
         Dim beSend As Integer = e.Form.Controls("beSend").Value
 
         ' A value of "1" locks every shipment field and hides 保存, so nothing can be changed or
         ' saved.
-        If aaaa = "1" Then
+        If senderValue = "1" Then
             Dim editControls() As String = {"shipmentDate", "cSOCode", "customerName", "shipmentNo", "logistics", "trackingNo", "receiptInfo", "returnDate", "beReceipt", "receivingAddress", "consignee", "consigneePhone", "remark", "processNo", "totalWeight"}
             For Each cname As String In editControls
                 e.Form.Controls(cname).Enabled = False
@@ -105,10 +105,10 @@ Partial Public Module UserCode
         'This procedure gets called with parameter e:
         'e.Sender: The object that triggers this event
         'e.Form: The form that the Sender belongs to
-        Dim aa As String = Replace(e.Form.Controls("a").text, "'", "''")
+        Dim searchText As String = Replace(e.Form.Controls("a").text, "'", "''")
         Dim t As Foxtable.Table = Tables(e.Form.Name & "_Table1")
         ' Matches the text anywhere in either the staff number or the name.
-        t.Filter = "员工编号 like '%" & aa & "%' Or 员工姓名 Like '%" & aa & "%'"
+        t.Filter = "员工编号 like '%" & searchText & "%' Or 员工姓名 Like '%" & searchText & "%'"
         ' Newest year and month come first, then staff number, then start date within each staff
         ' member.
         Tables(e.Form.Name & "_Table1").Sort = "归属年 desc,归属月 desc,员工编号 asc,开始日期 asc"
@@ -164,13 +164,13 @@ Partial Public Module UserCode
         'e.Sender: The object that triggers this event
         'e.Form: The form that the Sender belongs to
 
-        Dim aa As String = Replace(e.Form.Controls("a").text, "'", "''")
+        Dim searchText As String = Replace(e.Form.Controls("a").text, "'", "''")
         Dim companyName As String = Replace(e.Form.Controls("companyName").text, "'", "''")
 
         Dim strFilter As String = ""
         Dim fields() As String = {"staffId", "email", "staffName", "departmentName", "paymentDepartment"}
         For Each field As String In fields
-            strFilter &= " or " & field & " like '%" & aa & "%'"
+            strFilter &= " or " & field & " like '%" & searchText & "%'"
         Next
         ' The loop leaves a leading " or ". Trim() removes the outer spaces, then Trim("o"c) and
         ' Trim("r"c) strip that first "or". Example: " or staffId like '%x%' or email like '%x%'"
@@ -184,7 +184,7 @@ Partial Public Module UserCode
         fs.Add("1=1")
 
         ' Empty search text adds no text clause at all, so blank input does not restrict the rows.
-        If aa <> "" Then
+        If searchText <> "" Then
             fs.Add("(" & strFilter & ")")
         End If
 
@@ -221,11 +221,11 @@ Partial Public Module UserCode
         'This procedure gets called with parameter e:
         'e.Sender: The object that triggers this event
         'e.Form: The form that the Sender belongs to
-        Dim aaaa As String = Replace(e.Sender.text, "'", "''")
+        Dim searchText As String = Replace(e.Sender.text, "'", "''")
         Dim strFilter As String = ""
         Dim fields() As String = {"员工姓名", "员工编号", "部门名称", "公司邮箱"}
         For Each field As String In fields
-            strFilter &= " or " & field & " like '%" & aaaa & "%'"
+            strFilter &= " or " & field & " like '%" & searchText & "%'"
         Next
         ' Same "or" stripping as the staff search. With empty text every clause becomes like '%%',
         ' so every row with a non-null value in one of these fields stays visible.
@@ -308,9 +308,9 @@ Partial Public Module UserCode
         'This procedure gets called with parameter e:
         'e.Sender: The object that triggers this event
         'e.Form: The form that the Sender belongs to
-        Dim aaa As String = "https://erp.example/pc-pro/nologin/ShareFilePreview?id=711&shareToken=SHARE_TOKEN_PLACEHOLDER"
+        Dim url As String = "https://erp.example/pc-pro/nologin/ShareFilePreview?id=711&shareToken=SHARE_TOKEN_PLACEHOLDER"
         Dim p As New Foxtable.Process
-        p.File = aaa
+        p.File = url
         p.Start()
     End Sub
 
@@ -318,10 +318,10 @@ Partial Public Module UserCode
         'This procedure gets called with parameter e:
         'e.Sender: The object that triggers this event
         'e.Form: The form that the Sender belongs to
-        Dim dtdt As Date = Functions.Execute("返回当前薪资年月")
+        Dim salaryMonth As Date = Functions.Execute("返回当前薪资年月")
 
-        Dim aY As Int32 = dtdt.Year
-        Dim aM As Int32 = dtdt.Month
+        Dim aY As Int32 = salaryMonth.Year
+        Dim aM As Int32 = salaryMonth.Month
 
         e.Form.Controls("y").value = aY
         e.Form.Controls("m").value = aM
@@ -382,8 +382,8 @@ Partial Public Module UserCode
         t.GrandTotal = True
 
         ' These headers are highlighted to mark the columns entered by hand.
-        Dim cys As String() = {"absentDeduction", "sickDaysPayment", "otherAdd", "allowance", "accumulateFund", "SS_total_person2", "personalTax", "remarks", "paymentAdjust", "otherAllowance", "otherDeduction"}
-        For Each c As String In cys
+        Dim manualCols As String() = {"absentDeduction", "sickDaysPayment", "otherAdd", "allowance", "accumulateFund", "SS_total_person2", "personalTax", "remarks", "paymentAdjust", "otherAllowance", "otherDeduction"}
+        For Each c As String In manualCols
             t.SetHeaderCellBackColor(c, System.Drawing.Color.Lime)
         Next
 

@@ -64,7 +64,7 @@ Partial Module UserCode
             Dim excelApp As Microsoft.Office.Interop.Excel.Application
             Dim valueA As String
             Dim valueB As String
-            Dim ed1 As Integer
+            Dim j As Integer
             Dim formula As String
             If exportType = 0 Then
 
@@ -74,43 +74,43 @@ Partial Module UserCode
                 ws.Select()
 
                 Forms("进度条").Open(Int32.MaxValue, Int32.MaxValue)
-                Dim box1 As Foxtable.WinForm.ProgressBar = Forms("进度条").Controls("ProgressBar1")
-                box1.Maximum = Tables(e.Form.Name & "_Table1").Rows.Count
-                box1.Minimum = 0
-                box1.Value = 0
+                Dim bar As Foxtable.WinForm.ProgressBar = Forms("进度条").Controls("ProgressBar1")
+                bar.Maximum = Tables(e.Form.Name & "_Table1").Rows.Count
+                bar.Minimum = 0
+                bar.Value = 0
 
 
                 For r = 0 To Tables(e.Form.Name & "_Table1").Rows.Count - 1
-                    box1.Value += 1
+                    bar.Value += 1
 
                     ' Each row needs its own formula cell active because the loop below reads and
                     ' writes through ActiveCell. Table row r is written to sheet row r + 3.
                     ws.Range("P" & r + 3).Activate()
 
                     formula = ""
-                    For ed1 = 0 To 4
-                        If ed1 = 0 Then
+                    For j = 0 To 4
+                        If j = 0 Then
                             formula += "="
                         Else
                             formula += "+"
                         End If
-                        If CStr(excelApp.ActiveCell.Offset(0, 4 + ed1).Value) = "" Then
+                        If CStr(excelApp.ActiveCell.Offset(0, 4 + j).Value) = "" Then
                             valueA = "0"
                         Else
-                            valueA = excelApp.ActiveCell.Offset(0, 4 + ed1).Value
+                            valueA = excelApp.ActiveCell.Offset(0, 4 + j).Value
                         End If
 
-                        If CStr(excelApp.ActiveCell.Offset(0, 9 + ed1).Value) = "" Then
+                        If CStr(excelApp.ActiveCell.Offset(0, 9 + j).Value) = "" Then
                             valueB = "0"
                         Else
-                            valueB = excelApp.ActiveCell.Offset(0, 9 + ed1).Value
+                            valueB = excelApp.ActiveCell.Offset(0, 9 + j).Value
                         End If
                         ' Column P gets the sum over the five columns K to O (RC[-5] to RC[-1]),
                         ' each multiplied by (T..X minus Y..AC) on the same row. The T..X and
                         ' Y..AC values are copied into the formula as fixed numbers, not as cell
                         ' references, and blank cells become 0. For example, with T3 = 5 and Y3 =
                         ' 2 the formula starts "=RC[-5]*(5-2)".
-                        formula += "RC[" & -5 + ed1 & "]*(" & valueA & "-" & valueB & ")"
+                        formula += "RC[" & -5 + j & "]*(" & valueA & "-" & valueB & ")"
 
                     Next
 

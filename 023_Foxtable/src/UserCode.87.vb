@@ -111,8 +111,8 @@ Partial Module UserCode
         filterstr = Replace(filterstr, "'", "''")
         Dim sql As String = ""
         Dim col As String() = New String() {"员工编号", "员工姓名", "email"}
-        For Each ccc As String In col
-            sql = sql & " or " & ccc & " like '%" & filterstr & "%'"
+        For Each colName As String In col
+            sql = sql & " or " & colName & " like '%" & filterstr & "%'"
 
         Next
         ' The loop leaves a leading " or ". Trimming spaces, then "o", then "r" strips it, turning

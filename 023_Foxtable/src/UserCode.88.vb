@@ -208,12 +208,12 @@ Partial Public Module UserCode
         '判断输入值是否合法
         If e.Form.Controls("NumericComboBox1").value IsNot Nothing Then
             '判断数值范围是否在1-100
-            Dim NumericComboBox1 As Integer = Format(e.Form.Controls("NumericComboBox1").value, CStr(0))
+            Dim rowCount As Integer = Format(e.Form.Controls("NumericComboBox1").value, CStr(0))
             ' Format with "0" rounds before the integer conversion, so an input of 2.6 becomes "3"
             ' and creates 3 rows.
-            If NumericComboBox1 > 0 And NumericComboBox1 < 101 Then
+            If rowCount > 0 And rowCount < 101 Then
                 '新建行
-                For i As Integer = 1 To NumericComboBox1 '循环选择的人数
+                For i As Integer = 1 To rowCount '循环选择的人数
                     Tables("V招聘模块_校招导入内部表").AddNew
                 Next
             Else

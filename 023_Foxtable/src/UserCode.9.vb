@@ -63,9 +63,9 @@ Partial Public Module UserCode
 #Region "销售协调_市场_市场安排总览"
     Public Sub Aeb9puWDRN5jN7A4E(ByVal e As Foxtable.FormEventArgs)
         '改为文本 最后的操作动作是什么 如果是编辑就把那天的id传过来。
-        Dim openencs As String = Vars("窗口传递参数文本").split("|")(0)
-        e.Form.Controls("操作类型").text = openencs
-        If openencs = "新增" Then
+        Dim operationText As String = Vars("窗口传递参数文本").split("|")(0)
+        e.Form.Controls("操作类型").text = operationText
+        If operationText = "新增" Then
             Return
         Else
             ' For anything other than 新增, the variable must have the form "type|id". Without a

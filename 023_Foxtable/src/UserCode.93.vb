@@ -100,11 +100,11 @@ Partial Public Module UserCode
 
     Public Sub AgsokIRd21htzlq2O(ByVal e As Foxtable.FormEventArgs)
         ' The opening window stores the warehouse id here before this form loads.
-        Dim a2 As Integer = Vars.Var("窗口传递参数数字")      
-        e.Form.Controls("wId").value = a2
+        Dim warehouseId As Integer = Vars.Var("窗口传递参数数字")      
+        e.Form.Controls("wId").value = warehouseId
         Dim Filtertable = Tables(e.Form.Name & "_Table1")
         ' Only rows with a positive quantity in this warehouse are loaded.
-        Filtertable.DataTable.LoadFilter = "a.cInvNum> 0 and a.wId =" & a2
+        Filtertable.DataTable.LoadFilter = "a.cInvNum> 0 and a.wId =" & warehouseId
         Filtertable.DataTable.Load(true)
 
         ' Field names and captions are paired by index, so both arrays must keep the same length
@@ -147,10 +147,10 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ArFHUqBItBOG3Z0Nu(ByVal e As Foxtable.ControlEventArgs)
-        Dim Val As String = Replace(e.Sender.text, "'", "''")
+        Dim searchText As String = Replace(e.Sender.text, "'", "''")
         Dim str As String
         For Each a As String In {"员工姓名", "员工编号", "医院名称", "科室"}
-            str = str & " or " & a & " like '%" & Val & "%'"
+            str = str & " or " & a & " like '%" & searchText & "%'"
         Next
         ' The loop leaves a leading " or " in front of the first field; the trims strip those
         ' characters from the start, and the end is untouched because the text closes with a

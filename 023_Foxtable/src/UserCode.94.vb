@@ -316,15 +316,15 @@ Partial Public Module UserCode
         Dim id As Integer = Vars("官网招聘编辑传递ID")
         cmd.CommandText = "Select * from " & Vars("官网招聘编辑传递表名") & " where _Identify = " & id & ""
         Dim dt As Foxtable.DataTable = cmd.ExecuteReader
-        Dim lineToke As String
+        Dim bodyCol As String
         ' CMS_NEWS keeps its body text in ABOUT, while the other tables use 岗位介绍.
         If Vars("官网招聘编辑传递表名") = "CMS_NEWS" Then
-            lineToke = "ABOUT"
+            bodyCol = "ABOUT"
         Else
-            lineToke = "岗位介绍"
+            bodyCol = "岗位介绍"
         End If
         ' Only the first returned row is used.
-        e.Form.Controls("TextBox1").text = dt.DataRows(0).Item(lineToke)
+        e.Form.Controls("TextBox1").text = dt.DataRows(0).Item(bodyCol)
         ' The checkbox is only ever set on here, never cleared.
         If dt.DataRows(0).Item("启用") = True Then
             e.Form.Controls("启用").checked = True

@@ -9,21 +9,21 @@ Partial Public Module UserCode
     Public Sub Akfk3x0UzTbeejWvA(ByVal e As Foxtable.FormEventArgs)
         Dim Cmd01 As New SQLCommand
         Cmd01.ConnectionName = "官网数据源"
-        Dim dt002xq As Foxtable.DataTable
+        Dim dt As Foxtable.DataTable
 
         Dim ID01 As String = CType(Vars("官网招聘编辑传递ID"), String)
         ' Only the ID is sent as a parameter; the table name is pasted into the SQL text from
         ' Vars.
         Cmd01.CommandText = "Select * from " & Vars("官网招聘编辑传递表名") & " where _Identify = ?"
         Cmd01.Parameters.Add("@ID", ID01)
-        dt002xq = Cmd01.ExecuteReader()
+        dt = Cmd01.ExecuteReader()
 
-        Dim tit As String
+        Dim bodyCol As String
         ' News records keep their body in ABOUT; every other table uses 岗位介绍.
         If Vars("官网招聘编辑传递表名") = "CMS_NEWS" Then
-            tit = "ABOUT"
+            bodyCol = "ABOUT"
         Else
-            tit = "岗位介绍"
+            bodyCol = "岗位介绍"
         End If
 
         If e.Form.ExistControl("WebBrowser1") Then
@@ -32,7 +32,7 @@ Partial Public Module UserCode
                 ' 1 stops later events from overwriting what the user has typed. This expects the
                 ' lookup to have returned at least one row.
                 If Vars("编辑器校验") = 0 Then
-                    e.Form.Controls("WebBrowser1").basecontrol.Document.Window.Frames(0).Document.body.InnerHtml = dt002xq.DataRows(0)(tit)
+                    e.Form.Controls("WebBrowser1").basecontrol.Document.Window.Frames(0).Document.body.InnerHtml = dt.DataRows(0)(bodyCol)
                     Vars("编辑器校验") = 1
 
                 End If

@@ -204,13 +204,13 @@ Partial Public Module UserCode
 	''' <remarks></remarks>
 	Public Sub AtSgpjUnXrhsGlrJU(ByVal e As Foxtable.ControlEventArgs)
 		Dim v As String = EscapeLikeFilterText(e.Sender.text)
-		Dim flyString As String
+		Dim filterStr As String
 		For Each colName As String In New String() {"province", "endName", "thirdSalor", "hospitalCode"}   '定义过滤列名集合
-			flyString &= " or " & colName & " like '%" & v & "%'"
+			filterStr &= " or " & colName & " like '%" & v & "%'"
 		Next
 
-		flyString = flyString.Trim.Trim("o"c).Trim("r"c)   '去掉第一个or
-		Tables(e.Form.Name & "_Table1").Filter = flyString   '过滤结果
+		filterStr = filterStr.Trim.Trim("o"c).Trim("r"c)   '去掉第一个or
+		Tables(e.Form.Name & "_Table1").Filter = filterStr   '过滤结果
 	End Sub
 	''' <summary>
 	''' 导出excel table1
@@ -335,13 +335,13 @@ Partial Public Module UserCode
 	Public Sub Adlowmo371jp1u8nQ(ByVal e As Foxtable.ControlEventArgs)
 		Dim v As String = EscapeLikeFilterText(e.Sender.text)
 
-		Dim flyString As String
+		Dim filterStr As String
 		For Each colName As String In New String() {"cCusCode", "cCusName"}   '定义过滤列名集合
-			flyString &= " or " & colName & " like '%" & v & "%'"
+			filterStr &= " or " & colName & " like '%" & v & "%'"
 		Next
 
-		flyString = flyString.Trim.Trim("o"c).Trim("r"c)   '去掉第一个or
-		Tables(e.Form.Name & "_Table1").Filter = flyString   '过滤结果
+		filterStr = filterStr.Trim.Trim("o"c).Trim("r"c)   '去掉第一个or
+		Tables(e.Form.Name & "_Table1").Filter = filterStr   '过滤结果
 	End Sub
 	''' <summary>
 	''' 定义弹出窗口名称到操作人全称中

@@ -106,26 +106,26 @@ Partial Public Module UserCode
     Public Sub ACkLAZ0O0GL1L0C8Y(ByVal e As Foxtable.ControlEventArgs)
         Dim tbl As Table = Tables(String.Concat(e.Form.Name, "_Table1"))
         Dim money As Integer
-        Dim Toarr As List(Of Integer) = New List(Of Integer)()
+        Dim moneyGroups As List(Of Integer) = New List(Of Integer)()
         Dim moneyGroupStr As String
         For Each curRow As Row In tbl.Rows
             ' money is an Integer, so amount / 100 is rounded on assignment. For example, 12345
             ' gives 123, and the groups are scaled back by 100 below.
             money = curRow("amount") / 100
             '自定义函数 , 取回List列表 
-            Toarr = Functions.Execute("会议金额分组", money)
+            moneyGroups = Functions.Execute("会议金额分组", money)
             '拼装字符
-            For Each arr As Integer In Toarr
+            For Each groupValue As Integer In moneyGroups
                 ' Every entry is prefixed with a comma. The leading one is trimmed off when the
                 ' value is stored, so {1, 2} becomes "100,200".
-                moneyGroupStr = String.Concat(moneyGroupStr, ",", CStr(arr * 100))
+                moneyGroupStr = String.Concat(moneyGroupStr, ",", CStr(groupValue * 100))
             Next
             curRow.Item("moneyGroup") = moneyGroupStr.Trim(","c)
             curRow.Save()
             ' Both the string and the list are reset so the next row does not inherit this row's
             ' groups.
             moneyGroupStr = ""
-            Toarr.Clear()
+            moneyGroups.Clear()
             ' Each row is saved one at a time, and DoEvents lets the form repaint during the loop.
             Application.DoEvents()
         Next
@@ -311,7 +311,7 @@ Partial Public Module UserCode
     ''' <param name="e">包含事件数据的对象</param>
     '''<seealso cref="Foxtable.FormEventArgs"/>
     Public Sub AnL23gmhktfQLUgpf(ByVal e As Foxtable.FormEventArgs)
-        Dim max, cout As Integer
+        Dim daysBack, cout As Integer
         Dim newRow As Row
         Dim tb As Table = Tables(String.Concat(e.Form.Name, "_Table1"))
         '清空不包括日志的数据
@@ -329,21 +329,21 @@ Partial Public Module UserCode
         tb.DataTable.DataCols.Add("人数", GetType(Integer))
         tb.SetColVisibleWidth("日期|80|人数|80")
 
-        max = 0
-        ' max runs from 0 to 240 inclusive, so 241 rows are added, today first, and each row runs
+        daysBack = 0
+        ' daysBack runs from 0 to 240 inclusive, so 241 rows are added, today first, and each row runs
         ' one query.
-        Do While max <= 240
+        Do While daysBack <= 240
             newRow = tb.Rows.AddNew(1)
             ' Both placeholders get the same day. A midnight Date passes through CStr as a date
             ' without a time, so the range is that day's start up to 9:00.
-            Dim sql As String = sql1.Replace("*今天*", CStr(Now.AddDays(-max).Date))
+            Dim sql As String = sql1.Replace("*今天*", CStr(Now.AddDays(-daysBack).Date))
             cmd.CommandText = sql
             ' count(*) always returns one row, so ExecuteScalar gives a number even on days with
             ' no records.
             cout = CInt(cmd.ExecuteScalar())
-            newRow.Item("日期") = Now.AddDays(-max).Date
+            newRow.Item("日期") = Now.AddDays(-daysBack).Date
             newRow.Item("人数") = cout
-            max = max + 1
+            daysBack = daysBack + 1
         Loop
 
     End Sub

@@ -106,19 +106,19 @@ Partial Public Module UserCode
         dt.TreeVisible = True
         dt.SpillNode = True
 
-        Dim grid2 As New Foxtable.SubtotalGroup
+        Dim categoryGroup As New Foxtable.SubtotalGroup
         ' Sum adds up the 人数 values under each category.
-        grid2.Aggregate = AggregateEnum.Sum
-        grid2.GroupOn = "部门大类"
-        grid2.TotalOn = "人数"
-        grid2.Caption = "{0} 小计"
-        dt.SubtotalGroups.Add(grid2)
+        categoryGroup.Aggregate = AggregateEnum.Sum
+        categoryGroup.GroupOn = "部门大类"
+        categoryGroup.TotalOn = "人数"
+        categoryGroup.Caption = "{0} 小计"
+        dt.SubtotalGroups.Add(categoryGroup)
         dt.Subtotal()
     End Sub
 
     Public Sub A0SnskeAcgpabpFwK(ByVal e As Foxtable.ControlEventArgs)
-        Dim oo = OO_00oOO.Tables(e.Form.Name & "_Table1")
-        oo.Filter = "是否已导入 = '是'"
+        Dim tb = OO_00oOO.Tables(e.Form.Name & "_Table1")
+        tb.Filter = "是否已导入 = '是'"
     End Sub
 
     Public Sub AamcfyCIhYPGHwQAY(ByVal e As Foxtable.ControlEventArgs)
@@ -252,20 +252,20 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AwAAzLYIzaICOqXf6(ByVal e As Foxtable.ControlEventArgs)
-        Dim oo As Table = OO_00oOO.Tables(e.Form.Name & "_Table3")
+        Dim tb As Table = OO_00oOO.Tables(e.Form.Name & "_Table3")
 
         ' With no current row nothing is reloaded, but the sender is still reset to 0.
-        If oo.Current IsNot Nothing Then
+        If tb.Current IsNot Nothing Then
             Dim cmd As String = "select app.*,warehouse.wName from lyg_inventory_apply app left join lyg_warehouse warehouse on app.wId = warehouse.wId where app.id ="
             Dim id As Integer
-            id = oo.Current.Item("id")
+            id = tb.Current.Item("id")
             cmd &= id
             Dim row As DataRow
             ' The query must return a row for this id, since row 0 is read without a check.
             row = OO_00oOO.Functions.Execute("SQLExecuteReader", cmd).DataRows(0)
             ' Every grid column needs a same-named column in the query result.
-            For Each column As Col In oo.Cols
-                oo.Current.Item(column.Name) = row.Item(column.Name)
+            For Each column As Col In tb.Cols
+                tb.Current.Item(column.Name) = row.Item(column.Name)
             Next
         End If
         e.Sender.value = 0
@@ -298,15 +298,15 @@ Partial Public Module UserCode
 
     Public Sub AoHnEZLucXXAEydt4(ByVal e As Foxtable.ControlEventArgs)
         '逾期处罚清单编制,取名字
-        Dim oo As Table
+        Dim tb As Table
         Dim a, b As String
-        oo = e.Form.Controls("Table1").Table
+        tb = e.Form.Controls("Table1").Table
         a = e.Form.Controls("TextBox1").value
         b = e.Form.Controls("ComboBox1").value
         ' A row is added only when both fields are filled in.
         If a = "" OrElse b = "" Then
         Else
-            oo.AddNew()
+            tb.AddNew()
         End If
 
     End Sub

@@ -318,10 +318,10 @@ Partial Public Module UserCode
             OO_00oOO.DataTables("V招聘模块_行政区域").Load()
         End If
 
-        Dim comboName As Object = e.Form.Controls("ComboBox5").value
+        Dim province As Object = e.Form.Controls("ComboBox5").value
         Dim combo As Foxtable.WinForm.ComboBox = e.Form.Controls("ComboBox6")
         ' & "" turns an empty selection into "" before quotes are doubled for the filter.
-        combo.ComboList = OO_00oOO.DataTables("V招聘模块_行政区域").GetComboListString("县市", "省市 = '" & Replace(comboName & "", "'", "''") & "'")
+        combo.ComboList = OO_00oOO.DataTables("V招聘模块_行政区域").GetComboListString("县市", "省市 = '" & Replace(province & "", "'", "''") & "'")
     End Sub
 
     '按钮(id=70)的Click事件
