@@ -2,9 +2,9 @@ Option Compare Text
 Imports Foxtable
 Public Module UserCode
 Public Sub DrawCell(ByVal e As Foxtable.DrawCellEventArgs)
-Dim a As Date = e.Row("盘点日期")
+Dim stocktakeDate As Date = e.Row("盘点日期")
 ' Strict comparison: a stocktake exactly two months ago gets no highlight.
-If a > Now.Date.AddMonths(-2) Then
+If stocktakeDate > Now.Date.AddMonths(-2) Then
  e.Style = "已盘点"
 End If
 End Sub

@@ -12,24 +12,24 @@ Public Module UserCode
         If e.Col.Name = "状态" Then
             Select Case e.Row("状态")
                 Case "暂存"
-                    Dim x As Integer
+                    Dim barWidth As Integer
                     ' Drafted draws a fixed 1-pixel bar whatever the cell width.
-                    x = 1
-                    e.Graphics.FillRectangle(Brushes.Red, e.X + 1, e.Y + 1, x, e.Height - 2)
+                    barWidth = 1
+                    e.Graphics.FillRectangle(Brushes.Red, e.X + 1, e.Y + 1, barWidth, e.Height - 2)
                 Case "提交"
-                    Dim x As Integer
+                    Dim barWidth As Integer
                     ' \ rounds the product to a whole number before dividing, so width 102 gives
                     ' 3330 \ 100 = 33 pixels, inset one pixel from each edge.
-                    x = (e.Width - 2) * 33.3 \ 100
-                    e.Graphics.FillRectangle(Brushes.Red, e.X + 1, e.Y + 1, x, e.Height - 2)
+                    barWidth = (e.Width - 2) * 33.3 \ 100
+                    e.Graphics.FillRectangle(Brushes.Red, e.X + 1, e.Y + 1, barWidth, e.Height - 2)
                 Case "初审"
-                    Dim x As Integer
-                    x = (e.Width - 2) * 66.6 \ 100
-                    e.Graphics.FillRectangle(Brushes.Red, e.X + 1, e.Y + 1, x, e.Height - 2)
+                    Dim barWidth As Integer
+                    barWidth = (e.Width - 2) * 66.6 \ 100
+                    e.Graphics.FillRectangle(Brushes.Red, e.X + 1, e.Y + 1, barWidth, e.Height - 2)
                 Case "终审"
-                    Dim x As Integer
-                    x = (e.Width - 2) * 100 \ 100
-                    e.Graphics.FillRectangle(Brushes.Green, e.X + 1, e.Y + 1, x, e.Height - 2)
+                    Dim barWidth As Integer
+                    barWidth = (e.Width - 2) * 100 \ 100
+                    e.Graphics.FillRectangle(Brushes.Green, e.X + 1, e.Y + 1, barWidth, e.Height - 2)
             End Select
         End If
     End Sub

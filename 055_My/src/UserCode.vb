@@ -7,11 +7,11 @@ Public Module UserCode
 Public Sub CurrentChanged(e As Foxtable.TableEventArgs)
     If Tables("销售模块_客户信息_Table2").Current IsNot Nothing Then
         Dim dr As Foxtable.DataRow = e.Table.Current.DataRow
-        Dim find As Integer = Tables("基础档案_终端科室").FindRow(dr)
+        Dim index As Integer = Tables("基础档案_终端科室").FindRow(dr)
         ' FindRow returns a negative index when the row is absent, leaving the department position
         ' unchanged.
-        If find >= 0 Then
-            Tables("基础档案_终端科室").Position = find
+        If index >= 0 Then
+            Tables("基础档案_终端科室").Position = index
         End If
     End If
 End Sub

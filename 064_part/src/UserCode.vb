@@ -19,11 +19,11 @@ Public Module UserCode
 		'科室
 		R0 = DataTables("基础档案_终端科室").Find(" [终端医院名称] = '" & QuoteText(e.Table.Current("终端医院名称")) & "' and [科室名称] = '" & QuoteText(e.Table.Current("科室名称")) & "'   ", "", 0)
 		If R0 IsNot Nothing Then
-			Dim ik As Integer = Tables("基础档案_终端科室").FindRow(R0)
+			Dim index As Integer = Tables("基础档案_终端科室").FindRow(R0)
 			' FindRow gives a negative index when the row is not in the table's view, so the
 			' position is left unchanged.
-			If ik >= 0 Then
-				Tables("基础档案_终端科室").Position = ik
+			If index >= 0 Then
+				Tables("基础档案_终端科室").Position = index
 			End If
 		End If
 		'医院
@@ -33,9 +33,9 @@ Public Module UserCode
 
 		R1 = DataTables("基础档案_终端医院").Find("[终端医院名称] = '" & QuoteText(e.Table.Current("终端医院名称")) & "'  ", "", 0)
 		If R1 IsNot Nothing Then
-			Dim ik As Integer = Tables("基础档案_终端医院").FindRow(R1)
-			If ik >= 0 Then
-				Tables("基础档案_终端医院").Position = ik
+			Dim index As Integer = Tables("基础档案_终端医院").FindRow(R1)
+			If index >= 0 Then
+				Tables("基础档案_终端医院").Position = index
 			End If
 		End If
 

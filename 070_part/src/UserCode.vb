@@ -6,12 +6,12 @@ Module UserCode
         e.Form.Controls("人数").value = e.Table.GetCheckedRows.Count()
         '员工选择 返回id集合
         Dim list As Collections.Generic.List(Of Foxtable.Row) = e.Table.GetCheckedRows
-        Dim ary As String = ""
-        For Each y As Foxtable.Row In list
-            ary = (ary & "," & y("员工编号"))
+        Dim staffIds As String = ""
+        For Each row As Foxtable.Row In list
+            staffIds = (staffIds & "," & row("员工编号"))
         Next
         ' Trim drops the comma the loop puts first; with no rows checked the field is empty.
-        e.Form.Controls("staffsId").text = (ary.Trim(","))
+        e.Form.Controls("staffsId").text = (staffIds.Trim(","))
 
     End Sub
 

@@ -56,13 +56,13 @@ Public Module UserCode
 
         '单元格双击
         Static lastTime As Date
-        Dim subtimeDouble As TimeSpan
+        Dim elapsed As TimeSpan
         ' lastTime is Static, so it persists between calls and starts at Date.MinValue. A
         ' double-click within 500 ms of the previous one is ignored, and each ignored one restarts
         ' the window.
-        subtimeDouble = Now - lastTime
+        elapsed = Now - lastTime
         lastTime = Now
-        If subtimeDouble.TotalMilliseconds < 500 Then
+        If elapsed.TotalMilliseconds < 500 Then
             Exit Sub
         End If
         If e.Col.Name = "accountLink" Then

@@ -5,16 +5,16 @@ Public Module UserCode
 
 #Region "表格双击选择"
     Public Sub DoubleClick(ByVal e As Foxtable.RowColEventArgs)
-        Dim n1, n2 As String, N As Integer
-        n1 = Vars("G通用模块_来源字段")
-        n2 = Vars("G通用模块_接收字段")
-        Dim m1(), m2() As String
-        m1 = n1.Split("|")
-        m2 = n2.Split("|")
+        Dim sourceFieldText, targetControlText As String, N As Integer
+        sourceFieldText = Vars("G通用模块_来源字段")
+        targetControlText = Vars("G通用模块_接收字段")
+        Dim sourceFields(), targetControls() As String
+        sourceFields = sourceFieldText.Split("|")
+        targetControls = targetControlText.Split("|")
         ' Nth source field fills Nth receiving control, so the receiving list needs at least as
         ' many entries.
-        For N = 0 To m1.Length - 1 Step 1
-            Forms(Vars("G通用模块_窗口名称")).Controls(m2(N)).Text = Tables(e.Form.Name & "_Table1").Current(m1(N))
+        For N = 0 To sourceFields.Length - 1 Step 1
+            Forms(Vars("G通用模块_窗口名称")).Controls(targetControls(N)).Text = Tables(e.Form.Name & "_Table1").Current(sourceFields(N))
         Next
         Vars("G通用模块_窗口名称") = ""
         Vars("G通用模块_来源字段") = ""

@@ -50,10 +50,10 @@ Public Module UserCode
     End Sub
 
     Sub DoubleClick(ByVal e As RowColEventArgs)
-        Static myTime As Date
+        Static lastClick As Date
         Dim NowTime As Date = Date.Now
-        Dim diff As TimeSpan = NowTime - myTime
-        myTime = NowTime
+        Dim diff As TimeSpan = NowTime - lastClick
+        lastClick = NowTime
         ' A double-click within 1000 ms of the previous one is ignored, so the editor opens only
         ' once per burst.
         If diff.TotalMilliseconds < 1000 Then
