@@ -1411,6 +1411,8 @@ Public Class Part023Q00Tests
     ' J023.MAIL.1
     <Fact>
     Public Sub MailTemplateFillsTheStaffsPlaceholders()
+        staffPasswordKey1 = "d8"
+        staffPasswordKey2 = "7$"
         Exec("create table ZM_基础档案_邮件模版 (标题 text, 内容 text)", "insert into ZM_基础档案_邮件模版 values ('您好*员工姓名*', '工号*员工工号*,密码*员工密码*')",
              "create table 开通 (员工姓名 text, 员工编号 text, 员工密码 text)", "insert into 开通 values ('张三', '00042', '" & EncryptText("p'w", "d8", "7$") & "')")
         DataTables.Load("ZM_基础档案_邮件模版")
@@ -1530,5 +1532,30 @@ Public Class Part023Q00Tests
         f.Controls("enterDateStart").Value = #3/1/2024#
         Fire(f.Controls.Add(Of WinForm.Button)("查询"), "Click", "AEeJDUGjKtLvnE8Vh")
         Assert.Equal({"晚"}, t.Rows.Select(Function(r) CStr(r("姓名"))))
+    End Sub
+
+    <Fact>
+    Public Sub MonthlyDispatchTotalsTakeTheCaptionsOfTheirColumns()
+        Exec("create table DispatchLists (cBatch text, DLID integer, cInvCode text, iQuantity real, iQuotedPrice real, iTaxUnitPrice real, iUnitPrice real, iMoney real, iTaxRate real, iTax real, iSum real, cWhCode text, iSOsID integer)",
+             "create table DispatchList (DLID integer, cDLCode text, dDate date, cSTCode text, cCusCode text, cDepCode text, cMaker text, cVerifier text)",
+             "create table SaleType (cSTCode text, cSTName text)", "create table Customer (cCusCode text, cCusName text, cCusDefine1 text)",
+             "create table Department (cDepCode text, cDepName text)", "create table Warehouse (cWhCode text, cWhName text)",
+             "create table Inventory (cInvCode text, cInvName text)", "create table SO_SODetails (iSOsID integer, dPreDate date, cSOCode text)")
+        Dim f As WinForm.Form = Forms.Add("畅迪发货")
+        Dim t As Table = Grid("畅迪发货_Table1", "Select 1 As x")
+        f.Bind("AfterLoad", "AYCwySVMMj3amZZbX")
+        f.Show()
+        Assert.Equal({"客户名称", "付款方式"}, {t.Cols("cCusName").Caption, t.Cols("cCusDefine1").Caption})
+    End Sub
+
+    <Fact>
+    Public Sub SalesStaffSearchLoadsOnlyMatchingStaff()
+        Exec("create table 员工 (员工编号 text, 员工姓名 text, 劳资雇佣状态 text, 职员身份 text, 入职日期 date)",
+             "insert into 员工 values ('E1', '张三', '在职', '销售', '2020-01-01'), ('E2', '李四', '在职', '销售', '2021-01-01')")
+        Dim f As WinForm.Form = Form(Of WinForm.TextBox)("销售名单", "搜索")
+        Dim t As Table = Grid("销售名单_table1", "Select * From 员工")
+        f.Controls("搜索").Text = "李"
+        Fire(f.Controls("搜索"), "TextChanged", "Ay1Q8l6unSglBrAcC")
+        Assert.Equal({"E2"}, t.Rows.Select(Function(r) CStr(r("员工编号"))))
     End Sub
 End Class

@@ -805,19 +805,28 @@ Public Class Part023Q01Tests
     End Sub
 
     <Fact>
-    Public Sub DoctorPriceFollowsThePositionAndPointSyncNeedsMatchedRows()
+    Public Sub DoctorPriceFollowsThePositionAndPointSyncMarksOnlyAcceptedRows()
         Exec("create table 医生 (position text)", "insert into 医生 values ('副主任医师'), ('主任医师'), ('住院医师')")
         Dim f As WinForm.Form = Forms.Add("医易网医生")
         Dim t As Table = Grid("医易网医生_Table1", "Select * From 医生")
         Run(f, "ALdQb6aZmBrJpxZJ5")
         Assert.Equal({80, 100, 50}, t.Rows.Select(Function(r) CInt(r("price"))))
-        Exec("create table 积分 (匹配结果 text)", "insert into 积分 values ('匹配成功'), ('匹配失败')")
+        Exec("create table 积分 (_Identify integer primary key, 匹配结果 text, doctor_id text, belongedYear integer, belongedMonth integer, money real, synStatus text, synTime text)",
+             "insert into 积分 (匹配结果, doctor_id, belongedYear, belongedMonth, money) values ('匹配成功', 'D1', 2024, 3, 12.5), ('匹配失败', '', 2024, 3, 1)")
         Dim g As WinForm.Form = Forms.Add("易积分")
-        Forms.Add("进度条")
+        Forms.Add("进度条").Controls.Add(Of WinForm.ProgressBar)("ProgressBar1")
         Dim points As Table = Grid("易积分_Table1", "Select * From 积分")
         Assert.Equal({"存在未匹配成功的数据,请先校验数据"}, Run(g, "AAOUHF8KmVSipZMmF"))
         Assert.Equal(1, points.Position)
         Assert.False(Forms("进度条").Opened)
+        points.Rows(1)("匹配结果") = "匹配成功"
+        Using yyw As New YywApi.YywServer
+            yyw.AddClient(YYWClient, YYWSecret)
+            YYWApiHost = yyw.Url
+            Run(g, "AAOUHF8KmVSipZMmF")
+        End Using
+        Dim synced As DataTable = New SQLCommand With {.CommandText = "select * from 积分 where synStatus = '成功'"}.ExecuteReader()
+        Assert.Equal({"D1"}, synced.DataRows.Select(Function(r) CStr(r("doctor_id"))))
     End Sub
 
     <Fact>
@@ -1327,5 +1336,29 @@ Public Class Part023Q01Tests
         Part025Tests.ChoosingFile(file, Sub() Run(f, "AXxBztbLLJ1xrSdkI"))
         Dim sheet As XLS.Sheet = New XLS.Book(file).Sheets(0)
         Assert.Equal("网络", sheet(1, 1).Text)
+    End Sub
+
+    <Fact>
+    Public Sub TenureIsCountedAgainOnASecondClick()
+        Exec("create table 离职 (入职日期 date, 离职日期 date)", "insert into 离职 values ('2023-01-01', '2024-01-01')")
+        Dim f As WinForm.Form = Forms.Add("离职分析")
+        Dim t As Table = Grid("离职分析_Table1", "Select * From 离职")
+        Run(f, "AWwSj7K9ttQQDKr4B")
+        t.Rows(0)("离职日期") = #7/1/2023#
+        Run(f, "AWwSj7K9ttQQDKr4B")
+        Assert.Equal(6.03, CDbl(t.Rows(0)("在职时长")))
+    End Sub
+
+    <Fact>
+    Public Sub PreviousButtonsSelectTheRowAboveAndKeepTheOrder()
+        Exec("create table 记录 (_Identify integer primary key, 名称 text)", "insert into 记录 (名称) values ('a'), ('b')")
+        For Each handler As String In {"Aco5H3oudecaq96Fm", "AXPf39OoqEYDMU4yU"}
+            Dim f As WinForm.Form = Forms.Add("记录" & handler)
+            Dim t As Table = Grid(f.Name & "_Table1", "Select * From 记录")
+            t.Position = 1
+            Run(f, handler)
+            Assert.Equal({"a", "b"}, t.Rows.Select(Function(r) CStr(r("名称"))))
+            Assert.Equal(0, t.Position)
+        Next
     End Sub
 End Class

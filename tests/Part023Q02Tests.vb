@@ -128,6 +128,9 @@ Public Class Part023Q02Tests
         Ctl(Of WinForm.ComboBox)(f, "comboK").Value = "5.B"
         Dim list As WinForm.ListBox = Ctl(Of WinForm.ListBox)(f, "lbHK")
         Dim add As WinForm.Button = Ctl(Of WinForm.Button)(f, "添加", "AKQfBIHHX4cHS9YUV")
+        f.Controls("comboK").Value = "5"
+        add.PerformClick()
+        f.Controls("comboK").Value = "5.B"
         add.PerformClick()
         add.PerformClick()
         Assert.Equal({"5.B|A"}, list.Items.Cast(Of String)())
@@ -781,12 +784,17 @@ Public Class Part023Q02Tests
         Dim f As WinForm.Form = Forms.Add("客户信息")
         Dim city As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "City1", "City1_ButtonClick", "ButtonClick")
         Dim district As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "District1")
+        Dim province As WinForm.ComboBox = Ctl(Of WinForm.ComboBox)(f, "Province1")
+        province.Value = "北京市"
         city.Value = "北京市"
         district.Value = "东城区"
         city.Raise("ButtonClick")
         Assert.Null(city.Value)
         Assert.Null(district.Value)
         Assert.False(district.Visible)
+        province.Value = "浙江省"
+        city.Raise("ButtonClick")
+        Assert.True(district.Visible)
     End Sub
 
     ' J023.SALES.3
@@ -1065,7 +1073,7 @@ Public Class Part023Q02Tests
     Public Sub AccountMailTemplateFillsTheStaffsNameNumberAndPassword()
         Begin()
         Exec("create table 模版 (标题 text, 内容 text)", "insert into 模版 values ('*员工姓名*的账号', '工号*员工工号*,密码*员工密码*')",
-             "create table 开通 (员工姓名 text, 员工编号 text, 员工密码 text)", "insert into 开通 values ('张三', 'E1', '" & EncryptText("pw'1", "YOUR_KEY1", "YOUR_KEY2") & "')")
+             "create table 开通 (员工姓名 text, 员工编号 text, 员工密码 text)", "insert into 开通 values ('张三', 'E1', '" & EncryptText("pw'1", staffPasswordKey1, staffPasswordKey2) & "')")
         Grid("ZM_基础档案_邮件模版", "Select * From 模版")
         Grid("协作系统开通_Table2", "Select * From 开通")
         Dim f As WinForm.Form = Forms.Add("协作系统开通_邮件")
@@ -1357,7 +1365,7 @@ Public Class Part023Q02Tests
         Ctl(Of WinForm.TextBox)(g, "id")
         Vars("窗口传递参数数字") = 9
         g.Open()
-        Assert.Equal(6, CInt(g.Controls("id").Value))
+        Assert.Equal(9, CInt(g.Controls("id").Value))
     End Sub
 
     ' J023.GEN.7

@@ -2171,4 +2171,26 @@ Public Class Part023Q03Tests
         b.PerformClick()
         Assert.Equal({"总部(01)", "总部(01)\销售部(0101)", "总部(01)\生产部(0102)", "分公司(02)"}, tree.AllNodes.Select(Function(n) n.FullPath))
     End Sub
+
+    <Fact>
+    Public Sub OperationTypeGivesEveryRowTheChosenCompany()
+        Dim f As WinForm.Form = Session("维护费新增", "", "status", "belongedCompany")
+        Exec("create table 维护 (belongedCompany text)", "insert into 维护 values (null), (null)")
+        Dim t As Table = Grid("维护费新增_Table1", "Select * From 维护")
+        f.Controls("belongedCompany").Text = "示例公司"
+        Typed(Bound(Of WinForm.TextBox)(f, "操作类型", "TextChanged", "AUOFjZIDel6nHHEu6"), "TextChanged", "新增")
+        Assert.Equal({"示例公司", "示例公司"}, Texts(t, "belongedCompany"))
+    End Sub
+
+    <Fact>
+    Public Sub SaveKeepsTheRowWhereItStands()
+        Dim f As WinForm.Form = Session("专利", "")
+        Exec("create table 专利 (_Identify integer primary key, 名称 text)", "insert into 专利 (名称) values ('a'), ('b')")
+        Dim t As Table = Grid("专利_Table1", "Select * From 专利")
+        t.Position = 1
+        t.Current("名称") = "c"
+        Bound(Of WinForm.Button)(f, "保存", "Click", "AcHG8MAjQIIRYBwLk").PerformClick()
+        Assert.Equal({"a", "c"}, Texts(t, "名称"))
+        Assert.Equal("c", CStr(New SQLCommand With {.CommandText = "select 名称 from 专利 where _Identify = 2"}.ExecuteScalar()))
+    End Sub
 End Class

@@ -261,7 +261,7 @@ Partial Public Module UserCode
         maildetail.Body = e.Form.Controls("TextBox1").text
 
         mailinstance.UseDefaultCredentials = False
-        mailinstance.Credentials = New NetworkCredential("mailer@company.example", "<password>")
+        mailinstance.Credentials = New NetworkCredential("mailer@company.example", companyMailerPassword)
         Try
             mailinstance.Send(maildetail)
         Finally

@@ -32,7 +32,7 @@ Public Partial Module UserCode
 		e.Form.Controls("textbox1").text = r("内容")
 		e.Form.Controls("textbox1").text = e.Form.Controls("textbox1").text.replace("*员工工号*", Tables("协作系统开通_Table1").Current("员工编号"))
 		' The stored password is decrypted before it is placed into the mail body.
-		e.Form.Controls("textbox1").text = e.Form.Controls("textbox1").text.replace("*员工密码*", DecryptText(Tables("协作系统开通_Table1").Current("员工密码"), "d8", "7$"))
+		e.Form.Controls("textbox1").text = e.Form.Controls("textbox1").text.replace("*员工密码*", DecryptText(Tables("协作系统开通_Table1").Current("员工密码"), staffPasswordKey1, staffPasswordKey2))
 
 		e.Form.TimerEnabled = True
 		e.Form.TimerInterval = 1000

@@ -57,8 +57,9 @@ Partial Public Module UserCode
         xingcwBody = { "批号", "发货单号", "发货日期", "销售类型", "客户编号", "客户名称", "销售部门", "仓库名称", "存货编码", "存货名称", "数量", "报价", "含税单价", "无税单价", "无税金额", "税率", "税额", "价税合计", "制单人", "审核人", "销售订单日期", "销售订单编号", "付款方式" }
 
         ' Head and body are paired by index, so both arrays must keep the same length and order.
+        ' Names the grouped query does not return are skipped.
         For i As Integer = 0 To xingcwHead.Length - 1
-            xingTable.Cols(xingcwHead(i)).Caption = xingcwBody(i)
+            If xingTable.Cols.Contains(xingcwHead(i)) Then xingTable.Cols(xingcwHead(i)).Caption = xingcwBody(i)
         Next
 
         '更新表头
@@ -355,9 +356,9 @@ Partial Public Module UserCode
 
         For Each xingRow In xingTable.Rows
 
-            ' The bar advances for every row visited, including skipped ones, so it shows rows
-            ' scanned rather than orders confirmed.
-            xing进度条.Value = xing进度条.Value + 1
+            ' The bar advances for every row visited up to its maximum, including skipped ones, so it
+            ' shows rows scanned rather than orders confirmed.
+            If xing进度条.Value < xing进度条.Maximum Then xing进度条.Value = xing进度条.Value + 1
 
             ' Only rows still tagged "待处理" are handled; any other tag is skipped.
             If xingRow("receive_tag") = "待处理" Then

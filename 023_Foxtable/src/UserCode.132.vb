@@ -292,8 +292,9 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub Ay1Q8l6unSglBrAcC(ByVal e As Foxtable.ControlEventArgs) '搜索_文本改变事件
-        ' Each text change reloads all active sales staff, earliest hire date first.
-        OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " 劳资雇佣状态  = '在职' and 职员身份='销售' "
+        ' Each text change reloads the active sales staff whose number or name holds the text,
+        ' earliest hire date first.
+        OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadFilter = " 劳资雇佣状态  = '在职' and 职员身份='销售' and (员工编号 like '%" & e.Sender.Text.Replace("'", "''") & "%' or 员工姓名 like '%" & e.Sender.Text.Replace("'", "''") & "%') "
         OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.LoadOrder = " 入职日期 asc "
         OO_00oOO.Tables(e.Form.Name & "_table1").DataTable.Load()
     End Sub

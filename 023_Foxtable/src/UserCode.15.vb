@@ -84,7 +84,7 @@ Partial Public Module UserCode
     Public Sub AWwSj7K9ttQQDKr4B(e As Foxtable.ControlEventArgs)
         Dim span As TimeSpan
         Dim t As Table = Tables(e.Form.Name & "_Table1")
-        t.DataTable.DataCols.Add("在职时长", GetType(Double))
+        If Not t.DataTable.DataCols.Contains("在职时长") Then t.DataTable.DataCols.Add("在职时长", GetType(Double))
         Dim entryDate, leaveDate As Date
         Dim dr As Row
         For Each dr In t.Rows

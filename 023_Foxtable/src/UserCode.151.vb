@@ -282,12 +282,15 @@ Partial Public Module UserCode
 
 
             Dim result As String = Functions.Execute("医易网同步易积分", myParams)
-            SynRow("synStatus") = "成功"
-            SynRow("synTime") = Now
+            If CInt(Newtonsoft.Json.Linq.JObject.Parse(result)("code")) = 200 Then
+                SynRow("synStatus") = "成功"
+                SynRow("synTime") = Now
+            End If
         Next
 
         Forms("进度条").Close()
-        ' Sync status and time are saved together once, after all rows have been sent.
+        ' Sync status and time are saved together once, after all rows have been sent; a row the
+        ' API did not accept (code other than 200) keeps its old status and is sent again next time.
         MyTable.Save()
     End Sub
 

@@ -93,7 +93,7 @@ Partial Public Module UserCode
     Public Sub Aco5H3oudecaq96Fm(ByVal e As Foxtable.ControlEventArgs)
         '上一条
         If Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse Tables(e.Form.Name & "_Table1").Position <= 0 Then Exit Sub
-        Tables(e.Form.Name & "_Table1").Current.Move(Tables(e.Form.Name & "_Table1").Position - 1)
+        Tables(e.Form.Name & "_Table1").Position = Tables(e.Form.Name & "_Table1").Position - 1
         Tables(e.Form.Name & "_Table1").Current.Save()
     End Sub
 

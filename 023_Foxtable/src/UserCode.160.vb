@@ -335,7 +335,7 @@ Partial Public Module UserCode
 
     Public Sub AXPf39OoqEYDMU4yU(ByVal e As Foxtable.ControlEventArgs)  ' 上一个按钮'
         If Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse Tables(e.Form.Name & "_Table1").Position <= 0 Then Exit Sub
-        Tables(e.Form.Name & "_Table1").Current.Move(Tables(e.Form.Name & "_Table1").Position - 1)
+        Tables(e.Form.Name & "_Table1").Position = Tables(e.Form.Name & "_Table1").Position - 1
         Tables(e.Form.Name & "_Table1").Current.Save
     End Sub
 

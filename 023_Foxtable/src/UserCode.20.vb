@@ -147,9 +147,9 @@ Partial Public Module UserCode
         e.Form.Controls("City1").value = ""
         e.Form.Controls("District1").value = ""
         Dim municipalities As String = "北京市天津市上海市重庆市"
-        ' Direct-administered cities have no district level, so District1 is hidden. An empty
-        ' text also matches, because Contains("") is true.
-        If municipalities.Contains(e.Sender.text) Then
+        ' Direct-administered cities have no district level, so District1 is hidden for them. An
+        ' empty province also matches, because Contains("") is true.
+        If municipalities.Contains(e.Form.Controls("Province1").text) Then
             e.Form.Controls("District1").visible = False
         Else
             e.Form.Controls("District1").visible = True

@@ -3,9 +3,7 @@ Partial Public Module UserCode
 
     Public Sub Aa2mEmdz0z5orNKm0(ByVal e As Foxtable.FormEventArgs) '窗体加载后
 
-        ' The id control always receives 6, because the shared variable is set just before it is
-        ' read.
-        Vars("窗口传递参数数字") = 6
+        ' The id control receives the number the opening form passed in the shared variable.
         Dim idV As Integer = Vars("窗口传递参数数字")
         e.Form.Controls("id").value = idV
 

@@ -65,7 +65,7 @@ Partial Public Module UserCode
 
 
         smtpserver.UseDefaultCredentials = False
-        smtpserver.Credentials = New System.Net.NetworkCredential("mailer@company.example", "<SMTP_PASSWORD>")  '邮箱密码
+        smtpserver.Credentials = New System.Net.NetworkCredential("mailer@company.example", companyMailerPassword)  '邮箱密码
 
         ' If Send throws, the success message and close are skipped.
         Try

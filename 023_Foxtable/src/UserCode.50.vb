@@ -14,12 +14,12 @@ Partial Public Module UserCode
     Dim HospitalID As String
     '获取科室ID
     Dim DepartmentID As String
-    If HospitalValue Is Nothing Or KValue Is Nothing Then
+    If HospitalValue Is Nothing OrElse KValue Is Nothing OrElse Not HospitalValue.Contains(".") OrElse Not KValue.Contains(".") Then
       Exit Sub
       '如果医院或者科室为空就退出程序
     Else
       ' Both values are expected as "ID.Name", e.g. "12.Name" gives ID "12" and name "Name". A
-      ' value with no dot has no second part.
+      ' value without a dot, an empty one too, ends the handler above.
       HospitalID = HospitalValue.Split(".")(0)
       '医院ID
       Dim HospitalName As String = HospitalValue.Split(".")(1)
@@ -288,7 +288,7 @@ Partial Public Module UserCode
   Public Sub AxAWz8x8qyXBt7Lta(ByVal e As Foxtable.ControlEventArgs)
     ' A random 12-character password is stored only in encrypted form. The plain text is neither
     ' kept nor shown.
-    Tables(e.Form.Name & "_table1").Current("员工密码") = EncryptText(Rand.NextString(12), "d8", "7$")
+    Tables(e.Form.Name & "_table1").Current("员工密码") = EncryptText(Rand.NextString(12), staffPasswordKey1, staffPasswordKey2)
     Tables(e.Form.Name & "_table1").Current.Save()
   End Sub
 

@@ -228,7 +228,7 @@ Partial Public Module UserCode
         e.Form.Controls("邮件标题").text = e.Form.Controls("邮件标题").text.replace("*员工姓名*", OO_00oOO.tables.item("协作系统开通_Table2").current("员工姓名"))
         e.Form.Controls("textbox1").text = dr.item("内容")
         e.Form.Controls("textbox1").text = e.Form.Controls("textbox1").text.replace("*员工工号*", OO_00oOO.tables.item("协作系统开通_Table2").current("员工编号"))
-        e.Form.Controls("textbox1").text = e.Form.Controls("textbox1").text.replace("*员工密码*", DecryptText(OO_00oOO.tables.item("协作系统开通_Table2").current("员工密码"), "YOUR_KEY1", "YOUR_KEY2"))
+        e.Form.Controls("textbox1").text = e.Form.Controls("textbox1").text.replace("*员工密码*", DecryptText(OO_00oOO.tables.item("协作系统开通_Table2").current("员工密码"), staffPasswordKey1, staffPasswordKey2))
         ' The editor page loads asynchronously, so a 1-second timer seeds and then reads it.
         e.Form.TimerEnabled = True
         e.Form.TimerInterval = 1000

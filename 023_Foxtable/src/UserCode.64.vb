@@ -68,7 +68,7 @@ Partial Public Module UserCode
             ' Sorting on the grouped columns before Subtotal keeps each group's rows together.
             ' Every group totals the same eight columns, and the "*" group adds the 总计 grand
             ' total.
-            .Sort = "province,firstSalor,secondSalor,moneyTotal asc"
+            .Sort = "drugType,province,firstSalor,secondSalor,moneyTotal asc"
             .Subtotal()
 
             e.Form.Controls("label4").visible = True

@@ -229,7 +229,7 @@ Partial Public Module UserCode
 		' Company is written to every row only for 新增 mode or a status of 暂存 or 劳资退回.
 		If mode = "新增" Or e.Form.Controls("status").text = "暂存" Or e.Form.Controls("status").text = "劳资退回" Then
 			For Each r As Row In tbl.Rows
-				r.Item("belongedCompany") = e.Sender.text
+				r.Item("belongedCompany") = e.Form.Controls("belongedCompany").text
 			Next
 		End If
 	End Sub

@@ -90,9 +90,8 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AcHG8MAjQIIRYBwLk(ByVal e As Foxtable.ControlEventArgs) '保存按钮_单击
-        ' The current row is moved one position up before it is saved.
-        If Tables(e.Form.Name & "_Table1").Current Is Nothing OrElse Tables(e.Form.Name & "_Table1").Position <= 0 Then Exit Sub
-        Tables(e.Form.Name & "_Table1").Current.Move(Tables(e.Form.Name & "_Table1").Position - 1)
+        ' The current row is saved where it stands.
+        If Tables(e.Form.Name & "_Table1").Current Is Nothing Then Exit Sub
         Tables(e.Form.Name & "_Table1").Current.Save()
 
     End Sub

@@ -75,6 +75,12 @@ Public Module UserCode
     Public mailPassword As String = "YOUR_MAIL_PASSWORD"
     Public mailHost As String = "mail.corp.example"
     Public companyMailHost As String = "mail.company.example"
+    '公司邮箱 mailer@company.example 的密码，由运行机器的环境变量给出，不写在代码里
+    Public companyMailerPassword As String = Environment.GetEnvironmentVariable("COMPANY_MAILER_PASSWORD")
+
+    '员工密码(协作系统开通)的加密密匙，由运行机器的环境变量给出，与加密已存密码时的密匙相同
+    Public staffPasswordKey1 As String = Environment.GetEnvironmentVariable("STAFF_PASSWORD_KEY1")
+    Public staffPasswordKey2 As String = Environment.GetEnvironmentVariable("STAFF_PASSWORD_KEY2")
 
     '电子印章签章的加密密匙
 

@@ -2362,7 +2362,8 @@ Public Module UserCode
         Dim permission As Boolean
         permission = OO_00oOO.Functions.Execute("ZMQX", "招聘_网招_官网招聘模块_打开")
         If permission = True Then
-            connectionString = "Provider=SQLOLEDB.1;Password=<password>;Persist Security Info=True;User ID=hrtest_write;Initial Catalog=hrtest;Data Source=203.0.113.10"
+            ' The password of the hrtest_write login is given by the machine's environment, not by this code.
+            connectionString = "Provider=SQLOLEDB.1;Password=" & Environment.GetEnvironmentVariable("HRTEST_WRITE_PASSWORD") & ";Persist Security Info=True;User ID=hrtest_write;Initial Catalog=hrtest;Data Source=203.0.113.10"
             Dim errorMessage As String = ""
             If Not OO_00oOO.Connections.TryConnect(connectionString, errorMessage) Then
                 MessageBox.Show("官网数据源通讯失败!")
