@@ -1072,6 +1072,8 @@ Public Class Part023Q02Tests
     <Fact>
     Public Sub AccountMailTemplateFillsTheStaffsNameNumberAndPassword()
         Begin()
+        staffPasswordKey1 = "k1"
+        staffPasswordKey2 = "k2"
         Exec("create table 模版 (标题 text, 内容 text)", "insert into 模版 values ('*员工姓名*的账号', '工号*员工工号*,密码*员工密码*')",
              "create table 开通 (员工姓名 text, 员工编号 text, 员工密码 text)", "insert into 开通 values ('张三', 'E1', '" & EncryptText("pw'1", staffPasswordKey1, staffPasswordKey2) & "')")
         Grid("ZM_基础档案_邮件模版", "Select * From 模版")
