@@ -1484,10 +1484,11 @@ Public Class Part023Q00Tests
     <Fact>
     Public Sub HeadcountThenAgeStatsFillTheSortedGridAgain()
         Connections.Add("精武门最高数据源", Path.Combine(ProjectPath, "data.db"))
+        Dim period As String = Now.Year & ", " & Now.Month
         Exec("create table 薪资 (部门大类 text, 工资部门 text, 年龄统计 text, belongedYear integer, belongedMonth integer, belongedCompany text)",
-             "insert into 薪资 values ('B', '总部', '20-30', 2019, 4, '浙江我武生物科技股份有限公司'), ('A', '华东', '30-40', 2019, 4, '浙江我武生物科技股份有限公司'), " &
-             "('A', '华东', '30-40', 2019, 4, '示例公司甲'), ('A', '华南', '30-40', 2019, 4, '示例公司乙'), ('B', '总部', '20-30', 2019, 4, '示例公司甲'), " &
-             "('A', '华东', '30-40', 2019, 4, '浙江我武生物科技股份有限公司'), ('A', '华南', '30-40', 2019, 4, '浙江我武生物科技股份有限公司')")
+             "insert into 薪资 values ('B', '总部', '20-30', " & period & ", '浙江我武生物科技股份有限公司'), ('A', '华东', '30-40', " & period & ", '浙江我武生物科技股份有限公司'), " &
+             "('A', '华东', '30-40', " & period & ", '示例公司甲'), ('A', '华南', '30-40', " & period & ", '示例公司乙'), ('B', '总部', '20-30', " & period & ", '示例公司甲'), " &
+             "('A', '华东', '30-40', " & period & ", '浙江我武生物科技股份有限公司'), ('A', '华南', '30-40', " & period & ", '浙江我武生物科技股份有限公司')")
         Dim f As WinForm.Form = Form(Of WinForm.TextBox)("薪资模块_统计", "sqlBasic")
         f.Controls("sqlBasic").Text = "select a.部门大类, a.工资部门, a.年龄统计 from 薪资 a"
         Dim t As Table = Grid("薪资模块_统计_Table1", "Select 1 As x")

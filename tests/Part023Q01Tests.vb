@@ -1052,6 +1052,18 @@ Public Class Part023Q01Tests
     End Sub
 
     <Fact>
+    Public Sub CsvImportOfSubordinatesKeepsACommaInsideQuotes()
+        Dim f As WinForm.Form = FormWith(Of WinForm.TextBox)("导入下属", "当前数据", "")
+        f.Controls.Add(Of WinForm.Button)("button6")
+        Exec("create table 下属 (id integer)")
+        Dim t As Table = Grid("导入下属_Table1", "Select * From 下属 Where 1 = 0")
+        Dim file As String = Path.Combine(ProjectPath, "下属.csv")
+        IO.File.WriteAllText(file, "工号,姓名,备注" & vbLf & "=""007"",张三,""甲,乙""")
+        Part025Tests.ChoosingFile(file, Sub() Run(f, "AV2KeanWObfskfpnQ"))
+        Assert.Equal({"007", "张三", "甲,乙"}, {"工号", "姓名", "备注"}.Select(Function(c) CStr(t.Rows(0)(c))))
+    End Sub
+
+    <Fact>
     Public Sub InputHelpersGiveYearListsMonthEndsAndBareProvinceNames()
         Dim f As WinForm.Form = FormWith(Of WinForm.DateTimePicker)("输入", "月初", #5/17/2024#, "月末", #2/10/2024#, "旧", #6/1/1999#)
         Dim years As WinForm.ComboBox = f.Controls.Add(Of WinForm.ComboBox)("年份")

@@ -1406,8 +1406,9 @@ Public Class Part023Q02Tests
     Public Sub HeadCountSubtotalsSumThePeoplePerDepartment()
         Dim dir As String = Begin()
         Connections.Add("精武门最高数据源", Path.Combine(dir, "data.db"))
+        Dim period As String = Now.Year & ", " & Now.Month
         Exec("create table 人员 (belongedYear integer, belongedMonth integer, belongedCompany text, 部门大类 text, 合同类型 text)",
-             "insert into 人员 values (2019, 4, '示例科技有限公司', '销售', '劳动'), (2019, 4, '示例科技有限公司', '销售', '劳动'), (2019, 4, '示例科技有限公司', '销售', '实习'), (2019, 5, '示例科技有限公司', '销售', '劳动')")
+             "insert into 人员 values (" & period & ", '示例科技有限公司', '销售', '劳动'), (" & period & ", '示例科技有限公司', '销售', '劳动'), (" & period & ", '示例科技有限公司', '销售', '实习'), (2019, 4, '示例科技有限公司', '销售', '劳动')")
         Dim f As WinForm.Form = Forms.Add("薪资模块_统计")
         Ctl(Of WinForm.TextBox)(f, "sqlBasic").Text = "select * from 人员 a"
         Dim t As Table = Grid("薪资模块_统计_Table1", "Select 1 As x")

@@ -366,10 +366,18 @@ Public Class Part023Q03Tests
     End Sub
 
     <Fact>
-    Public Sub NewCustomerNeedsADepartmentAndMarketRowsTakeAColourWithTheRight()
+    Public Sub NewCustomerOrPatientNeedsADepartmentAndMarketRowsTakeAColourWithTheRight()
         Dim f As WinForm.Form = Session("销售模块_工作台", "")
         Exec("create table 市场 (_Identify integer primary key, 终端医院名称 text, 科室名称 text, 人员类别 text)", "insert into 市场 (终端医院名称, 科室名称) values ('甲院', ''), ('甲院', '内科')")
         Dim market As Table = Grid("销售模块_工作台_我的市场", "Select * From 市场")
+        Forms.Add("销售模块_工作台_新增患者档案")
+        Dim patient As WinForm.Button = Bound(Of WinForm.Button)(f, "新增患者档案", "Click", "AFwnxuDjqvtLkNv8e")
+        market.Position = -1
+        Assert.Equal({"添加患者档案必须先选择对应的科室!"}, MessageBoxes.Answer(Sub() patient.PerformClick()))
+        market.Position = 1
+        patient.PerformClick()
+        Assert.True(Forms("销售模块_工作台_新增患者档案").Opened)
+        market.Position = 0
         Forms.Add("销售模块_工作台_新增客户信息")
         Dim add As WinForm.Button = Bound(Of WinForm.Button)(f, "新增客户信息", "Click", "AbwZMV26Dmb4FZzDL")
         Assert.Equal({"添加客户信息必须先选择对应的科室!"}, MessageBoxes.Answer(Sub() add.PerformClick()))
@@ -580,6 +588,46 @@ Public Class Part023Q03Tests
     End Sub
 
     <Fact>
+    Public Sub TaobaoCsvImportKeepsACommaInsideQuotes()
+        Dim f As WinForm.Form = Session("淘宝订单", "", "当前数据")
+        f.Controls.Add(Of WinForm.Button)("button6")
+        Exec("create table 订单 (id integer)")
+        Dim t As Table = Grid("淘宝订单_Table1", "Select * From 订单 Where 1 = 0")
+        Dim csv As String = Path.Combine(ProjectPath, "taobao.csv")
+        File.WriteAllText(csv, "店铺名称,订单编号,收货地址" & vbLf & "甲店,=""T1"",""浙江省,杭州市""")
+        Part025Tests.ChoosingFile(csv, Sub() Bound(Of WinForm.Button)(f, "button8", "Click", "AUuLzNbTV11GYjTqr").PerformClick())
+        Assert.Equal({"T1", "浙江省,杭州市"}, {Texts(t, "订单编号")(0), Texts(t, "收货地址")(0)})
+        Assert.Equal("主表", f.Controls("当前数据").Text)
+    End Sub
+
+    <Fact>
+    Public Sub ResumeDeadlineShowsTheSalesTabForASalesPosition()
+        Dim f As WinForm.Form = Session("V招聘模块_简历查看new", "", "职位")
+        Dim tabs As WinForm.TabControl = f.Controls.Add(Of WinForm.TabControl)("TabControl1")
+        For i As Integer = 0 To 4
+            tabs.TabPages.Add(New WinForm.TabPage With {.Name = "p" & i})
+        Next
+        Dim deadline As WinForm.TextBox = Bound(Of WinForm.TextBox)(f, "简历截止日", "TextChanged", "Aidc5iBNT9wVdu0at")
+        f.Controls("职位").Text = "医药代表"
+        Typed(deadline, "TextChanged", "2025-03-01")
+        Assert.True(tabs.TabPages(4).Visible)
+        f.Controls("职位").Text = "会计"
+        Typed(deadline, "TextChanged", "2025-03-02")
+        Assert.False(tabs.TabPages(4).Visible)
+    End Sub
+
+    <Fact>
+    Public Sub InventoryResultColumnIsAddedOnlyOnce()
+        Dim f As WinForm.Form = Session("库存账查询", "")
+        Exec("create table 库存 (cInvNum2 real, cInvUnit2Num integer)", "insert into 库存 values (12, 4)")
+        Dim t As Table = Grid("库存账查询_Table1", "Select * From 库存")
+        Dim b As WinForm.Button = Bound(Of WinForm.Button)(f, "结果", "Click", "AtIBZbomRLPslgW5Q")
+        b.PerformClick()
+        b.PerformClick()
+        Assert.Equal(3D, CDec(t.Rows(0)("result")))
+    End Sub
+
+    <Fact>
     Public Sub YouzanCsvImportNeedsItsPaymentColumnAndSubtotalsNeedTheAdminView()
         Dim f As WinForm.Form = Session("医易网_订单", "", "当前数据")
         f.Controls.Add(Of WinForm.Button)("button6")
@@ -587,9 +635,10 @@ Public Class Part023Q03Tests
         Dim t As Table = Grid("医易网_订单_Table1", "Select * From 订单 Where 1 = 0")
         Dim import As WinForm.Button = Bound(Of WinForm.Button)(f, "导入", "Click", "A6CZzUUx5Wvpi0LXN")
         Dim csv As String = Path.Combine(ProjectPath, "youzan.csv")
-        File.WriteAllText(csv, "订单号,买家付款时间" & vbLf & "=""A1"",2024-03-01" & vbLf & "A2,2024-03-02")
+        File.WriteAllText(csv, "订单号,买家付款时间,商品" & vbLf & "=""A1"",2024-03-01,""药,盒""" & vbLf & "A2,2024-03-02,药")
         Part025Tests.ChoosingFile(csv, Sub() import.PerformClick())
         Assert.Equal({"A1", "A2"}, Texts(t, "订单号"))
+        Assert.Equal({"药,盒", "药"}, Texts(t, "商品"))
         Assert.Equal("明细表", f.Controls("当前数据").Text)
 
         Dim g As WinForm.Form = Forms.Add("医易网_订单2")

@@ -186,7 +186,7 @@ Partial Public Module UserCode
 
         Dim sqlBasic As String = e.Form.Controls("sqlBasic").text
         Dim sqlPart As String
-        sqlPart = sqlBasic & " where a.belongedYear =2019 and a.belongedMonth = 4 and (a.belongedCompany = '示例公司' or a.belongedCompany = '示例公司上海分公司') "
+        sqlPart = sqlBasic & " where a.belongedYear =" & Now.Year & " and a.belongedMonth = " & Now.Month & " and (a.belongedCompany = '示例公司' or a.belongedCompany = '示例公司上海分公司') "
         sqlPart = "select f.部门大类,f.性别,count(*) as 人数 from (" & sqlPart & ") f group by f.部门大类,f.性别"
 
         Tables(e.Form.Name & "_table1").Fill(sqlPart, "精武门最高数据源", True)

@@ -152,7 +152,7 @@ Partial Public Module UserCode
 
         sqlstr = e.Form.Controls("sqlBasic").text
 
-        sql = sqlstr & " where a.belongedYear =2019 and a.belongedMonth = 4 and (a.belongedCompany = '示例公司甲' or a.belongedCompany = '示例公司乙') "
+        sql = sqlstr & " where a.belongedYear =" & Now.Year & " and a.belongedMonth = " & Now.Month & " and (a.belongedCompany = '示例公司甲' or a.belongedCompany = '示例公司乙') "
 
         ' The sqlBasic text must use alias a and return 部门大类 and 年龄统计, because the outer query
         ' groups and counts on them.

@@ -61,7 +61,7 @@ Partial Public Module UserCode
     Public Sub AJZAFFGPKKxPu40MT(ByVal e As Foxtable.ControlEventArgs)
         Dim sql As String = e.Form.Controls("sqlBasic").text
 
-        Dim currentSQL As String = sql & " where a.belongedYear =2019 and a.belongedMonth = 4 and (a.belongedCompany = '示范集团' or a.belongedCompany = '示范集团沪分部') "
+        Dim currentSQL As String = sql & " where a.belongedYear =" & Now.Year & " and a.belongedMonth = " & Now.Month & " and (a.belongedCompany = '示范集团' or a.belongedCompany = '示范集团沪分部') "
 
         currentSQL = "select f.部门大类,f.状态,count(*) as 人数 from (" & currentSQL & ") f group by f.部门大类,f.状态"
 

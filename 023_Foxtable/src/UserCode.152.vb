@@ -16,9 +16,9 @@ Partial Public Module UserCode
         Dim lastDate As DateTime
 
         Dim nowYear, nowMonth As Integer
-        nowYear = 2019
+        nowYear = Now.Year
 
-        nowMonth = 4
+        nowMonth = Now.Month
         ' The last day of the given month, e.g. 2019 and 4 give 30 April 2019.
         lastDate = New DateTime(nowYear, nowMonth, DateTime.DaysInMonth(nowYear, nowMonth))
 

@@ -160,7 +160,7 @@ Public Module UserCode
 #Region "考勤报表_sf111.Text_CaseFieldChanged 2024/08/01 10:53:14"
     Public Sub AOdus47hhTQIELFP4(ByVal e As Foxtable.ControlEventArgs)
         Dim soruceText = e.Form.Controls("sqlBasic").text
-        Dim finalQuery = soruceText & " where a.belongedYear =2019 and a.belongedMonth = 4 and (a.belongedCompany = '浙江我武生物科技股份有限公司' or a.belongedCompany = '浙江我武生物科技股份有限公司上海分公司') "
+        Dim finalQuery = soruceText & " where a.belongedYear =" & Now.Year & " and a.belongedMonth = " & Now.Month & " and (a.belongedCompany = '浙江我武生物科技股份有限公司' or a.belongedCompany = '浙江我武生物科技股份有限公司上海分公司') "
         Dim str = "select f.部门大类,f.学历,count(*) as 人数 from (" & finalQuery & ") f group by f.部门大类,f.学历"
         Tables(e.Form.Name & "_table1").Fill(str, "精武门最高数据源", True)
         Tables(e.Form.Name & "_table1").Sort = "部门大类"

@@ -97,7 +97,7 @@ Partial Public Module UserCode
     Sub AeiMOZkV5S749P8fB(e As Foxtable.ControlEventArgs)
 
         Dim sql As String = e.form.controls("sqlBasic").text
-        Dim sqlWhere = sql & " where a.belongedYear =2019 and a.belongedMonth = 4 and (a.belongedCompany = '示例医药集团' or a.belongedCompany = '示例医药集团沪区分部') "
+        Dim sqlWhere = sql & " where a.belongedYear =" & Now.Year & " and a.belongedMonth = " & Now.Month & " and (a.belongedCompany = '示例医药集团' or a.belongedCompany = '示例医药集团沪区分部') "
         sqlWhere = "select f.部门大类,f.我武工龄统计,count(*) as 人数 from (" & sqlWhere & ") f group by f.部门大类,f.我武工龄统计"
         Tables(e.form.name & "_table1").fill(sqlWhere, "精武门最高数据源")
         Tables(e.Form.Name & "_table1").sort = "部门大类"

@@ -165,10 +165,10 @@ Partial Public Module UserCode
         Dim table = Tables(e.Form.Name & "_Table1")
         Dim i, j As Integer
         Dim row As Foxtable.Row
-        ' Drops every "=" and double quote, so cells saved as ="00123" arrive as 00123. The file
-        ' is read with the system default code page, and the outer Trim keeps a trailing newline
-        ' from adding an empty last row.
-        body = Foxtable.FileSys.ReadAllText(filePath, System.Text.Encoding.Default).Replace("=", "").Replace("""", "").Trim
+        ' Drops every "=" here and CsvLineFields drops the quotes, so cells saved as ="00123" arrive
+        ' as 00123. The file is read with the system default code page, and the outer Trim keeps a
+        ' trailing newline from adding an empty last row.
+        body = Foxtable.FileSys.ReadAllText(filePath, System.Text.Encoding.Default).Replace("=", "").Trim
         ' Splits on line feed only. A leftover carriage return is removed by the Trim on header
         ' names and on each data line.
         lines = body.Split(Chr(10))
@@ -176,7 +176,7 @@ Partial Public Module UserCode
         i = 0
         '添加导入列
         table.DataTable.DataCols.Add("导入结果", GetType(String), 50)
-        For Each col As String In lines(0).Split(",")
+        For Each col As String In CsvLineFields(lines(0))
             table.DataTable.DataCols.Add(col.Trim, GetType(String), 200)
             ' Maps each header position to its column name, so field N of every line goes to
             ' column N.
@@ -187,9 +187,9 @@ Partial Public Module UserCode
         table.AddNew(lines.Length - 1)
         For j = 1 To lines.Length - 1
             row = table.Rows(j - 1)
-            ' Values must not contain commas, and each line needs at least as many fields as the
-            ' header, or dataArr(key) throws.
-            dataArr = lines(j).Trim.Split(",")
+            ' A comma inside quotes stays in its value. Each line needs at least as many fields as
+            ' the header, or dataArr(key) throws.
+            dataArr = CsvLineFields(lines(j).Trim)
             For Each key As Integer In colDict.Keys
                 row(colDict(key)) = dataArr(key)
             Next

@@ -9,7 +9,7 @@ Partial Public Module UserCode
     Public Sub Al5P3S2rsizv3nE1k(ByVal e As Foxtable.ControlEventArgs)
         '统计公司人员的数目
         Dim sqlBasic As String = e.Form.Controls("sqlBasic").text
-        Dim newsql = sqlBasic & " where a.belongedYear =2019 and a.belongedMonth = 4 and (a.belongedCompany = '示例科技有限公司' or a.belongedCompany = '示例科技有限公司上海分公司') "
+        Dim newsql = sqlBasic & " where a.belongedYear =" & Now.Year & " and a.belongedMonth = " & Now.Month & " and (a.belongedCompany = '示例科技有限公司' or a.belongedCompany = '示例科技有限公司上海分公司') "
         ' Wraps the detail query so each row is one 部门大类 and 合同类型 pair with its head count.
         newsql = "select f.部门大类,f.合同类型,count(*) as 人数 from (" & newsql & ") f group by f.部门大类,f.合同类型"
         Tables(e.Form.Name & "_table1").Fill(newsql, "精武门最高数据源", True)

@@ -191,7 +191,7 @@ Partial Public Module UserCode
 
     Public Sub AFwnxuDjqvtLkNv8e(e As Foxtable.ControlEventArgs)
         '工作台，新增患者档案，需要先选择“科室”
-        If Tables("销售模块_工作台_我的市场").Current.Item("终端医院名称") = "" Or Tables("销售模块_工作台_我的市场").Current.Item("科室名称") = "" Then
+        If Tables("销售模块_工作台_我的市场").Current Is Nothing OrElse (Tables("销售模块_工作台_我的市场").Current.Item("终端医院名称") = "" Or Tables("销售模块_工作台_我的市场").Current.Item("科室名称") = "") Then
             System.Windows.Forms.MessageBox.Show("添加患者档案必须先选择对应的科室!")
             Exit Sub
         End If

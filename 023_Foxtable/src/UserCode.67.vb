@@ -17,9 +17,9 @@ Partial Public Module UserCode
 		Else
 			Exit Sub
 		End If
-		' Every "=" and double quote is removed from the whole text, inside values as well. Trim
-		' drops the trailing line break, so no empty last line is imported.
-		Dim txt As String = FileSys.ReadAllText(path, System.Text.Encoding.Default).Replace("=", "").Replace("""", "").Trim
+		' Every "=" is removed from the whole text, inside values as well. Trim drops the trailing
+		' line break, so no empty last line is imported.
+		Dim txt As String = FileSys.ReadAllText(path, System.Text.Encoding.Default).Replace("=", "").Trim
 
 		Dim tbl As Table = Tables(e.Form.Name & "_Table1")
 
@@ -35,7 +35,7 @@ Partial Public Module UserCode
 		Dim subitemIndex As Integer
 		Dim index As Integer = 0
 
-		For Each subitem In lines(0).Split(",")
+		For Each subitem In CsvLineFields(lines(0))
 			' Keys are header positions, so field(k) is written to the column named by header
 			' field k.
 			items.Add(index, subitem.Trim)
@@ -55,7 +55,7 @@ Partial Public Module UserCode
 		tbl.AddNew(lines.Length - 1)
 		For line = 1 To lines.Length - 1
 			currentRow = tbl.Rows(line - 1)
-			field = lines(line).Trim.Split(",")
+			field = CsvLineFields(lines(line).Trim)
 			For Each subitemIndex In items.Keys
 				' Each data line needs at least as many comma-separated fields as the header, or
 				' field(subitemIndex) is out of range.
@@ -66,6 +66,11 @@ Partial Public Module UserCode
 
 		e.Form.Controls("当前数据").text = "主表"
 	End Sub
+
+	''' <summary>The fields of one CSV line: split on the commas outside double quotes, with the quotes dropped.</summary>
+	Private Function CsvLineFields(ByVal line As String) As String()
+		Return System.Text.RegularExpressions.Regex.Split(line, ",(?=(?:[^""]*""[^""]*"")*[^""]*$)").Select(Function(f) f.Replace("""", "")).ToArray()
+	End Function
 
 	Public Sub AFWvs6wUFowmNRGco(ByVal e As Foxtable.ControlEventArgs)'button9 事件	储值库存调用
 		Forms("lantavex_投融汇_数据").Show(Int32.MaxValue, Int32.MaxValue)
@@ -278,7 +283,7 @@ Partial Public Module UserCode
 	End Sub
 
 	Public Sub Aidc5iBNT9wVdu0at(ByVal e As Foxtable.ControlEventArgs)'简历截止日 TextChanged事件	是否显示分配界面
-		Dim jobName As String = e.Sender.text
+		Dim jobName As String = e.Form.Controls("职位").text
 		If Functions.Execute("简历库判断销售非销售", jobName) = "销售" Then
 			e.Form.Controls("TabControl1").tabPages(4).visible = True
 		Else

@@ -249,7 +249,7 @@ Partial Public Module UserCode
     Sub AtIBZbomRLPslgW5Q(ByVal e As Foxtable.ControlEventArgs)
         With Tables(e.Form.Name & "_Table1")
             '获取结果列
-            .DataTable.DataCols.Add("result", GetType(Decimal), "[cInvNum2]/[cInvUnit2Num]")
+            If Not .DataTable.DataCols.Contains("result") Then .DataTable.DataCols.Add("result", GetType(Decimal), "[cInvNum2]/[cInvUnit2Num]")
         End With
     End Sub
     Sub A1JNC2649xur867Rc(ByVal e As Foxtable.ControlEventArgs)

@@ -355,7 +355,7 @@ Partial Public Module UserCode
             Exit Sub
         End If
         '文本文件内容
-        Dim contentResult As String = FileSys.ReadAllText(csvFilePath, System.Text.Encoding.Default).Replace("=", "").Replace("""", "").Trim()
+        Dim contentResult As String = FileSys.ReadAllText(csvFilePath, System.Text.Encoding.Default).Replace("=", "").Trim()
         'csv文件字段
         '文本
         Dim content = contentResult.Split(vbLf)
@@ -370,7 +370,7 @@ Partial Public Module UserCode
 
         ' Adds one String column per CSV header and maps its position to its name. Trim also drops
         ' the carriage return left on the last header by splitting on LF only.
-        For Each m As String In content(0).Split(",")
+        For Each m As String In CsvLineFields(content(0))
             fieldName = m
             t.DataTable.DataCols.Add(fieldName.Trim(), GetType(String), 200)
             dic.Add(i, fieldName.Trim())
@@ -391,9 +391,9 @@ Partial Public Module UserCode
             ' New rows are assumed to start at index 0, so the table must be empty before the
             ' import.
             Dim m As Row = t.Rows(j - 1)
-            ' Splits on every comma, so a value containing a comma shifts the later columns. Each
-            ' line needs at least as many fields as the header, or fieldArray(n) throws.
-            fieldArray = content(j).Trim().Split(",")
+            ' Splits on the commas outside quotes. Each line needs at least as many fields as the
+            ' header, or fieldArray(n) throws.
+            fieldArray = CsvLineFields(content(j).Trim())
 
             For Each n In dic.Keys
                 m(dic(n)) = fieldArray(n)

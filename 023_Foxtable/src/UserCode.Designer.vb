@@ -75,9 +75,9 @@ Partial Module UserCode
     End Sub
 
     Public Sub AlkSlxvawxAKa3RR5(ByVal e As Foxtable.ControlEventArgs)
-        Dim lastDay As Date = New Date(2019, 4, Date.DaysInMonth(2019, 4))
+        Dim lastDay As Date = New Date(Now.Year, Now.Month, Date.DaysInMonth(Now.Year, Now.Month))
         Dim comSql As String = e.Form.Controls("sqlBasic").text.replace("*截止日期*", "'" & lastDay & "'")
-        Dim mysql As String = comSql & " where a.belongedYear =2019 and a.belongedMonth = 4 and a.belongedCompany = '示例医药公司华东分部' and a.socialSecurityType = '上海'"
+        Dim mysql As String = comSql & " where a.belongedYear =" & Now.Year & " and a.belongedMonth = " & Now.Month & " and a.belongedCompany = '示例医药公司华东分部' and a.socialSecurityType = '上海'"
         mysql = "select f.统计工资部门,count(*) as 人数 from (" & mysql & ") f group by f.统计工资部门"
 
         Tables(e.Form.Name & "_table1").Fill(mysql, "精武门最高数据源")

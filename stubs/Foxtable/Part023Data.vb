@@ -576,6 +576,11 @@ Namespace Foxtable
             owner.BaseTable.Columns.Add(New System.Data.DataColumn(name, type) With {.MaxLength = If(type Is GetType(String) AndAlso length > 0, length, -1)})
         End Sub
 
+        ''' <summary>Adds a column computed from the expression over the row's other columns.</summary>
+        Public Sub Add(ByVal name As String, ByVal type As Type, ByVal expression As String)
+            owner.BaseTable.Columns.Add(name, type, expression)
+        End Sub
+
         ''' <summary>Removes the column from the loaded table.</summary>
         Public Sub Delete(ByVal name As String)
             owner.BaseTable.Columns.Remove(name)

@@ -70,16 +70,16 @@ Partial Public Module UserCode
         '用友工资表带入告警
         Dim lastday As Date
         Dim year, month As Integer
-        year = 2019
-        month = 4
-        ' DaysInMonth gives the last day of the month, so this is 30 April 2019.
+        year = Now.Year
+        month = Now.Month
+        ' DaysInMonth gives the last day of the month, e.g. 30 April 2019 when run in April 2019.
         lastday = New Date(year, month, Date.DaysInMonth(year, month))
         ' The date is joined into the string in the current culture's format and wrapped in single
         ' quotes.
         Dim smartSql As String = e.Form.Controls("sqlBasic").text.replace("*截止日期*", "'" & lastday & "'")
 
 
-        Dim SqlStr As String = smartSql & " where a.belongedYear =2019 and a.belongedMonth = 4 and (a.belongedCompany = '浙江我武生物科技股份有限公司' or a.belongedCompany = '浙江我武生物科技股份有限公司上海分公司') "
+        Dim SqlStr As String = smartSql & " where a.belongedYear =" & year & " and a.belongedMonth = " & month & " and (a.belongedCompany = '浙江我武生物科技股份有限公司' or a.belongedCompany = '浙江我武生物科技股份有限公司上海分公司') "
         ' The filtered query becomes a subquery, so there is one row per department category and
         ' salary department, with its head count.
         SqlStr = "select f.部门大类,f.工资部门,count(*) as 人数 from (" & SqlStr & ") f group by f.部门大类,f.工资部门"
